@@ -1,0 +1,232 @@
+using System;
+using Microsoft.VisualBasic;
+namespace CALNEVIO
+{
+	internal static class modAnalysisRoutines
+	{
+		internal class ExpertRules
+		{
+			public static bool CheckExpertRuleOrganism(ExpertRule TheExpertRule, TorroTec.Organism TheOrganism)
+			{
+				int x = 0;
+				{
+					// Both arrays are read from index 1 up to UBound, so slot 0 is never checked.
+					// An array holding only slot 0 makes the method return false.
+					Int32 tempLoopVar_x = Information.UBound(TheExpertRule.Organisms, 1);
+					x = 1;
+					while (x <= tempLoopVar_x)
+					{
+						// Codes that are all upper case and not numeric are read as group, set or
+						// genus codes. Any other code must equal the organism's own code exactly.
+						// All comparisons are ordinal and case-sensitive.
+						if (string.Equals(TheExpertRule.Organisms[x].Code ?? "", TorroTec.String_Ext.NullSafeUpperInvariant(TheExpertRule.Organisms[x].Code) ?? "", StringComparison.Ordinal) && !Information.IsNumeric(TheExpertRule.Organisms[x].Code))
+						{
+							string code = TheExpertRule.Organisms[x].Code ?? "";
+							if (string.Equals(code, "ALL", StringComparison.Ordinal))
+							{
+								// "ALL" matches every organism, whatever its type or genus.
+								return true;
+							}
+							else if (string.Equals(code, TorroTec.OrganismGroups.GramPositiveOrganisms.Code ?? "", StringComparison.Ordinal))
+							{
+								// Group codes match on the organism's type, not on its code or
+								// genus.
+								if (TheOrganism.TypeValue == TorroTec.OrganismGroups.GramPositiveOrganisms.TypeValue)
+								{
+									return true;
+								}
+							}
+							else if (string.Equals(code, TorroTec.OrganismGroups.GramNegativeOrganisms.Code ?? "", StringComparison.Ordinal))
+							{
+								if (TheOrganism.TypeValue == TorroTec.OrganismGroups.GramNegativeOrganisms.TypeValue)
+								{
+									return true;
+								}
+							}
+							else if (string.Equals(code, TorroTec.OrganismGroups.Anaerobes.Code ?? "", StringComparison.Ordinal))
+							{
+								if (TheOrganism.TypeValue == TorroTec.OrganismGroups.Anaerobes.TypeValue)
+								{
+									return true;
+								}
+							}
+							else if (string.Equals(code, TorroTec.OrganismGroups.Mycobacteria.Code ?? "", StringComparison.Ordinal))
+							{
+								if (TheOrganism.TypeValue == TorroTec.OrganismGroups.Mycobacteria.TypeValue)
+								{
+									return true;
+								}
+							}
+							else if (string.Equals(code, TorroTec.OrganismGroups.Fungi.Code ?? "", StringComparison.Ordinal))
+							{
+								if (TheOrganism.TypeValue == TorroTec.OrganismGroups.Fungi.TypeValue)
+								{
+									return true;
+								}
+							}
+							else if (string.Equals(code, TorroTec.OrganismGroups.Parasites.Code ?? "", StringComparison.Ordinal))
+							{
+								if (TheOrganism.TypeValue == TorroTec.OrganismGroups.Parasites.TypeValue)
+								{
+									return true;
+								}
+							}
+							else if (string.Equals(code, TorroTec.OrganismGroups.OtherBacteria.Code ?? "", StringComparison.Ordinal))
+							{
+								if (TheOrganism.TypeValue == TorroTec.OrganismGroups.OtherBacteria.TypeValue)
+								{
+									return true;
+								}
+							}
+							else if (string.Equals(code, TorroTec.OrganismGroups.OtherOrganisms.Code ?? "", StringComparison.Ordinal))
+							{
+								if (TheOrganism.TypeValue == TorroTec.OrganismGroups.OtherOrganisms.TypeValue)
+								{
+									return true;
+								}
+							}
+							else
+							{
+								switch (code)
+								{
+									case "EBC":
+									case "NFR":
+									case "BS-":
+									case "SVI":
+									case "SCN":
+									case "BCX":
+									case "COF":
+									case "MAX":
+									case "MTX":
+									case "SGM":
+									case "RGM":
+										// These codes match only when the organism's Groups list
+										// holds the rule's code.
+										if (TheOrganism.Groups.Contains(TheExpertRule.Organisms[x].Code))
+										{
+											return true;
+										}
+										break;
+									default:
+										// Any other upper-case code is treated as a genus code and
+										// must equal GenusCode exactly.
+										if (string.Equals(TheOrganism.GenusCode ?? "", code, StringComparison.Ordinal))
+										{
+											return true;
+										}
+										break;
+								}
+							}
+						}
+						else if (string.Equals(TheExpertRule.Organisms[x].Code ?? "", TheOrganism.Code ?? "", StringComparison.Ordinal))
+						{
+							return true;
+						}
+						x += 1;
+					}
+				}
+				return false;
+			}
+			public static void SaveMacroExpertRuleDrugCriteriaAbridged(System.IO.StreamWriter outputStream, TorroTec.Criteria[] TheDrugCriteriaAbridged)
+			{
+				int x = 0;
+				int y = 0;
+				int count = 0;
+				string[] values = System.Array.Empty<string>();
+				string th = string.Empty;
+				string thtwo = string.Empty;
+				{
+					Int32 tempLoopVar_x = Information.UBound(TheDrugCriteriaAbridged, 1);
+					x = 1;
+					while (x <= tempLoopVar_x)
+					{
+						var theCriteria = TheDrugCriteriaAbridged[x];
+						int fieldCount = 0;
+						TorroTec.Misc.ParseDelimitedLine(theCriteria.TextValues, "\t", false, ref fieldCount, ref values, 0, true);
+						// The parsed line holds criterion and value pairs starting at index 2.
+						// With UBound 6, count is (6-2)/2 = 2, so the pairs sit at 2,3 and 4,5.
+						// Integer division drops an unpaired trailing field.
+						count = (Information.UBound(values, 1) - 2) / 2;
+						string strdl = string.Empty;
+						{
+							Int32 tempLoopVar_y = count;
+							y = 1;
+							while (y <= tempLoopVar_y)
+							{
+								// Val yields 0 for text that is not numeric, which maps to "=R". A
+								// value such as 2.6 rounds to criterion 3.
+								int crit = (int)Math.Round(Conversion.Val(values[y * 2]));
+								float n = (float)Conversion.Val(values[y * 2 + 1]);
+								switch (crit)
+								{
+									case 0:
+										th = "=";
+										thtwo = "R";
+										break;
+									case 1:
+										th = "=";
+										thtwo = "I";
+										break;
+									case 2:
+										th = "=";
+										thtwo = "S";
+										break;
+									case 3:
+										th = "=";
+										thtwo = "NS";
+										break;
+									case 4:
+										th = "=";
+										thtwo = "NR";
+										break;
+									case 5:
+										th = ">";
+										// ToString follows the current culture. Commas are swapped
+										// for dots so that "0,5" is written as "0.5".
+										thtwo = n.ToString().Replace(",", ".");
+										break;
+									case 6:
+										th = "<";
+										thtwo = n.ToString().Replace(",", ".");
+										break;
+									case 7:
+										th = "=";
+										thtwo = n.ToString().Replace(",", ".");
+										break;
+									case 8:
+										th = ">=";
+										thtwo = n.ToString().Replace(",", ".");
+										break;
+									case 9:
+										th = "<=";
+										thtwo = n.ToString().Replace(",", ".");
+										break;
+									case 10:
+										th = "=";
+										thtwo = "TESTED";
+										break;
+									case 11:
+										th = "=";
+										thtwo = "NOT_TESTED";
+										break;
+								}
+								strdl = string.Concat(strdl, th, thtwo);
+								// Pairs are joined with commas and no comma is added at the end,
+								// e.g. "=R,<=2".
+								if (y < count)
+								{
+									strdl += ",";
+								}
+								y += 1;
+							}
+						}
+						// The criteria text follows the drug code directly with no separator.
+						// AntibioticNumber must be a valid index into s_labDrugs.
+						outputStream.WriteLine(string.Concat("Antibiotics: ", Globals.s_labDrugs[theCriteria.AntibioticNumber].DrugCodeComplete, strdl));
+						x += 1;
+					}
+				}
+			}
+		}
+	}
+}
