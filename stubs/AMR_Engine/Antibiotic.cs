@@ -1,0 +1,40 @@
+// Stand-in for the product maker's AMR interpretation engine (not to be had): the antibiotic list.
+using System.Collections.Generic;
+
+namespace AMR_Engine
+{
+    /// <summary>
+    /// One antibiotic and potency of AMR_Engine/Antibiotics.txt. The guideline columns (CLSI, EUCAST,
+    /// SFM) hold 1 where that guideline has breakpoints for it.
+    /// </summary>
+    public class Antibiotic
+    {
+        public string CALNEVIO_ABX_CODE { get; private set; } = string.Empty;
+        public string ANTIBIOTIC { get; private set; } = string.Empty;
+        public string POTENCY { get; private set; } = string.Empty;
+        public string CLASS { get; private set; } = string.Empty;
+        public string SUBCLASS { get; private set; } = string.Empty;
+        public string ATC_CODE { get; private set; } = string.Empty;
+        public string WHO_CODE { get; private set; } = string.Empty;
+        public int CLSI { get; private set; }
+        public int EUCAST { get; private set; }
+        public int SFM { get; private set; }
+        public string HUMAN { get; private set; } = string.Empty;
+        public string VETERINARY { get; private set; } = string.Empty;
+
+        protected Antibiotic()
+        {
+        }
+
+        public static List<Antibiotic> AllAntibiotics => s_allAntibiotics ??= CodeTables.Load<Antibiotic>(CodeTables.PathOf("Antibiotics.txt"));
+
+        private static List<Antibiotic> s_allAntibiotics;
+
+        public static class GuidelineNames
+        {
+            public const string CLSI = "CLSI";
+            public const string EUCAST = "EUCAST";
+            public const string SFM = "SFM";
+        }
+    }
+}
