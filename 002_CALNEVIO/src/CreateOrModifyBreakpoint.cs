@@ -420,8 +420,8 @@ namespace CALNEVIO
                     // Disk zone diameters must be whole numbers within the disk measurement range;
                     // MIC values below may be decimals within the MIC range.
                     if (int.TryParse(this.WildTypeTextBox.Text, out var number)
-                        && number >= Disk.MinimumDiskMeasurement
-                        && number <= Disk.MaximumDiskMeasurement) wildType = number;
+                        && number >= AMR_Engine.Constants.Disk.MinimumDiskMeasurement
+                        && number <= AMR_Engine.Constants.Disk.MaximumDiskMeasurement) wildType = number;
                     else
                     {
                         MessageBox.Show(Resources.InvalidDataValues, Resources.WildType, MessageBoxButtons.OK);
@@ -431,8 +431,8 @@ namespace CALNEVIO
                 }
                 else
                 {
-                    if (decimal.TryParse(this.WildTypeTextBox.Text, out var number) && number >= MIC.MinimumMIC_Measurement
-                        && number <= MIC.MaximumMIC_Measurement) wildType = number;
+                    if (decimal.TryParse(this.WildTypeTextBox.Text, out var number) && number >= AMR_Engine.Constants.MIC.MinimumMIC_Measurement
+                        && number <= AMR_Engine.Constants.MIC.MaximumMIC_Measurement) wildType = number;
                     else
                     {
                         MessageBox.Show(Resources.InvalidDataValues, Resources.WildType, MessageBoxButtons.OK);
@@ -448,8 +448,8 @@ namespace CALNEVIO
 
             if (breakpointDrug.TestMethod == Drug.TestCodes.Disk)
             {
-                if (int.TryParse(this.SusceptibleTextBox.Text, out var number) && number >= Disk.MinimumDiskMeasurement
-                        && number <= Disk.MaximumDiskMeasurement) susceptible = number;
+                if (int.TryParse(this.SusceptibleTextBox.Text, out var number) && number >= AMR_Engine.Constants.Disk.MinimumDiskMeasurement
+                        && number <= AMR_Engine.Constants.Disk.MaximumDiskMeasurement) susceptible = number;
                 else
                 {
                     MessageBox.Show(Resources.InvalidDataValues, Resources.Susceptible, MessageBoxButtons.OK);
@@ -461,8 +461,8 @@ namespace CALNEVIO
                 // zero as an empty R column.
                 if (!string.IsNullOrWhiteSpace(this.ResistantTextBox.Text))
                 {
-                    if (int.TryParse(this.ResistantTextBox.Text, out number) && number >= Disk.MinimumDiskMeasurement
-                        && number <= Disk.MaximumDiskMeasurement) resistant = number;
+                    if (int.TryParse(this.ResistantTextBox.Text, out number) && number >= AMR_Engine.Constants.Disk.MinimumDiskMeasurement
+                        && number <= AMR_Engine.Constants.Disk.MaximumDiskMeasurement) resistant = number;
                     else
                     {
                         MessageBox.Show(Resources.InvalidDataValues, Resources.Resistant, MessageBoxButtons.OK);
@@ -482,8 +482,8 @@ namespace CALNEVIO
             }
             else
             {
-                if (decimal.TryParse(this.SusceptibleTextBox.Text, out var number) && number >= MIC.MinimumMIC_Measurement
-                        && number <= MIC.MaximumMIC_Measurement) susceptible = number;
+                if (decimal.TryParse(this.SusceptibleTextBox.Text, out var number) && number >= AMR_Engine.Constants.MIC.MinimumMIC_Measurement
+                        && number <= AMR_Engine.Constants.MIC.MaximumMIC_Measurement) susceptible = number;
                 else
                 {
                     MessageBox.Show(Resources.InvalidDataValues, Resources.Susceptible, MessageBoxButtons.OK);
@@ -493,8 +493,8 @@ namespace CALNEVIO
 
                 if (!string.IsNullOrWhiteSpace(this.ResistantTextBox.Text))
                 {
-                    if (decimal.TryParse(this.ResistantTextBox.Text, out number) && number >= MIC.MinimumMIC_Measurement
-                        && number <= MIC.MaximumMIC_Measurement) resistant = number;
+                    if (decimal.TryParse(this.ResistantTextBox.Text, out number) && number >= AMR_Engine.Constants.MIC.MinimumMIC_Measurement
+                        && number <= AMR_Engine.Constants.MIC.MaximumMIC_Measurement) resistant = number;
                     else
                     {
                         MessageBox.Show(Resources.InvalidDataValues, Resources.Resistant, MessageBoxButtons.OK);

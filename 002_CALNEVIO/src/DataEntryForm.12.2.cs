@@ -10,7 +10,6 @@ using System.Windows.Forms;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
 using TorroTec;
-using static AMR_Engine.DataBaseSchema;
 using static TorroTec.DatabaseHelper;
 using static CALNEVIO.Globals;
 using static CALNEVIO.modDatabaseTools;

@@ -17,7 +17,6 @@ using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
 using CALNEVIO.Localization;
 using CALNEVIO.MIC;
-using static AMRIE.Library.ResultUtil;
 using TorroTec;
 using ExceptionLogging;
 using TorroTec.TorroTec_Resources;

@@ -93,7 +93,7 @@ namespace CALNEVIO
         /// <summary>
         /// Gets or sets the AMR Analyzer configuration loaded from the database.
         /// </summary>
-        public InterpretationConfiguration AMR_EngineConfig { get; set; }
+        public AMR_Engine.InterpretationConfiguration AMR_EngineConfig { get; set; }
 
         /// <summary>
         /// Gets or sets the name of the breakpoint reference associated with this configuration.

@@ -9,7 +9,6 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using AMRIE.GUI;
 
 using DocumentFormat.OpenXml;
 using DocumentFormat.OpenXml.Packaging;

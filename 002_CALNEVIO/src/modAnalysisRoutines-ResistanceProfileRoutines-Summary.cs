@@ -13,7 +13,6 @@
 using System;
 using System.Linq;
 using System.Windows.Forms;
-using AMRIE.Library.StandardTestLibrary;
 using Microsoft.VisualBasic;
 using TorroTec;
 using TorroTec.TorroTec_Resources;

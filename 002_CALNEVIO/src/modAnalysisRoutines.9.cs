@@ -9,10 +9,6 @@
  * up drug breakpoints and RIS statistics. Both methods pass their results through Globals and the
  * m1_ and s_ module fields rather than return values, so SetupOverall must run before SetupOrg.
  */
-using AMRIE.Library.Engine;
-using AMRIE.Library.Engine.CLSI;
-using AMRIE.Library.Engine.EUCAST;
-using AMRIE.Library.Sources.Local;
 using DocumentFormat.OpenXml;
 using DocumentFormat.OpenXml.Packaging;
 using DocumentFormat.OpenXml.Spreadsheet;
@@ -21,12 +17,10 @@ using Microsoft.VisualBasic.CompilerServices;
 using System;
 using System.Windows.Forms;
 using System.Diagnostics.CodeAnalysis;
-using static AMRIE.Library.Engine.Unpivot_Sort;
 using AMRIE.Library;
 using static OfficeOpenXml.ExcelErrorValue;
 using CALNEVIO.Modules;
 using TorroTec;
-using AMRIE.Library.BacTrack;
 
 namespace CALNEVIO
 {

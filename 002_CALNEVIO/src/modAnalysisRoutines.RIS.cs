@@ -17,7 +17,7 @@ using Microsoft.VisualBasic.CompilerServices;
 using DocumentFormat.OpenXml;
 using DocumentFormat.OpenXml.Spreadsheet;
 using AMRIE.Library;
-using AMRIE.Library.Constants;
+using static AMRIE.Library.Constants;
 using TorroTec;
 
 namespace CALNEVIO

@@ -15,8 +15,8 @@ using System.Linq;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
 using TorroTec;
-using Breakpoint = AMRIE.Library.Breakpoint;
-using InterpretationConfiguration = AMRIE.Library.InterpretationConfiguration;
+using Breakpoint = AMR_Engine.Breakpoint;
+using InterpretationConfiguration = AMR_Engine.InterpretationConfiguration;
 using Organism = TorroTec.Organism;
 using Drug = TorroTec.Drug;
 

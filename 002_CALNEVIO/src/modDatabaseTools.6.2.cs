@@ -252,7 +252,7 @@ namespace CALNEVIO
                             // match the code list. The cache dictionary ignores case, though, so
                             // once a value is cached, a later value that differs only in case gets
                             // the same verdict.
-                            bool match = Organism.AllOrganisms.Any(o => o.CALNEVIO_ORG_CODE == originalValue);
+                            bool match = AMR_Engine.Organism.AllOrganisms.Any(o => o.CALNEVIO_ORG_CODE == originalValue);
 
                             if (match == false)
                             {
@@ -271,7 +271,7 @@ namespace CALNEVIO
                     {
                         Dictionary<String, String> codeListValue = new(StringComparer.InvariantCultureIgnoreCase);
 
-                        bool match = Organism.AllOrganisms.Any(o => o.CALNEVIO_ORG_CODE == originalValue);
+                        bool match = AMR_Engine.Organism.AllOrganisms.Any(o => o.CALNEVIO_ORG_CODE == originalValue);
 
                         if (match == false)
                         {

@@ -10,7 +10,6 @@ using OfficeOpenXml;
 using OfficeOpenXml.Style;
 using System.IO;
 using System.Runtime.CompilerServices;
-using AMR_Engine;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
 

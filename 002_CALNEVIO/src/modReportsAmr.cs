@@ -2,7 +2,7 @@ using System;
 using System.Linq;
 using System.Runtime.InteropServices;
 using Microsoft.VisualBasic;
-using AMR_Engine.Constants;
+using static AMR_Engine.Constants;
 
 using TorroTec;
 

@@ -275,7 +275,7 @@ namespace CALNEVIO.AMRIS
 
                 if (!AMRIS_RecordBase.s_organismLookup.ContainsKey(this._organismCode))
                 {
-                    Organism organism = new Organism { Code = this._organismCode };
+                    TorroTec.Organism organism = new TorroTec.Organism { Code = this._organismCode };
                     // A code not found in the organism table is cached as OtherCodeDefault, so the
                     // lookup is not repeated.
                     if (CodeLookup.MatchOrganism(ref organism, Globals.s_allOrganismsTable))
