@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using System.Linq;
 using AMR_Engine;
 using Xunit;
 
@@ -70,6 +71,15 @@ namespace CSharp.Tests
             Assert.Equal("WT", InterpretationLibrary.Interpret(ecoff, "0.064"));
             Assert.Equal("NWT", InterpretationLibrary.Interpret(ecoff, "0.125"));
             Assert.Equal("NWT?", InterpretationLibrary.Interpret(ecoff, ">0.03"));
+        }
+
+        [Fact]
+        public void TablesShippedBesideTheProgramAreFound()
+        {
+            Assert.Equal("kpn", Organism.MergedOrganisms["kpm"]);
+            var cefoxitin = Breakpoint.Breakpoints.Single(bp => bp.GUIDELINES == "CLSI" && bp.ORGANISM_CODE == "sau" && bp.CALNEVIO_TEST == "FOX_ND30");
+            Assert.Equal("S", InterpretationLibrary.Interpret(cefoxitin, "22"));
+            Assert.Equal("R", InterpretationLibrary.Interpret(cefoxitin, "21"));
         }
 
         [Fact]
