@@ -3,7 +3,7 @@ using System.IO;
 using Microsoft.VisualBasic;
 using System.Data.SQLite;
 using TorroTec.DataManipulation;
-using TorroTec.dBASE_Library;
+using static TorroTec.dBASE_Library;
 
 namespace BacLink
 {

@@ -13,7 +13,7 @@ using Interpretation_Engine;
 using Microsoft.VisualBasic;
 using TorroTec;
 using TorroTec.DataManipulation;
-using TorroTec.dBASE_Library;
+using static TorroTec.dBASE_Library;
 using TorroTec.TorroTec_Resources;
 
 namespace CALNEVIO

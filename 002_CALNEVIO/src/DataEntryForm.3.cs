@@ -21,7 +21,7 @@ using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
 
 using TorroTec;
-using TorroTec.dBASE_Library;
+using static TorroTec.dBASE_Library;
 using TorroTec.TorroTec_Resources;
 using static CALNEVIO.modReports;
 

@@ -17,7 +17,7 @@ using System.Linq;
 using System.Windows.Forms;
 using TorroTec;
 using TorroTec.DataManipulation;
-using TorroTec.dBASE_Library;
+using static TorroTec.dBASE_Library;
 using TorroTec.TorroTec_Resources;
 
 namespace CALNEVIO

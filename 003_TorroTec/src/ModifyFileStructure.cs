@@ -6,7 +6,7 @@ using System.Linq;
 using System.Media;
 using System.Text.RegularExpressions;
 using System.Windows.Forms;
-using dBASE_Library;
+using static TorroTec.dBASE_Library;
 using static TorroTec.DataManipulation.ManipulationLibrary;
 using static TorroTec.DatabaseHelper;
 using static TorroTec.SQLite_Database;
