@@ -31,17 +31,20 @@ namespace CSharp.Tests
             return new KeyValuePair<string, dBASE_Field>(name, new dBASE_Field(t, length, precision, scale));
         }
 
+        private const string Organism = CommonFields.Microbiology.Organism, SpecimenType = CommonFields.Hidden.SpecimenTypeNumeric;
+        private static readonly string RowIndex = DatabaseHelper.RowIndexColumnName;
+
         private string WriteIsolates(params Dictionary<string, object>[] records)
         {
             string file = Path.Combine(_dir, "isolates.dbf");
             var fields = new List<KeyValuePair<string, dBASE_Field>>
             {
-                F("ROW_IDX", typeof(int), 0, 20, 5),
-                F("ORGANISM", typeof(string), 6),
+                F(RowIndex, typeof(int), 0, 20, 5),
+                F(Organism, typeof(string), 6),
                 F("SPEC_DATE", typeof(DateTime)),
                 F("AMP_ND10", typeof(double), 0, 6, 2),
                 F("ESBL", typeof(bool)),
-                F("SPEC_TYPE", typeof(string), 2)
+                F(SpecimenType, typeof(string), 2)
             };
             using (var writer = new dBASE_Library.Writer(file, fields, Latin1))
             {
@@ -55,7 +58,7 @@ namespace CSharp.Tests
 
         private static Dictionary<string, object> Isolate(string organism, string specType = "")
         {
-            return new Dictionary<string, object> { { "ORGANISM", organism }, { "SPEC_TYPE", specType } };
+            return new Dictionary<string, object> { { Organism, organism }, { SpecimenType, specType } };
         }
 
         [Fact]
@@ -63,20 +66,20 @@ namespace CSharp.Tests
         {
             var full = new Dictionary<string, object>
             {
-                { "ORGANISM", "sté" }, { "SPEC_DATE", new DateTime(2024, 2, 29) }, { "AMP_ND10", 12.25 }, { "ESBL", true }
+                { Organism, "sté" }, { "SPEC_DATE", new DateTime(2024, 2, 29) }, { "AMP_ND10", 12.25 }, { "ESBL", true }
             };
             string file = WriteIsolates(full, Isolate("eco"));
 
             using (var reader = new dBASE_Library.Reader(file, Latin1))
             {
                 var first = reader.GetNextRecord();
-                Assert.Equal(0, first["ROW_IDX"]);
-                Assert.Equal("sté", first["ORGANISM"]);
+                Assert.Equal(0, first[RowIndex]);
+                Assert.Equal("sté", first[Organism]);
                 Assert.Equal(new DateTime(2024, 2, 29), first["SPEC_DATE"]);
                 Assert.Equal(12.25, first["AMP_ND10"]);
                 Assert.Equal(true, first["ESBL"]);
                 var second = reader.GetNextRecord();
-                Assert.Equal(1, second["ROW_IDX"]);
+                Assert.Equal(1, second[RowIndex]);
                 Assert.Equal(DBNull.Value, second["SPEC_DATE"]);
                 Assert.Equal(DBNull.Value, second["ESBL"]);
                 Assert.Null(reader.GetNextRecord());
@@ -95,7 +98,7 @@ namespace CSharp.Tests
             Assert.Equal(2, recordCount);
             Assert.Equal(1 + 20 + 6 + 8 + 6 + 1 + 2, recordLength);
             Assert.Null(fields[0].dbName);
-            Assert.Equal(new[] { "ROW_IDX", "ORGANISM", "SPEC_DATE", "AMP_ND10", "ESBL", "SPEC_TYPE" }, fields.Skip(1).Select(f => f.dbName));
+            Assert.Equal(new[] { RowIndex, Organism, "SPEC_DATE", "AMP_ND10", "ESBL", SpecimenType }, fields.Skip(1).Select(f => f.dbName));
             Assert.Equal(new[] { FieldTypes.Integer_, FieldTypes.Text, FieldTypes.Date_, FieldTypes.Double_, FieldTypes.Boolean_, FieldTypes.Text }, fields.Skip(1).Select(f => f.dbType));
             Assert.Equal(2, fields[4].dbScale);
         }
@@ -115,8 +118,8 @@ namespace CSharp.Tests
             Assert.Equal(-1, dBASE_Library.FindTargetRowOffset(file, 1, Latin1));
             using (var reader = new dBASE_Library.Reader(file, Latin1))
             {
-                Assert.Equal("eco", reader.GetNextRecord()["ORGANISM"]);
-                Assert.Equal("kpn", reader.GetNextRecord()["ORGANISM"]);
+                Assert.Equal("eco", reader.GetNextRecord()[Organism]);
+                Assert.Equal("kpn", reader.GetNextRecord()[Organism]);
                 Assert.Null(reader.GetNextRecord());
             }
         }
@@ -128,14 +131,14 @@ namespace CSharp.Tests
 
             using (var writer = new dBASE_Library.Writer(file, null, Latin1))
             {
-                writer.UpdateOrAppendRecord(true, new Dictionary<string, object> { { "ROW_IDX", 1 }, { "ORGANISM", "pae" } });
+                writer.UpdateOrAppendRecord(true, new Dictionary<string, object> { { RowIndex, 1 }, { Organism, "pae" } });
             }
 
             using (var reader = new dBASE_Library.Reader(file, Latin1))
             {
                 var table = reader.GetDataTable(true);
                 Assert.Equal(2, table.Rows.Count);
-                Assert.Equal("pae", table.Rows[1]["ORGANISM"]);
+                Assert.Equal("pae", table.Rows[1][Organism]);
             }
         }
 
@@ -146,8 +149,8 @@ namespace CSharp.Tests
 
             using (var reader = new dBASE_Library.Reader(file, Latin1, new HashSet<string> { "eco" }, true, false))
             {
-                Assert.Equal(0, reader.GetNextRecord()["ROW_IDX"]);
-                Assert.Equal(3, reader.GetNextRecord()["ROW_IDX"]);
+                Assert.Equal(0, reader.GetNextRecord()[RowIndex]);
+                Assert.Equal(3, reader.GetNextRecord()[RowIndex]);
                 Assert.Null(reader.GetNextRecord());
             }
         }
@@ -183,7 +186,7 @@ namespace CSharp.Tests
             using (var connection = new SQLiteConnection("Data Source=" + sqlite))
             {
                 connection.Open();
-                using (var cmd = new SQLiteCommand("SELECT [ROW_IDX], [ORGANISM] FROM [Isolates] ORDER BY [ROW_IDX]", connection))
+                using (var cmd = new SQLiteCommand($"SELECT [{RowIndex}], [{Organism}] FROM [{DatabaseHelper.IsolatesTableName}] ORDER BY 1", connection))
                 using (var reader = cmd.ExecuteReader())
                 {
                     Assert.True(reader.Read());

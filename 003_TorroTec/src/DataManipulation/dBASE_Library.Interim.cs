@@ -36,8 +36,8 @@ namespace TorroTec
 
     public static class CommonFields
     {
-        public static class Microbiology { public static string Organism { get; } = "ORGANISM"; }
-        public static class Hidden { public static string SpecimenTypeNumeric { get; } = "SPEC_TYPE"; }
-        public static class Location { public static string Department { get; } = "DEPARTMENT"; }
+        public static class Microbiology { public const string Organism = "ORGANISM"; }
+        public static class Hidden { public const string SpecimenTypeNumeric = "SPEC_CODE"; }
+        public static class Location { public const string Department = "DEPARTMENT"; }
     }
 }
