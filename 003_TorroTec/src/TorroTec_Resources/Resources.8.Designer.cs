@@ -624,6 +624,15 @@ namespace TorroTec.TorroTec_Resources {
         }
         
         /// <summary>
+        ///   Looks up a localized string similar to Susc.
+        /// </summary>
+        public static string Susc {
+            get {
+                return ResourceManager.GetString("Susc", resourceCulture);
+            }
+        }
+        
+        /// <summary>
         ///   Looks up a localized string similar to Susceptibility Summary.
         /// </summary>
         public static string SusceptibilitySummary {
@@ -1673,6 +1682,15 @@ namespace TorroTec.TorroTec_Resources {
         public static string TheNumberOfIsolatesByYearAndTheAverageNumberOfIsolatesPerPerson {
             get {
                 return ResourceManager.GetString("TheNumberOfIsolatesByYearAndTheAverageNumberOfIsolatesPerPerson", resourceCulture);
+            }
+        }
+        
+        /// <summary>
+        ///   Looks up a localized string similar to The output directory is not empty. If you continue, these files will be archived..
+        /// </summary>
+        public static string TheOutputDirectoryIsNotEmptyIfYouContinueTheseFilesWillBe {
+            get {
+                return ResourceManager.GetString("TheOutputDirectoryIsNotEmptyIfYouContinueTheseFilesWillBe", resourceCulture);
             }
         }
         

@@ -233,6 +233,15 @@ namespace TorroTec.TorroTec_Resources {
       }
 
       /// <summary>
+      ///   Looks up a localized string similar to There was a problem creating the archive.
+      /// </summary>
+      public static string ThereWasAProblemCreatingTheArchive {
+         get {
+            return ResourceManager.GetString("ThereWasAProblemCreatingTheArchive", resourceCulture);
+         }
+      }
+
+      /// <summary>
       ///   Looks up a localized string similar to There was a problem downloading the update. Please visit our website..
       /// </summary>
       public static string ThereWasAProblemDownloadingTheUpdatePleaseVisitOurWebsite {

@@ -1448,6 +1448,15 @@ namespace TorroTec.TorroTec_Resources {
         }
         
         /// <summary>
+        ///   Looks up a localized string similar to CaldaTix.
+        /// </summary>
+        public static string CaldaTix {
+            get {
+                return ResourceManager.GetString("CaldaTix", resourceCulture);
+            }
+        }
+        
+        /// <summary>
         ///   Looks up a localized string similar to Elretia.
         /// </summary>
         public static string Elretia {
