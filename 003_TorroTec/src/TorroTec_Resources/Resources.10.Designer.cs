@@ -754,15 +754,6 @@ namespace TorroTec.TorroTec_Resources {
         }
         
         /// <summary>
-        ///   Looks up a localized string similar to Conversion in Progress.
-        /// </summary>
-        public static string ConversionInProgress {
-            get {
-                return ResourceManager.GetString("ConversionInProgress", resourceCulture);
-            }
-        }
-        
-        /// <summary>
         ///   Looks up a localized string similar to Copy.
         /// </summary>
         public static string Copy {
@@ -1155,15 +1146,6 @@ namespace TorroTec.TorroTec_Resources {
         public static string DataRepresentativeness {
             get {
                 return ResourceManager.GetString("DataRepresentativeness", resourceCulture);
-            }
-        }
-        
-        /// <summary>
-        ///   Looks up a localized string similar to Data Set.
-        /// </summary>
-        public static string DataSet {
-            get {
-                return ResourceManager.GetString("DataSet", resourceCulture);
             }
         }
         

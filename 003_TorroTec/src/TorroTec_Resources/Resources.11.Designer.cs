@@ -493,15 +493,6 @@ namespace TorroTec.TorroTec_Resources {
         }
         
         /// <summary>
-        ///   Looks up a localized string similar to You have not defined all of the antibiotic fields.
-        /// </summary>
-        public static string YouHaveNotDefinedAllOfTheAntibioticFields {
-            get {
-                return ResourceManager.GetString("YouHaveNotDefinedAllOfTheAntibioticFields", resourceCulture);
-            }
-        }
-        
-        /// <summary>
         ///   Looks up a localized string similar to You have not entered an analysis to perform.
         /// </summary>
         public static string YouHaveNotEnteredAnAnalysisToPerform {
@@ -894,15 +885,6 @@ namespace TorroTec.TorroTec_Resources {
         public static string YouShouldRepeatTheAnalysisUsingTestInterpretations {
             get {
                 return ResourceManager.GetString("YouShouldRepeatTheAnalysisUsingTestInterpretations", resourceCulture);
-            }
-        }
-        
-        /// <summary>
-        ///   Looks up a localized string similar to You should return to Edit Format, File Structure, Data Fields.
-        /// </summary>
-        public static string YouShouldReturnToEditFormatFileStructureDataFields {
-            get {
-                return ResourceManager.GetString("YouShouldReturnToEditFormatFileStructureDataFields", resourceCulture);
             }
         }
         
