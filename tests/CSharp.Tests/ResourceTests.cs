@@ -16,5 +16,12 @@ namespace CSharp.Tests
             // from one of the pieces added later
             Assert.Equal("Cancel", Resources.Cancel1);
         }
+
+        [Fact]
+        public void WindowIconIsEmbedded()
+        {
+            // every FormTemplate window sets this icon when it loads
+            Assert.Equal(32, TorroTec.My.Icons.LibraryResources.Earth.Width);
+        }
     }
 }
