@@ -1,5 +1,3 @@
-#pragma warning disable 1591
-
 namespace TorroTec.TorroTec_Resources {
     using System;
     
