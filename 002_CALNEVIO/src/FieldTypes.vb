@@ -1,9 +1,9 @@
-Namespace CALNEVIO
+Namespace TorroTec
 ''' <summary>
 ''' Field type names as uppercase strings. The trailing underscores avoid clashes with Visual Basic
 ''' keywords. Currency is stored as "CURR", not "CURRENCY".
 ''' </summary>
-Friend Class FieldTypes
+Public Class FieldTypes
     Public Shared ReadOnly Property Antibiotic As String = "ANTIBIOTIC"
     Public Shared ReadOnly Property Boolean_ As String = "BOOLEAN"
     Public Shared ReadOnly Property Byte_ As String = "BYTE"

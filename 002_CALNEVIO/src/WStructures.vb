@@ -30,16 +30,6 @@ Structure FontInfo
     Dim TheFontCharSet As Integer
 End Structure
 
-Structure DictionaryInfo
-    Dim DictListType As String 'one of modDef.g_DictListType constants (upper case)
-    Dim DictFileInfo As FileName
-    Dim DictFileFormat As String
-    Dim DictFieldName As String
-    Dim DictFieldNumber As Integer
-    Dim DictFieldNameCalnevioCode As String
-    Dim DictFieldNameDescription As String
-End Structure
-
 ''' <summary>
 ''' String fields start as Nothing, not an empty string, until assigned.
 ''' </summary>
@@ -122,61 +112,6 @@ Structure Specimen
     Dim AnimalFeed As Boolean
     Dim Plant As Boolean
     Dim Environment As Boolean
-End Structure
-
-Structure DataField
-    Dim dbName As String
-    Dim Description As String
-    Dim dbLength As Integer
-    Dim dbType As String
-    'one of modDef.g_ReferTableTypeX values
-    Dim Category As String
-    'Datafield categories
-    Dim Human As Boolean        'could be used as selected bacode table
-    Dim Animal As Boolean   'W6
-    Dim Food As Boolean
-    Dim Feed As Boolean
-    Dim Plant As Boolean
-    Dim Environment As Boolean
-    ''' <summary>
-    ''' CodeList is itself a structure, so it is copied along with the DataField rather than shared.
-    ''' </summary>
-    Dim CodeList As DictionaryInfo
-    Dim IsolateListing As Boolean
-End Structure
-
-''' <summary>
-''' Copying a Criteria copies the AntibioticNumbers array reference, not its items, so both copies
-''' share one array.
-''' </summary>
-Structure Criteria
-    ' Stores values for Display and Edit Criteria
-    Dim CriteriaFoundInFile As Boolean
-    Dim VariableFieldNumber As Integer
-    Dim DisplayText As String
-    Dim DisplayTextEnglish As String
-    Dim ExcludeIsolate As Boolean
-    Dim TextValues As String
-    ''' <summary>
-    ''' An unset Date holds 1 January 0001, which can pass as a real bound in range tests.
-    ''' </summary>
-    Dim StartDate As Date
-    Dim EndDate As Date
-    Dim StartAge As String
-    Dim EndAge As String
-    Dim StartTextRange As String
-    Dim EndTextRange As String
-    Dim AntibioticNumber As Integer 'Never used, StartTextRange used instead
-    ''' <summary>
-    ''' Nothing until sized with ReDim; check before reading its length.
-    ''' </summary>
-    Dim AntibioticNumbers() As Integer 'Holds antibiotics for negative, not necesary (this variable has doble function)
-    Dim AntibioticComparisonType As Integer
-    ''' <summary>
-    ''' Single cannot hold most decimal fractions exactly, so an equality test against a typed value
-    ''' such as 0.1 can fail.
-    ''' </summary>
-    Dim AntibioticComparisonValue As Single
 End Structure
 
 ''' <summary>

@@ -331,8 +331,8 @@ namespace TorroTec
             {
                 Separator = '\t',
                 HasHeader = true,
-                MalformedData = CsvMalformedDataHandling.ReadAsNull,
-                MissingField = CsvMissingFieldHandling.ReadAsNull,
+                MalformedData = CsvMalformedDataHandling.Recover,
+                MissingField = CsvMissingFieldHandling.ReturnEmpty,
             };
 
             // Assigned once the headers are read and before any row is read, so GetColumnIndex

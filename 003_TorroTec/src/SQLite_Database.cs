@@ -484,7 +484,7 @@ namespace TorroTec
             {
                 DataField[] fileFields = Array.Empty<DataField>();
                 int isolateCount = 0;
-                ManipulationLibrary.GetFileStructure(inputFile.FilePath, inputFile.FileName, ref fileFields, ref isolateCount);
+                ManipulationLibrary.GetFileStructure(inputFile.FilePath, inputFile.FileName, ref fileFields, ref isolateCount, null);
 
                 // CALNEVIO 5 worksheets don't contain a "RowIndex" column, and/or may not have it in the first column (after adjusting for duplicate tables)
                 if (!fileFields.Skip(1).Any(f => (f.dbName ?? "") == (DatabaseHelper.RowIndexColumnName ?? "")))
@@ -771,7 +771,7 @@ namespace TorroTec
                 {
                     // A numeric dbType value (a dBase length code) is rejected; callers must
                     // convert it to a type name first.
-                    if (f.dbType.TryToInvariantInt(out _))
+                    if (int.TryParse(f.dbType, System.Globalization.NumberStyles.Integer, System.Globalization.CultureInfo.InvariantCulture, out _))
                     {
                         throw new NotSupportedException("Numeric field type must be converted to text.");
                     }

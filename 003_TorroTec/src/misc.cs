@@ -117,7 +117,7 @@ namespace TorroTec {
         /// <summary>
         /// Parse a string with a delimiter into an array of strings. Can treat quoted delimiters as literal
         /// </summary>
-        public static void ParseDelimitedLine(string PARSELINE, string DELIMITER, bool CHECKQUOTES, ref int NumParseFields, ref string[] ParseField, int MAXFIELDS,
+        public static void ParseDelimitedLine(string PARSELINE, string DELIMITER, bool CHECKQUOTES, ref int NumParseFields, ref string[] ParseField, int MAXFIELDS = 0,
             bool oneBasedArray = true) {
 
             List<string> parseFields = new List<string>();
@@ -152,9 +152,9 @@ namespace TorroTec {
                     Separator = useNativeSeparator ? (char?)DELIMITER[0] : null,
                     HasHeader = false,
                     SkipEmptyLines = false,
-                    Mode = CHECKQUOTES ? CsvHelper.CsvMode.RFC4180 : CsvHelper.CsvMode.NoEscape,
-                    MalformedData = CsvHelper.CsvMalformedDataHandling.Ignore,
-                    MissingField = CsvHelper.CsvMissingFieldHandling.Ignore
+                    Mode = CHECKQUOTES ? CsvHelper.CsvMode.Rfc4180 : CsvHelper.CsvMode.NoEscape,
+                    MalformedData = CsvHelper.CsvMalformedDataHandling.Recover,
+                    MissingField = CsvHelper.CsvMissingFieldHandling.ReturnEmpty
                 };
 
                 if(!LEGACYPARSE && useNativeSeparator) {

@@ -8,7 +8,6 @@ using System.Linq;
 using System.Text;
 using System.Windows.Forms;
 using TorroTec.TorroTec_Resources;
-using IOManagementLibrary;
 
 namespace TorroTec.DataManipulation
 {
