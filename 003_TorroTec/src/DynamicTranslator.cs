@@ -378,17 +378,17 @@ namespace TorroTec
                 {
                     // A row that is short in the English column gives null here, and
                     // ToUpperInvariant below then throws.
-                    string englishLine = csv.GetString(GetColumnIndex(Resources.LanguageNamesInEnglish.English));
+                    string englishLine = csv.GetString(GetColumnIndex(Properties.Resources.LanguageNamesInEnglish.English));
                     string key = englishLine.ToUpperInvariant(); // always using the uppercase string as the lookup key
                     // Add throws on a duplicate key, and keys are upper case, so two rows that
                     // differ only in letter case abort the load.
                     targetDictionary.Add(key, new Dictionary<string, string>());
-                    targetDictionary[key].Add(Resources.LanguageNamesInEnglish.English, englishLine); // put the English line in all its letter cases the English first
+                    targetDictionary[key].Add(Properties.Resources.LanguageNamesInEnglish.English, englishLine); // put the English line in all its letter cases the English first
 
                     // AvailableLanguages is the master dictionary of supported languages for the software, and AvailableLanguages.Keys
                     // is the List<> of English language names, which is the lookup key for those language names
                     // We attempt to perform a lookup into all of those added languages, and skip English since we already added it
-                    foreach (string tmpLanguage in AvailableLanguages.Keys.Except([Resources.LanguageNamesInEnglish.English]))
+                    foreach (string tmpLanguage in AvailableLanguages.Keys.Except([Properties.Resources.LanguageNamesInEnglish.English]))
                     {
                         // Empty cells are not stored, so the lookup for that language falls back
                         // to the English text.
@@ -442,7 +442,7 @@ namespace TorroTec
                 return AvailableLanguages.First(k => (k.Value.Item1 ?? "") == (cultureCode ?? "")).Key;
             }
             //if we don't have a match in the available language database, then we default to English
-            return Resources.LanguageNamesInEnglish.English;
+            return Properties.Resources.LanguageNamesInEnglish.English;
         }
     }
 }

@@ -6,7 +6,7 @@ using System.Linq;
 using System.Media;
 using System.Text.RegularExpressions;
 using System.Windows.Forms;
-using dBASE_Library;
+using static TorroTec.dBASE_Library;
 using static TorroTec.DataManipulation.ManipulationLibrary;
 using static TorroTec.DatabaseHelper;
 using static TorroTec.SQLite_Database;
@@ -365,7 +365,7 @@ namespace TorroTec
             List<KeyValuePair<string, DataManipulation.dBASE_Field>> fields;
             // SQLite files are read through the IsolatesTableName table schema, and other files
             // are read as dBASE.
-            if (IsSQLite(TargetFile.FileName))
+            if (String_Ext.IsSQLite(TargetFile.FileName))
             {
                 using (var connection = new System.Data.SQLite.SQLiteConnection(GetSQLiteConnectionString(TargetFile.FullPath)))
                 {
@@ -447,7 +447,7 @@ namespace TorroTec
         {
             string dlgFilter, tempDataFileName;
 
-            if (IsSQLite(TargetFile.FileName)) dlgFilter = $"CALNEVIO {Properties.Resources.NonTranslatedResources.SQLite} (*.sqlite)|*.sqlite";
+            if (String_Ext.IsSQLite(TargetFile.FileName)) dlgFilter = $"CALNEVIO {Properties.Resources.NonTranslatedResources.SQLite} (*.sqlite)|*.sqlite";
             else dlgFilter = $"{LaboratoryName} (*.{LaboratoryCode})|*.{LaboratoryCode}|dBASE (*.DBF)|*.DBF";
 
             try
@@ -458,7 +458,7 @@ namespace TorroTec
                 {
                     sfd.OverwritePrompt = true;
                     sfd.Filter = dlgFilter;
-                    if (IsSQLite(TargetFile.FileName)) sfd.DefaultExt = "sqlite";
+                    if (String_Ext.IsSQLite(TargetFile.FileName)) sfd.DefaultExt = "sqlite";
                     else sfd.DefaultExt = "dbf";
                     sfd.AddExtension = true;
 
@@ -481,7 +481,7 @@ namespace TorroTec
 
             // The output must be the same kind of file as the source, either SQLite to SQLite or
             // dBASE to dBASE.
-            if (IsSQLite(TargetFile.FileName) != IsSQLite(tempDataFileName))
+            if (String_Ext.IsSQLite(TargetFile.FileName) != String_Ext.IsSQLite(tempDataFileName))
             {
                 MessageBox.Show(TorroTec_Resources.Resources.PleaseChooseAnotherOutputFileType);
                 return;
@@ -537,7 +537,7 @@ namespace TorroTec
                             outputFields.Add(new Tuple<string, string, DataManipulation.dBASE_Field>(originalFieldName, outputFieldName, dBaseField));
                         }
 
-                        if (IsSQLite(tempDataFileName))
+                        if (String_Ext.IsSQLite(tempDataFileName))
                         {
                             //Create SQLite database and table, then build a SELECT clause to query the original SQLite file
                             if (System.IO.File.Exists(tempDataFileName)) System.IO.File.Delete(tempDataFileName);
