@@ -1,0 +1,87 @@
+using System;
+using System.Data.SQLite;
+using System.IO;
+using System.Linq;
+using TorroTec;
+using Xunit;
+
+namespace CSharp.Tests
+{
+    // Line parsing, organism types and the SQLite schema round trip of the shared library.
+    public class TorroTecLibraryTests
+    {
+        [Fact]
+        public void QuotedDelimiterStaysInsideItsField()
+        {
+            int count = 0;
+            string[] fields = null;
+            Misc.ParseDelimitedLine("eco,\"Smith, John\",12", ",", true, ref count, ref fields, 0, false);
+            Assert.Equal(3, count);
+            Assert.Equal(new[] { "eco", "Smith, John", "12" }, fields);
+        }
+
+        [Fact]
+        public void FieldsBeyondTheMaximumAreDroppedOneBased()
+        {
+            int count = 0;
+            string[] fields = null;
+            Misc.ParseDelimitedLine("a|b|c|d|e", "|", false, ref count, ref fields, 3);
+            Assert.Equal(3, count);
+            Assert.Equal(new[] { "a", "b", "c" }, fields.Skip(1));
+        }
+
+        [Fact]
+        public void OrganismTypeFromNumberOrLetter()
+        {
+            int value = 0;
+            string type = "5";
+            CodeLookup.GetOrganismType(ref value, ref type);
+            Assert.Equal((OrganismGroups.GramPositiveOrganisms.TypeValue, "+"), (value, type));
+
+            type = "30";
+            CodeLookup.GetOrganismType(ref value, ref type);
+            Assert.Equal((OrganismGroups.GramNegativeOrganisms.TypeValue, "-"), (value, type));
+
+            type = "mycobacterium";
+            CodeLookup.GetOrganismType(ref value, ref type);
+            Assert.Equal((OrganismGroups.Mycobacteria.TypeValue, "m"), (value, type));
+
+            type = "x";
+            CodeLookup.GetOrganismType(ref value, ref type);
+            Assert.Equal((-1, " "), (value, type));
+        }
+
+        [Fact]
+        public void SQLiteTableKeepsItsFieldTypes()
+        {
+            string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".sqlite");
+            try
+            {
+                var fields = new DataField[]
+                {
+                    default,
+                    new DataField { dbName = "ORGANISM", dbType = FieldTypes.Text, dbLength = 20 },
+                    new DataField { dbName = "SPEC_DATE", dbType = FieldTypes.Date_ },
+                    new DataField { dbName = "AMP_ND10", dbType = FieldTypes.Antibiotic, dbLength = 6 },
+                    new DataField { dbName = "AGE", dbType = FieldTypes.Numeric },
+                };
+                SQLite_Database.CreateDatabase(file);
+                SQLite_Database.CreateSQLiteTableDef(file, "Isolates", fields);
+
+                using (var connection = new SQLiteConnection(SQLite_Database.GetSQLiteConnectionString(file)))
+                {
+                    connection.Open();
+                    var read = SQLite_Database.GetTableSchema_DataField(connection, "Isolates", false);
+                    Assert.Equal(new[] { "ORGANISM", "SPEC_DATE", "AMP_ND10", "AGE" }, read.Skip(1).Select(f => f.dbName));
+                    Assert.Equal(new[] { FieldTypes.Text, FieldTypes.Date_, FieldTypes.Antibiotic, FieldTypes.Double_ }, read.Skip(1).Select(f => f.dbType));
+                    Assert.Equal(3, read[3].dbLength);
+                }
+            }
+            finally
+            {
+                SQLiteConnection.ClearAllPools();
+                File.Delete(file);
+            }
+        }
+    }
+}
