@@ -44,7 +44,7 @@ namespace TorroTec
         public static CodeText Virus { get; private set; }
         public static CodeText OtherBacteria { get; private set; }
         public static CodeText OtherOrganisms { get; private set; }
-        public static List<CodeText> DefaultList { get; private set; }
+        public static CodeText[] DefaultList { get; private set; }
 
         static OrganismTypeCodes()
         {
@@ -67,7 +67,7 @@ namespace TorroTec
             Virus = new CodeText("v", "Virus");
             OtherBacteria = new CodeText(OrganismGroups.OtherBacteria.TypeString, Resources.OtherBacteria);
             OtherOrganisms = new CodeText(OrganismGroups.OtherOrganisms.TypeString, Resources.OtherOrganisms);
-            DefaultList = new List<CodeText>() { Unknown, GramPositiveOrganisms, GramNegativeOrganisms, Anaerobes, Mycobacteria, Fungi, Parasites, Insect, Virus, OtherBacteria, OtherOrganisms };
+            DefaultList = new CodeText[] { Unknown, GramPositiveOrganisms, GramNegativeOrganisms, Anaerobes, Mycobacteria, Fungi, Parasites, Insect, Virus, OtherBacteria, OtherOrganisms };
         }
     }
 }
