@@ -128,4 +128,23 @@ namespace TorroTec
 			s_defaultList = null;
 		}
 	}
+
+	public static class SexCategories
+	{
+		private static CodeText[] s_defaultList;
+
+		/// <summary>
+		/// The built-in sex codes; codePath (the folder of the code files) is not needed for them.
+		/// </summary>
+		public static CodeText[] DefaultList(string codePath)
+		{
+			s_defaultList ??= StandardCodeList.Build("m", "Male", "f", "Female", "o", "Other", "u", "Unknown");
+			return (CodeText[])s_defaultList.Clone();
+		}
+
+		public static void ResetLanguage()
+		{
+			s_defaultList = null;
+		}
+	}
 }
