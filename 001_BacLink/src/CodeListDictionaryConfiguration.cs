@@ -17,7 +17,8 @@ namespace BacLink
         {
             NotSet = 0,
             CodeList = 1,
-            CodeDictionary = 2
+            CodeDictionary = 2,
+            ConversionCode = 3
         }
 
         private DictionaryInfo _dictionaryInformation;

@@ -10,9 +10,8 @@ using TorroTec;
 
 namespace BacLink
 {
-    internal static class ImportRoutines
+    internal static partial class ImportRoutines
     {
-        private const string ModuleName = "ImportRoutines";
         /// <summary>
         /// Fills TheListBox with the valid entries for one data field, one
         /// "code&lt;TAB&gt;description" line per entry. Date fields get format help lines instead

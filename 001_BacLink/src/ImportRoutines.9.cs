@@ -7,8 +7,6 @@ namespace BacLink
     static partial class ImportRoutines
     {
 
-    private const string ModuleName = "ImportRoutines";
-
     /// <summary>
     /// Parses a "COLUMN x-y", "COLUMN x" or "COLUMN x-END" specification into a 1-based start
     /// position and a length, ready for Strings.Mid.
