@@ -13,7 +13,7 @@ using static TorroTec.BacLinkConfigurationLibrary;
 using static TorroTec.CodeLookup;
 using static TorroTec.CommonFields;
 using static TorroTec.FormHelper;
-using static TorroTec.Globals;
+using static BacLink.Globals;
 using db = TorroTec.DatabaseHelper;
 using static BacLink.MainModule;
 using static BacLink.modDatabaseRoutines;

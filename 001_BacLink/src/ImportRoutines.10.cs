@@ -174,7 +174,7 @@ namespace BacLink
 
                         switch (Globals.BaclinkConfig.ImportFile.FileFormat)
                         {
-                            case (BacLinkInputFileFormats.MicroscanLabPro):
+                            case var fileFormat1 when fileFormat1 == BacLinkInputFileFormats.MicroscanLabPro:
                             {
                                 int WordCount1 = 0;
                                 string[] SplitArray1 = Array.Empty<string>();
@@ -203,7 +203,7 @@ namespace BacLink
                                 break;
                             }
 
-                            case (BacLinkInputFileFormats.Vitek_Compact_Vitek2):
+                            case var fileFormat2 when fileFormat2 == BacLinkInputFileFormats.Vitek_Compact_Vitek2:
                             {
                                 int WordCount2 = 0;
                                 string[] SplitArray2 = Array.Empty<string>();
@@ -307,7 +307,7 @@ namespace BacLink
 
             switch (Globals.BaclinkConfig.ImportFile.FileFormat)
             {
-                case (BacLinkInputFileFormats.MicroscanLabPro):
+                case var fileFormat3 when fileFormat3 == BacLinkInputFileFormats.MicroscanLabPro:
                     {
                         // Test method codes 1 and 0 are set directly here for these formats. Only
                         // SENAITE and the default branch keep the dictionary potency.
@@ -318,21 +318,21 @@ namespace BacLink
                         newDrug.DrugQualResultField = drugHeaderName.Replace(" MIC", " Interpretation");
                         break;
                     }
-                case (BacLinkInputFileFormats.Vitek_Compact_Vitek2):
+                case var fileFormat4 when fileFormat4 == BacLinkInputFileFormats.Vitek_Compact_Vitek2:
                     {
                         newDrug.DrugTestMethod = 1;
                         newDrug.DrugQualResultField = string.Empty;
                         break;
                     }
-                case (BacLinkInputFileFormats.SENAITE):
+                case var fileFormat5 when fileFormat5 == BacLinkInputFileFormats.SENAITE:
                     {
                         newDrug.DrugTestMethod = 0;
                         newDrug.DrugCalnevioPotency = potency;
                         newDrug.DrugQualResultField = string.Empty;
                         break;
                     }
-                case (BacLinkInputFileFormats.PrilaLia_Text):
-                case (BacLinkInputFileFormats.PrilaLia_Excel):
+                case var fileFormat6 when fileFormat6 == BacLinkInputFileFormats.PrilaLia_Text:
+                case var fileFormat7 when fileFormat7 == BacLinkInputFileFormats.PrilaLia_Excel:
                     {
                         // For example, a result column "VALUE_AMP" gets "INT_AMP" as its
                         // qualitative column. The search in OpenDelimitedHeader may then replace
@@ -423,8 +423,8 @@ namespace BacLink
 
             switch (Globals.BaclinkConfig.ImportFile.FileFormat)
             {
-                case (BacLinkInputFileFormats.Vitek_Observa):
-                case (BacLinkInputFileFormats.Copernico):
+                case var fileFormat8 when fileFormat8 == BacLinkInputFileFormats.Vitek_Observa:
+                case var fileFormat9 when fileFormat9 == BacLinkInputFileFormats.Copernico:
                     {
                         // For these formats any non-empty value means MIC and an empty value means
                         // DISK. So the method is never empty after this, and the dictionary lookup

@@ -114,7 +114,7 @@ namespace BacLink
                 // with the organism, not a single code. The loop below starts at 1, so element 0
                 // of the parsed array is not examined.
                 TorroTec.Misc.ParseDelimitedLine(gramOrganism, ",", false, ref argstartPosition, ref gramOrganismArray, 0, true);
-                int iLoop3 = Information.UBound(gramOrganismArray, 1);
+                int iLoop3 = Microsoft.VisualBasic.Information.UBound(gramOrganismArray, 1);
                 for (iLoop = 1; iLoop <= iLoop3; iLoop++)
                 {
                     // InStr is 1-based and returns 0 when there is no bracket. For "MRSA(+)", i =
@@ -697,7 +697,7 @@ namespace BacLink
                                                 // decimal separator, or if it merely starts with a
                                                 // digit. Values like "3 months" therefore reach this
                                                 // branch.
-                                                if (Information.IsNumeric(decodedString.Replace(",", ".")) || Information.IsNumeric(decodedString.Replace(".", ",")) || Information.IsNumeric(Strings.Left(decodedString, 1)))
+                                                if (Microsoft.VisualBasic.Information.IsNumeric(decodedString.Replace(",", ".")) || Microsoft.VisualBasic.Information.IsNumeric(decodedString.Replace(".", ",")) || Microsoft.VisualBasic.Information.IsNumeric(Strings.Left(decodedString, 1)))
                                                 {
                                                     // If the first character is a number, this is the age. It may have units
                                                     // after that (like *** years, *** months, *** days)

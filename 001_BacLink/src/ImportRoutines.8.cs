@@ -519,55 +519,55 @@ namespace BacLink
                 {
                     // The "?? """ makes a null role name compare equal to an empty export name,
                     // not to nothing.
-                    case var @case when @case == CommonFields.Hidden.Country_A ?? "":
+                    case var @case when @case == (CommonFields.Hidden.Country_A ?? ""):
                         {
                             field.Country = loc_index;
                             break;
                         }
 
-                    case var case1 when case1 == CommonFields.Hidden.Laboratory ?? "":
+                    case var case1 when case1 == (CommonFields.Hidden.Laboratory ?? ""):
                         {
                             field.Laboratory = loc_index;
                             break;
                         }
 
-                    case var case2 when case2 == CommonFields.Hidden.Origin ?? "":
+                    case var case2 when case2 == (CommonFields.Hidden.Origin ?? ""):
                         {
                             field.Origin = loc_index;
                             break;
                         }
 
-                    case var case3 when case3 == CommonFields.Origin.PatientID ?? "":
+                    case var case3 when case3 == (CommonFields.Origin.PatientID ?? ""):
                         {
                             field.PatientNumber = loc_index;
                             break;
                         }
 
-                    case var case4 when case4 == CommonFields.Origin.LastName ?? "":
+                    case var case4 when case4 == (CommonFields.Origin.LastName ?? ""):
                         {
                             field.LastName = loc_index;
                             break;
                         }
 
-                    case var case5 when case5 == CommonFields.Origin.FirstName ?? "":
+                    case var case5 when case5 == (CommonFields.Origin.FirstName ?? ""):
                         {
                             field.FirstName = loc_index;
                             break;
                         }
 
-                    case var case6 when case6 == CommonFields.Origin.FullName ?? "":
+                    case var case6 when case6 == (CommonFields.Origin.FullName ?? ""):
                         {
                             field.FullName = loc_index;
                             break;
                         }
 
-                    case var case7 when case7 == CommonFields.Origin.Sex ?? "":
+                    case var case7 when case7 == (CommonFields.Origin.Sex ?? ""):
                         {
                             field.Sex = loc_index;
                             break;
                         }
 
-                    case var case8 when case8 == CommonFields.Origin.DateOfBirth ?? "":
+                    case var case8 when case8 == (CommonFields.Origin.DateOfBirth ?? ""):
                         {
                             field.DateOfBirth = loc_index;
                             break;
@@ -579,55 +579,55 @@ namespace BacLink
                             break;
                         }
 
-                    case var case9 when case9 == CommonFields.Origin.Age ?? "":
+                    case var case9 when case9 == (CommonFields.Origin.Age ?? ""):
                         {
                             field.Age = loc_index;
                             break;
                         }
 
-                    case var case10 when case10 == CommonFields.Location.Ward ?? "":
+                    case var case10 when case10 == (CommonFields.Location.Ward ?? ""):
                         {
                             field.Location = loc_index;
                             break;
                         }
 
-                    case var case11 when case11 == CommonFields.Location.Institution ?? "":
+                    case var case11 when case11 == (CommonFields.Location.Institution ?? ""):
                         {
                             field.Institution = loc_index;
                             break;
                         }
 
-                    case var case12 when case12 == CommonFields.Location.Department ?? "":
+                    case var case12 when case12 == (CommonFields.Location.Department ?? ""):
                         {
                             field.Department = loc_index;
                             break;
                         }
 
-                    case var case13 when case13 == CommonFields.Location.WardType ?? "":
+                    case var case13 when case13 == (CommonFields.Location.WardType ?? ""):
                         {
                             field.LocationType = loc_index;
                             break;
                         }
 
-                    case var case14 when case14 == CommonFields.Origin.PatientType ?? "":
+                    case var case14 when case14 == (CommonFields.Origin.PatientType ?? ""):
                         {
                             field.AgeCategory = loc_index;
                             break;
                         }
 
-                    case var case15 when case15 == CommonFields.Specimen.SpecimenNumber ?? "":
+                    case var case15 when case15 == (CommonFields.Specimen.SpecimenNumber ?? ""):
                         {
                             field.SpecimenNumber = loc_index;
                             break;
                         }
 
-                    case var case16 when case16 == CommonFields.Location.DateOfAdmission ?? "":
+                    case var case16 when case16 == (CommonFields.Location.DateOfAdmission ?? ""):
                         {
                             field.DateAdmission = loc_index;
                             break;
                         }
 
-                    case var case17 when case17 == CommonFields.Specimen.SpecimenDate ?? "":
+                    case var case17 when case17 == (CommonFields.Specimen.SpecimenDate ?? ""):
                         {
                             field.SpecimenDate = loc_index;
                             break;
@@ -639,73 +639,73 @@ namespace BacLink
                             break;
                         }
 
-                    case var case18 when case18 == CommonFields.Specimen.SpecimenType ?? "":
+                    case var case18 when case18 == (CommonFields.Specimen.SpecimenType ?? ""):
                         {
                             field.SpecimenType = loc_index;
                             break;
                         }
 
-                    case var case19 when case19 == CommonFields.Specimen.LocalSpecimenCode ?? "":
+                    case var case19 when case19 == (CommonFields.Specimen.LocalSpecimenCode ?? ""):
                         {
                             field.SpecimenTypeOriginal = loc_index;
                             break;
                         }
 
-                    case var case20 when case20 == CommonFields.Hidden.SpecimenTypeNumeric ?? "":
+                    case var case20 when case20 == (CommonFields.Hidden.SpecimenTypeNumeric ?? ""):
                         {
                             field.SpecimenTypeNumber = loc_index;
                             break;
                         }
 
-                    case var case21 when case21 == CommonFields.Specimen.Reason ?? "":
+                    case var case21 when case21 == (CommonFields.Specimen.Reason ?? ""):
                         {
                             field.SpecimenReason = loc_index;
                             break;
                         }
 
-                    case var case22 when case22 == CommonFields.Hidden.DateOfDataEntry ?? "":
+                    case var case22 when case22 == (CommonFields.Hidden.DateOfDataEntry ?? ""):
                         {
                             field.DateOfData = loc_index;
                             break;
                         }
 
-                    case var case23 when case23 == CommonFields.Microbiology.Organism ?? "":
+                    case var case23 when case23 == (CommonFields.Microbiology.Organism ?? ""):
                         {
                             field.Organism = loc_index;
                             break;
                         }
 
-                    case var case24 when case24 == CommonFields.Hidden.IsolateNumber ?? "":
+                    case var case24 when case24 == (CommonFields.Hidden.IsolateNumber ?? ""):
                         {
                             field.IsolateNumber = loc_index;
                             break;
                         }
 
-                    case var case25 when case25 == CommonFields.Microbiology.LocalOrganismCode ?? "":
+                    case var case25 when case25 == (CommonFields.Microbiology.LocalOrganismCode ?? ""):
                         {
                             field.OrganismOriginal = loc_index;
                             break;
                         }
 
-                    case var case26 when case26 == CommonFields.Hidden.OrganismType ?? "":
+                    case var case26 when case26 == (CommonFields.Hidden.OrganismType ?? ""):
                         {
                             field.OrganismType = loc_index;
                             break;
                         }
 
-                    case var case27 when case27 == CommonFields.Microbiology.Serotype ?? "":
+                    case var case27 when case27 == (CommonFields.Microbiology.Serotype ?? ""):
                         {
                             field.Serotype = loc_index;
                             break;
                         }
 
-                    case var case28 when case28 == CommonFields.Microbiology.BetaLactamase ?? "":
+                    case var case28 when case28 == (CommonFields.Microbiology.BetaLactamase ?? ""):
                         {
                             field.BetaLactamase = loc_index;
                             break;
                         }
 
-                    case var case29 when case29 == CommonFields.Microbiology.ESBL ?? "":
+                    case var case29 when case29 == (CommonFields.Microbiology.ESBL ?? ""):
                         {
                             field.ESBL = loc_index;
                             break;
@@ -713,79 +713,79 @@ namespace BacLink
 
                     // "MECA" and the MRSA screening test name both fill the same role.
                     case "MECA":
-                    case var case30 when case30 == CommonFields.Microbiology.MrsaScreeningTest ?? "":
+                    case var case30 when case30 == (CommonFields.Microbiology.MrsaScreeningTest ?? ""):
                         {
                             field.MRSAScreeningTest = loc_index;
                             break;
                         }
 
-                    case var case32 when case32 == CommonFields.Microbiology.CarbapenemResistance ?? "":
+                    case var case32 when case32 == (CommonFields.Microbiology.CarbapenemResistance ?? ""):
                         {
                             field.Carbapenemase = loc_index;
                             break;
                         }
 
-                    case var case33 when case33 == CommonFields.Microbiology.InducibleClindamycinResistance ?? "":
+                    case var case33 when case33 == (CommonFields.Microbiology.InducibleClindamycinResistance ?? ""):
                         {
                             field.InducibleClindamycin = loc_index;
                             break;
                         }
 
-                    case var case34 when case34 == CommonFields.Microbiology.MRSA ?? "":
+                    case var case34 when case34 == (CommonFields.Microbiology.MRSA ?? ""):
                         {
                             field.MRSA = loc_index;
                             break;
                         }
 
-                    case var case35 when case35 == CommonFields.Microbiology.VRE ?? "":
+                    case var case35 when case35 == (CommonFields.Microbiology.VRE ?? ""):
                         {
                             field.VRE = loc_index;
                             break;
                         }
 
-                    case var case36 when case36 == CommonFields.Microbiology.BLNAR ?? "":
+                    case var case36 when case36 == (CommonFields.Microbiology.BLNAR ?? ""):
                         {
                             field.BLNAR = loc_index;
                             break;
                         }
 
-                    case var case37 when case37 == CommonFields.Microbiology.AmpC ?? "":
+                    case var case37 when case37 == (CommonFields.Microbiology.AmpC ?? ""):
                         {
                             field.AmpC = loc_index;
                             break;
                         }
 
-                    case var case38 when case38 == VetFields.DataYear ?? "":
+                    case var case38 when case38 == (VetFields.DataYear ?? ""):
                         {
                             field.DataYear = loc_index;
                             break;
                         }
 
-                    case var case39 when case39 == VetFields.DataRepresentativeness ?? "":
+                    case var case39 when case39 == (VetFields.DataRepresentativeness ?? ""):
                         {
                             field.DataRepresentativeness = loc_index;
                             break;
                         }
 
-                    case var case40 when case40 == VetFields.SurveillanceProgram ?? "":
+                    case var case40 when case40 == (VetFields.SurveillanceProgram ?? ""):
                         {
                             field.SurveillanceProgram = loc_index;
                             break;
                         }
 
-                    case var case41 when case41 == CommonFields.Other.Comment ?? "":
+                    case var case41 when case41 == (CommonFields.Other.Comment ?? ""):
                         {
                             field.Comment = loc_index;
                             break;
                         }
 
-                    case var case42 when case42 == CommonFields.Microbiology.TestMethod ?? "":
+                    case var case42 when case42 == (CommonFields.Microbiology.TestMethod ?? ""):
                         {
                             field.TestMethod = loc_index;
                             break;
                         }
 
-                    case var case43 when case43 == CommonFields.Microbiology.TestGuideline ?? "":
+                    case var case43 when case43 == (CommonFields.Microbiology.TestGuideline ?? ""):
                         {
                             field.TestGuideline = loc_index;
                             break;
@@ -888,12 +888,12 @@ namespace BacLink
 
                 switch (Globals.BaclinkConfig.ImportFile.FileFormat ?? "")
                 {
-                    case var @case when @case == BacLinkInputFileFormats.TextDelimited ?? "":
+                    case var @case when @case == (BacLinkInputFileFormats.TextDelimited ?? ""):
                     case "MICROSCAN (KENTAI)":
-                    case var case2 when case2 == BacLinkInputFileFormats.MEDITECH ?? "":
-                    case var case3 when case3 == BacLinkInputFileFormats.MICLIS ?? "":
-                    case var case4 when case4 == BacLinkInputFileFormats.Sunquest ?? "":
-                    case var case5 when case5 == BacLinkInputFileFormats.SensititreExport ?? "":
+                    case var case2 when case2 == (BacLinkInputFileFormats.MEDITECH ?? ""):
+                    case var case3 when case3 == (BacLinkInputFileFormats.MICLIS ?? ""):
+                    case var case4 when case4 == (BacLinkInputFileFormats.Sunquest ?? ""):
+                    case var case5 when case5 == (BacLinkInputFileFormats.SensititreExport ?? ""):
                         {
                             if ((loc_s ?? "") == "FIELD")
                             {
@@ -911,7 +911,7 @@ namespace BacLink
                             break;
                         }
 
-                    case var case6 when case6 == BacLinkInputFileFormats.TextFixedColumns ?? "":
+                    case var case6 when case6 == (BacLinkInputFileFormats.TextFixedColumns ?? ""):
                         {
                             if ((loc_s ?? "") == "COLUMN" || (loc_s ?? "") == "COLUMNS")
                             {
@@ -1028,9 +1028,9 @@ namespace BacLink
                     switch (Globals.BaclinkConfig.ImportFile.FileFormat ?? "")
                     {
                         case "MICROSCAN (KENTAI)":
-                        case var case1 when case1 == BacLinkInputFileFormats.MEDITECH ?? "":
-                        case var case2 when case2 == BacLinkInputFileFormats.Sunquest ?? "":
-                        case var case3 when case3 == BacLinkInputFileFormats.SensititreExport ?? "":
+                        case var case1 when case1 == (BacLinkInputFileFormats.MEDITECH ?? ""):
+                        case var case2 when case2 == (BacLinkInputFileFormats.Sunquest ?? ""):
+                        case var case3 when case3 == (BacLinkInputFileFormats.SensititreExport ?? ""):
                             {
                                 // Only these formats have a qualitative result column in the
                                 // count. For other formats it is skipped and takes no number.

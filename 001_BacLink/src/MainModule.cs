@@ -39,15 +39,15 @@ namespace BacLink
 
         /// <summary>
         /// Writes an error report to ErrorLog_yyyyMMdd_HHmm.txt in the program folder and shows it.
-        /// With askCancel the user may stop the current work: ifUserCancel is then set. In batch
+        /// With showAlert the dialog asks whether to cancel: the user may stop the current work: ifUserCancel is then set. In batch
         /// mode nothing is shown and the conversion is cancelled.
         /// </summary>
-        internal static void SystemErrorHandler(Exception ex, string subName, string moduleName, bool askCancel, ref bool ifUserCancel)
+        internal static void SystemErrorHandler(Exception ex, string subName, string moduleName, bool showAlert, ref bool ifUserCancel)
         {
-            SystemErrorHandler(0, $"{ex.Message}\r\n\r\n{s_lineOfDashes}\r\n\r\n{ex.StackTrace}", subName, moduleName, askCancel, ref ifUserCancel);
+            SystemErrorHandler(0, $"{ex.Message}\r\n\r\n{s_lineOfDashes}\r\n\r\n{ex.StackTrace}", subName, moduleName, showAlert, ref ifUserCancel);
         }
 
-        internal static void SystemErrorHandler(int errorNumber, string errorMessage, string subName, string moduleName, bool askCancel, ref bool ifUserCancel)
+        internal static void SystemErrorHandler(int errorNumber, string errorMessage, string subName, string moduleName, bool showAlert, ref bool ifUserCancel)
         {
             string str = string.Join("\r\n", new[]
             {
@@ -76,10 +76,10 @@ namespace BacLink
                 Globals.SystemCancelConversion = true;
                 return;
             }
-            using (var frmErrors = new ErrorDialog(str, fileName, Globals.BaclinkConfig.ConfigurationFilePath + Globals.BaclinkConfig.ConfigurationFileName, askCancel))
+            using (var frmErrors = new ErrorDialog(str, fileName, Globals.BaclinkConfig.ConfigurationFilePath + Globals.BaclinkConfig.ConfigurationFileName, showAlert))
             {
                 DialogResult result = frmErrors.ShowDialog();
-                if (askCancel)
+                if (showAlert)
                 {
                     ifUserCancel = result == DialogResult.OK;
                     if (ifUserCancel)
@@ -239,7 +239,7 @@ namespace BacLink
         }
 
         /// <summary>Fills a combo box with the date formats a configuration may use.</summary>
-        internal static void LoadDateFormats(ref ComboBox theComboBox, bool addEmptyEntry)
+        internal static void LoadDateFormats(ref ComboBox theComboBox, bool addEmptyEntry = false)
         {
             theComboBox.Items.Clear();
             if (addEmptyEntry)

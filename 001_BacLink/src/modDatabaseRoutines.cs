@@ -12,15 +12,15 @@ namespace BacLink
     {
         /// <summary>
         /// Fills slot index of a BacLink field table: where the field is read in the input
-        /// (localFieldName, its date format for date fields) and what it becomes in the output
-        /// (name, description, type, length, code list and code dictionary).
+        /// (localName, the date format dbFormat of a date field) and what it becomes in the output
+        /// (dbName, description fieldName, type, length, code list importDictionary and code dictionary importDisplay).
         /// </summary>
-        internal static void DefineBacLinkField(int index, ref Type_ImportExportFields[] fields, string localFieldName, string description, string dbName,
-            string dbType, int dbLength, string dateFormat, ref DictionaryInfo codeList, ref DictionaryInfo codeDictionary,
+        internal static void DefineBacLinkField(int fieldNum, ref Type_ImportExportFields[] fields, string localName, string fieldName, string dbName,
+            string dbType, int dBLength, string dbFormat, ref DictionaryInfo importDictionary, ref DictionaryInfo importDisplay,
             bool includeInDisplay, bool includeInExport, string localFixedValue = "", string calnevioDescription = "")
         {
-            ref Type_ImportExportFields field = ref fields[index];
-            field.ImportField.LocalFieldName = localFieldName;
+            ref Type_ImportExportFields field = ref fields[fieldNum];
+            field.ImportField.LocalFieldName = localName;
             field.ImportField.LocalFixedValue = localFixedValue;
             field.ImportField.CalnevioDescription = calnevioDescription;
             field.ImportField.IncludeInDisplay = includeInDisplay;
@@ -28,13 +28,13 @@ namespace BacLink
             field.ImportField.CurrentLocalValue = string.Empty;
             field.ImportField.CurrentCalnevioText = string.Empty;
             field.ImportField.DateField.Initialize();
-            field.ImportField.DateField.DateFormat = dateFormat;
+            field.ImportField.DateField.DateFormat = dbFormat;
             field.ExportField.dbName = dbName;
-            field.ExportField.Description = description;
+            field.ExportField.Description = fieldName;
             field.ExportField.dbType = dbType;
-            field.ExportField.dbLength = dbLength;
-            field.ExportField.CodeList = codeList;
-            field.ExportField.CodeDictionary = codeDictionary;
+            field.ExportField.dbLength = dBLength;
+            field.ExportField.CodeList = importDictionary;
+            field.ExportField.CodeDictionary = importDisplay;
         }
 
         /// <summary>Fills slot index of an output field table with a plain field.</summary>

@@ -64,5 +64,7 @@ namespace TorroTec
         public string CalnevioOrganismType;
         /// <summary>"C": a current code</summary>
         public string CalnevioOrganismStatus;
+        /// <summary>A common organism (shown in the short list)</summary>
+        public bool CalnevioOrganismCommon;
     }
 }
