@@ -863,7 +863,7 @@ namespace BacLink
                         return;
                 }
 
-                if (SaveConfigurationFile(BaclinkConfig, BacLinkFields, Criteria, ImportFileDrugs,
+                if (SaveConfigurationFile(BaclinkConfig, BacLinkFields, Globals.Criteria, ImportFileDrugs,
                                           TemporaryFilesPath + ValidEntriesTempFile))
                 {
                     MessageBox.Show(Resources.ChangesSavedSuccessfully);

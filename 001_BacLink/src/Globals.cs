@@ -42,6 +42,7 @@ namespace BacLink
         internal static string OutputFileName = string.Empty;
 
         // CALNEVIO codes read for matching
+        internal static DataTable CountriesTable = CodeLookup.CountryColumns.NewTable();
         internal static Specimen[] CalnevioSpecimens = new Specimen[1];
         /// <summary>Positions in CalnevioSpecimens of each specimen type number</summary>
         internal static Dictionary<int, List<int>> SpecimenTypeNumberListPositions = new Dictionary<int, List<int>>();

@@ -266,7 +266,7 @@ namespace BacLink
             // it is skipped. The row index column in slot 1 is copied like any other field.
             string selectQuery = "SELECT " + string.Join(", ", tempFileSelects.Skip(1));
 
-            DataManipulation.ManipulationLibrary.ConvertDataFieldRepresentation(columnDefinitions);
+            TorroTec.DataManipulation.ManipulationLibrary.ConvertDataFieldRepresentation(columnDefinitions);
             SQLite_Database.CreateDatabase(theOutputFilePath + theOutputFileName);
             // A failed table definition stops the copy, and the already created output database is
             // left empty.

@@ -2,7 +2,6 @@ using System;
 using System.Data;
 using Microsoft.VisualBasic;
 using TorroTec;
-using TorroTec.BL;
 
 namespace BacLink
 {

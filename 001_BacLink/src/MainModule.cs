@@ -20,9 +20,8 @@ namespace BacLink
         private static readonly string s_lineOfDashes = new string('-', 100);
 
         /// <summary>
-        /// Sets the program's folders and clears the temporary files of an earlier session. The
-        /// code and data folders sit beside the program; temporary files go to the user's
-        /// temporary folder.
+        /// Sets the program's folders and reads the country table. The code and data folders sit
+        /// beside the program; temporary files go to the user's temporary folder.
         /// </summary>
         internal static void SetupDefaults()
         {
@@ -32,6 +31,7 @@ namespace BacLink
             Globals.ApplicationMachinePath = FixPath(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "BacLink"));
             Globals.TemporaryFilesPath = FixPath(Path.GetTempPath());
             Globals.BaclinkConfig.ConfigurationFilePath = Globals.ApplicationPath;
+            CodeLookup.LoadCountryTable(Globals.ApplicationCodePath, ref Globals.CountriesTable);
             Globals.DoubleByteSystem = Encoding.GetEncoding(CultureInfo.CurrentCulture.TextInfo.ANSICodePage).IsSingleByte == false;
             Globals.InputDataStartDate = DateTime.Today;
             Globals.InputDataEndDate = DateTime.Today;
@@ -115,22 +115,31 @@ namespace BacLink
         }
 
         /// <summary>
-        /// The OEM encoding of the laboratory's country, else of the system, else code page 437.
+        /// The OEM encoding of the country (country table), else of the system, else code page
+        /// 437. A code page of 0 or 1 counts as none.
         /// </summary>
         internal static Encoding WindowsSystemDefaultOemEncoding(string countryCode)
         {
-            int codePage = CultureInfo.CurrentCulture.TextInfo.OEMCodePage;
+            int codePage = CodeLookup.LookupDefaultOEMCodePage(Globals.CountriesTable, countryCode);
             if (codePage <= 1)
-                codePage = 437;
+            {
+                codePage = CultureInfo.CurrentCulture.TextInfo.OEMCodePage;
+                if (codePage <= 1)
+                    codePage = 437;
+            }
             return Encoding.GetEncoding(codePage);
         }
 
-        /// <summary>The ANSI encoding of the system, else code page 1252.</summary>
+        /// <summary>As WindowsSystemDefaultOemEncoding, for the ANSI code page (else 1252).</summary>
         internal static Encoding WindowsSystemDefaultAnsiEncoding(string countryCode)
         {
-            int codePage = CultureInfo.CurrentCulture.TextInfo.ANSICodePage;
+            int codePage = CodeLookup.LookupDefaultANSICodePage(Globals.CountriesTable, countryCode);
             if (codePage <= 1)
-                codePage = 1252;
+            {
+                codePage = CultureInfo.CurrentCulture.TextInfo.ANSICodePage;
+                if (codePage <= 1)
+                    codePage = 1252;
+            }
             return Encoding.GetEncoding(codePage);
         }
 
