@@ -16,6 +16,8 @@ namespace TorroTec
         public string CountryCode;
         public bool NhsnLaboratory;
         public string SupplementalDataFieldList;
+        /// <summary>A repeated antibiotic in a record starts a new isolate</summary>
+        public bool IfRepeatAntibioticThenNewIsolate;
 
         public Type_ImportFileStructure ImportFile;
         public Type_ExportFileStructure ExportFile;
