@@ -39,6 +39,8 @@ namespace BacLink
         internal static string BacLinkSqlSessionTempFile = "BacLinkSession.sqlite";
         internal const string BaclinkNewCodeFile = "BacLinkNewCodes.txt";
         internal const string BacLinkLogSQLiteFileName = "BacLinkLog.sqlite";
+        /// <summary>The messages of the last conversion</summary>
+        internal const string BacLinkMessageFile = "BacLinkMessages.txt";
         internal static string OutputFileName = string.Empty;
 
         // CALNEVIO codes read for matching
