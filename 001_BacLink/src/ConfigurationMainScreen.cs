@@ -774,7 +774,7 @@ namespace BacLink
             }
             {
                 ref var withBlock2 = ref withBlock.SpecimenDictionary;
-                withBlock2.DictFieldName = Specimen.SpecimenType;
+                withBlock2.DictFieldName = CommonFields.Specimen.SpecimenType;
                 withBlock2.DictFilePath = BaclinkConfig.ConfigurationFilePath;
                 string prefix;
                 if (string.IsNullOrEmpty(withBlock2.DictFileNameBase))
@@ -902,7 +902,7 @@ namespace BacLink
 
         private void FileStructureButton_Click(object sender, EventArgs e)
         {
-            using (var form = new SourceFileStructure())
+            using (var form = new MatchDataFieldsType())
             {
                 ShowModalChild(this, form);
             }
