@@ -780,8 +780,8 @@ namespace BacLink
         /// </summary>
         private void ModifyListButton_Click(object eventSender, EventArgs eventArgs)
         {
-            using (var ModifyFieldListForm = new ModifyFieldListForm())
-                FormHelper.ShowModalChild(this, ModifyFieldListForm);
+            using (var modifyFieldListForm = new ModifyFieldListForm())
+                FormHelper.ShowModalChild(this, modifyFieldListForm);
             UpdateLocalFieldList();                 // Update list and display first field selected
         }
 
