@@ -49,10 +49,10 @@ namespace BacLink
         }
 
         /// <summary>
-        /// Logs the unmatched codes of the conversion just run. unmatchedCodes[f] holds the codes
-        /// of field f (slot 0 unused) and numberOfIsolates[f] how many isolates had each. A code
-        /// already logged for the laboratory and field adds to its total; the run's own count is
-        /// kept with the run's ID.
+        /// Logs the unmatched codes of the conversion just run, one row per laboratory, field,
+        /// column and code. unmatchedCodes[f] holds the codes of field f (slot 0 unused) and
+        /// numberOfIsolates[f] how many isolates had each. A code logged before adds to its total
+        /// and takes the run's ID and count.
         /// </summary>
         internal static void CreateBacLinkLog(string[][] unmatchedCodes, int[][] numberOfIsolates, string[][] patientNumbers, string[][] specimenNumbers)
         {
@@ -74,7 +74,7 @@ namespace BacLink
                         }
                         else
                         {
-                            fieldName = f == Globals.BacLinkFields.Length ? Globals.StandardWhokeys.Antibiotic : Globals.StandardWhokeys.AntibioticResult;
+                            fieldName = f == Globals.BacLinkFields.Length ? "Antibiotic" : "Antibiotic result";
                             columnHeader = fieldName;
                         }
                         for (int c = 1; c < unmatchedCodes[f].Length; c++)
@@ -82,26 +82,23 @@ namespace BacLink
                             if (string.IsNullOrEmpty(unmatchedCodes[f][c]))
                                 continue;
                             int isolates = numberOfIsolates[f] != null && c < numberOfIsolates[f].Length ? numberOfIsolates[f][c] : 1;
-                            long total = isolates;
-                            using (var sum = new SQLiteCommand($"SELECT SUM([{BacLinkNewCodeColumnNames.NumberOfIsolatesForRun}]) FROM [Unmatched_Codes] WHERE [{BacLinkNewCodeColumnNames.LabCode}] = @lab AND [{BacLinkNewCodeColumnNames.FieldNameEnglish}] = @field AND [{BacLinkNewCodeColumnNames.Code}] = @code", conn, transaction))
+                            // One row per code: a code logged before adds to its total and takes
+                            // this run's ID and count.
+                            using (var update = new SQLiteCommand($"UPDATE [Unmatched_Codes] SET [{BacLinkNewCodeColumnNames.RunID}] = @run, [{BacLinkNewCodeColumnNames.NumberOfIsolates}] = [{BacLinkNewCodeColumnNames.NumberOfIsolates}] + @isolates, " +
+                                $"[{BacLinkNewCodeColumnNames.NumberOfIsolatesForRun}] = @isolates WHERE [{BacLinkNewCodeColumnNames.LabCode}] = @lab AND [{BacLinkNewCodeColumnNames.FieldNameEnglish}] = @field AND [{BacLinkNewCodeColumnNames.ColumnHeader}] = @header AND [{BacLinkNewCodeColumnNames.Code}] = @code", conn, transaction))
+                            using (var insert = new SQLiteCommand($"INSERT INTO [Unmatched_Codes] VALUES (@run, @lab, @field, @header, @code, @isolates, @isolates)", conn, transaction))
                             {
-                                sum.Parameters.AddWithValue("@lab", Globals.BaclinkConfig.LaboratoryCode);
-                                sum.Parameters.AddWithValue("@field", fieldName);
-                                sum.Parameters.AddWithValue("@code", unmatchedCodes[f][c]);
-                                object earlier = sum.ExecuteScalar();
-                                if (earlier != null && earlier != DBNull.Value)
-                                    total += Convert.ToInt64(earlier);
-                            }
-                            using (var insert = new SQLiteCommand($"INSERT INTO [Unmatched_Codes] VALUES (@run, @lab, @field, @header, @code, @total, @isolates)", conn, transaction))
-                            {
-                                insert.Parameters.AddWithValue("@run", Globals.CurrentConversionID.ToString());
-                                insert.Parameters.AddWithValue("@lab", Globals.BaclinkConfig.LaboratoryCode);
-                                insert.Parameters.AddWithValue("@field", fieldName);
-                                insert.Parameters.AddWithValue("@header", columnHeader);
-                                insert.Parameters.AddWithValue("@code", unmatchedCodes[f][c]);
-                                insert.Parameters.AddWithValue("@total", total);
-                                insert.Parameters.AddWithValue("@isolates", isolates);
-                                insert.ExecuteNonQuery();
+                                foreach (SQLiteCommand cmd in new[] { update, insert })
+                                {
+                                    cmd.Parameters.AddWithValue("@run", Globals.CurrentConversionID.ToString());
+                                    cmd.Parameters.AddWithValue("@lab", Globals.BaclinkConfig.LaboratoryCode);
+                                    cmd.Parameters.AddWithValue("@field", fieldName);
+                                    cmd.Parameters.AddWithValue("@header", columnHeader);
+                                    cmd.Parameters.AddWithValue("@code", unmatchedCodes[f][c]);
+                                    cmd.Parameters.AddWithValue("@isolates", isolates);
+                                }
+                                if (update.ExecuteNonQuery() == 0)
+                                    insert.ExecuteNonQuery();
                             }
                         }
                         ConversionProgressUpdate?.Invoke((int)(100L * f / unmatchedCodes.Length));
