@@ -1,5 +1,7 @@
 using System;
 using System.Collections.Generic;
+using System.Data;
+using System.Linq;
 using System.Globalization;
 using System.IO;
 using System.Reflection;
@@ -32,9 +34,38 @@ namespace BacLink
             Globals.TemporaryFilesPath = FixPath(Path.GetTempPath());
             Globals.BaclinkConfig.ConfigurationFilePath = Globals.ApplicationPath;
             CodeLookup.LoadCountryTable(Globals.ApplicationCodePath, ref Globals.CountriesTable);
+            LoadCalnevioCodes();
             Globals.DoubleByteSystem = Encoding.GetEncoding(CultureInfo.CurrentCulture.TextInfo.ANSICodePage).IsSingleByte == false;
             Globals.InputDataStartDate = DateTime.Today;
             Globals.InputDataEndDate = DateTime.Today;
+        }
+
+        /// <summary>
+        /// Reads the CALNEVIO codes that local codes are matched against: the specimen list (with
+        /// the list positions of each specimen type number), the organisms and the antibiotics.
+        /// Slot 0 of the specimen and organism arrays is unused.
+        /// </summary>
+        internal static void LoadCalnevioCodes()
+        {
+            Globals.CalnevioSpecimens = SpecimenTranslator.GenerateExternalSpecimenList(Globals.BaclinkConfig.CountryCode ?? string.Empty, Globals.ApplicationPath + "Language" + Path.DirectorySeparatorChar);
+            Globals.SpecimenTypeNumberListPositions = Enumerable.Range(1, Globals.CalnevioSpecimens.Length - 1)
+                .GroupBy(i => int.Parse(Globals.CalnevioSpecimens[i].SpecimenTypeNumber, CultureInfo.InvariantCulture))
+                .ToDictionary(g => g.Key, g => g.ToList());
+
+            Organism[] commonOrganisms = null;
+            DataTable allOrganisms = null;
+            if (CodeLookup.LoadOrganismLists(ref commonOrganisms, ref allOrganisms))
+            {
+                Globals.CalnevioOrganisms = new[] { new Type_CalnevioOrganism() }.Concat(allOrganisms.Rows.Cast<DataRow>().Select(r => new Type_CalnevioOrganism
+                {
+                    CalnevioOrganismCode = r[CodeLookup.OrganismColumns.OrgCode].ToString(),
+                    CalnevioOrganismName = r[CodeLookup.OrganismColumns.Organism].ToString(),
+                    CalnevioOrganismType = r[CodeLookup.OrganismColumns.Gram].ToString(),
+                    CalnevioOrganismStatus = r[CodeLookup.OrganismColumns.Status].ToString(),
+                    CalnevioOrganismCommon = r[CodeLookup.OrganismColumns.Common].ToString() == "X"
+                })).ToArray();
+            }
+            CodeLookup.LoadAntibiotics(Globals.ApplicationCodePath, ref Globals.AntibioticsTable);
         }
 
         /// <summary>
