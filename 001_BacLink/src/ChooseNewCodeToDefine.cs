@@ -110,6 +110,8 @@ namespace BacLink
                     DataTable table = null;
                     var template = new DictionaryInfoEntry();
                     form.RetrieveResults(ref table, ref template);
+                    if (!EnsureDictionaryFile(ref Globals.BaclinkConfig.LocationDictionary))
+                        return;
                     foreach (DataRow row in table.Rows)
                     {
                         DictionaryInfoEntry entry = template;
@@ -128,6 +130,8 @@ namespace BacLink
                     if (FormHelper.ShowModalChild(owner, form, false, FormStartPosition.CenterParent) != DialogResult.OK)
                         return;
                     int testMethod = -1;
+                    if (!EnsureDictionaryFile(ref Globals.BaclinkConfig.AntibioticDictionary))
+                        return;
                     foreach (DataRow row in form.RetrieveResults(ref testMethod).Rows)
                     {
                         var entry = new DictionaryInfoEntry
@@ -180,6 +184,16 @@ namespace BacLink
             LoadCodes();
         }
 
+        /// <summary>Creates the dictionary file when it does not exist yet (false: it could not be created).</summary>
+        private static bool EnsureDictionaryFile(ref DictionaryInfo dictionary)
+        {
+            bool exists = false, invalid = false;
+            if (modDatabaseRoutines.FileExists(dictionary.DictFilePath, dictionary.DictFileName, ref exists, ref invalid))
+                return true;
+            var mode = CodeListDictionaryConfiguration.FormModes.CodeDictionary;
+            return CodeFileLibrary.CreateUserCodeFile(ref dictionary, ref mode, System.Text.Encoding.GetEncoding(Globals.BaclinkConfig.DictionaryFileCodePage));
+        }
+
         /// <summary>The CALNEVIO codes a local code of the field may stand for, with their names.</summary>
         private static List<Tuple<string, string>> AvailableCodes(int fieldNumber, string dbName)
         {
@@ -202,6 +216,9 @@ namespace BacLink
         /// </summary>
         private static void SaveToFieldDictionary(int fieldNumber, string dbName, List<DictionaryInfoEntry> entries)
         {
+            if (dbName == CommonFields.Specimen.SpecimenType && !EnsureDictionaryFile(ref Globals.BaclinkConfig.SpecimenDictionary)
+                || dbName == CommonFields.Microbiology.Organism && !EnsureDictionaryFile(ref Globals.BaclinkConfig.OrganismDictionary))
+                return;
             for (int i = 0; i < entries.Count; i++)
             {
                 DictionaryInfoEntry entry = entries[i];
