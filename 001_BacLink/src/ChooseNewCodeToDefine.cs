@@ -160,8 +160,8 @@ namespace BacLink
                             DictFullText = DatabaseHelper.NullSafeString(row[BacLinkDefineGenericCode.ColumnNames.DescriptionColumnHeader])
                         })
                         .Where(entry => !string.IsNullOrEmpty(entry.DictCalnevioCode)).ToList();
-                    SaveToFieldDictionary(fieldNumber, dbName, entries);
-                    defined.AddRange(entries.Select(entry => entry.DictLocalCode));
+                    if (SaveToFieldDictionary(fieldNumber, dbName, entries))
+                        defined.AddRange(entries.Select(entry => entry.DictLocalCode));
                 }
             }
 
@@ -212,13 +212,13 @@ namespace BacLink
         /// <summary>
         /// Adds the entries to the field's code dictionary: the specimen or organism dictionary
         /// file, a dictionary file of the field, or the field's dictionary kept with the
-        /// configuration.
+        /// configuration. False when the dictionary file could not be created.
         /// </summary>
-        private static void SaveToFieldDictionary(int fieldNumber, string dbName, List<DictionaryInfoEntry> entries)
+        private static bool SaveToFieldDictionary(int fieldNumber, string dbName, List<DictionaryInfoEntry> entries)
         {
             if (dbName == CommonFields.Specimen.SpecimenType && !EnsureDictionaryFile(ref Globals.BaclinkConfig.SpecimenDictionary)
                 || dbName == CommonFields.Microbiology.Organism && !EnsureDictionaryFile(ref Globals.BaclinkConfig.OrganismDictionary))
-                return;
+                return false;
             for (int i = 0; i < entries.Count; i++)
             {
                 DictionaryInfoEntry entry = entries[i];
@@ -230,7 +230,7 @@ namespace BacLink
                     ImportRoutines.SaveCodeToDictionary(ref Globals.BacLinkFields[fieldNumber].ExportField.CodeDictionary, ref entry);
             }
             if (dbName == CommonFields.Specimen.SpecimenType || dbName == CommonFields.Microbiology.Organism || Globals.BacLinkFields[fieldNumber].ExportField.CodeDictionary.DictListType == "FILE")
-                return;
+                return true;
 
             // The dictionary kept with the configuration: its section is rewritten with the
             // earlier entries and the new ones.
@@ -243,6 +243,7 @@ namespace BacLink
             // Outside the configuration editor the configuration is saved at once.
             if (Globals.ConfigurationStatus != "CONFIGURATION")
                 BacLinkConfigurationLibrary.SaveConfigurationFile(Globals.BaclinkConfig, Globals.BacLinkFields, Globals.Criteria, Globals.ImportFileDrugs, Globals.TemporaryFilesPath + Globals.ValidEntriesTempFile);
+            return true;
         }
     }
 }
