@@ -13,7 +13,7 @@ using static TorroTec.BacLinkConfigurationLibrary;
 using static TorroTec.CodeLookup;
 using static TorroTec.CommonFields;
 using static TorroTec.FormHelper;
-using static TorroTec.Globals;
+using static BacLink.Globals;
 using db = TorroTec.DatabaseHelper;
 using static BacLink.MainModule;
 using static BacLink.modDatabaseRoutines;
@@ -774,7 +774,7 @@ namespace BacLink
             }
             {
                 ref var withBlock2 = ref withBlock.SpecimenDictionary;
-                withBlock2.DictFieldName = Specimen.SpecimenType;
+                withBlock2.DictFieldName = CommonFields.Specimen.SpecimenType;
                 withBlock2.DictFilePath = BaclinkConfig.ConfigurationFilePath;
                 string prefix;
                 if (string.IsNullOrEmpty(withBlock2.DictFileNameBase))
@@ -863,7 +863,7 @@ namespace BacLink
                         return;
                 }
 
-                if (SaveConfigurationFile(BaclinkConfig, BacLinkFields, Criteria, ImportFileDrugs,
+                if (SaveConfigurationFile(BaclinkConfig, BacLinkFields, Globals.Criteria, ImportFileDrugs,
                                           TemporaryFilesPath + ValidEntriesTempFile))
                 {
                     MessageBox.Show(Resources.ChangesSavedSuccessfully);
@@ -902,7 +902,7 @@ namespace BacLink
 
         private void FileStructureButton_Click(object sender, EventArgs e)
         {
-            using (var form = new SourceFileStructure())
+            using (var form = new MatchDataFieldsType())
             {
                 ShowModalChild(this, form);
             }
