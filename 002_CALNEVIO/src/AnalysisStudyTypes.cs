@@ -1,0 +1,45 @@
+/*
+ * The kinds of analysis the program runs.
+ */
+namespace CALNEVIO
+{
+    internal enum AnalysisStudyTypes
+    {
+        NotSet,
+        RIS,
+        SusceptibilitySummary,
+        ScatterplotSameTestMethod,
+        ScatterplotDifferentTestMethod,
+        ResistanceProfiles,
+        ResistanceProfileDistributions,
+        ResistancePhenotypes,
+        IsolateListing,
+        IsolateListingSummary,
+        LineListingAndSummary,
+        IsolateAlerts,
+        ClusterAlerts,
+        BacTrack,
+        MultiFileRisAndDistributions,
+        MultiFileSusceptibilitySummary,
+        NosocomialListing,
+        CompareDictionaries,
+        SynchronizeClusters,
+        SpaceTimeClustering,
+        SpaceTimePermutation,
+        SpecimenProfiles,
+        RatesPerSiteType,
+        ResistanceMarkersPerSiteType,
+        AntibioticProphylaxis3GC,
+        AntibioticProphylaxis5seg,
+        ANTIBIOTICSUSCEPTIBILITY,
+        ISOLATESBYSPECIMENTYPE,
+        Campylobacter,
+        DILImages,
+        EuropePilot,
+        Frequencies1,
+        INCTest,
+        JalraroCalnevio,
+        MRIS,
+        SKINTEST,
+    }
+}

@@ -1,0 +1,48 @@
+/*
+ * Cluster detection methods. The first thirteen are in the order of
+ * ClusterDetectionAlgorithms.GetClusterDetectionAlgorithms, as callers turn a list position into a
+ * method and back.
+ */
+namespace CALNEVIO
+{
+    internal enum ClusterAnalysisMethod
+    {
+        SpaceTimePermutation = 0,
+        SpaceTimePoisson = 1,
+        TemporalPoisson = 2,
+        SpaceTimeUniform = 3,
+        TemporalUniform = 4,
+        SpatialMultinomial = 5,
+        TemporalMultinomial = 6,
+        SpaceTimeMultinomial = 7,
+        CusumMild = 8,
+        CusumMedium = 9,
+        CusumUltra = 10,
+        MovingAverage = 11,
+        ExponentialWeightedMovingAverage = 12,
+        None,
+        Undefined,
+        Spatial,
+        TemporalSpatial,
+        Purely_Temporal,
+        Purely_Spatial,
+        Prospective,
+        PrositoryTemporal,
+        Method_Circular_Spatial,
+        Bernoulli,
+        BernoulliDistModel,
+        SaTScanBernoulli,
+        SaTScanPoisson,
+        NormalProb,
+        TwoLevel,
+        Cusum,
+        CUSUM,
+        EWMA,
+        FARRINGTON,
+        ExactOBrienFleming,
+        ExactOBrienFlemingIsolateOrderDependent,
+        ExactOBrienFlemingIsolateOrderIndependent,
+        ExactOBrienFlemingDateIsolateOrderDependentModel,
+        ExactOBrienFlemingDateIsolateOrderIndependentModel,
+    }
+}

@@ -1,0 +1,13 @@
+/*
+ * Kinds of cluster analysis (SaTScan's analysis types).
+ */
+namespace CALNEVIO
+{
+    internal enum ClusterAnalysisType
+    {
+        Retrospective,
+        Prospective,
+        SimulatedProspective,
+        PurelySpatial,
+    }
+}

@@ -1,0 +1,16 @@
+/*
+ * How much of the data entry screen is kept when it is made ready for the next isolate.
+ */
+namespace CALNEVIO
+{
+    internal enum DataEntryInitMode
+    {
+        NotInitialized,
+        None,
+        ClearAll,
+        ContinuePatient,
+        ContinueSpecimen,
+        ContinueLocation,
+        Editing,
+    }
+}
