@@ -3,7 +3,7 @@
  */
 namespace CALNEVIO
 {
-    internal enum AnalysisStudyTypes
+    public enum AnalysisStudyTypes
     {
         NotSet,
         RIS,

@@ -3,7 +3,7 @@
  */
 namespace CALNEVIO
 {
-    internal enum ChartImageFormat
+    public enum ChartImageFormat
     {
         Png,
         Jpeg,

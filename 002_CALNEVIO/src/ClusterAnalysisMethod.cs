@@ -5,7 +5,7 @@
  */
 namespace CALNEVIO
 {
-    internal enum ClusterAnalysisMethod
+    public enum ClusterAnalysisMethod
     {
         SpaceTimePermutation = 0,
         SpaceTimePoisson = 1,

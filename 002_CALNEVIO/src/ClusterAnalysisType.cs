@@ -3,7 +3,7 @@
  */
 namespace CALNEVIO
 {
-    internal enum ClusterAnalysisType
+    public enum ClusterAnalysisType
     {
         Retrospective,
         Prospective,

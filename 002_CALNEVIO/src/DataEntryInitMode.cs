@@ -3,7 +3,7 @@
  */
 namespace CALNEVIO
 {
-    internal enum DataEntryInitMode
+    public enum DataEntryInitMode
     {
         NotInitialized,
         None,

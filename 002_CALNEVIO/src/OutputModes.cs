@@ -3,7 +3,7 @@
  */
 namespace CALNEVIO
 {
-    internal enum OutputModes
+    public enum OutputModes
     {
         NotSet,
         Screen,

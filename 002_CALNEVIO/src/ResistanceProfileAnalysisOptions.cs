@@ -3,7 +3,7 @@
  */
 namespace CALNEVIO
 {
-    internal enum ResistanceProfileAnalysisOptions
+    public enum ResistanceProfileAnalysisOptions
     {
         Listing,
         Summary,

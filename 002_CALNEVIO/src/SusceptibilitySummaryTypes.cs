@@ -4,7 +4,7 @@
  */
 namespace CALNEVIO
 {
-    internal enum SusceptibilitySummaryTypes
+    public enum SusceptibilitySummaryTypes
     {
         Total,
         Resistant,
