@@ -19,7 +19,7 @@ using System.Runtime.InteropServices;
 using Microsoft.VisualBasic;
 using TorroTec;
 using TorroTec.Analysis;
-using static TorroTec.Globals;
+using static CALNEVIO.Globals;
 using DocumentFormat.OpenXml.Presentation;
 
 namespace CALNEVIO

@@ -10,8 +10,8 @@ using AMR_Engine;
 
 using static TorroTec.FileHelper;
 using static TorroTec.Drug;
-using static CALNEVIO_App.Globals;
-using static CALNEVIO_App.modAnalysisRoutines;
+using static CALNEVIO.Globals;
+using static CALNEVIO.modAnalysisRoutines;
 using TorroTec.TorroTec_Resources;
 using TorroTec.Utilities;
 using TorroTec.Extensions;

@@ -12,7 +12,7 @@ using TorroTec.Extensions;
 using TorroTec.Utilities;
 using TorroTec.TorroTec_Resources;
 
-using static CALNEVIO_App.Globals;
+using static CALNEVIO.Globals;
 using static CALNEVIO.INFECT_AMR.INFECT_AMR_DataFields;
 
 namespace CALNEVIO.INFECT_AMR
