@@ -1,3 +1,4 @@
+using System.Drawing;
 using CALNEVIO;
 using CALNEVIO.Properties;
 using Xunit;
@@ -20,6 +21,26 @@ namespace CSharp.Tests
         {
             Settings.Default.UpdateLocked(s => s.DHIS2_ParentUID = "orgUnit42");
             Assert.Equal("orgUnit42", new Settings().DHIS2_ParentUID);
+        }
+
+        // Printed reports: a line that no longer fits above the bottom margin starts a new page.
+        [Fact]
+        public void PrintLayoutMovesOverflowingLinesToANewPage()
+        {
+            using (var bitmap = new Bitmap(10, 10))
+            using (var graphics = Graphics.FromImage(bitmap))
+            using (var font = new Font(FontFamily.GenericSansSerif, 10f))
+            {
+                graphics.PageUnit = GraphicsUnit.Inch;
+                var layout = new PrintDataContainer(graphics, new RectangleF(0, 0, 850, 1100), font, StringFormat.GenericTypographic, 100, 100, 100, 100, null);
+                for (int i = 0; i < 100; i++)
+                {
+                    layout.AddString("line " + i, PrintDataContainer.Justification.Left);
+                    layout.NewLine();
+                }
+                Assert.Equal(2, layout.PageCount);
+                Assert.Equal(100f, layout.GetPageData(1)[0].Y);
+            }
         }
     }
 }

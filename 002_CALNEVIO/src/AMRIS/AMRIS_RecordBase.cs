@@ -10,6 +10,7 @@ namespace CALNEVIO.AMRIS
     using AMR_Engine;
     using TorroTec.TorroTec_Resources;
     using Microsoft.VisualBasic;
+    using Globals = global::CALNEVIO.Globals; // Microsoft.VisualBasic has a Globals too
     using CALNEVIO.CALNEVIO_UI.ExtendedFileSourceSelector;
     using static CALNEVIO.GARRARIX.GARRARIX_RecordBase;
 

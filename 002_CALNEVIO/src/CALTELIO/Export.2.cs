@@ -5,6 +5,7 @@ namespace CALNEVIO.CALTELIO
     using global::CALNEVIO.EGASP.ControlChart;
 
     using Microsoft.VisualBasic;
+    using Globals = global::CALNEVIO.Globals; // Microsoft.VisualBasic has a Globals too
 
     using RALRINOR.CALNEVIO;
     using RALRINOR.CALNEVIO.Controllers;
