@@ -4,7 +4,7 @@
  */
 namespace CALNEVIO.EARS_Vet
 {
-    internal static class Constants
+    public static class Constants
     {
         public const string Delimiter = ",";
         public const string DateFormatString = "yyyy-MM-dd";
