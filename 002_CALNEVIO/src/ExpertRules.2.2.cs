@@ -142,49 +142,49 @@ namespace CALNEVIO
                                                 {
                                                     var Results2 = "";
                                                     // Save variables [rows]
-                                                    foreach (TorroTec.SusceptibilitySummaryTypes summaryType in Globals.Analysis.RisSummaryColumnVariables)
+                                                    foreach (SusceptibilitySummaryTypes summaryType in Globals.Analysis.RisSummaryColumnVariables)
                                                     {
                                                         if (!string.IsNullOrEmpty(Results2))
                                                             Results2 += "+";
                                                         switch (summaryType)
                                                         {
-                                                            case TorroTec.SusceptibilitySummaryTypes.Susceptible:
+                                                            case SusceptibilitySummaryTypes.Susceptible:
                                                                 {
                                                                     Results2 += "%Susceptible";
                                                                     break;
                                                                 }
-                                                            case TorroTec.SusceptibilitySummaryTypes.Resistant:
+                                                            case SusceptibilitySummaryTypes.Resistant:
                                                                 {
                                                                     Results2 += "%Resistant";
                                                                     break;
                                                                 }
-                                                            case TorroTec.SusceptibilitySummaryTypes.NonSusceptible:
+                                                            case SusceptibilitySummaryTypes.NonSusceptible:
                                                                 {
                                                                     Results2 += "%Non-Susceptible";
                                                                     break;
                                                                 }
-                                                            case TorroTec.SusceptibilitySummaryTypes.NonResistant:
+                                                            case SusceptibilitySummaryTypes.NonResistant:
                                                                 {
                                                                     Results2 += "%Non-Resistant";
                                                                     break;
                                                                 }
-                                                            case TorroTec.SusceptibilitySummaryTypes.Intermediate:
+                                                            case SusceptibilitySummaryTypes.Intermediate:
                                                                 {
                                                                     Results2 += "%Intermediate";
                                                                     break;
                                                                 }
-                                                            case TorroTec.SusceptibilitySummaryTypes.SusceptibleDoseDependent:
+                                                            case SusceptibilitySummaryTypes.SusceptibleDoseDependent:
                                                                 {
                                                                     Results2 += "%Susceptible-Dose-Dependent";
                                                                     break;
                                                                 }
-                                                            case TorroTec.SusceptibilitySummaryTypes.WildType:
+                                                            case SusceptibilitySummaryTypes.WildType:
                                                                 {
                                                                     Results2 += "%Wild-Type";
                                                                     break;
                                                                 }
 
-                                                            case TorroTec.SusceptibilitySummaryTypes.NonWildType:
+                                                            case SusceptibilitySummaryTypes.NonWildType:
                                                                 {
                                                                     Results2 += "%Non-Wild-Type";
                                                                     break;

@@ -568,35 +568,35 @@ namespace CALNEVIO
                             // which gives columns named by the drug code alone.
                             switch (Globals.Analysis.RisSummaryColumnVariables[k])
                             {
-                                case TorroTec.SusceptibilitySummaryTypes.Susceptible:
+                                case SusceptibilitySummaryTypes.Susceptible:
                                     SummaryCode = TorroTec.SusceptibilitySummaryTypeCodes.Susceptible;
                                     ColumnNamePrefix = TorroTec.SusceptibilitySummaryTypeColumnNameCodes.Susceptible;
                                     break;
-                                case TorroTec.SusceptibilitySummaryTypes.Resistant:
+                                case SusceptibilitySummaryTypes.Resistant:
                                     SummaryCode = TorroTec.SusceptibilitySummaryTypeCodes.Resistant;
                                     ColumnNamePrefix = TorroTec.SusceptibilitySummaryTypeColumnNameCodes.Resistant;
                                     break;
-                                case TorroTec.SusceptibilitySummaryTypes.NonSusceptible:
+                                case SusceptibilitySummaryTypes.NonSusceptible:
                                     SummaryCode = TorroTec.SusceptibilitySummaryTypeCodes.NonSusceptible;
                                     ColumnNamePrefix = TorroTec.SusceptibilitySummaryTypeColumnNameCodes.NonSusceptible;
                                     break;
-                                case TorroTec.SusceptibilitySummaryTypes.NonResistant:
+                                case SusceptibilitySummaryTypes.NonResistant:
                                     SummaryCode = TorroTec.SusceptibilitySummaryTypeCodes.NonResistant;
                                     ColumnNamePrefix = TorroTec.SusceptibilitySummaryTypeColumnNameCodes.NonResistant;
                                     break;
-                                case TorroTec.SusceptibilitySummaryTypes.Intermediate:
+                                case SusceptibilitySummaryTypes.Intermediate:
                                     SummaryCode = TorroTec.SusceptibilitySummaryTypeCodes.Intermediate;
                                     ColumnNamePrefix = TorroTec.SusceptibilitySummaryTypeColumnNameCodes.Intermediate;
                                     break;
-                                case TorroTec.SusceptibilitySummaryTypes.SusceptibleDoseDependent:
+                                case SusceptibilitySummaryTypes.SusceptibleDoseDependent:
                                     SummaryCode = TorroTec.SusceptibilitySummaryTypeCodes.SusceptibleDoseDependent;
                                     ColumnNamePrefix = TorroTec.SusceptibilitySummaryTypeColumnNameCodes.SusceptibleDoseDependent;
                                     break;
-                                case TorroTec.SusceptibilitySummaryTypes.WildType:
+                                case SusceptibilitySummaryTypes.WildType:
                                     SummaryCode = TorroTec.SusceptibilitySummaryTypeCodes.WildType;
                                     ColumnNamePrefix = TorroTec.SusceptibilitySummaryTypeColumnNameCodes.WildType;
                                     break;
-                                case TorroTec.SusceptibilitySummaryTypes.NonWildType:
+                                case SusceptibilitySummaryTypes.NonWildType:
                                     SummaryCode = TorroTec.SusceptibilitySummaryTypeCodes.NonWildType;
                                     ColumnNamePrefix = TorroTec.SusceptibilitySummaryTypeColumnNameCodes.NonWildType;
                                     break;
