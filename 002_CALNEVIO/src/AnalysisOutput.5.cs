@@ -151,29 +151,29 @@ namespace CALNEVIO
                 string initialDir = string.Empty;
                 // A positive value is an index into s_labDataFields. -1 stands for the
                 // resistance-profile column, and 0 leaves the grouping empty.
-                if (Analysis.ClusterAlertsRowVariable1 > 0)
+                if (Globals.Analysis.ClusterAlertsRowVariable1 > 0)
                 {
-                    groupBy1 = s_labDataFields[Analysis.ClusterAlertsRowVariable1].dbName;
+                    groupBy1 = s_labDataFields[Globals.Analysis.ClusterAlertsRowVariable1].dbName;
                 }
-                else if (Analysis.ClusterAlertsRowVariable1 == -1)
+                else if (Globals.Analysis.ClusterAlertsRowVariable1 == -1)
                 {
                     groupBy1 = CommonFields.ResistanceProfiles.Profile;
                 }
 
-                if (Analysis.ClusterAlertsRowVariable2 > 0)
+                if (Globals.Analysis.ClusterAlertsRowVariable2 > 0)
                 {
-                    groupBy2 = s_labDataFields[Analysis.ClusterAlertsRowVariable2].dbName;
+                    groupBy2 = s_labDataFields[Globals.Analysis.ClusterAlertsRowVariable2].dbName;
                 }
-                else if (Analysis.ClusterAlertsRowVariable2 == -1)
+                else if (Globals.Analysis.ClusterAlertsRowVariable2 == -1)
                 {
                     groupBy2 = CommonFields.ResistanceProfiles.Profile;
                 }
 
-                if (Analysis.ClusterAlertsRowVariable3 > 0)
+                if (Globals.Analysis.ClusterAlertsRowVariable3 > 0)
                 {
-                    groupBy3 = s_labDataFields[Analysis.ClusterAlertsRowVariable3].dbName;
+                    groupBy3 = s_labDataFields[Globals.Analysis.ClusterAlertsRowVariable3].dbName;
                 }
-                else if (Analysis.ClusterAlertsRowVariable3 == -1)
+                else if (Globals.Analysis.ClusterAlertsRowVariable3 == -1)
                 {
                     groupBy3 = CommonFields.ResistanceProfiles.Profile;
                 }
@@ -203,7 +203,7 @@ namespace CALNEVIO
                                     ref _columnHasData, ref _printPart, ref _analysisOrganismText, ref _perctRes, ref _perctInt, ref _perctSDD, ref _perctSusc, 
                                     ref _perctUnk, ref _perctNonSusc, ref _profileAbxHeadings, ref _numIsolates, ref _graphTot, ref _regressTot, 
                                     ref _regressionLineYIntercept, ref _regressionLineSlope, ref _regressionR,
-                                    ref groupBy1, ref groupBy2, ref groupBy3, ref s_labDataFields[Analysis.ClusterAlertsColumnVariable].dbName, ref firstRun);
+                                    ref groupBy1, ref groupBy2, ref groupBy3, ref s_labDataFields[Globals.Analysis.ClusterAlertsColumnVariable].dbName, ref firstRun);
                             }
                         }
                     }
@@ -320,7 +320,7 @@ namespace CALNEVIO
                 int JUSTborderRow = 0;
                 teststring = GraphSelectionRIS.Text;
                 index = GraphSelectionRIS.SelectedIndex;
-                switch (Analysis.Study)
+                switch (Globals.Analysis.Study)
                 {
                     case AnalysisStudyTypes.RIS:
                         {
@@ -335,8 +335,8 @@ namespace CALNEVIO
                             // Each table row appears once per column variable in this list. With 3
                             // column variables, position 7 gives row 7 / 3 + 1 = 3 and border
                             // index 7 % 3 = 1.
-                            topRow = index / Analysis.RisSummaryColumnVariables.Count + 1;
-                            JUSTborderRow = index % Analysis.RisSummaryColumnVariables.Count;
+                            topRow = index / Globals.Analysis.RisSummaryColumnVariables.Count + 1;
+                            JUSTborderRow = index % Globals.Analysis.RisSummaryColumnVariables.Count;
                             break;
                         }
 
@@ -390,7 +390,7 @@ namespace CALNEVIO
                 int topRow = 0;
                 int leftSelectionType = 0;
                 index = GraphSelectionTestMeasurements.SelectedIndex;
-                switch (Analysis.Study)
+                switch (Globals.Analysis.Study)
                 {
                     case AnalysisStudyTypes.RIS:
                         {
@@ -462,7 +462,7 @@ namespace CALNEVIO
         /// </summary>
         private void CreateExportGraphs()
         {
-            foreach (var graphInfo in Analysis.ExportedGraphs)
+            foreach (var graphInfo in Globals.Analysis.ExportedGraphs)
             {
                 string currentGraphType = String.Empty;
                 string graphTitle = graphInfo.GraphDescription;
@@ -504,7 +504,7 @@ namespace CALNEVIO
                                 graphTitle = graphColumnValue;
                             }
 
-                            switch (Analysis.Study)
+                            switch (Globals.Analysis.Study)
                             {
                                 case AnalysisStudyTypes.RIS:
                                     {
@@ -621,7 +621,7 @@ namespace CALNEVIO
 
                             // Non-RIS studies take the column graph type set above and the 1-based
                             // _statsIndexSelected mapping.
-                            if (Analysis.Study != AnalysisStudyTypes.RIS)
+                            if (Globals.Analysis.Study != AnalysisStudyTypes.RIS)
                             {
                                 for (int index = 0, loopTo2 = GraphSelectionTestMeasurements.Items.Count - 1; index <= loopTo2; index++)
                                 {
@@ -695,7 +695,7 @@ namespace CALNEVIO
                                 graphTitle = currentGraphValue;
                             }
 
-                            switch (Analysis.Study)
+                            switch (Globals.Analysis.Study)
                             {
                                 case AnalysisStudyTypes.RIS:
                                     {
@@ -893,7 +893,7 @@ namespace CALNEVIO
                 return;
             }
 
-            var graphOptions = new GraphOptions() { CurrentAnalysis = Analysis.Study };
+            var graphOptions = new GraphOptions() { CurrentAnalysis = Globals.Analysis.Study };
             if (GraphicalOutput.Titles.Count > 0)
             {
                 graphOptions.GraphTitle = GraphicalOutput.Titles[0].Text;

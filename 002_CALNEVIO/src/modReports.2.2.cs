@@ -5,7 +5,6 @@ using System.Linq;
 using TorroTec;
 using System.Windows.Forms;
 using System.Drawing;
-using PrintDataContainer;
 using OfficeOpenXml;
 using OfficeOpenXml.Style;
 using System.IO;
@@ -43,7 +42,7 @@ namespace CALNEVIO
 
                 theClinicalReportFormat.ReportFooter[1] = "[DATE]  [TIME]       " + TorroTec_Resources.Resources.R + " = " + TorroTec_Resources.Resources.Resistant + "     " + TorroTec_Resources.Resources.I + " = " + TorroTec_Resources.Resources.Intermediate + "     " + TorroTec_Resources.Resources.S + " = " + TorroTec_Resources.Resources.Susceptible + "     NS = " + TorroTec_Resources.Resources.NonSusceptible;
                 theClinicalReportFormat.ReportFooterFont[1] = Globals.s_clinicalReportsFont;
-                theClinicalReportFormat.ReportFooterAlignment[1] = (int)PrintDataContainer.PrintDataContainer.Justification.Left;
+                theClinicalReportFormat.ReportFooterAlignment[1] = (int)PrintDataContainer.Justification.Left;
             }
 
             for (int i = 1, loopTo1 = Information.UBound(theClinicalReportFormat.ReportFooter, 1); i <= loopTo1; i++)
@@ -59,7 +58,7 @@ namespace CALNEVIO
                 if (!string.IsNullOrEmpty(cleanedLine))
                 {
                     container.NewLine();
-                    container.AddString(cleanedLine, (PrintDataContainer.PrintDataContainer.Justification)theClinicalReportFormat.ReportFooterAlignment[i], theClinicalReportFormat.ReportFooterFont[i].Font);
+                    container.AddString(cleanedLine, (PrintDataContainer.Justification)theClinicalReportFormat.ReportFooterAlignment[i], theClinicalReportFormat.ReportFooterFont[i].Font);
                     container.NewLine();
                 }
             }
@@ -266,7 +265,7 @@ namespace CALNEVIO
                 if (!string.IsNullOrEmpty(theClinicalReportFormat.ReportHeading[i].Trim()))
                 {
                     printedHeaders = true;
-                    prn.AddString(theClinicalReportFormat.ReportHeading[i].Trim(), (PrintDataContainer.PrintDataContainer.Justification)theClinicalReportFormat.ReportHeadingAlignment[i], theClinicalReportFormat.ReportHeadingFont[i].Font);
+                    prn.AddString(theClinicalReportFormat.ReportHeading[i].Trim(), (PrintDataContainer.Justification)theClinicalReportFormat.ReportHeadingAlignment[i], theClinicalReportFormat.ReportHeadingFont[i].Font);
                     prn.NewLine();
                 }
             }
@@ -331,7 +330,7 @@ namespace CALNEVIO
 
                         string theConcatenatedString = $"{fieldLabel} = {printValue}"; 
 
-                        prn.AddString(theConcatenatedString, PrintDataContainer.PrintDataContainer.Justification.Left, Globals.s_clinicalReportFormat.DataFieldsFont.Font, singleColumnWidth);
+                        prn.AddString(theConcatenatedString, PrintDataContainer.Justification.Left, Globals.s_clinicalReportFormat.DataFieldsFont.Font, singleColumnWidth);
 
                         wrotedataFields = true;
                     }
