@@ -42,11 +42,6 @@ namespace CALNEVIO
             CloneIfDifferentOrganism,
         }
 
-        internal enum OnePerPatientModes
-        {
-            None,
-        }
-
         public OnePerPatientOptions OnePerPatientOption;
         public AnalysisDuplicateUnitModes AnalysisDuplicateUnit;
         public bool EpisodeIntervalUse;

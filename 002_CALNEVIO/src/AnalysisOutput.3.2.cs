@@ -495,7 +495,7 @@ namespace CALNEVIO
                                 _risSummaryStats[i].Organism = _risSummaryStats[i].Organism + TextConstants.HyphenSpacer + _risSummaryStats[i].Description1;
                             }
 
-                            if (Globals.s_analysisOptions.OnePerPatientOption == AnalysisOptions.OnePerPatientModes.None)
+                            if (Globals.s_analysisOptions.OnePerPatientOption == AnalysisOptions.OnePerPatientOptions.None)
                             {
                                 _risSummaryStats[i].NumTestedTotal = Convert.ToInt32(rdrRisSummary[CommonFields.RIS.NumberTested].NullSafeLong());
                             }

@@ -4,7 +4,7 @@
  */
 namespace CALNEVIO
 {
-    internal class SessionFile
+    public class SessionFile
     {
         private readonly string _name;
 

@@ -4,7 +4,7 @@
  */
 namespace CALNEVIO
 {
-    internal class TableAndGraphInfo
+    public class TableAndGraphInfo
     {
         public TableAndGraphInfo(string translatedOrganismName, SessionFile inputFile, SessionFile outputFile, string imagePattern,
             bool secondVariableIsOrganismCode, TableInfo tableFormattingInfo)

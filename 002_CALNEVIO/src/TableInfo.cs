@@ -6,7 +6,7 @@ using System.Collections.Generic;
 
 namespace CALNEVIO
 {
-    internal class TableInfo
+    public class TableInfo
     {
         public TableInfo(SessionFile tableFileName, int[] columns, int[] leftJustifiedColumns)
         {

@@ -6,6 +6,7 @@ using System.Linq;
 using System.Windows.Forms;
 using Microsoft.VisualBasic;
 using CALNEVIO;
+using Globals = CALNEVIO.Globals; // Microsoft.VisualBasic has a Globals too
 using TorroTec;
 
 public class Configuration

@@ -195,7 +195,7 @@ namespace CALNEVIO.INFECT_AMR
                 {
                     var macroNames = MacroPreparation.GenerateINFECT_AMR_Macros();
 
-                    InitializeAnalysis(ref Analysis, ref s_analysisOptions, ref s_analysisAlerts, ref s_analysisExportFiles, ref s_analysisClusterDetectionOptions);
+                    InitializeAnalysis(ref Globals.Analysis, ref s_analysisOptions, ref s_analysisAlerts, ref s_analysisExportFiles, ref s_analysisClusterDetectionOptions);
                     s_saTScanClusterCount = 0;
 
                     var macroCriteria = new Criteria[1];
