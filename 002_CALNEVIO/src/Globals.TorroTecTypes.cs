@@ -12,8 +12,9 @@ namespace CALNEVIO
         public static CodeText[] s_institutions;
         public static CodeText[] s_departments;
         public static Drug[] s_labDrugs;
-        public static Criteria[] s_criteria;
-        public static Criteria[] s_drugCriteria;
-        public static Criteria[] s_drugCriteriaAbridged;
+        // 1-based like the other selections: a one-element array is an empty selection.
+        public static Criteria[] s_criteria = new Criteria[1];
+        public static Criteria[] s_drugCriteria = new Criteria[1];
+        public static Criteria[] s_drugCriteriaAbridged = new Criteria[1];
     }
 }

@@ -225,8 +225,9 @@ namespace CALNEVIO
         public static ClusterAlertOptions s_analysisClusterDetectionOptions;
         public static CurrentDrug[] s_analysisCurrentLabDrugs;
         public static CurrentDrug[] s_analysisCurrentDrugAdditionalBreakpoints;
-        public static Organism[] s_analysisOrganisms;
-        public static FileNameInfo[] s_analysisFiles;
+        // Selections are 1-based: slot 0 is unused, so a one-element array is an empty selection.
+        public static Organism[] s_analysisOrganisms = new Organism[1];
+        public static FileNameInfo[] s_analysisFiles = new FileNameInfo[1];
         public static QuickAnalysisStandardOptions s_quickAnalysisStandardOptions;
         public static int s_saTScanClusterCount;
 
