@@ -152,7 +152,7 @@ namespace CALNEVIO
                 }
             }
 
-            DateRangeOption startDateSelection = Globals.s_analysisClusterDetectionOptions.StartDateType;
+            DateRangeOption startDateSelection = (DateRangeOption)Globals.s_analysisClusterDetectionOptions.StartDateType;
             switch (startDateSelection)
             {
                 case var @case when @case == DateRangeOption.FromData:
@@ -168,7 +168,7 @@ namespace CALNEVIO
                     }
             }
 
-            DateRangeOption endDateSelection = Globals.s_analysisClusterDetectionOptions.EndDateType;
+            DateRangeOption endDateSelection = (DateRangeOption)Globals.s_analysisClusterDetectionOptions.EndDateType;
             switch (endDateSelection)
             {
                 case var case2 when case2 == DateRangeOption.FromData:

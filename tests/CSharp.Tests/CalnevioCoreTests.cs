@@ -1,4 +1,6 @@
+using System;
 using System.Drawing;
+using System.IO;
 using CALNEVIO;
 using CALNEVIO.Properties;
 using Xunit;
@@ -40,6 +42,25 @@ namespace CSharp.Tests
                 }
                 Assert.Equal(2, layout.PageCount);
                 Assert.Equal(100f, layout.GetPageData(1)[0].Y);
+            }
+        }
+
+        // Cluster detection maps a renamed ward to its new code; a heading line is not a ward.
+        [Fact]
+        public void RenamedUnitsFileMapsOldWardCodesToNewOnes()
+        {
+            string file = Path.GetTempFileName();
+            try
+            {
+                File.WriteAllLines(file, new[] { "Old,New,Effective", "W1,W1A,2024-03-01" });
+                var units = ClusterRenamedUnit.ReadRenamedUnitsFile(file);
+                Assert.Single(units);
+                Assert.Equal("W1A", units["W1"].NewCode);
+                Assert.Equal(new DateTime(2024, 3, 1), units["W1"].EffectiveDate);
+            }
+            finally
+            {
+                File.Delete(file);
             }
         }
     }
