@@ -1,6 +1,9 @@
 using System;
 using System.Drawing;
 using System.IO;
+using System.Linq;
+using DocumentFormat.OpenXml.Packaging;
+using Style = DocumentFormat.OpenXml.Wordprocessing.Style;
 using CALNEVIO;
 using CALNEVIO.Properties;
 using Xunit;
@@ -61,6 +64,28 @@ namespace CSharp.Tests
             finally
             {
                 File.Delete(file);
+            }
+        }
+
+        // Word reports: headings need an outline level, or the table of contents stays empty.
+        [Fact]
+        public void ReportDocumentGetsHeadingStylesForTheTableOfContents()
+        {
+            string folder = Path.GetTempPath();
+            string name = Guid.NewGuid() + ".docx";
+            WordprocessingDocument doc = null;
+            try
+            {
+                Assert.True(WordLibrary.CreateDocument(ref doc, folder, name));
+                WordReportLibrary.EnsureDocumentParts(doc);
+                Style heading = doc.MainDocumentPart.StyleDefinitionsPart.Styles.Elements<Style>().Single(style => style.StyleId == "Heading1");
+                Assert.Equal(0, heading.StyleParagraphProperties.OutlineLevel.Val.Value);
+                Assert.NotNull(doc.MainDocumentPart.StyleDefinitionsPart.Styles.DocDefaults.RunPropertiesDefault.RunPropertiesBaseStyle);
+            }
+            finally
+            {
+                WordLibrary.CleanupWord();
+                File.Delete(Path.Combine(folder, name));
             }
         }
     }
