@@ -1,0 +1,92 @@
+using System;
+using System.Drawing;
+using System.IO;
+using System.Linq;
+using DocumentFormat.OpenXml.Packaging;
+using Style = DocumentFormat.OpenXml.Wordprocessing.Style;
+using CALNEVIO;
+using CALNEVIO.Properties;
+using Xunit;
+
+namespace CSharp.Tests
+{
+    // Session files and settings that every analysis and macro run rests on.
+    public class CalnevioCoreTests
+    {
+        // Macros name session files as "{SessionKey}_<name>"; the reports must find them there.
+        [Fact]
+        public void SessionFileNameStartsWithTheSessionKey()
+        {
+            Assert.Equal(Globals.SessionKey + "_RIS - sau.txt", new SessionFile("RIS - sau.txt").FileName);
+        }
+
+        // A locked update is saved, so a fresh copy of the settings reads the new value.
+        [Fact]
+        public void LockedSettingsUpdateIsSaved()
+        {
+            Settings.Default.UpdateLocked(s => s.DHIS2_ParentUID = "orgUnit42");
+            Assert.Equal("orgUnit42", new Settings().DHIS2_ParentUID);
+        }
+
+        // Printed reports: a line that no longer fits above the bottom margin starts a new page.
+        [Fact]
+        public void PrintLayoutMovesOverflowingLinesToANewPage()
+        {
+            using (var bitmap = new Bitmap(10, 10))
+            using (var graphics = Graphics.FromImage(bitmap))
+            using (var font = new Font(FontFamily.GenericSansSerif, 10f))
+            {
+                graphics.PageUnit = GraphicsUnit.Inch;
+                var layout = new PrintDataContainer(graphics, new RectangleF(0, 0, 850, 1100), font, StringFormat.GenericTypographic, 100, 100, 100, 100, null);
+                for (int i = 0; i < 100; i++)
+                {
+                    layout.AddString("line " + i, PrintDataContainer.Justification.Left);
+                    layout.NewLine();
+                }
+                Assert.Equal(2, layout.PageCount);
+                Assert.Equal(100f, layout.GetPageData(1)[0].Y);
+            }
+        }
+
+        // Cluster detection maps a renamed ward to its new code; a heading line is not a ward.
+        [Fact]
+        public void RenamedUnitsFileMapsOldWardCodesToNewOnes()
+        {
+            string file = Path.GetTempFileName();
+            try
+            {
+                File.WriteAllLines(file, new[] { "Old,New,Effective", "W1,W1A,2024-03-01" });
+                var units = ClusterRenamedUnit.ReadRenamedUnitsFile(file);
+                Assert.Single(units);
+                Assert.Equal("W1A", units["W1"].NewCode);
+                Assert.Equal(new DateTime(2024, 3, 1), units["W1"].EffectiveDate);
+            }
+            finally
+            {
+                File.Delete(file);
+            }
+        }
+
+        // Word reports: headings need an outline level, or the table of contents stays empty.
+        [Fact]
+        public void ReportDocumentGetsHeadingStylesForTheTableOfContents()
+        {
+            string folder = Path.GetTempPath();
+            string name = Guid.NewGuid() + ".docx";
+            WordprocessingDocument doc = null;
+            try
+            {
+                Assert.True(WordLibrary.CreateDocument(ref doc, folder, name));
+                WordReportLibrary.EnsureDocumentParts(doc);
+                Style heading = doc.MainDocumentPart.StyleDefinitionsPart.Styles.Elements<Style>().Single(style => style.StyleId == "Heading1");
+                Assert.Equal(0, heading.StyleParagraphProperties.OutlineLevel.Val.Value);
+                Assert.NotNull(doc.MainDocumentPart.StyleDefinitionsPart.Styles.DocDefaults.RunPropertiesDefault.RunPropertiesBaseStyle);
+            }
+            finally
+            {
+                WordLibrary.CleanupWord();
+                File.Delete(Path.Combine(folder, name));
+            }
+        }
+    }
+}
