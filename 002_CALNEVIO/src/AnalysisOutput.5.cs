@@ -935,25 +935,6 @@ namespace CALNEVIO
             }
         }
 
-        private void MnuPrintTable_Click(object sender, EventArgs e)
-        {
-            // A new document each time keeps earlier handlers from being attached twice.
-            _printDocument = new PrintDocument();
-            _printDocument.PrintPage += PD_PrintPage;
-            _printDocument.BeginPrint += PD_BeginPrint;
-            if (!s_batchMode)
-            {
-                // The completion handler is skipped in batch mode.
-                _printDocument.EndPrint += PrintCompleted_EventHandler;
-            }
-
-            _printDocument.Print();
-        }
-
-        private void MnuPrintGraph_Click(object sender, EventArgs e)
-        {
-            // Chart printing always shows the page setup dialog first.
-            GraphicalOutput.Printing.Print(showPageSetupDialog: true);
-        }
+        // MnuPrintTable_Click and MnuPrintGraph_Click are in AnalysisOutput.4.cs with the other menu handlers
     }
 }

@@ -40,16 +40,7 @@ namespace CALNEVIO
 {
 	internal partial class DataEntryForm : FormTemplate
 	{
-		private void SetTabIndicies()
-		{
-			OriginTypeComboBox.TabIndex = 0;
-			for (var ctrlNumber = 0; ctrlNumber <= _dataEntrySections.Count - 1; ctrlNumber++)
-			{
-				_dataEntrySections[ctrlNumber].TabIndex = ctrlNumber + 1;
-				for (var i = 0; i <= _dataEntrySections[ctrlNumber].Controls.Count - 1; i++)
-					_dataEntrySections[ctrlNumber].Controls[i].TabIndex = i;
-			}
-		}
+		// SetTabIndicies is defined once, in DataEntryForm.8.2.cs
 
 		private void SetupTextBoxes()
 		{

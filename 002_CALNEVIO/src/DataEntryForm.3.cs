@@ -29,60 +29,7 @@ namespace CALNEVIO
 {
     internal partial class DataEntryForm : FormTemplate
     {
-        #region Fields
-        /// <summary>
-        /// Combo box that SetOriginType fills from DataEntryOrigin; its items are compared with the
-        /// Human, Animal, Food and Environment resource strings.
-        /// </summary>
-        public ComboBox OriginTypeComboBox;
-        /// <summary>
-        /// Grid of isolates; when it is visible and the isolates option is 0, its selected rows
-        /// decide which records are printed.
-        /// </summary>
-        internal DoubleBufferedDataGridView IsolateDisplayGrid;
-        #endregion
-
-        #region Properties
-        /// <summary>
-        /// Field definitions of the open data-entry file, used as 1-based: slot 0 is skipped when
-        /// building the dBASE insert, and a field number of 0 from a name lookup means "not found".
-        /// </summary>
-        private DataField[] DataEntryFields { get; set; }
-        private DataFieldOtherInfo[] DataEntryFieldsOtherInfo { get; set; }
-        private Drug[] DataEntryDrugs { get; set; }
-        private CurrentDrug[] DataEntryCurrentDrugs { get; set; }
-        private SpecialBreakpoint[] DataEntrySpeciesBreakpoints { get; set; }
-        private CurrentDrug[] DataEntryAdditionalBreakpoints { get; set; }
-        /// <summary>
-        /// Only value 0 (clinical format) is handled in PrintReportsFromReader; any other value
-        /// prints nothing and shows the no-isolates message.
-        /// </summary>
-        private int PrintFormatOption { get; set; }
-        /// <summary>
-        /// 0 prints only the grid's selected isolates, or the reader's current row when the grid is
-        /// hidden; any other value prints every row of the reader.
-        /// </summary>
-        private int PrintIsolatesOption { get; set; }
-        /// <summary>
-        /// One-letter origin code read by SetOriginType: "h", "a", "f" or "e"; anything else,
-        /// including null, selects Human.
-        /// </summary>
-        private string DataEntryOrigin { get; set; }
-        private int CurrentPanelNumber { get; set; }
-        #endregion
-
-        #region LocalVariables
-        /// <summary>
-        /// Passed by ref into every PrintClinicalReportFromReader call, so whatever the report code
-        /// stores here is seen by the next report.
-        /// </summary>
-        private int[,] _dataEntryDrugPanelsSelectiveCurrent;
-        /// <summary>
-        /// Working copy of the clinical format whose three field lists hold this file's field
-        /// numbers instead of the global lab-field indexes.
-        /// </summary>
-        private ClinicalReportFormat _dataEntryClinicalReportFormat;
-        #endregion
+        // The fields and properties this part uses are declared once, in DataEntryForm.3.2.cs and DataEntryForm.16.cs
 
         #region Methods
         /// <summary>

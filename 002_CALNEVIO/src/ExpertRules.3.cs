@@ -2,9 +2,9 @@ using System;
 using Microsoft.VisualBasic;
 namespace CALNEVIO
 {
-	internal static class modAnalysisRoutines
+	internal static partial class modAnalysisRoutines
 	{
-		internal class ExpertRules
+		internal partial class ExpertRules
 		{
 			public static bool CheckExpertRuleOrganism(ExpertRule TheExpertRule, TorroTec.Organism TheOrganism)
 			{

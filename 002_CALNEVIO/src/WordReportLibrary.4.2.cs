@@ -14,11 +14,7 @@ namespace CALNEVIO
 {
     public partial class WordReportLibrary
     {
-        protected static void SetTableAlignment(WordDocumentFormatOpenXml.Table table, WordDocumentFormatOpenXml.JustificationValues alignment)
-        {
-            foreach (WordDocumentFormatOpenXml.TableCell thisCell in table.Descendants<WordDocumentFormatOpenXml.TableCell>())
-                SetCellAlignment(thisCell, alignment);
-        }
+        // SetTableAlignment is defined once, in WordReportLibrary.3.cs
 
         /// <summary>
         /// Shading is replaced, not merged. ShadingPatternValues.Clear with Color "auto" paints

@@ -20,7 +20,7 @@ namespace CALNEVIO
         public static bool m1_DisplayMessageBoxes = false;
 
         // Common Lab Data Analysis Options
-        public static DataField[] m1_AnalysisLabDataFields = null;
+        // m1_AnalysisLabDataFields is declared once, in modAnalysisRoutines.8.cs
         public static int m1_AnalysisSummaryRowVariable2 = 0;
         public static int m1_AnalysisSummaryRowVariable1 = 0;
         public static int m1_AnalysisSummaryRowVariable3 = 0;
@@ -40,7 +40,7 @@ namespace CALNEVIO
         private static bool s_groupOrganisms;
         private static bool s_groupOrganismCodeIteration = false;
 
-        private static readonly CoreFieldPositions s_labFieldsFieldNumber = new CoreFieldPositions();
+        // s_labFieldsFieldNumber is declared once, in modAnalysisRoutines.8.cs
 
         /// <summary>
         /// This function is calculated once to setup critieria, options, drug labels, structural variables, profiles, etc.

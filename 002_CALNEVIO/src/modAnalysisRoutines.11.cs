@@ -805,7 +805,7 @@ namespace CALNEVIO
         /// </summary>
         private static int[,] s_expertRuleByLaboratoryCount = new int[1, 1];
 
-        private static readonly CoreFieldPositions s_labFieldsFieldNumber = new CoreFieldPositions();
+        // s_labFieldsFieldNumber is declared once, in modAnalysisRoutines.8.cs
 
         private static string s_isolateAlertsSummaryTableName = string.Empty;
 

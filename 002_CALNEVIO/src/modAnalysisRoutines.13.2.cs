@@ -78,11 +78,7 @@ namespace CALNEVIO
             private static SQLiteCommand s_resistanceProfileListingInsertCmd;
             private static Dictionary<string, int> s_resistanceProfileListingParameters;
 
-            private static SQLiteCommand s_resistanceProfileSummaryInsertCmd;
-            private static Dictionary<string, int> s_resistanceProfileSummaryParameters;
-
-            private static SQLiteCommand s_resistanceProfileOrgTotalsInsertCmd;
-            private static Dictionary<string, int> s_resistanceProfileOrgTotalsParameters;
+            // the summary and org-totals commands are declared in modAnalysisRoutines_ResistanceProfiles.cs
 
 
             public static void Dispose()

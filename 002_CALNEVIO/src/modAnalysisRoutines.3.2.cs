@@ -6,7 +6,7 @@ using TorroTec.TorroTec_Resources;
 
 namespace CALNEVIO
 {
-    internal static class modAnalysisRoutines
+    internal static partial class modAnalysisRoutines
     {
         private static float R;
 

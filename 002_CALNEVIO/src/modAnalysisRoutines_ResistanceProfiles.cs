@@ -29,7 +29,7 @@ namespace CALNEVIO
         /// classification; all state is static, so cached commands are shared by every caller in
         /// the process.
         /// </summary>
-        internal class ResistanceProfileRoutines
+        internal partial class ResistanceProfileRoutines
         {
             #region FieldsVariables
 

@@ -9,7 +9,7 @@ using TorroTec.TorroTec_Resources;
 
 namespace CALNEVIO
 {
-    internal static class modReports
+    internal static partial class modReports
     {
         /// <summary>
         /// Visibility settings for the alert columns. They are shared between calls and overwritten

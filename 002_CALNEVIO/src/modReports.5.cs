@@ -33,7 +33,7 @@ namespace CALNEVIO
     /// Static module of report helpers with no fields of its own, so all state comes from
     /// parameters and Globals.
     /// </summary>
-    static class modReports
+    static partial class modReports
     {
 
         /// <summary>

@@ -20,7 +20,7 @@ namespace CALNEVIO
     /// Holds the visibility constants and the column rule method; no state is kept between calls,
     /// so decisions for different columns are independent.
     /// </summary>
-    internal static class modReports
+    internal static partial class modReports
     {
         private static readonly System.Text.StringBuilder s_spce = new System.Text.StringBuilder();
         /// <summary>

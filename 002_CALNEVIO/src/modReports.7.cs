@@ -15,10 +15,7 @@ namespace CALNEVIO
     internal static partial class modReports
     {
         private const string ModuleName = "modReports";
-        private static string s_printStatus;
-        private static string s_screenStatus;
-        private static string s_exportStatus;
-        private static string s_studyName;
+        // s_printStatus, s_screenStatus, s_exportStatus and s_studyName are declared in modReports.4.2.cs
         
         public const int ShowAllPrecision = -1;
         public const int PercentagePrecision = 1;

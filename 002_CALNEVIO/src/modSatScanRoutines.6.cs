@@ -8,21 +8,8 @@ namespace CALNEVIO
     internal static partial class modSatScanRoutines
     {
         private static DateTime s_saTScanSimulationStartDate;
-        private static MetaLocationType[] s_metaLocations;
-
-        private const string SaTScanBatch32Exe = "SaTScanBatch.exe";
-        private const string SaTScanBatch64Exe = "SaTScanBatch64.exe";
-
-        public const string SaTScanBlank = "(blank)";
+        // s_metaLocations is declared in modSatScanRoutines.3.cs, SaTScanBatch32Exe and SaTScanBatch64Exe in modSatScanRoutines.2.cs;
+        // SaTScanBlank, SaTScanSpaceReplacement and SaTScanSusceptibleValue in modSaTScanRoutines.3.2.cs
         public const char SaTScanFieldSeparator = ':';
-        /// <summary>
-        /// Multi-character token stands in for spaces in exported values.
-        /// </summary>
-        public const string SaTScanSpaceReplacement = "^$^";
-        /// <summary>
-        /// Computed on each read, so the label follows the current localized Resources.Susceptible
-        /// text wrapped in parentheses, for example "(Susceptible)".
-        /// </summary>
-        public static string SaTScanSusceptibleValue => string.Format("({0})", Resources.Susceptible);
     }
 }
