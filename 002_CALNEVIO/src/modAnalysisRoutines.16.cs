@@ -19,6 +19,11 @@ using Microsoft.VisualBasic;
 using TorroTec;
 using TorroTec.TorroTec_Resources;
 using CALNEVIO_MacroProcessor;
+using ExcelWorksheet = OfficeOpenXml.ExcelWorksheet;
+using WordprocessingDocument = DocumentFormat.OpenXml.Packaging.WordprocessingDocument;
+using Paragraph = DocumentFormat.OpenXml.Wordprocessing.Paragraph;
+using Run = DocumentFormat.OpenXml.Wordprocessing.Run;
+using Text = DocumentFormat.OpenXml.Wordprocessing.Text;
 
 namespace CALNEVIO;
 
@@ -712,6 +717,97 @@ internal static partial class modAnalysisRoutines
                 // Splits the column's " BY " suffix the same way as the rows. Without a suffix the
                 // column interval is set to empty.
                 if (posBy > 0) { columnTimeInterval = Strings.Mid(columnText, posBy + 4).Trim(); columnText = Strings.Left(columnText, posBy - 1).Trim(); }
+            }
+        }
+    }
+
+    // QuickAnalysis is brought over from modAnalysisRoutines.20.cs, the left-out copy of this file
+    public partial class QuickAnalysis
+    {
+        public static void AddTextToQuickAnalysisOutput(ref OutputModes TheReportOutputChoice, ref string TheOutputFileFormat,
+                                        ref ListBox TheListBox, ref ExcelWorksheet TheExcelWorksheet, ref string TheText,
+                                        ref int TheRowIndex, bool IfIncrementRowIndex, ref int TheColumnIndex,
+                                        WordprocessingDocument wordDoc = null, StreamWriter outputWriter = null)
+        {
+            try
+            {
+                // The row is advanced before writing. Callers that pass the increment flag
+                // write to the next row, not the current one.
+                if (IfIncrementRowIndex)
+                {
+                    TheRowIndex++;
+                }
+
+                switch (TheReportOutputChoice)
+                {
+                    case OutputModes.File:
+                        switch (TheOutputFileFormat ?? "")
+                        {
+                            // The Excel and text targets are optional. When the worksheet or
+                            // writer is null, the line is dropped without an error.
+                            case var case1 when case1 == DataFileFormats.Excel:
+                                // Only write to Excel if the worksheet exists
+                                if (TheExcelWorksheet != null)
+                                {
+                                    TheExcelWorksheet.Cells[TheRowIndex, TheColumnIndex].Value = TheText;
+                                }
+
+                                break;
+                            case var case2 when case2 == DataFileFormats.Text:
+                                // Only write to text if the StreamWriter exists
+                                if (outputWriter != null)
+                                {
+                                    outputWriter.WriteLine(TheText);
+                                }
+
+                                break;
+                            case var case3 when case3 == DataFileFormats.Word:
+                                // With no Word document the method returns at once, and no
+                                // later output mode is tried.
+                                if (wordDoc == null)
+                                    return;
+                                // Append the text to the last paragraph of the Body element
+                                var body = wordDoc.MainDocumentPart.Document.Body;
+                                var element = body.Elements<Paragraph>().LastOrDefault();
+                                if (element == null)
+                                {
+                                    element = new Paragraph();
+                                    body.Append(element);
+                                }
+
+                                // An empty last paragraph is reused for the first text. Later
+                                // text goes into the same paragraph after a line break, not
+                                // into a new paragraph.
+                                if (string.IsNullOrEmpty(element.InnerText) || element.InnerText == "\r")
+                                {
+                                    element.RemoveAllChildren<Run>();
+                                    element.Append(new Run(new Text(TheText)));
+                                }
+                                else
+                                {
+                                    var run = new Run();
+                                    run.Append(new DocumentFormat.OpenXml.Wordprocessing.Break());
+                                    run.Append(new Text(TheText));
+                                    element.Append(run);
+                                }
+
+                                break;
+                        }
+
+                        break;
+                    case OutputModes.Screen:
+                        // Screen output ignores the row and column indexes and just appends to
+                        // the list.
+                        TheListBox.Items.Add(TheText);
+                        break;
+                }
+            }
+            catch (Exception ex)
+            {
+                bool resetUserRequestedCancellation = false;
+                // Errors are handled here and not rethrown, so one failed write does not stop
+                // the rest of the quick-analysis output.
+                modMiscellaneous.SystemErrorHandler(ex, "AddTextToQuickAnalysisOutput", "QuickAnalysis", false, ref resetUserRequestedCancellation);
             }
         }
     }

@@ -8,6 +8,9 @@ using System.IO;
 using System.Linq;
 using System.Threading;
 using Microsoft.VisualBasic;
+using TorroTec;
+using static TorroTec.SQLite_Database;
+using static TorroTec.LegacyDatabaseLibrary;
 
 namespace CALNEVIO
 {
@@ -905,5 +908,212 @@ namespace CALNEVIO
         }
 
 #endregion
+
+        // SQLiteSaveRecordsetToFile is brought over from modDatabaseTools.7.cs, the left-out copy of this file
+        /// <summary>
+        /// Here the input is a table on the caller's connection rather than a reader, and the
+        /// output file is attached to that connection for a set-based copy.
+        /// </summary>
+        public static bool SQLiteSaveRecordsetToFile(SQLiteConnection connection, string inputTableName, string TheOutputFilePath, string TheOutputFileName, bool outputToCALNEVIOStructure, DataField[] TheDatabaseFields, DataFieldOtherInfo[] TheDatabaseFieldsOtherInfo, bool[] TheColumnHasData, int TheAnalysisPart)
+        {
+            bool ColumnOnly_TheNosocomialRegimenColumn = false;
+            bool ColumnOnly_TheNosocomialRegimenResultsColumn = false;
+            bool ColumnOnly_TheAMEndColumn = false;
+            bool ColumnOnly_TheMICEndColumn = false;
+            string TheAnalysisTableNameBase = modAnalysisRoutines.GetAnalysisInfo(ref TheAnalysisPart, ref TheDatabaseFields, ref TheColumnHasData, ref ColumnOnly_TheNosocomialRegimenColumn, ref ColumnOnly_TheNosocomialRegimenResultsColumn, ref ColumnOnly_TheAMEndColumn, ref ColumnOnly_TheMICEndColumn);
+
+            // For CALNEVIO structure output the base becomes the isolates table name, so both
+            // matching and creation target that table.
+            if (outputToCALNEVIOStructure)
+            {
+                TheAnalysisTableNameBase = DatabaseHelper.IsolatesTableName;
+            }
+
+            bool foundMatch = false;
+            string matchingTableName = string.Empty;
+
+            int tableNameSuffix;
+
+            bool CheckForCaseInsensitiveFileExists = false;
+            bool fileExists = FileExists(TheOutputFilePath, TheOutputFileName, false, ref CheckForCaseInsensitiveFileExists);
+
+            if (!fileExists)
+            {
+                // A missing output file is created as an empty SQLite database; an existing one is
+                // reused with its tables.
+                SQLite_Database.CreateDatabase(TheOutputFilePath + TheOutputFileName);
+            }
+
+            // This array has one more slot than the Access routine's. Slot 1 holds the row index
+            // column, typed as integer, and kept fields start at slot 2.
+            var sourceFields = new DataField[TheDatabaseFields.Count() + 1 + 1];
+            sourceFields[1] = new DataField() { dbName = DatabaseHelper.RowIndexColumnName, dbType = FieldTypes.Integer_ };
+            int totalFields = 1;
+
+            for (int fieldIndex = 1, loopTo = TheDatabaseFields.Count() - 1; fieldIndex <= loopTo; fieldIndex++)
+            {
+                bool includeColumn = false;
+
+                // The selection rules match the Access routine: all fields for a nosocomial
+                // listing, otherwise by export status, with s_columnFieldsRegex forcing inclusion.
+                if (Globals.Analysis.Study is AnalysisStudyTypes.NosocomialListing)
+                {
+                    // All columns were selected
+                    includeColumn = true;
+                }
+                else
+                {
+                    string ColumnExportStatus = TheDatabaseFieldsOtherInfo[fieldIndex].ColumnExportStatus ?? "";
+
+                    switch (ColumnExportStatus ?? "")
+                    {
+                        case "NO_EXPORT":
+                            {
+                                includeColumn = false;
+                                break;
+                            }
+                        case "EXPORT":
+                            {
+                                includeColumn = true;
+                                break;
+                            }
+                        case "EXPORTABLE":
+                            {
+                                includeColumn = TheColumnHasData[fieldIndex];
+                                break;
+                            }
+
+                        default:
+                            {
+                                includeColumn = true;
+                                break;
+                            }
+                    }
+
+                    if (s_columnFieldsRegex.IsMatch(TheDatabaseFields[fieldIndex].dbName))
+                    {
+                        includeColumn = true;
+                    }
+                }
+
+                if (includeColumn)
+                {
+                    totalFields += 1;
+                    sourceFields[totalFields] = TheDatabaseFields[fieldIndex];
+                }
+            }
+
+            // With 5 kept fields the length becomes 7: the empty slot 0, the row index column and
+            // the five fields.
+            System.Array.Resize(ref sourceFields, totalFields + 1);
+
+            string tableDef;
+            using (var outputConnection = new SQLiteConnection(GetSQLiteConnectionString(TheOutputFilePath + TheOutputFileName, false)))
+            {
+                outputConnection.Open();
+                using (var schemaTable = outputConnection.GetSchema(OleDbMetaDataCollectionNames.Tables))
+                {
+                    var view = new DataView(schemaTable);
+                    view.RowFilter = "[TABLE_TYPE] = 'TABLE'";
+                    using (var dataView = view)
+                    {
+                        // Starts one below the user table count, so after the increment a new
+                        // table takes the current count: with 2 existing tables it is named "2 - "
+                        // followed by the base.
+                        tableNameSuffix = dataView.Count - 1;
+
+                        if (Globals.Analysis.Study == AnalysisStudyTypes.ClusterAlerts || Globals.s_glassExportRunning)
+                        {
+                            // Now cycle through the database checking if the table fields match.
+                            for (int tableIndex = 0, loopTo1 = dataView.Count - 1; tableIndex <= loopTo1; tableIndex++)
+                            {
+                                string tableName = (string)DatabaseHelper.NullSafeString(dataView[tableIndex]["TABLE_NAME"]);
+                                if (tableName.Contains(TheAnalysisTableNameBase))
+                                {
+                                    using (var tableSchema = Get_SQLiteSchemaDataTable(outputConnection, tableName))
+                                    {
+                                        // The count and the names compared include the row index
+                                        // column, so an existing table matches only if that column
+                                        // comes first.
+                                        if (sourceFields.Skip(1).Count() != tableSchema.Rows.Count)
+                                        {
+                                            continue;
+                                        }
+
+                                        bool allFieldsTheSame = true;
+                                        for (int fieldIndex = 1, loopTo4 = Information.UBound(sourceFields, 1); fieldIndex <= loopTo4; fieldIndex++)
+                                        {
+                                            string name = (string)DatabaseHelper.NullSafeString(tableSchema.Rows[fieldIndex - 1]["COLUMN_NAME"]);
+
+                                            if ((sourceFields[fieldIndex].dbName ?? "") != (name ?? ""))
+                                            {
+                                                allFieldsTheSame = false;
+                                                break;
+                                            }
+                                        }
+                                        if (allFieldsTheSame)
+                                        {
+                                            foundMatch = true;
+                                            matchingTableName = tableName;
+                                            break;
+                                        }
+                                    }
+                                }
+                            }
+                        }
+                    }
+                }
+
+                if (foundMatch)
+                {
+                    tableDef = matchingTableName;
+                }
+                else
+                {
+                    tableNameSuffix += 1;
+                    if (outputToCALNEVIOStructure)
+                    {
+                        // CALNEVIO structure output uses the bare isolates table name with no
+                        // number, so the suffix is not used for it.
+                        tableDef = TheAnalysisTableNameBase;
+                    }
+                    else
+                    {
+                        tableDef = string.Format("{0} - {1}", tableNameSuffix, TheAnalysisTableNameBase);
+                    }
+
+                    // The table is created through the output connection, with the row index
+                    // column first.
+                    CreateSQLiteTableDef(outputConnection, tableDef, sourceFields);
+                }
+            }
+
+            // Skipping two slots drops slot 0 and the row index column, so the row index is not
+            // copied and its values are left to the table definition.
+            var sourceNoRowIndexFields = sourceFields.Skip(2).ToArray();
+            string outputFields = string.Join(", ", sourceNoRowIndexFields.Select(f => string.Format("[{0}]", f.dbName)));
+
+            // Attaches the output file to the caller's connection under the alias OutputDB; the
+            // separate output connection has already been closed by the using block above.
+            AttachDatabase(connection, TheOutputFilePath + TheOutputFileName, "OutputDB");
+            // The same bracketed list serves as both the target columns and the SELECT list, so
+            // each kept field must exist under the same name in the input table, e.g. INSERT INTO
+            // [OutputDB].[2 - X] ([A], [B]) SELECT [A], [B] FROM [input].
+            string command = string.Format("INSERT INTO [{0}].[{1}] ({2}) SELECT {2} FROM [{3}]", "OutputDB", tableDef, outputFields, inputTableName);
+            // The copy runs as one statement in a transaction, so its rows are committed together;
+            // an exception before Commit disposes the transaction uncommitted, which rolls it
+            // back.
+            using (var transaction = connection.BeginTransaction())
+            {
+                using (var cmd = new SQLiteCommand(command, connection))
+                {
+                    cmd.ExecuteNonQuery();
+                }
+                transaction.Commit();
+                // Returns true after the commit; failures surface as exceptions rather than as
+                // false.
+                return true;
+            }
+        }
     }
 }
