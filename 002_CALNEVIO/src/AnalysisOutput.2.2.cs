@@ -7,8 +7,7 @@ using System.Windows.Forms;
 using System.Windows.Forms.DataVisualization.Charting;
 using TorroTec;
 using Exception = System.Exception;
-using static TorroTec.EnumsAndConstants;
-using static TorroTec.TorroTec_Resources;
+using TorroTec.TorroTec_Resources;
 
 namespace CALNEVIO
 {

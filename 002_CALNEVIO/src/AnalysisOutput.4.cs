@@ -19,9 +19,6 @@ using System.Linq;
 using System.Text.RegularExpressions;
 using System.Windows.Forms;
 using System.Windows.Forms.DataVisualization.Charting;
-using CALNEVIO.Dialog_Boxes;
-using CALNEVIO.Drugs;
-using CALNEVIO.Localization;
 using TorroTec;
 
 namespace CALNEVIO

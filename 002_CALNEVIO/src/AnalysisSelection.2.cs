@@ -4,10 +4,6 @@ using System.Diagnostics.CodeAnalysis;
 using System.Windows.Forms;
 using CALNEVIO;
 using TorroTec;
-using TorroTec.AccessRoutines;
-using TorroTec.Interpretation;
-using TorroTec.Primitives;
-using TorroTec.Utils;
 using static TorroTec.TorroTec_Resources.Resources;
 
 namespace CALNEVIO

@@ -1,6 +1,6 @@
 using System.Diagnostics;
 using System.Windows.Forms;
-using CALNEVIO.TorroTec;
+using TorroTec;
 
 namespace CALNEVIO;
 

@@ -6,7 +6,6 @@ using System.Windows.Forms;
 using TorroTec;
 using TorroTec.TorroTec_Resources;
 using static CALNEVIO.modDatabaseTools;
-using static TorroTec.modGlobalData;
 
 namespace CALNEVIO
 {

@@ -9,7 +9,6 @@ using System.IO;
 using System.Linq;
 using System.Text;
 using System.Windows.Forms;
-using Interpretation_Engine;
 using Microsoft.VisualBasic;
 using TorroTec;
 using TorroTec.DataManipulation;

@@ -1,4 +1,3 @@
-using CALNEVIO.Code;
 
 using System.Text.RegularExpressions;
 
@@ -17,7 +16,6 @@ using Microsoft.VisualBasic.Devices;
 using Microsoft.VisualBasic.FileIO;
 using System.Security.Cryptography;
 using System.Drawing.Printing;
-using AMR_Surveillance;
 using System.Windows.Forms.DataVisualization.Charting;
 using TorroTec;
 using static CALNEVIO.DataEntryForm;

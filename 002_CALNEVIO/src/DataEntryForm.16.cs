@@ -3,8 +3,6 @@ using System.IO.Ports;
 using System.Windows.Forms;
 using Microsoft.VisualBasic;
 using TorroTec;
-using IntrprtEngine;
-using CaliperFileReader;
 using System.Runtime;
 using DocumentFormat.OpenXml.ExtendedProperties;
 using System.Data.SQLite;

@@ -17,23 +17,9 @@ using static Microsoft.VisualBasic.Interaction;
 using static Microsoft.VisualBasic.Strings;
 using static Microsoft.VisualBasic.VBMath;
 using static CALNEVIO.modDatabaseTools;
-using static CALNEVIO.modQueryTools;
-using modules_1 = TorroTec.Functions.modules_1;
-using static CALNEVIO.modTorroTec;
-using static CALNEVIO.modTranslateRoutines;
 using TorroTec;
-using static TorroTec.modUserInputRoutines;
-using static TorroTec.BatchFunctions;
 using static TorroTec.DatabaseHelper;
-using static TorroTec.DatabaseStructures;
 using static TorroTec.Misc;
-using static TorroTec.modGlobalRoutines;
-using static TorroTec.modIntepretationRuleRoutines;
-using static TorroTec.SessionHandling;
-using static TorroTec.TranslateRoutines;
-using static TorroTec.UserInputRoutines;
-using static TorroTec.ValidationRoutines;
-using static CALNEVIO.modPrint;
 using System.Linq;
 
 namespace CALNEVIO

@@ -15,11 +15,7 @@ using System.Linq;
 using System.Windows.Forms;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
-using CALNEVIO.Localization;
-using CALNEVIO.MIC;
-using static AMRIE.Library.ResultUtil;
 using TorroTec;
-using ExceptionLogging;
 using TorroTec.TorroTec_Resources;
 
 namespace CALNEVIO

@@ -11,7 +11,6 @@ using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
 using TorroTec;
 using TorroTec.TorroTec_Resources;
-using DescriptionDictionary = TorroTec.DescriptionDictionary;
 
 namespace CALNEVIO
 {

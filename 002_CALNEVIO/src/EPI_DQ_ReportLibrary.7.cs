@@ -14,7 +14,7 @@ using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using TorroTec;
-using TorroTec.Drug;
+using static TorroTec.Drug;
 using TorroTec.TorroTec_Resources;
 
 namespace CALNEVIO

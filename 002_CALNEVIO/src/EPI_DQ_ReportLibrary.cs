@@ -9,8 +9,6 @@
  * Globals.CancelAnalysis is shared by every step and stops later ones, and Globals.s_batchMode
  * suppresses prompts.
  */
-using VisualOrganism;
-using static VisualOrganism.cMICFunctions;
 
 using System;
 using System.Collections.Generic;
@@ -18,7 +16,6 @@ using System.Linq;
 using System.Runtime.InteropServices;
 using Microsoft.VisualBasic;
 using TorroTec;
-using TorroTec.Analysis;
 using static TorroTec.Globals;
 using DocumentFormat.OpenXml.Presentation;
 

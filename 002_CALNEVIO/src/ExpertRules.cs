@@ -18,7 +18,6 @@ using System.Data;
 using System.Data.SQLite;
 using TorroTec;
 using TorroTec.CommonFields;
-using TorroTec.CodeLookup;
 using DataColumnNames = TorroTec.CodeLookup.ExpertRuleColumns;
 
 

@@ -4,7 +4,7 @@ using System.ComponentModel;
 using System.Windows.Forms;
 using CALNEVIO.AMRIS;
 using CALNEVIO.DataManipulationExtension;
-using CALNEVIO.GLASS.Library.MacroPreparation;
+using static CALNEVIO.GLASS.Library.MacroPreparation;
 using CALNEVIO.CALTELIO;
 using TorroTec;
 namespace CALNEVIO

@@ -14,23 +14,16 @@ using System.ComponentModel;
 using System.Linq;
 using System.Threading;
 using System.Windows.Forms;
-using CALNEVIO.AMRIS.Constants;
 using CALNEVIO.DataManipulationExtension;
-using CALNEVIO.TelviRen.Constants;
 using CALNEVIO.TelviRen.Library;
 using CALNEVIO.TelviRen.Model_A;
 using CALNEVIO.TelviRen.Model_B;
 using CALNEVIO.GLASS;
 using CALNEVIO.GLASS.Validation;
-using CALNEVIO.ModuleCode_ErrorHandling;
 using CALNEVIO.WelveTecExports;
 using TorroTec;
 using TorroTec.DHIS2;
-using TorroTec.FileManagement;
-using TorroTec.FormControlExtensions;
-using TorroTec.ModuleCode_Export;
 using TorroTec.Properties;
-using TorroTec.SQLite;
 using IO = System.IO;
 
 namespace CALNEVIO

@@ -1,5 +1,4 @@
 using System;
-using CALNEVIO.Graphing;
 
 namespace CALNEVIO
 {

@@ -4,8 +4,8 @@ using System.ComponentModel;
 using System.Diagnostics;
 using System.Drawing;
 using System.Windows.Forms;
-using CALNEVIO.TorroTec;
-using CALNEVIO.TorroTec.TorroTec_Resources;
+using TorroTec;
+using TorroTec.TorroTec_Resources;
 
 namespace CALNEVIO
 {

@@ -4,9 +4,7 @@ using System.Drawing;
 using System.IO;
 using System.Windows.Forms;
 using Microsoft.VisualBasic;
-using CALNEVIO.Builders;
 using TorroTec;
-using TorroTec.IO;
 using TorroTec.TorroTec_Resources;
 
 namespace CALNEVIO

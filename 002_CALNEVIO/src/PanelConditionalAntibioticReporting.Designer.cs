@@ -1,5 +1,4 @@
 using TorroTec;
-using TorroTec.DotNetLibrary;
 
 namespace CALNEVIO
 {

@@ -6,7 +6,6 @@ using System.Windows.Forms;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
 using TorroTec;
-using TorroTec.DotNetLibrary;
 using TorroTec.TorroTec_Resources;
 
 namespace CALNEVIO

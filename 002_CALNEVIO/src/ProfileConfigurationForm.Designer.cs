@@ -8,7 +8,6 @@ using System.Globalization;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
 using System.Linq;
-using CALNEVIO.Procedures;
 using System.Data;
 using TorroTec;
 using TorroTec.TorroTec_Resources;

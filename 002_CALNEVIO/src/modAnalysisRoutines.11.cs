@@ -21,11 +21,7 @@ using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
 using CALNEVIO;
 using TorroTec;
-using TorroTec.Logic;
-using TorroTec.Queries;
 using TorroTec.TorroTec_Resources;
-using static CALNEVIO.frmAnalysis;
-using static TorroTec.Logic.NarmsFilters;
 
 namespace CALNEVIO
 {

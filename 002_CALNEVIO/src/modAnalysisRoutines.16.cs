@@ -18,7 +18,6 @@ using System.Windows.Forms;
 using Microsoft.VisualBasic;
 using TorroTec;
 using TorroTec.TorroTec_Resources;
-using CALNEVIO_MacroProcessor;
 using ExcelWorksheet = OfficeOpenXml.ExcelWorksheet;
 using WordprocessingDocument = DocumentFormat.OpenXml.Packaging.WordprocessingDocument;
 using Paragraph = DocumentFormat.OpenXml.Wordprocessing.Paragraph;

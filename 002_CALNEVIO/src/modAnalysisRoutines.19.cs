@@ -3,7 +3,7 @@ using System.Collections.Generic;
 using System.Data;
 using System.Linq;
 using Microsoft.VisualBasic;
-using CALNEVIO.TorroTec;
+using TorroTec;
 
 namespace CALNEVIO
 {

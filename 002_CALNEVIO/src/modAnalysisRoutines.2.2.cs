@@ -2,7 +2,6 @@ using System.Collections.Generic;
 using System.ComponentModel;
 using System.Data.SQLite;
 using Microsoft.VisualBasic;
-using CALNEVIO.TorroTec;
 
 // Routines used by IsolateListing
 namespace CALNEVIO

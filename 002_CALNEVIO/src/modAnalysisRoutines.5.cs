@@ -17,17 +17,8 @@ using System.Linq;
 using AMRIE;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
-using CALNEVIO.AnalysisClustering;
-using CALNEVIO.AnalysisMicAnalyzer.StudyTypes;
-using CALNEVIO.AnalysisOutput;
-using CALNEVIO.AnalysisReports;
-using CALNEVIO.AnalysisStudy;
 using TorroTec;
-using static CALNEVIO.AnalysisOutput.AnalysisStudyOutput;
 using static CALNEVIO.modAnalysisRoutines;
-using static CALNEVIO.modMultilingualRoutines;
-using static CALNEVIO.modGeneralRoutines;
-using CALNEVIO.AnalysisRisAnalysis;
 
 namespace CALNEVIO
 {
@@ -41,10 +32,7 @@ namespace CALNEVIO
     using SHORT = System.Int16;
     using LONG = System.Int64;
     using System.Data.Common;
-    using CALNEVIO.AnalysisMicAnalyzer.DecisionTreeClassification;
-    using CALNEVIO.AnalysisOther;
     using System.Runtime.Remoting.Services;
-    using CALNEVIO.AnalysisMicAnalyzer;
 
     internal static partial class modAnalysisRoutines
     {

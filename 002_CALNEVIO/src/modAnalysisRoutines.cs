@@ -17,7 +17,6 @@ using System.IO;
 using System.Linq;
 using System.Windows.Forms;
 using TorroTec;
-using TorroTec.AnalysisFiles;
 using TorroTec.GLASS.Library;
 using static CALNEVIO.CALNEVIO_Main;
 

@@ -9,7 +9,6 @@
  * It caches each field's codes and headers in s_knownCodeListsDictionary until ResetKnownCodes
  * clears it. The arrays built here keep index 0 empty and hold data from index 1.
  */
-using AmrInterpretation;
 using Microsoft.VisualBasic;
 using System;
 using System.Collections.Generic;

@@ -11,11 +11,9 @@
 using Microsoft.VisualBasic;
 using System;
 using static TorroTec.CommonFields;
-using static TorroTec.EntryEngines;
 using static CALNEVIO.Globals;
 using static TorroTec.FieldTypes;
 using TorroTec;
-using static TorroTec.CALNEVIO_Manager;
 
 namespace CALNEVIO
 {

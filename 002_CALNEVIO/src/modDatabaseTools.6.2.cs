@@ -7,7 +7,6 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Text.RegularExpressions;
 using TorroTec;
-using static CALNEVIO.ImportDataFiles;
 
 namespace CALNEVIO
 {

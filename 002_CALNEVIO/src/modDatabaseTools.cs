@@ -21,7 +21,6 @@ using System.Runtime.InteropServices;
 using System.Text.RegularExpressions;
 using System.Windows.Forms;
 using TorroTec;
-using TorroTec.DataEncoding;
 using TorroTec.DataManipulation;
 using TorroTec.TorroTec_Resources;
 using static Microsoft.VisualBasic.Information;

@@ -5,7 +5,6 @@ using System.Linq;
 using TorroTec;
 using System.Windows.Forms;
 using System.Drawing;
-using PrintDataContainer;
 using OfficeOpenXml;
 using OfficeOpenXml.Style;
 using System.IO;

@@ -15,15 +15,6 @@ using System.Linq;
 using System.Windows.Forms;
 using Microsoft.VisualBasic;
 
-using CALNEVIO.Collections;
-using CALNEVIO.Reports;
-using CALNEVIO.Drawing;
-using CALNEVIO.Localization;
-using CALNEVIO.Resources;
-using CALNEVIO.BacLookup;
-using CALNEVIO.AbxLookup;
-using CALNEVIO.MDR;
-using CALNEVIO.Spatial;
 
 
 namespace CALNEVIO

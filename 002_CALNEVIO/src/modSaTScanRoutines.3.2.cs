@@ -9,7 +9,6 @@ using System.Linq;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
 using TorroTec;
-using CALNEVIO.Drugs;
 
 using static CALNEVIO.modAnalysisRoutines;
 

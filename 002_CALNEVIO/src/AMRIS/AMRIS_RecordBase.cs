@@ -10,8 +10,6 @@ namespace CALNEVIO.AMRIS
     using AMR_Engine;
     using TorroTec.TorroTec_Resources;
     using Microsoft.VisualBasic;
-    using CALNEVIO.CALNEVIO_UI.ExtendedFileSourceSelector;
-    using static CALNEVIO.GARRARIX.GARRARIX_RecordBase;
 
     /// <summary>
     /// One export record per isolate. Common fields are filled from the isolate listing by

@@ -2,7 +2,6 @@ using System;
 using Microsoft.VisualBasic;
 using TorroTec;
 using AMR_Engine;
-using DictionaryServices;
 using System.Linq;
 
 // ==========================================================================================

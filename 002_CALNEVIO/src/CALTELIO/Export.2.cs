@@ -2,12 +2,7 @@ namespace CALNEVIO.CALTELIO
 {
     #region NameSpaces
 
-    using global::CALNEVIO.EGASP.ControlChart;
-
     using Microsoft.VisualBasic;
-
-    using RALRINOR.CALNEVIO;
-    using RALRINOR.CALNEVIO.Controllers;
 
     using System;
     using System.Collections.Generic;

@@ -8,7 +8,6 @@ using static CALNEVIO.Globals;
 using TorroTec;
 using static CALNEVIO.modConfigurationRoutines;
 using static CALNEVIO.modDatabaseTools;
-using static CALNEVIO.modOrganismEvents;
 
 namespace CALNEVIO.CaldaTix
 {

@@ -1,8 +1,6 @@
 using System.Collections.Generic;
 using System.IO;
 using Microsoft.VisualBasic.CompilerServices;
-using CALNEVIO.BusinessAndData;
-using CALNEVIO.Forms;
 using TorroTec;
 using System;
 

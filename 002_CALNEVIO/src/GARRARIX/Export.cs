@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Data.SQLite;
 using System.IO;
 using System.Linq;
-using static CALNEVIO.PublicConstants;
 using TorroTec;
 using TorroTec.TorroTec_Resources;
 

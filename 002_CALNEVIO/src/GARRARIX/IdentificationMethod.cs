@@ -2,7 +2,6 @@ using Microsoft.VisualBasic.CompilerServices;
 using System;
 using System.Collections.Generic;
 using System.Data.SQLite;
-using CALNEVIO.BusinessAndData;
 using TorroTec;
 
 namespace CALNEVIO.GARRARIX

@@ -4,7 +4,6 @@ using System.Collections.Generic;
 using System.Data.SQLite;
 using System.IO;
 using System.Linq;
-using CALNEVIO.BusinessAndData;
 using TorroTec;
 
 namespace CALNEVIO.GARRARIX

@@ -5,16 +5,13 @@ using System.Linq;
 
 using TorroTec;
 
-using CALNEVIO_App;
 using AMR_Engine;
 
 using static TorroTec.FileHelper;
 using static TorroTec.Drug;
-using static CALNEVIO_App.Globals;
-using static CALNEVIO_App.modAnalysisRoutines;
+using static CALNEVIO.Globals;
+using static CALNEVIO.modAnalysisRoutines;
 using TorroTec.TorroTec_Resources;
-using TorroTec.Utilities;
-using TorroTec.Extensions;
 
 namespace CALNEVIO.INFECT_AMR
 {

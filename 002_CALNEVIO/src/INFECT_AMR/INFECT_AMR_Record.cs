@@ -7,12 +7,9 @@ using System.Reflection;
 using AMR_Engine.Constants;
 
 using TorroTec;
-using TorroTec.Constants;
-using TorroTec.Extensions;
-using TorroTec.Utilities;
 using TorroTec.TorroTec_Resources;
 
-using static CALNEVIO_App.Globals;
+using static CALNEVIO.Globals;
 using static CALNEVIO.INFECT_AMR.INFECT_AMR_DataFields;
 
 namespace CALNEVIO.INFECT_AMR

@@ -8,13 +8,6 @@ using Microsoft.VisualBasic;
 
 using CALNEVIO.DalmeRix.Components;
 using TorroTec;
-using CALNEVIO.DalmeRix.Database;
-using TorroTec.Logging;
-using static CALNEVIO.DalmeRix.Library.modSupport;
-using static TorroTec.modStringEdits;
-using static CALNEVIO.DalmeRix.Database.modHelper;
-using static CALNEVIO.DalmeRix.Library.modAnalysisRoutines;
-using static TorroTec.modLogEntries;
 
 namespace CALNEVIO.DalmeRix.Library
 {

@@ -14,7 +14,6 @@ using System.Data;
 using System.Linq;
 using System.Windows.Forms;
 using Microsoft.VisualBasic;
-using CALNEVIO.GLASS.Modules;
 using TorroTec;
 using TorroTec.TorroTec_Resources;
 

@@ -1,4 +1,3 @@
-using TelviRen_Interpretation_Engine;
 using OfficeOpenXml;
 using System;
 using System.Collections.Generic;

@@ -1,6 +1,3 @@
-using CALNEVIO.Drugs;
-using CALNEVIO.Export_Code;
-using CALNEVIO.Import_Data;
 using System;
 using System.Collections.Generic;
 using System.Data;
