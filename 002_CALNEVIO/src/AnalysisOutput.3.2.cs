@@ -9,6 +9,8 @@ using TorroTec;
 using TorroTec.TorroTec_Resources;
 using static TorroTec.CommonFields;
 using static TorroTec.TorroTec_Resources.Resources;
+using Information = Microsoft.VisualBasic.Information;
+using Screen = System.Windows.Forms.Screen;
 
 namespace CALNEVIO
 {
@@ -222,7 +224,7 @@ namespace CALNEVIO
                             if ((Globals.s_labDataFields[Globals.Analysis.ListingSummaryRowVariable1].dbName ?? "") == (CommonFields.Location.DateOfAdmission ?? "") || (Globals.s_labDataFields[Globals.Analysis.ListingSummaryRowVariable2].dbName ?? "") == (CommonFields.Location.DateOfAdmission ?? "") || (Globals.s_labDataFields[Globals.Analysis.ListingSummaryRowVariable3].dbName ?? "") == (CommonFields.Location.DateOfAdmission ?? ""))
                             {
                                 int lastField = Information.UBound(tmpDataFields, 1);
-                                tmpDataFields[lastField].dbName = Specimen.HospitalDay;
+                                tmpDataFields[lastField].dbName = CommonFields.Specimen.HospitalDay;
                                 tmpDataFields[lastField].Description = Resources.HospitalDay;
                                 tmpDataFields[lastField].dbType = FieldTypes.Text;
                                 unknownLength = Strings.Len(Unknown);
@@ -1523,16 +1525,16 @@ namespace CALNEVIO
                         {
                             if (Globals.Analysis.Study == AnalysisStudyTypes.MultiFileSusceptibilitySummary || Globals.Analysis.Study == AnalysisStudyTypes.MultiFileRisAndDistributions)
                             {
-                                Text = OutputTitle + TextConstants.HyphenSpacer + Organism + " = " + DynamicTranslator.Organism(_analysisOrganismText);
+                                Text = OutputTitle + TextConstants.HyphenSpacer + Resources.Organism + " = " + DynamicTranslator.Organism(_analysisOrganismText);
                             }
                             else
                             {
-                                Text = OutputTitle + TextConstants.HyphenSpacer + Organism + " = " + DynamicTranslator.Organism(_analysisOrganismText) + "   (n=" + NumIsolates + " " + text + ")";
+                                Text = OutputTitle + TextConstants.HyphenSpacer + Resources.Organism + " = " + DynamicTranslator.Organism(_analysisOrganismText) + "   (n=" + NumIsolates + " " + text + ")";
                             }
                         }
                         else
                         {
-                            Text = OutputTitle + TextConstants.HyphenSpacer + Organism + " = " + DynamicTranslator.Organism(_analysisOrganismText) + "   (n=" + _graphTot + " " + text + ")";
+                            Text = OutputTitle + TextConstants.HyphenSpacer + Resources.Organism + " = " + DynamicTranslator.Organism(_analysisOrganismText) + "   (n=" + _graphTot + " " + text + ")";
                         }
 
                         chkShowHiddenColumns.Visible = true;

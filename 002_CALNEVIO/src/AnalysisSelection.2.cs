@@ -568,7 +568,7 @@ namespace CALNEVIO
         private void InitializeRisSummary()
         {
             // RowField 1 Initialization
-            Ris_RF_SummaryVar1DropDown.Items.Add(Organism);
+            Ris_RF_SummaryVar1DropDown.Items.Add(Resources.Organism);
 
             // RowField 2 Initialization
             Ris_RF_SummaryRow2.Items.Add(NoneOptionText);

@@ -8,6 +8,7 @@ using static AMR_Engine.Antibiotic;
 using static AMR_Engine.Constants;
 using TorroTec.TorroTec_Resources;
 using static TorroTec.TorroTec_Resources.Resources;
+using File = System.IO.File;
 using static AMR_Engine.Antibiotic.GuidelineNames;
 using TorroTec;
 using static TorroTec.FormHelper;

@@ -7,6 +7,7 @@ using TorroTec;
 using TorroTec.TorroTec_Resources;
 using static TorroTec.String_Ext;
 using static TorroTec.TorroTec_Resources.Resources;
+using Information = Microsoft.VisualBasic.Information;
 
 namespace CALNEVIO
 {

@@ -15,6 +15,7 @@ using System.Windows.Forms;
 using Microsoft.VisualBasic;
 using TorroTec;
 using static TorroTec.TorroTec_Resources.Resources;
+using Information = Microsoft.VisualBasic.Information;
 
 namespace CALNEVIO
 {

@@ -5,6 +5,7 @@ using System.IO;
 
 using TorroTec;
 using TorroTec.DalmeRix_To_CALNEVIO;
+using CodeLookup = TorroTec.DalmeRix_To_CALNEVIO.CodeLookup;
 
 namespace CALNEVIO.DalmeRix.Library
 {
