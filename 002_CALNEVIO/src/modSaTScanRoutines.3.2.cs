@@ -16,10 +16,7 @@ namespace CALNEVIO
 {
     internal static partial class modSatScanRoutines
     {
-        public const string SaTScanBlank = "(blank)";
-        public const string SaTScanSpaceReplacement = "^$^";
-
-        public static string SaTScanSusceptibleValue { get; } = TorroTec.TorroTec_Resources.Resources.Susc;
+        // SaTScanBlank, SaTScanSpaceReplacement and SaTScanSusceptibleValue are declared in modSatScanRoutines.6.cs
 
         public static void GenerateAlternateParameterFileForTemporalPoisson()
         {
