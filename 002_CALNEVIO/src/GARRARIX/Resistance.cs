@@ -3,7 +3,7 @@ using System.Collections.Generic;
 using System.Data.SQLite;
 using System.IO;
 using System.Linq;
-using AMR_Engine.Constants;
+using static AMR_Engine.Constants;
 using TorroTec;
 
 namespace CALNEVIO.GARRARIX

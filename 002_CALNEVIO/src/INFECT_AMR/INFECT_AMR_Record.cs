@@ -4,7 +4,7 @@ using System.Data;
 using System.Linq;
 using System.Reflection;
 
-using AMR_Engine.Constants;
+using static AMR_Engine.Constants;
 
 using TorroTec;
 using TorroTec.TorroTec_Resources;

@@ -6,7 +6,7 @@ using System.IO;
 using System.Reflection;
 using System.Text.RegularExpressions;
 using System.Linq;
-using AMR_Engine.Constants;
+using static AMR_Engine.Constants;
 using TorroTec;
 
 namespace CALNEVIO.WelveTecExports
