@@ -4,10 +4,6 @@ using System.Diagnostics.CodeAnalysis;
 using System.Windows.Forms;
 using CALNEVIO;
 using TorroTec;
-using TorroTec.AccessRoutines;
-using TorroTec.Interpretation;
-using TorroTec.Primitives;
-using TorroTec.Utils;
 using static TorroTec.TorroTec_Resources.Resources;
 
 namespace CALNEVIO
@@ -572,7 +568,7 @@ namespace CALNEVIO
         private void InitializeRisSummary()
         {
             // RowField 1 Initialization
-            Ris_RF_SummaryVar1DropDown.Items.Add(Organism);
+            Ris_RF_SummaryVar1DropDown.Items.Add(Resources.Organism);
 
             // RowField 2 Initialization
             Ris_RF_SummaryRow2.Items.Add(NoneOptionText);

@@ -17,39 +17,16 @@ using static Microsoft.VisualBasic.Interaction;
 using static Microsoft.VisualBasic.Strings;
 using static Microsoft.VisualBasic.VBMath;
 using static CALNEVIO.modDatabaseTools;
-using static CALNEVIO.modQueryTools;
-using modules_1 = TorroTec.Functions.modules_1;
-using static CALNEVIO.modTorroTec;
-using static CALNEVIO.modTranslateRoutines;
 using TorroTec;
-using static TorroTec.modUserInputRoutines;
-using static TorroTec.BatchFunctions;
 using static TorroTec.DatabaseHelper;
-using static TorroTec.DatabaseStructures;
 using static TorroTec.Misc;
-using static TorroTec.modGlobalRoutines;
-using static TorroTec.modIntepretationRuleRoutines;
-using static TorroTec.SessionHandling;
-using static TorroTec.TranslateRoutines;
-using static TorroTec.UserInputRoutines;
-using static TorroTec.ValidationRoutines;
-using static CALNEVIO.modPrint;
 using System.Linq;
 
 namespace CALNEVIO
 {
 	internal partial class DataEntryForm : FormTemplate
 	{
-		private void SetTabIndicies()
-		{
-			OriginTypeComboBox.TabIndex = 0;
-			for (var ctrlNumber = 0; ctrlNumber <= _dataEntrySections.Count - 1; ctrlNumber++)
-			{
-				_dataEntrySections[ctrlNumber].TabIndex = ctrlNumber + 1;
-				for (var i = 0; i <= _dataEntrySections[ctrlNumber].Controls.Count - 1; i++)
-					_dataEntrySections[ctrlNumber].Controls[i].TabIndex = i;
-			}
-		}
+		// SetTabIndicies is defined once, in DataEntryForm.8.2.cs
 
 		private void SetupTextBoxes()
 		{

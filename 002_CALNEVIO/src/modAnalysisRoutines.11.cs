@@ -21,11 +21,7 @@ using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
 using CALNEVIO;
 using TorroTec;
-using TorroTec.Logic;
-using TorroTec.Queries;
 using TorroTec.TorroTec_Resources;
-using static CALNEVIO.frmAnalysis;
-using static TorroTec.Logic.NarmsFilters;
 
 namespace CALNEVIO
 {
@@ -805,7 +801,7 @@ namespace CALNEVIO
         /// </summary>
         private static int[,] s_expertRuleByLaboratoryCount = new int[1, 1];
 
-        private static readonly CoreFieldPositions s_labFieldsFieldNumber = new CoreFieldPositions();
+        // s_labFieldsFieldNumber is declared once, in modAnalysisRoutines.8.cs
 
         private static string s_isolateAlertsSummaryTableName = string.Empty;
 

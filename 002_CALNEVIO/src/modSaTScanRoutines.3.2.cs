@@ -9,7 +9,6 @@ using System.Linq;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
 using TorroTec;
-using CALNEVIO.Drugs;
 
 using static CALNEVIO.modAnalysisRoutines;
 
@@ -17,10 +16,7 @@ namespace CALNEVIO
 {
     internal static partial class modSatScanRoutines
     {
-        public const string SaTScanBlank = "(blank)";
-        public const string SaTScanSpaceReplacement = "^$^";
-
-        public static string SaTScanSusceptibleValue { get; } = TorroTec.TorroTec_Resources.Resources.Susc;
+        // SaTScanBlank, SaTScanSpaceReplacement and SaTScanSusceptibleValue are declared in modSatScanRoutines.6.cs
 
         public static void GenerateAlternateParameterFileForTemporalPoisson()
         {

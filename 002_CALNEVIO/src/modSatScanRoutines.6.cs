@@ -8,10 +8,7 @@ namespace CALNEVIO
     internal static partial class modSatScanRoutines
     {
         private static DateTime s_saTScanSimulationStartDate;
-        private static MetaLocationType[] s_metaLocations;
-
-        private const string SaTScanBatch32Exe = "SaTScanBatch.exe";
-        private const string SaTScanBatch64Exe = "SaTScanBatch64.exe";
+        // s_metaLocations is declared in modSatScanRoutines.3.cs, SaTScanBatch32Exe and SaTScanBatch64Exe in modSatScanRoutines.2.cs
 
         public const string SaTScanBlank = "(blank)";
         public const char SaTScanFieldSeparator = ':';

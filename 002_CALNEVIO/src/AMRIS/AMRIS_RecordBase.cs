@@ -11,8 +11,6 @@ namespace CALNEVIO.AMRIS
     using TorroTec.TorroTec_Resources;
     using Microsoft.VisualBasic;
     using Globals = global::CALNEVIO.Globals; // Microsoft.VisualBasic has a Globals too
-    using CALNEVIO.CALNEVIO_UI.ExtendedFileSourceSelector;
-    using static CALNEVIO.GARRARIX.GARRARIX_RecordBase;
 
     /// <summary>
     /// One export record per isolate. Common fields are filled from the isolate listing by

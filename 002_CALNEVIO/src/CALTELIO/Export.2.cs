@@ -2,13 +2,8 @@ namespace CALNEVIO.CALTELIO
 {
     #region NameSpaces
 
-    using global::CALNEVIO.EGASP.ControlChart;
-
     using Microsoft.VisualBasic;
     using Globals = global::CALNEVIO.Globals; // Microsoft.VisualBasic has a Globals too
-
-    using RALRINOR.CALNEVIO;
-    using RALRINOR.CALNEVIO.Controllers;
 
     using System;
     using System.Collections.Generic;

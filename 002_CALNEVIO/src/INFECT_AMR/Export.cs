@@ -5,7 +5,6 @@ using System.Linq;
 
 using TorroTec;
 
-using CALNEVIO_App;
 using AMR_Engine;
 
 using static TorroTec.FileHelper;
@@ -13,8 +12,6 @@ using static TorroTec.Drug;
 using static CALNEVIO.Globals;
 using static CALNEVIO.modAnalysisRoutines;
 using TorroTec.TorroTec_Resources;
-using TorroTec.Utilities;
-using TorroTec.Extensions;
 
 namespace CALNEVIO.INFECT_AMR
 {

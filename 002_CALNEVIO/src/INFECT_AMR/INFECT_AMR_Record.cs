@@ -7,9 +7,6 @@ using System.Reflection;
 using static AMR_Engine.Constants;
 
 using TorroTec;
-using TorroTec.Constants;
-using TorroTec.Extensions;
-using TorroTec.Utilities;
 using TorroTec.TorroTec_Resources;
 
 using static CALNEVIO.Globals;
