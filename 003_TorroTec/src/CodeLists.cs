@@ -1,9 +1,10 @@
+using System.Collections.Generic;
 using System.Linq;
 
 namespace TorroTec
 {
 	/// <summary>
-	/// The standard code lists of the data fields (departments, location types, patient types), with
+	/// The standard code lists of the data fields (departments, locations, patients, specimens, animals, food), with
 	/// their English descriptions translated by DynamicTranslator.CodeList. Every list starts with the
 	/// blank "no reply" entry. A list is built once per language; ResetLanguage drops it after the user
 	/// interface language changed. Each call returns a new array, so callers may change it.
@@ -139,6 +140,149 @@ namespace TorroTec
 		public static CodeText[] DefaultList(string codePath)
 		{
 			s_defaultList ??= StandardCodeList.Build("m", "Male", "f", "Female", "o", "Other", "u", "Unknown");
+			return (CodeText[])s_defaultList.Clone();
+		}
+
+		public static void ResetLanguage()
+		{
+			s_defaultList = null;
+		}
+	}
+	public static class SpecimenReasons
+	{
+		private static CodeText[] s_defaultList;
+
+		/// <summary>
+		/// The built-in reasons for taking a specimen; codePath (the folder of the code files) is not needed for them.
+		/// </summary>
+		public static CodeText[] DefaultList(string codePath)
+		{
+			s_defaultList ??= StandardCodeList.Build(
+				"cli", "Clinical diagnosis", "scr", "Screening", "sur", "Surveillance", "mon", "Monitoring",
+				"out", "Outbreak investigation", "inf", "Infection control", "res", "Research", "unk", "Unknown", "oth", "Other");
+			return (CodeText[])s_defaultList.Clone();
+		}
+
+		public static void ResetLanguage()
+		{
+			s_defaultList = null;
+		}
+	}
+
+	public static class AnimalSpecies
+	{
+		private static CodeText[] s_defaultList;
+
+		private static readonly string[] s_terrestrial = { "cat", "buf", "she", "goa", "swi", "hor", "don", "cam", "dog", "fel", "rab", "rod", "unk", "oth" };
+		private static readonly string[] s_aerial = { "chi", "tur", "duc", "goo", "pgn", "qua", "ost", "unk", "oth" };
+		private static readonly string[] s_aquatic = { "sal", "tro", "til", "car", "cfi", "shr", "oys", "mus", "unk", "oth" };
+
+		/// <summary>
+		/// The built-in animal species: terrestrial, then aerial (birds), then aquatic. With sortByText the
+		/// entries after the blank one are in the order of their (translated) texts.
+		/// codePath (the folder of the code files) is not needed for them.
+		/// </summary>
+		public static CodeText[] DefaultList(string codePath, bool sortByText = false)
+		{
+			s_defaultList ??= StandardCodeList.Build(
+				"cat", "Cattle", "buf", "Buffalo", "she", "Sheep", "goa", "Goat", "swi", "Pig", "hor", "Horse",
+				"don", "Donkey", "cam", "Camel", "dog", "Dog", "fel", "Cat", "rab", "Rabbit", "rod", "Rodent",
+				"chi", "Chicken", "tur", "Turkey", "duc", "Duck", "goo", "Goose", "pgn", "Pigeon", "qua", "Quail", "ost", "Ostrich",
+				"sal", "Salmon", "tro", "Trout", "til", "Tilapia", "car", "Carp", "cfi", "Catfish", "shr", "Shrimp",
+				"oys", "Oyster", "mus", "Mussel", "unk", "Unknown", "oth", "Other");
+			var list = (CodeText[])s_defaultList.Clone();
+			if (sortByText)
+			{
+				System.Array.Sort(list, 1, list.Length - 1, Comparer<CodeText>.Create((a, b) => string.Compare(a.Text, b.Text, System.StringComparison.CurrentCulture)));
+			}
+			return list;
+		}
+
+		/// <summary>
+		/// Birds.
+		/// </summary>
+		public static CodeText[] AerialList(string codePath)
+		{
+			return StandardCodeList.Subset(DefaultList(codePath), s_aerial);
+		}
+
+		/// <summary>
+		/// Fish, crustaceans and molluscs.
+		/// </summary>
+		public static CodeText[] AquaticList(string codePath)
+		{
+			return StandardCodeList.Subset(DefaultList(codePath), s_aquatic);
+		}
+
+		/// <summary>
+		/// Land animals.
+		/// </summary>
+		public static CodeText[] TerrestrialList(string codePath)
+		{
+			return StandardCodeList.Subset(DefaultList(codePath), s_terrestrial);
+		}
+
+		public static void ResetLanguage()
+		{
+			s_defaultList = null;
+		}
+	}
+	public static class AnimalSpeciesGroup
+	{
+		private static CodeText[] s_defaultList;
+
+		/// <summary>
+		/// The built-in groups of animal species; codePath (the folder of the code files) is not needed for them.
+		/// </summary>
+		public static CodeText[] DefaultList(string codePath)
+		{
+			s_defaultList ??= StandardCodeList.Build(
+				"rum", "Ruminants", "por", "Pigs", "equ", "Equines", "com", "Companion animals", "pou", "Poultry",
+				"fis", "Fish", "crs", "Crustaceans", "mol", "Molluscs", "wil", "Wild animals", "unk", "Unknown", "oth", "Other");
+			return (CodeText[])s_defaultList.Clone();
+		}
+
+		public static void ResetLanguage()
+		{
+			s_defaultList = null;
+		}
+	}
+
+	public static class AnimalTypes
+	{
+		private static CodeText[] s_defaultList;
+
+		/// <summary>
+		/// The built-in animal types (production types); codePath (the folder of the code files) is not needed for them.
+		/// </summary>
+		public static CodeText[] DefaultList(string codePath)
+		{
+			s_defaultList ??= StandardCodeList.Build(
+				"dai", "Dairy", "bee", "Beef", "vea", "Veal calves", "fat", "Fattening", "bre", "Breeding",
+				"bro", "Broilers", "lay", "Laying hens", "aqu", "Aquaculture", "com", "Companion animal", "wil", "Wild animal",
+				"zoo", "Zoo animal", "mix", "Mixed", "unk", "Unknown", "oth", "Other");
+			return (CodeText[])s_defaultList.Clone();
+		}
+
+		public static void ResetLanguage()
+		{
+			s_defaultList = null;
+		}
+	}
+
+	public static class MarketCategories
+	{
+		private static CodeText[] s_defaultList;
+
+		/// <summary>
+		/// The built-in places in the food chain where a food sample is taken; codePath (the folder of the
+		/// code files) is not needed for them.
+		/// </summary>
+		public static CodeText[] DefaultList(string codePath)
+		{
+			s_defaultList ??= StandardCodeList.Build(
+				"far", "Farm", "sla", "Slaughterhouse", "pro", "Processing plant", "who", "Wholesale", "ret", "Retail",
+				"res", "Restaurant/Catering", "bor", "Border control (import)", "unk", "Unknown", "oth", "Other");
 			return (CodeText[])s_defaultList.Clone();
 		}
 
