@@ -1,5 +1,6 @@
 using System.Data;
 using System.IO;
+using System.Linq;
 using TorroTec;
 using Xunit;
 
@@ -32,6 +33,40 @@ namespace CSharp.Tests
             DataTable dataFields = null;
             Assert.False(CodeLookup.LoadDataFields(s_codePath, "NOFILE.txt", ref dataFields));
             Assert.Equal(0, dataFields.Rows.Count);
+        }
+
+        // The translation files (one column per supported language) give the code list texts in the chosen language.
+        [Fact]
+        public void CodeListTextsFollowTheCodeListLanguage()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(folder);
+            try
+            {
+                var languages = DynamicTranslator.AvailableLanguages.Keys.ToList();
+                string spanish = DynamicTranslator.LookupLanguage("es");
+                string header = string.Join("\t", languages);
+                string dairy = string.Join("\t", languages.Select(l => l == spanish ? "Lechero" : l == DynamicTranslator.LookupLanguage("en") ? "Dairy" : ""));
+                foreach (var table in new[] { "DataFields", "Antibiotics", "Countries", "ExpertRules", "Organisms", "Reports" })
+                {
+                    File.WriteAllText(folder + table + ".txt", header + "\n");
+                }
+                File.WriteAllText(folder + "CodeLists.txt", header + "\n" + dairy + "\n");
+
+                DynamicTranslator.LoadAllDynamicTranslations(folder);
+                DynamicTranslator.SetCodeListLanguage("es");
+                AnimalTypes.ResetLanguage();
+                var types = AnimalTypes.DefaultList(s_codePath);
+
+                Assert.Equal("Lechero", types.Single(c => c.Code == "dai").Text);
+                Assert.Equal("Beef", types.Single(c => c.Code == "bee").Text);
+            }
+            finally
+            {
+                DynamicTranslator.CodeListLanguage = null;
+                AnimalTypes.ResetLanguage();
+                Directory.Delete(folder, true);
+            }
         }
     }
 }
