@@ -51,7 +51,7 @@ namespace TorroTec
                     var delimitter = delimiter.ToString();
                     // ParseDelimitedLine fills headerColumns through the ref argument;
                     // startingIndex starts at zero so the whole line is parsed.
-                    Misc.ParseDelimitedLine(headerLine, delimitter, true, ref startingIndex, ref headerColumns);
+                    Misc.ParseDelimitedLine(headerLine, delimitter, true, ref startingIndex, ref headerColumns, 0, false);
                     var headerRow = new Row();
                     foreach (var column in headerColumns)
                     {
@@ -70,7 +70,7 @@ namespace TorroTec
                         // The index is shared with the header parse and must be reset, otherwise
                         // each data line would be parsed from where the previous line stopped.
                         startingIndex = 0;
-                        Misc.ParseDelimitedLine(dataLine, delimitter, true, ref startingIndex, ref dataColumns);
+                        Misc.ParseDelimitedLine(dataLine, delimitter, true, ref startingIndex, ref dataColumns, 0, false);
                         var dataRow = new Row();
                         foreach (var column in dataColumns)
                         {
