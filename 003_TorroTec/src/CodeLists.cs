@@ -173,7 +173,7 @@ namespace TorroTec
 	{
 		private static CodeText[] s_defaultList;
 
-		private static readonly string[] s_terrestrial = { "cat", "buf", "she", "goa", "swi", "hor", "don", "cam", "dog", "fel", "rab", "rod", "unk", "oth" };
+		private static readonly string[] s_terrestrial = { "bov", "buf", "she", "goa", "swi", "hor", "don", "cam", "dog", "fel", "rab", "rod", "unk", "oth" };
 		private static readonly string[] s_aerial = { "chi", "tur", "duc", "goo", "pgn", "qua", "ost", "unk", "oth" };
 		private static readonly string[] s_aquatic = { "sal", "tro", "til", "car", "cfi", "shr", "oys", "mus", "unk", "oth" };
 
@@ -185,7 +185,7 @@ namespace TorroTec
 		public static CodeText[] DefaultList(string codePath, bool sortByText = false)
 		{
 			s_defaultList ??= StandardCodeList.Build(
-				"cat", "Cattle", "buf", "Buffalo", "she", "Sheep", "goa", "Goat", "swi", "Pig", "hor", "Horse",
+				"bov", "Cattle", "buf", "Buffalo", "she", "Sheep", "goa", "Goat", "swi", "Pig", "hor", "Horse",
 				"don", "Donkey", "cam", "Camel", "dog", "Dog", "fel", "Cat", "rab", "Rabbit", "rod", "Rodent",
 				"chi", "Chicken", "tur", "Turkey", "duc", "Duck", "goo", "Goose", "pgn", "Pigeon", "qua", "Quail", "ost", "Ostrich",
 				"sal", "Salmon", "tro", "Trout", "til", "Tilapia", "car", "Carp", "cfi", "Catfish", "shr", "Shrimp",
