@@ -195,7 +195,7 @@ namespace CALNEVIO
                             else
                             {
                                 Globals.s_institutions = new CodeText[3];
-                                Globals.s_institutions[1].Code = Globals.Laboratory.LaboratoryCode.SmartLowerCase();
+                                Globals.s_institutions[1].Code = modDatabaseTools.SmartLowerCase(Globals.Laboratory.LaboratoryCode);
                                 Globals.s_institutions[1].Text = Globals.Laboratory.LaboratoryName;
                                 Globals.s_institutions[2].Code = "oth";
                                 Globals.s_institutions[2].Text = "Other";
@@ -263,7 +263,7 @@ namespace CALNEVIO
                 if (Globals.s_labDrugs.Length > 1)
                 {
                     Globals.Laboratory.BreakpointReference = Globals.s_labDrugs[1].DrugGuideline;
-                    Globals.Laboratory.DefaultTestMethod = Globals.s_labDrugs[1].TestMethod;
+                    Globals.Laboratory.DefaultTestMethod = (int)Globals.s_labDrugs[1].TestMethod;
                 }
                 else
                 {
