@@ -171,8 +171,9 @@ namespace CALNEVIO
                                 for (int i = 1; i <= codes.Count; i++)
                                 {
                                     string code = codes[i - 1];
+                                    var match = defaultDepartments.Skip(1).Where(d => string.Equals(d.Code, code, StringComparison.OrdinalIgnoreCase)).ToList();
+                                    departments[i] = match.Count > 0 ? match[0] : new CodeText(code, code);
                                     departments[i].Code = code;
-                                    departments[i].Text = defaultDepartments.Skip(1).Where(d => string.Equals(d.Code, code, StringComparison.OrdinalIgnoreCase)).Select(d => d.Text).FirstOrDefault() ?? code;
                                 }
                                 Globals.s_departments = departments;
                             }
@@ -199,6 +200,7 @@ namespace CALNEVIO
                                 Globals.s_institutions[1].Text = Globals.Laboratory.LaboratoryName;
                                 Globals.s_institutions[2].Code = "oth";
                                 Globals.s_institutions[2].Text = "Other";
+                                Globals.s_institutions[2].TextDisplay = Resources.Other;
                             }
                             break;
                         }
