@@ -330,7 +330,7 @@ namespace CALNEVIO
                         {
                             // Final formating of the report
                             ReportProgress?.Invoke(true, TorroTec.TorroTec_Resources.Resources.FinalizingDocument, -1);
-                            AddPageNumbers(wordDoc);
+                            AddPageNumbers(wordDoc, 1);
                         }
                     }
                 }

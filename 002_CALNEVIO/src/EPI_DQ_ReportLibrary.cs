@@ -277,7 +277,7 @@ namespace CALNEVIO
             // the table above.
             if (MinimumFieldsPresent(wordDoc, CommonFields.Hidden.Country_A, CommonFields.Specimen.SpecimenDate))
             {
-                AddImage(wordDoc, AnalysisOutputFiles.Graphs.IsolateListingSummary.CountryBySpecimenMonthGraph.FileName, justification: DocumentFormat.OpenXml.Wordprocessing.JustificationValues.Center, caption: "The distribution of isolates over time, including negative results.");
+                AddImage(wordDoc, AnalysisOutputFiles.Graphs.IsolateListingSummary.CountryBySpecimenMonthGraph.FileName, alignment: DocumentFormat.OpenXml.Wordprocessing.JustificationValues.Center, caption: "The distribution of isolates over time, including negative results.");
 
                 AddParagraph(wordDoc, Interaction.IIf(
                     humanDocument,
@@ -338,7 +338,7 @@ namespace CALNEVIO
             if (MinimumFieldsPresent(wordDoc, CommonFields.Origin.Age, CommonFields.Origin.Sex))
             {
                 AddParagraph(wordDoc, "The age distribution will reflect the patient population served by the laboratory.", "Normal", true);
-                AddImage(wordDoc, AnalysisOutputFiles.Graphs.IsolateListingSummary.SexAndAgeGroup_FemaleGraph.FileName, justification: DocumentFormat.OpenXml.Wordprocessing.JustificationValues.Center);
+                AddImage(wordDoc, AnalysisOutputFiles.Graphs.IsolateListingSummary.SexAndAgeGroup_FemaleGraph.FileName, alignment: DocumentFormat.OpenXml.Wordprocessing.JustificationValues.Center);
                 AddImage(wordDoc, AnalysisOutputFiles.Graphs.IsolateListingSummary.SexAndAgeGroup_MaleGraph.FileName, DocumentFormat.OpenXml.Wordprocessing.JustificationValues.Center, "Distribution of the number of patients by sex and age group", false, true);
             }
 
@@ -408,7 +408,7 @@ namespace CALNEVIO
             // image carries the caption, so it labels both.
             if (MinimumFieldsPresent(wordDoc, CommonFields.Microbiology.Organism, CommonFields.Origin.Sex, CommonFields.Origin.Age))
             {
-                AddImage(wordDoc, AnalysisOutputFiles.Graphs.IsolateListingSummary.AgeGroupsForUrineFemale.FileName, justification: DocumentFormat.OpenXml.Wordprocessing.JustificationValues.Center);
+                AddImage(wordDoc, AnalysisOutputFiles.Graphs.IsolateListingSummary.AgeGroupsForUrineFemale.FileName, alignment: DocumentFormat.OpenXml.Wordprocessing.JustificationValues.Center);
                 AddImage(wordDoc, AnalysisOutputFiles.Graphs.IsolateListingSummary.AgeGroupsForUrineMale.FileName, DocumentFormat.OpenXml.Wordprocessing.JustificationValues.Center, "The distribution of urine isolates by age group.", false, true);
             }
         }

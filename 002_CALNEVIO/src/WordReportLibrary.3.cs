@@ -31,7 +31,7 @@ namespace CALNEVIO {
 			// sectPr is skipped because section properties sit at the end of the body, so the
 			// check sees the last real content; for a body of [paragraph, table, sectPr] a centred
 			// empty paragraph is added, while an empty body gives null and adds nothing.
-			if (lastContentElement is DocumentFormat.OpenXml.Wordprocessing.Table) AddParagraph(wordDoc, string.Empty, justification: DocumentFormat.OpenXml.Wordprocessing.JustificationValues.Center);
+			if (lastContentElement is DocumentFormat.OpenXml.Wordprocessing.Table) AddParagraph(wordDoc, string.Empty, alignment: DocumentFormat.OpenXml.Wordprocessing.JustificationValues.Center);
 
 			// Create a table.
 			DocumentFormat.OpenXml.Wordprocessing.Table table = new DocumentFormat.OpenXml.Wordprocessing.Table();

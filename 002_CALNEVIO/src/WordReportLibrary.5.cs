@@ -162,7 +162,7 @@ namespace CALNEVIO
                     {
                         var imageText = TorroTec.TorroTec_Resources.Resources.NoResultsFound;
 
-                        var paragraph = AddParagraph(wordDoc, imageText, NewParagraph: true, Alignment: effectiveAlignment);
+                        var paragraph = AddParagraph(wordDoc, imageText, createNewParagraph: true, alignment: effectiveAlignment);
                         // KeepNext makes Word keep the "no results" text on the same page as the
                         // caption that follows.
                         paragraph.ParagraphProperties.KeepNext = new KeepNext();
@@ -215,7 +215,7 @@ namespace CALNEVIO
             if (!imageFiles.Any())
             {
                 //AddImage won't add a caption if no image is found, so we add the text manually in this case
-                AddParagraph(wordDoc, TorroTec.TorroTec_Resources.Resources.NoResultsFound, NewParagraph: true, Alignment: alignment);
+                AddParagraph(wordDoc, TorroTec.TorroTec_Resources.Resources.NoResultsFound, createNewParagraph: true, alignment: alignment);
                 if (!string.IsNullOrEmpty(caption))
                 {
                     AddCaption(wordDoc, "Figure", caption, alignment, 10f);

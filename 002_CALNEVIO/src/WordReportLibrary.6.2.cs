@@ -17,7 +17,7 @@ namespace CALNEVIO
         /// Each item becomes its own paragraph bound to one numbering instance, so all items of a
         /// call share one continuing list. A null item gives an empty list paragraph, not an error.
         /// </summary>
-        protected static void AddList(WordprocessingDocument wordDoc, string[] listItems, bool bulletedList)
+        protected static void AddList(WordprocessingDocument wordDoc, string[] listItems, bool bulletedList = true)
         {
 
             // Returning here means an empty list adds no numbering definition at all.

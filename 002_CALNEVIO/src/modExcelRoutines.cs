@@ -321,7 +321,7 @@ namespace CALNEVIO
         /// Advances currentRow by rowIncrement before writing, so the row passed back is the one
         /// just written. A fontSize of 0 or less keeps the existing size.
         /// </summary>
-        public static void ExcelSaveText(OfficeOpenXml.ExcelWorksheet worksheet, ref int currentRow, int rowIncrement, int column, string text, bool isBold, bool isItalics, int fontSize)
+        public static void ExcelSaveText(OfficeOpenXml.ExcelWorksheet worksheet, ref int currentRow, int rowIncrement, int column, string text, bool isBold = false, bool isItalics = false, int fontSize = 0)
         {
             currentRow += rowIncrement;
             var excelRange = worksheet.Cells[currentRow, column];
