@@ -101,7 +101,7 @@ namespace CALNEVIO
                         exportFilesInfo.FirstExportFileName = Path.GetFileName(outputFullName);
 
                         // Generate the epidemiology report
-                        CALNEVIO.EPI_DQ_ReportLibrary.GenerateEpidemiologyReport(exportFilesInfo, inputFiles, Globals.ApplicationStandardReportsMacroTemplatePath, CALNEVIO.EPI_DQ_ReportLibrary.ReportFileName);
+                        GenerateEpidemiologyReport(exportFilesInfo, inputFiles, Globals.ApplicationStandardReportsMacroTemplatePath, ReportFileName);
                         // Success is judged only by whether the output file exists afterwards.
                         // When terminateSystemOnError is false, the application is not closed and
                         // no exit code is set here, so the caller must check the result itself.
