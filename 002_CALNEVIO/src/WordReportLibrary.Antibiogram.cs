@@ -40,26 +40,27 @@ namespace CALNEVIO
                 }
             }
 
-            int drugCount = (header.Length - SusceptibilitySummaryFixedColumns) / 2;
-            var drugColumns = Enumerable.Range(SusceptibilitySummaryFixedColumns, drugCount)
+            // The parsed lines are one-based: the fixed columns are 1 to 11.
+            int drugCount = (header.Length - 1 - SusceptibilitySummaryFixedColumns) / 2;
+            var drugColumns = Enumerable.Range(SusceptibilitySummaryFixedColumns + 1, drugCount)
                 .Where(column => rows.Any(row => column < row.Length && !string.IsNullOrWhiteSpace(row[column])))
                 .ToList();
             var drugCodes = drugColumns.Select(column => header[column].Split(new[] { '\r', '\n', ' ' }, StringSplitOptions.RemoveEmptyEntries).FirstOrDefault() ?? string.Empty).ToList();
 
-            var outputHeader = new List<string> { header[5] };
+            var outputHeader = new List<string> { header[6] };
             if (stratified)
-                outputHeader.Add(header[7]);
-            outputHeader.Add(header[10]);
+                outputHeader.Add(header[8]);
+            outputHeader.Add(header[11]);
             outputHeader.AddRange(drugCodes);
             using (var writer = new StreamWriter(antibiogramFile))
             {
                 writer.WriteLine(outputHeader.ToLine(Conversions.ToString(','), false, "\"\""));
                 foreach (string[] row in rows)
                 {
-                    var line = new List<string> { row[5] };
+                    var line = new List<string> { row[6] };
                     if (stratified)
-                        line.Add(string.IsNullOrEmpty(row[7]) ? row[6] : row[7]);
-                    line.Add(row[10]);
+                        line.Add(string.IsNullOrEmpty(row[8]) ? row[7] : row[8]);
+                    line.Add(row[11]);
                     line.AddRange(drugColumns.Select(column => column < row.Length ? row[column] : string.Empty));
                     writer.WriteLine(line.ToLine(Conversions.ToString(','), false, "\"\""));
                 }
@@ -78,6 +79,9 @@ namespace CALNEVIO
                         line.Add(code);
                         line.Add(string.IsNullOrEmpty(drug.DrugNameComplete) ? code : drug.DrugNameComplete);
                     }
+                    // The last row is filled up to the six columns of the header.
+                    while (line.Count < 6)
+                        line.Add(string.Empty);
                     writer.WriteLine(line.ToLine(Conversions.ToString(','), false, "\"\""));
                 }
             }

@@ -11,6 +11,7 @@ using Xunit;
 namespace CSharp.Tests
 {
     // Session files and settings that every analysis and macro run rests on.
+    [Collection("WordLibrary")] // WordLibrary keeps one list of open documents: no two tests at once
     public class CalnevioCoreTests
     {
         // Macros name session files as "{SessionKey}_<name>"; the reports must find them there.
