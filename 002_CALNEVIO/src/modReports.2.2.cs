@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.Data;
 using System.Linq;
 using TorroTec;
+using TorroTec_Resources = TorroTec.TorroTec_Resources;
 using System.Windows.Forms;
 using System.Drawing;
 using OfficeOpenXml;
