@@ -41,7 +41,7 @@ namespace CALNEVIO
 
             AddParagraph(wordDoc, "5.2 WHO GLASS results", "Heading2", true);
 
-            AddParagraph(wordDoc, "The WHO Global Antimicrobial Resistance Surveillance System (GLASS) collects annual data on specific antimicrobials from eight pathogens from four specimen types. Two of the GLASS statistics have been selected as indicators for the United Nations Sustainable Development Goals.", caption: true);
+            AddParagraph(wordDoc, "The WHO Global Antimicrobial Resistance Surveillance System (GLASS) collects annual data on specific antimicrobials from eight pathogens from four specimen types. Two of the GLASS statistics have been selected as indicators for the United Nations Sustainable Development Goals.", "Normal", true);
 
             // The GLASS pathogen table has no field check, so it is added for every dataset.
             AddWHO_GLASS_PathogensTable(wordDoc);
@@ -51,7 +51,7 @@ namespace CALNEVIO
             if (MinimumFieldsPresent(wordDoc, [CommonFields.Microbiology.Organism, 
                                               CommonFields.Hidden.SpecimenTypeNumeric]) == true) 
             {
-                AddParagraph(wordDoc, (humanDocument == true ? "The below tables present the statistics for the number of patients with the samples, organisms, and antibiotics requested by the WHO GLASS protocol." : "The below tables present the statistics for the number of animals with the samples, organisms, and antibiotics requested by the WHO GLASS protocol."), caption: true);
+                AddParagraph(wordDoc, (humanDocument == true ? "The below tables present the statistics for the number of patients with the samples, organisms, and antibiotics requested by the WHO GLASS protocol." : "The below tables present the statistics for the number of animals with the samples, organisms, and antibiotics requested by the WHO GLASS protocol."), "Normal", true);
 
                 // GenerateGLASS_Tables must run before the three AddTableFromFile calls below,
                 // which read the tables it prepares.
@@ -59,16 +59,16 @@ namespace CALNEVIO
 
                 // totalRow: true is passed for all three GLASS tables, the same as the other
                 // summary tables in this section.
-                AddTableFromFile(wordDoc, GLASS_Tables.GLASS_SpecimenSummary, caption: (humanDocument == true ? "The number of patients with the specimen types requested by WHO GLASS." : "The number of animals with the specimen types requested by WHO GLASS."), totalRow: true);
-                AddTableFromFile(wordDoc, GLASS_Tables.GLASS_SpecimenPathogenSummary, caption: (humanDocument == true ? "The number of patients with the specimen types and organisms requested by WHO GLASS." : "The number of animals with the specimen types and organisms requested by WHO GLASS."), totalRow: true);
-                AddTableFromFile(wordDoc, GLASS_Tables.GLASS_RIS_Summary, caption: (humanDocument == true ? "The number of patients and antimicrobial statistics for the specimen types, organisms, and antimicrobials requested by WHO GLASS." : "The number of animals and antimicrobial statistics for the specimen types, organisms, and antimicrobials requested by WHO GLASS."), totalRow: true);
+                AddTableFromFile(wordDoc, GLASS_Tables.GLASS_SpecimenSummary, caption: (humanDocument == true ? "The number of patients with the specimen types requested by WHO GLASS." : "The number of animals with the specimen types requested by WHO GLASS."));
+                AddTableFromFile(wordDoc, GLASS_Tables.GLASS_SpecimenPathogenSummary, caption: (humanDocument == true ? "The number of patients with the specimen types and organisms requested by WHO GLASS." : "The number of animals with the specimen types and organisms requested by WHO GLASS."));
+                AddTableFromFile(wordDoc, GLASS_Tables.GLASS_RIS_Summary, caption: (humanDocument == true ? "The number of patients and antimicrobial statistics for the specimen types, organisms, and antimicrobials requested by WHO GLASS." : "The number of animals and antimicrobial statistics for the specimen types, organisms, and antimicrobials requested by WHO GLASS."));
             }
 
             AddParagraph(wordDoc, "5.3 United Nations Sustainable Development Goals", "Heading2", true);
 
-            AddParagraph(wordDoc, "The United Nations has selected two of the above metrics as indicators for the United Nations Sustainable Developments Goals.", caption: true);
+            AddParagraph(wordDoc, "The United Nations has selected two of the above metrics as indicators for the United Nations Sustainable Developments Goals.", "Normal", true);
 
-            AddParagraph(wordDoc, (humanDocument == true ? "SDG 3.d.2: Percentage of bloodstream infection due to methicillin-resistant Staphylococcus aureus (MRSA) and Escherichia coli resistant to 3rd-generation cephalosporin (e.g., ESBL- E. coli) among patients seeking care and whose blood sample is taken and tested." : "SDG 3.d.2: Percentage of bloodstream infection due to methicillin-resistant Staphylococcus aureus (MRSA) and Escherichia coli resistant to 3rd-generation cephalosporin (e.g., ESBL- E. coli) among animals seeking care and whose blood sample is taken and tested."), caption: true);
+            AddParagraph(wordDoc, (humanDocument == true ? "SDG 3.d.2: Percentage of bloodstream infection due to methicillin-resistant Staphylococcus aureus (MRSA) and Escherichia coli resistant to 3rd-generation cephalosporin (e.g., ESBL- E. coli) among patients seeking care and whose blood sample is taken and tested." : "SDG 3.d.2: Percentage of bloodstream infection due to methicillin-resistant Staphylococcus aureus (MRSA) and Escherichia coli resistant to 3rd-generation cephalosporin (e.g., ESBL- E. coli) among animals seeking care and whose blood sample is taken and tested."), "Normal", true);
 
             // One list entry is collected for each SDG indicator, in a fixed order: oxacillin,
             // cefoxitin, then the three E. coli cephalosporins.
@@ -155,7 +155,7 @@ namespace CALNEVIO
             AddSection(wordDoc);
             AddParagraph(wordDoc, documentSectionDisplayNumber + ". " + Resources.ClusterDetection, "Heading1");
 
-            AddParagraph(wordDoc, "It is possible to find statistically significant \"case clusters\" from routine microbiology laboratory data using mathematical algorithms, such as those offered by the free SaTScan software, SaTScan.org. The most valuable use of these approaches is to find possible community and hospital infectious disease outbreaks. However, the data analyst must keep in mind that there are both \"outbreak\" and \"pseudo-outbreak\" explanations for statistically significant case clusters.", caption: true);
+            AddParagraph(wordDoc, "It is possible to find statistically significant \"case clusters\" from routine microbiology laboratory data using mathematical algorithms, such as those offered by the free SaTScan software, SaTScan.org. The most valuable use of these approaches is to find possible community and hospital infectious disease outbreaks. However, the data analyst must keep in mind that there are both \"outbreak\" and \"pseudo-outbreak\" explanations for statistically significant case clusters.", "Normal", true);
 
             // The second list includes a human or animal wording choice, while the other items are
             // the same for both document types.
@@ -168,9 +168,9 @@ namespace CALNEVIO
                                 "Variable completeness and practices for data entry"
                     ], true);
 
-            AddParagraph(wordDoc, "Ultimately, these algorithms cannot make the definitive ascertainment that certain findings represent a true disease outbreak. Rather, the goal is to use laboratory data to identify statistical findings that merit further investigation and possible response by infection control staff for possible hospital breakpoints and public health authorities for possible community outbreaks.", caption: true);
+            AddParagraph(wordDoc, "Ultimately, these algorithms cannot make the definitive ascertainment that certain findings represent a true disease outbreak. Rather, the goal is to use laboratory data to identify statistical findings that merit further investigation and possible response by infection control staff for possible hospital breakpoints and public health authorities for possible community outbreaks.", "Normal", true);
 
-            AddParagraph(wordDoc, "One must also keep in mind that statistical algorithms applied to microbiology laboratory data may not be able to find all outbreaks.", caption: true);
+            AddParagraph(wordDoc, "One must also keep in mind that statistical algorithms applied to microbiology laboratory data may not be able to find all outbreaks.", "Normal", true);
 
             AddList(wordDoc, [(humanDocument == true ? "Many patients involved in an outbreak do not have diagnostic samples taken because they are asymptomatic or have mild symptoms or because there is limited capacity and resources to support sample collection and laboratory testing." : "Many animals involved in an outbreak do not have diagnostic samples taken because they are asymptomatic or have mild symptoms or because there is limited capacity and resources to support sample collection and laboratory testing."),
                             (humanDocument == true ? "Small patient numbers and slowly developing clusters may be indistinguishable for baseline random variation." : "Small animal numbers and slowly developing clusters may be indistinguishable for baseline random variation."),
@@ -186,7 +186,7 @@ namespace CALNEVIO
                                                     CommonFields.Microbiology.Organism,
                                                     CommonFields.Specimen.SpecimenDate]) == true)
             {
-                AddParagraph(wordDoc, "Using \"Organism\" as the cluster detection variable, the below figures display a number of statistically significant case clusters.", caption: true);
+                AddParagraph(wordDoc, "Using \"Organism\" as the cluster detection variable, the below figures display a number of statistically significant case clusters.", "Normal", true);
 
                 // ProcessClusterAlertsTableAndGraphs runs before the table and images are added.
                 // Its returned value is shown in the image caption as the p threshold.
@@ -196,7 +196,7 @@ namespace CALNEVIO
                 // Every image in the temporary files folder that matches the entry's pattern is
                 // added under a single caption, so several cluster graphs can appear for one
                 // table.
-                AddAllMatchingImages(wordDoc, Globals.TemporaryFilesPath, tableInfoByOrganism.ImagePattern, caption: (humanDocument == true ? $"Statistically significant case clusters detected by organism identification (p <= {pValue}). The monthly count of patients is presented, and the statistically significant time period detected by SaTScan is indicated in red." : $"Statistically significant case clusters detected by organism identification (p <= {pValue}). The monthly count of animals is presented, and the statistically significant time period detected by SaTScan is indicated in red."), reversePairs: reverseGraphPairs);
+                AddAllMatchingImages(wordDoc, Globals.TemporaryFilesPath, tableInfoByOrganism.ImagePattern, DocumentFormat.OpenXml.Wordprocessing.JustificationValues.Center, caption: (humanDocument == true ? $"Statistically significant case clusters detected by organism identification (p <= {pValue}). The monthly count of patients is presented, and the statistically significant time period detected by SaTScan is indicated in red." : $"Statistically significant case clusters detected by organism identification (p <= {pValue}). The monthly count of animals is presented, and the statistically significant time period detected by SaTScan is indicated in red."), reversePairs: reverseGraphPairs);
             }
 
             // Cluster Alerts By Resistance Profile
@@ -208,7 +208,7 @@ namespace CALNEVIO
                                                                                                     CommonFields.Microbiology.Organism,
                                                                                                     CommonFields.Specimen.SpecimenDate]) == true)
             {
-                AddParagraph(wordDoc, "The above examples illustrate an approach to cluster detection using the \"organism\" name. This can be further extended to include cluster detection by geographic location, by hospital ward, by resistance profile, and also be combinations of variables, such as \"location + resistance profile\".  For example, the figure below displays statistically significant clusters of phenotypic subpopulations defined by the multidrug resistance profile. Each letter represents a particular antimicrobial.", caption: true);
+                AddParagraph(wordDoc, "The above examples illustrate an approach to cluster detection using the \"organism\" name. This can be further extended to include cluster detection by geographic location, by hospital ward, by resistance profile, and also be combinations of variables, such as \"location + resistance profile\".  For example, the figure below displays statistically significant clusters of phenotypic subpopulations defined by the multidrug resistance profile. Each letter represents a particular antimicrobial.", "Normal", true);
 
                 // Each organism entry gets its own table, images and p value, and these are added
                 // in list order.
@@ -217,7 +217,7 @@ namespace CALNEVIO
                     var pValue = ProcessClusterAlertsTableAndGraphs(tableAndGraphInfo);
 
                     AddTableFromFile(wordDoc, tableAndGraphInfo.TableFormattingInfo, $"Cluster detection by resistance profile: {tableAndGraphInfo.TranslatedOrganismName}", true);
-                    AddAllMatchingImages(wordDoc, Globals.TemporaryFilesPath, tableAndGraphInfo.ImagePattern, caption: (humanDocument == true ? $"Statistically significant case clusters detected by resistance profile: {tableAndGraphInfo.TranslatedOrganismName} (p <= {pValue}). The weekly count of patients is presented, and the statistically significant time period detected by SaTScan is indicated in red." : $"Statistically significant case clusters detected by resistance profile: {tableAndGraphInfo.TranslatedOrganismName} (p <= {pValue}). The weekly count of animals is presented, and the statistically significant time period detected by SaTScan is indicated in red."), reversePairs: reverseGraphPairs);
+                    AddAllMatchingImages(wordDoc, Globals.TemporaryFilesPath, tableAndGraphInfo.ImagePattern, DocumentFormat.OpenXml.Wordprocessing.JustificationValues.Center, caption: (humanDocument == true ? $"Statistically significant case clusters detected by resistance profile: {tableAndGraphInfo.TranslatedOrganismName} (p <= {pValue}). The weekly count of patients is presented, and the statistically significant time period detected by SaTScan is indicated in red." : $"Statistically significant case clusters detected by resistance profile: {tableAndGraphInfo.TranslatedOrganismName} (p <= {pValue}). The weekly count of animals is presented, and the statistically significant time period detected by SaTScan is indicated in red."), reversePairs: reverseGraphPairs);
                 }
             }
         }
@@ -245,10 +245,10 @@ namespace CALNEVIO
                 // The antibiogram tables turn off column info and the total row and pass widthAuto
                 // and reduce9pt. Their legends use the positional caption and flag arguments
                 // instead.
-                AddTableFromFile(wordDoc, Tables.GramPositiveAntibiogram, caption: (humanDocument == true ? $"Gram-positive antibiogram. %Susceptible, first isolate per patient" : $"Gram-positive antibiogram. %Susceptible, first isolate per animal"), columnInfo: false, totalRow: false, widthAuto: true, reduce9pt: true);
+                AddTableFromFile(wordDoc, Tables.GramPositiveAntibiogram, caption: (humanDocument == true ? $"Gram-positive antibiogram. %Susceptible, first isolate per patient" : $"Gram-positive antibiogram. %Susceptible, first isolate per animal"));
                 AddTableFromFile(wordDoc, Tables.GramPositiveAntibiogramLegend, "Gram-positive antibiotics.", true, true, false);
 
-                AddTableFromFile(wordDoc, Tables.GramNegativeAntibiogram, caption: (humanDocument == true ? $"Gram-negative antibiogram. %Susceptible, first isolate per patient" : $"Gram-negative antibiogram. %Susceptible, first isolate per animal"), columnInfo: false, totalRow: false, widthAuto: true, reduce9pt: true);
+                AddTableFromFile(wordDoc, Tables.GramNegativeAntibiogram, caption: (humanDocument == true ? $"Gram-negative antibiogram. %Susceptible, first isolate per patient" : $"Gram-negative antibiogram. %Susceptible, first isolate per animal"));
                 AddTableFromFile(wordDoc, Tables.GramNegativeAntibiogramLegend, "Gram-negative antibiotics.", true, true, false);
             }
         }

@@ -189,7 +189,7 @@ namespace CALNEVIO
                 }                
 
                 //4.4 RIS shown in display
-                public class RIS
+                public partial class RIS
                 {
                     /// <summary>
                     /// Each property name here is the same code that ends its file name, so a new
