@@ -550,7 +550,7 @@ namespace CALNEVIO
                         // Column 11 is the denominator. When every isolate is counted, it is the
                         // isolate count stored under the NumberTested field name; otherwise it is
                         // a patient count named NUM_PATIEN.
-                        if (Globals.s_analysisOptions.OnePerPatientOption == OnePerPatientOptions.AllIsolates)
+                        if (Globals.s_analysisOptions.OnePerPatientOption == AnalysisOptions.OnePerPatientOptions.AllIsolates)
                             AddOutputField(ref TheOutputFields, ref TheOutputFieldsOtherInfo, 11, TorroTec.CommonFields.RIS.NumberTested, 6, TorroTec.FieldTypes.Integer_, TorroTec.TorroTec_Resources.Resources.NumberOfIsolates, "", "", "NOTFIXED_HIDABLE", "EXPORTABLE", false, "R", 0, true);
                         else
                             AddOutputField(ref TheOutputFields, ref TheOutputFieldsOtherInfo, 11, "NUM_PATIEN", 6, TorroTec.FieldTypes.Integer_, TorroTec.TorroTec_Resources.Resources.NumberOfPatients, "", "", "NOTFIXED_HIDABLE", "EXPORTABLE", false, "R", 0, true);
