@@ -4,7 +4,8 @@
  * the wording for animals) and CYRETIX_EpidemiologyReport. Like AntibiogramWord, each runs its
  * saved analysis report over the data files with batch mode on, then builds the document from the
  * analysis output: title page, contents, 1 data volume, 2 patient and sample details, 3 organism
- * statistics, 4 antimicrobial statistics, page numbers. GenerateReportBatchMode takes the
+ * statistics, 4 antimicrobial statistics, 5 reporting to the WHO and UN, 6 cluster detection,
+ * appendix A antibiograms, page numbers. GenerateReportBatchMode takes the
  * configuration file (argument 2), the output document (3) and the data files (4 onward).
  */
 using System;
@@ -40,7 +41,7 @@ namespace CALNEVIO
 
         public partial class QUARIVAN_EpidemiologyReport
         {
-            public static string ReportFileName { get; private set; } = "QUARIVAN animal health report (Word).rpt";
+            public static string ReportFileName { get; private set; } = "4. QUARIVAN animal health report (Word).rpt";
 
             public static void GenerateEpidemiologyReport(AnalysisExportFiles wordDocumentOutputFileInfo, FileNameInfo[] inputDataFiles, string reportPath, string reportName)
             {
@@ -56,7 +57,7 @@ namespace CALNEVIO
 
         public partial class CYRETIX_EpidemiologyReport
         {
-            public static string ReportFileName { get; private set; } = "CYRETIX report (Word).rpt";
+            public static string ReportFileName { get; private set; } = "6. CYRETIX report (Word).rpt";
 
             public static void GenerateEpidemiologyReport(AnalysisExportFiles wordDocumentOutputFileInfo, FileNameInfo[] inputDataFiles, string reportPath, string reportName)
             {
@@ -185,6 +186,14 @@ namespace CALNEVIO
                     OrganismStatisticsSection(wordDoc, laboratoryCount, humanDocument);
                 if (!Globals.CancelAnalysis)
                     AntimicrobialStatisticsSection(wordDoc, laboratoryCount, humanDocument, GenerateStandardMDR_XDR_PDR_FileMap());
+                if (!Globals.CancelAnalysis)
+                    ReportingToWHO_UN_Section(wordDoc, humanDocument);
+                if (!Globals.CancelAnalysis)
+                    ClusterDetectionSection(wordDoc, humanDocument, 6, "Cluster detection by organism",
+                        new TableAndGraphInfo(string.Empty, AnalysisOutputFiles.Tables.ClusterAlerts.ByOrganism, FilteredOutputFiles.ClusterAlertsByOrganism, AnalysisOutputFiles.Graphs.ClusterAlerts.ByOrganismPattern, false, Tables.ClusterAlertsByOrganism),
+                        GenerateStandardClusterResProByOrganismOptions());
+                if (!Globals.CancelAnalysis)
+                    AntibiogramSection(wordDoc, humanDocument);
             });
         }
 
