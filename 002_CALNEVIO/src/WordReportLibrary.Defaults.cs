@@ -34,14 +34,15 @@ namespace CALNEVIO
         private static uint s_nextDrawingDocPrId = 1U;
 
         /// <summary>
-        /// A blank value becomes "(Blank)" unless substitution is suppressed. A whole number gets
-        /// thousands separators, and a zero is shown as an empty cell unless retained. Values of
-        /// left-justified (text) columns and other values are returned as they are.
+        /// A blank value of a left-justified (text) column becomes "(Blank)" unless substitution is
+        /// suppressed; other blanks stay empty. A whole number gets thousands separators, and a
+        /// zero is shown as an empty cell unless retained. Other values of left-justified columns
+        /// and other values are returned as they are.
         /// </summary>
         protected internal static string FormatWordTableValue(string value, bool leftJustified, bool suppressBlankValueSubstitution, bool retainZeroIntegerValues = false)
         {
             if (string.IsNullOrWhiteSpace(value))
-                return suppressBlankValueSubstitution ? string.Empty : string.Format("({0})", TorroTec.TorroTec_Resources.Resources.Blank);
+                return leftJustified && !suppressBlankValueSubstitution ? string.Format("({0})", TorroTec.TorroTec_Resources.Resources.Blank) : string.Empty;
             if (leftJustified)
                 return value;
             if (long.TryParse(value, NumberStyles.Integer, CultureInfo.InvariantCulture, out long number))

@@ -19,11 +19,12 @@ namespace CSharp.Tests
             public static void AddTable(WordprocessingDocument wordDoc, TableInfo tableInfo) => AddTableFromFile(wordDoc, tableInfo, string.Empty);
         }
 
-        // A %Susceptible summary becomes an antibiogram table in the document: the antibiotic
-        // without results is left out, the number tested gets thousands separators, and the
-        // legend names the antibiotic from the laboratory's drugs.
+        // A stratified %Susceptible summary becomes an antibiogram table in the document: the
+        // antibiotic without results is left out, the number tested gets thousands separators, a
+        // blank stratum reads "(Blank)" while a blank %S stays empty, and the legend names the
+        // antibiotic from the laboratory's drugs.
         [Fact]
-        public void AntibiogramTableAndLegendAreWrittenFromThePercentSusceptibleSummary()
+        public void StratifiedAntibiogramTableAndLegendAreWrittenFromThePercentSusceptibleSummary()
         {
             string folder = Globals.TemporaryFilesPath;
             var antibiogram = new SessionFile(Guid.NewGuid() + "_antibiogram.txt");
@@ -36,14 +37,15 @@ namespace CSharp.Tests
             {
                 File.WriteAllLines(summaryPath, new[]
                 {
-                    "Macro,Country,Lab,File,Org,Organism,Code,Description,Code,Description,Number,AMP %S,CIP %S,AMP N,CIP N",
-                    ",,,,eco,Escherichia coli,,,,,1250,62.5,,1250,"
+                    "Macro,Country,Lab,File,Org,Organism,Code,Sex,Code,Description,Number,AMP %S,CIP %S,TCY %S,AMP N,CIP N,TCY N",
+                    ",,,,eco,Escherichia coli,f,Female,,,1250,62.5,,,1250,,",
+                    ",,,,eco,Escherichia coli,,,,,3,,100,,,3,"
                 });
                 Globals.s_labDrugs = new[] { new Drug(), new Drug { DrugCodeDisplay = "AMP", DrugNameComplete = "Ampicillin" } };
 
-                WordReportLibrary.GenerateAntibiogramFile(summaryPath, folder + antibiogram.FileName, folder + legend.FileName, false);
+                WordReportLibrary.GenerateAntibiogramFile(summaryPath, folder + antibiogram.FileName, folder + legend.FileName, true);
                 Assert.True(WordLibrary.CreateDocument(ref doc, folder, documentName));
-                ReportDocument.AddTable(doc, new TableInfo(antibiogram, new[] { 0, -1 }, new[] { 0 }));
+                ReportDocument.AddTable(doc, new TableInfo(antibiogram, new[] { 0, -1 }, new[] { 0, 1 }));
                 ReportDocument.AddTable(doc, new TableInfo(legend, new[] { 0, -1 }, new[] { 1, 3, 5 }));
                 WordLibrary.CleanupWord();
 
@@ -51,9 +53,10 @@ namespace CSharp.Tests
                 {
                     List<Table> tables = written.MainDocumentPart.Document.Body.Elements<Table>().ToList();
                     string[] header = tables[0].Elements<TableRow>().First().Elements<TableCell>().Select(cell => cell.InnerText).ToArray();
-                    string[] row = tables[0].Elements<TableRow>().ElementAt(1).Elements<TableCell>().Select(cell => cell.InnerText).ToArray();
-                    Assert.Equal(new[] { "Organism", "Number", "AMP" }, header);
-                    Assert.Equal(new[] { "Escherichia coli", "1,250", "62.5" }, row);
+                    string[][] rows = tables[0].Elements<TableRow>().Skip(1).Select(r => r.Elements<TableCell>().Select(cell => cell.InnerText).ToArray()).ToArray();
+                    Assert.Equal(new[] { "Organism", "Sex", "Number", "AMP", "CIP" }, header);
+                    Assert.Equal(new[] { "Escherichia coli", "Female", "1,250", "62.5", "" }, rows[0]);
+                    Assert.Equal(new[] { "Escherichia coli", "(Blank)", "3", "", "100" }, rows[1]);
                     Assert.Equal("Ampicillin", tables[1].Elements<TableRow>().ElementAt(1).Elements<TableCell>().ElementAt(1).InnerText);
                 }
             }
