@@ -9,6 +9,8 @@ using TorroTec;
 using TorroTec.TorroTec_Resources;
 using static TorroTec.CommonFields;
 using static TorroTec.TorroTec_Resources.Resources;
+using Microbiology = TorroTec.CommonFields.Microbiology;
+using ResistanceProfiles = TorroTec.CommonFields.ResistanceProfiles;
 using Information = Microsoft.VisualBasic.Information;
 using Screen = System.Windows.Forms.Screen;
 

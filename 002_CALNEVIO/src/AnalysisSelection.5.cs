@@ -131,7 +131,7 @@ namespace CALNEVIO
                 abxSelectionForm.p_BrowseAntibioticsReason = "ANALYSIS: HISTOGRAMS";
                 abxSelectionForm.GetAntibiotics();
 
-                _ = FormHelper.ShowModalChild(this, abxSelectionForm, startPosition: FormStartPosition.CenterParent);
+                _ = FormHelper.ShowModalChild(this, abxSelectionForm, childFormStartPosition: FormStartPosition.CenterParent);
                 // Options are retrieved whatever the dialog result, before disposal ends the form.
                 abxSelectionForm.RetrieveFormOptions();
             }
@@ -146,7 +146,7 @@ namespace CALNEVIO
             {
                 // The stored options are replaced only on OK. The return value is always read from
                 // the global, so a cancelled dialog returns the previously stored method.
-                if (FormHelper.ShowModalChild(this, form, startPosition: FormStartPosition.CenterParent)
+                if (FormHelper.ShowModalChild(this, form, childFormStartPosition: FormStartPosition.CenterParent)
                     == DialogResult.OK)
                 {
                     Globals.s_analysisClusterDetectionOptions = form.RetrieveFormOptions();
@@ -377,7 +377,7 @@ namespace CALNEVIO
         {
             using (var alertConfigurationForm = new AlertConfigurationForm())
             {
-                _ = FormHelper.ShowModalChild(this, alertConfigurationForm, startPosition: FormStartPosition.CenterParent);
+                _ = FormHelper.ShowModalChild(this, alertConfigurationForm, childFormStartPosition: FormStartPosition.CenterParent);
             }
         }
 
@@ -392,7 +392,7 @@ namespace CALNEVIO
             // saved to the global options.
             using (var expertRulesConfiguration = new ExpertRulesConfiguration(Globals.s_analysisOptions.AMR_EngineConfig, UseDynamicBreakpointsCheckbox.Checked))
             {
-                if (FormHelper.ShowModalChild(this, expertRulesConfiguration, startPosition: FormStartPosition.CenterParent) == DialogResult.OK)
+                if (FormHelper.ShowModalChild(this, expertRulesConfiguration, childFormStartPosition: FormStartPosition.CenterParent) == DialogResult.OK)
                 {
                     // The engine config is replaced only on OK, so cancelling keeps the earlier
                     // settings.
@@ -469,7 +469,7 @@ namespace CALNEVIO
         {
             using (var dynamicBreakpointConfigurator = new DynamicBreakpointConfiguration(Globals.s_analysisOptions.AMR_EngineConfig))
             {
-                if (FormHelper.ShowModalChild(this, dynamicBreakpointConfigurator, startPosition: FormStartPosition.CenterParent) == DialogResult.OK)
+                if (FormHelper.ShowModalChild(this, dynamicBreakpointConfigurator, childFormStartPosition: FormStartPosition.CenterParent) == DialogResult.OK)
                 {
                     Globals.s_analysisOptions.AMR_EngineConfig = dynamicBreakpointConfigurator.RetrieveFormOptions();
                 }

@@ -5,6 +5,7 @@ using System.Diagnostics;
 using System.Drawing;
 using System.Windows.Forms;
 using TorroTec;
+using TorroTec_Resources = TorroTec.TorroTec_Resources;
 using TorroTec.TorroTec_Resources;
 
 namespace CALNEVIO
@@ -364,7 +365,7 @@ namespace CALNEVIO
 					// whatever the editor leaves in it.
 					frmEdit.LoadForm(ref loadedTextCriteriaDisplayNames, ref loadedShortTextCriteria, ref loadedCriteriaIDs, ref loadedTextCriteriaActualValues, ref _currentFieldNumber, ref indexInDrugTable, ref LoadCriteriaFields);
 					// show IsolateCriteriaEditor as a modal window
-					CALNEVIO.TorroTec.FormHelper.ShowModalChild(this, frmEdit, false, System.Windows.Forms.FormStartPosition.CenterParent);
+					FormHelper.ShowModalChild(this, frmEdit, false, System.Windows.Forms.FormStartPosition.CenterParent);
 					// get current criteria from IsolateCriteriaEditor if it was not deleted
 					frmEdit.RetrieveFormOptions(ref blnDeleted);
 				}

@@ -1,6 +1,7 @@
 using System;
 using System.Windows.Forms;
 using TorroTec;
+using TorroTec_Resources = TorroTec.TorroTec_Resources;
 using TorroTec.TorroTec_Resources;
 
 namespace CALNEVIO
