@@ -528,7 +528,7 @@ namespace CALNEVIO
                                 if ( tempItem.Contains( " " ) )
                                 {
                                     index = tempItem.IndexOf( " " );
-                                    antibioticName = tempItem[..index];
+                                    antibioticName = tempItem.Substring(0, index);
                                 }
                                 else
                                 {
@@ -1047,7 +1047,7 @@ namespace CALNEVIO
                                         var ef = criterion.IndexOf( '\t' );
                                         // Only the code before the first tab is saved. The
                                         // description part of a list line is dropped.
-                                        resultCode = criterion[..ef].Trim();
+                                        resultCode = criterion.Substring(0, ef).Trim();
                                     }
                                     else
                                     {
