@@ -796,7 +796,7 @@ namespace CALNEVIO
                         // nothing is asked. Otherwise the dialog must be confirmed, or the run
                         // does not start.
                         if (!string.IsNullOrWhiteSpace(Globals.s_analysisExportFiles.DHIS2_Options.MetadataFileName) &&
-                            !string.IsNullOrWhiteSpace(Globals.s_analysisExportFiles.DHIS2_Options.OrgUnitFilename) &&
+                            !string.IsNullOrWhiteSpace(Globals.s_analysisExportFiles.DHIS2_Options.OutputFileName1) &&
                             !string.IsNullOrWhiteSpace(Globals.s_analysisExportFiles.DHIS2_Options.ParentOrgUnitID)) { }
                         else
                         {

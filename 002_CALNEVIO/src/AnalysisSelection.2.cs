@@ -5,6 +5,7 @@ using System.Windows.Forms;
 using CALNEVIO;
 using TorroTec;
 using static TorroTec.TorroTec_Resources.Resources;
+using Resources = TorroTec.TorroTec_Resources.Resources;
 
 namespace CALNEVIO
 {

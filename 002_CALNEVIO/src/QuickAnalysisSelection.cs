@@ -1283,7 +1283,7 @@ namespace CALNEVIO
 						this.ReportFileName = selectedReportFileInfo.Name;
 
 						// Capture the extra input parameters from the user.
-						DHIS2.Options.Initailize(ref _quickAnalysisOutputFileInfo.DHIS2_Options);
+						TorroTec.DHIS2.Options.Initailize(ref _quickAnalysisOutputFileInfo.DHIS2_Options);
 						// Default names come from the report file name without its extension. For
 						// example, "X.rpt" gives "X - <Data>.csv" and "X - <Metadata>.json", with
 						// the bracketed words translated.

@@ -185,7 +185,8 @@ namespace CALNEVIO
         {
             var searchBox = SearchTextBox;
             var listBox = OrganismListBox;
-            modDatabaseTools.SearchValueList(ref _searchText, ref searchBox, ref listBox);
+            TorroTec.DoubleBufferedDataGridView noDataGrid = null;
+            modDatabaseTools.SearchValueList(ref _searchText, ref searchBox, ref listBox, ref noDataGrid);
         }
     }
 }
