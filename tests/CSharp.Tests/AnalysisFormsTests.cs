@@ -43,5 +43,25 @@ namespace CSharp.Tests
                 Assert.Empty(original.DisabledSitesOfInfection);
             }
         }
+
+        // Histogram markers: numbers past the lab's antibiotics are additional breakpoints,
+        // counted on from the last lab antibiotic; S is the low and R the high breakpoint.
+        [Fact]
+        public void HistogramBreakpointsComeFromTheAdditionalBreakpointsPastTheLabDrugs()
+        {
+            Globals.s_analysisCurrentLabDrugs = new CurrentDrug[3];
+            Globals.s_analysisCurrentLabDrugs[2] = new CurrentDrug { LowBreakPoint = 8f, HighBreakPoint = 32f };
+            Globals.s_analysisCurrentDrugAdditionalBreakpoints = new CurrentDrug[2];
+            Globals.s_analysisCurrentDrugAdditionalBreakpoints[1] = new CurrentDrug { LowBreakPoint = 21f, HighBreakPoint = 26f, LowQCBreakpoint = 24f, HighQCBreakpoint = 30f };
+            var getCurrentBreakpoints = typeof(AnalysisOutput).GetMethod("GetCurrentBreakpoints", BindingFlags.Static | BindingFlags.NonPublic);
+
+            var labDrug = new object[] { 2, 0f, 0f, 0f, 0f };
+            getCurrentBreakpoints.Invoke(null, labDrug);
+            Assert.Equal(new object[] { 2, 8f, 32f, 0f, 0f }, labDrug);
+
+            var additional = new object[] { 3, 0f, 0f, 0f, 0f };
+            getCurrentBreakpoints.Invoke(null, additional);
+            Assert.Equal(new object[] { 3, 21f, 26f, 24f, 30f }, additional);
+        }
     }
 }
