@@ -63,5 +63,23 @@ namespace CSharp.Tests
             getCurrentBreakpoints.Invoke(null, additional);
             Assert.Equal(new object[] { 3, 21f, 26f, 24f, 30f }, additional);
         }
+
+        // Microbiological alert settings: OK keeps a threshold whose box holds no whole number
+        // and stores the others at their own place (1 infrequently tested, 2 non-susceptible,
+        // 3 susceptible).
+        [Fact]
+        public void AlertThresholdThatIsNoWholeNumberKeepsItsOldValue()
+        {
+            Globals.s_analysisAlerts.BacTrackUncommonPerct = new[] { 0, 5, 10, 15 };
+            using (var form = new AlertConfigurationForm())
+            {
+                Click(form, "AlertConfigurationForm_Load");
+                Control<TextBox>(form, "NonSusceptibleInfrequent").Text = "7.5";
+                Control<TextBox>(form, "SusceptibleInfrequent").Text = "3";
+                Click(form, "OkButton_Click");
+            }
+
+            Assert.Equal(new[] { 0, 5, 10, 3 }, Globals.s_analysisAlerts.BacTrackUncommonPerct);
+        }
     }
 }
