@@ -5,6 +5,7 @@ using System.IO;
 using System.Linq;
 using TorroTec;
 using TorroTec.TorroTec_Resources;
+using static CALNEVIO.GARRARIX.PublicConstants;
 
 namespace CALNEVIO.GARRARIX {
     public class Export {
