@@ -46,7 +46,7 @@ namespace CALNEVIO.TriCycle
             var fileModule = DataFieldModules.WHO_GLASS_ESBL_TriCycle;
 
             if (modDatabaseTools.ReadModuleFields(Globals.s_dataFieldsTable, fileModule, ref arrTriCycleFields, false)) {
-                for (int j = 0, loopTo = arrTriCycleFields.Length; j < loopTo; j++) {
+                for (int j = 1, loopTo = arrTriCycleFields.Length; j < loopTo; j++) {
                     var triCycleField = arrTriCycleFields[j];
                     // The first field entry is skipped and names are compared case-insensitively,
                     // so fields the lab already has are not added again.

@@ -7,8 +7,15 @@ Namespace CALNEVIO.CALSAZA.Components
 ''' 33 (specimen), 4035 (5×7 isolate fields plus 5×50×16 test fields) and 131 (other) characters
 ''' long, 4680 in all.
 ''' </summary>
-Friend Class Sample
+Public Class Sample
 
+    ''' <summary>
+    ''' Run settings of the export: whether patient ID and specimen number are written hashed, and a
+    ''' facility code that replaces every sample's own (-1: keep the sample's).
+    ''' </summary>
+    Public Shared Property HashPatientID As Boolean = True
+    Public Shared Property HashSpecimenNumber As Boolean = True
+    Public Shared Property FacilityCodeOverride As Integer = -1
 
     Property BasicPatientData As BasicPatientDataSection = New BasicPatientDataSection
     Property SpecimenData As SpecimenDataSection = New SpecimenDataSection
@@ -56,7 +63,7 @@ Friend Class Sample
 
     '----------------------------------------------------------------------
 
-    Friend Class OtherDataSection
+    Public Class OtherDataSection
         Inherits SectionTemplate
 
 
@@ -89,7 +96,7 @@ Friend Class Sample
         Public Property SpecimenID As String
             Get
                 ' The record carries the hashed ID, while GetKey uses the raw value.
-                Dim hashedValue As String = CALSAZA_Hasher.HashString(m_SpecimenID, FieldLengths.SpecimenID, " "c, False, True)
+                Dim hashedValue As String = If(HashSpecimenNumber, CALSAZA_Hasher.HashString(m_SpecimenID, FieldLengths.SpecimenID, " "c, False, True), m_SpecimenID)
                 Return ClampString(hashedValue, FieldLengths.SpecimenID, " "c)
             End Get
             Set(ByVal value As String)
@@ -169,7 +176,7 @@ Friend Class Sample
 
     '----------------------------------------------------------------------
 
-    Friend Class SpecimenDataSection
+    Public Class SpecimenDataSection
         Inherits SectionTemplate
 
         ''' <summary>
@@ -290,7 +297,7 @@ Friend Class Sample
 
     '----------------------------------------------------------------------
 
-    Friend Class BacterialTestDataSection
+    Public Class BacterialTestDataSection
         Inherits SectionTemplate
 
         Private Const NumIsolates As Integer = 5
@@ -304,10 +311,27 @@ Friend Class Sample
         ''' </summary>
         Public Sub New()
             Isolates = New List(Of Isolate)
-            For isolateIdx As Integer = 0 To 4
-                Isolates.Add(New Isolate)
-            Next
         End Sub
+
+        ''' <summary>
+        ''' Isolates are added as they are read, up to five.
+        ''' </summary>
+        Public ReadOnly Property IsolateSpaceAvailable As Boolean
+            Get
+                Return Isolates.Count < NumIsolates
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' The isolates read, then empty ones up to five.
+        ''' </summary>
+        Private Function AllIsolateSlots() As List(Of Isolate)
+            Dim slots As New List(Of Isolate)(Isolates)
+            Do While slots.Count < NumIsolates
+                slots.Add(New Isolate)
+            Loop
+            Return slots
+        End Function
 
         ''' <summary>
         ''' All five 7-character isolate fields come first, then an 800-character test block (50×16)
@@ -317,11 +341,11 @@ Friend Class Sample
         Public Overrides Function ToString() As String
             Dim s As New StringBuilder
 
-            For Each isolate As Isolate In Isolates
+            For Each isolate As Isolate In AllIsolateSlots()
                 s.Append(isolate)
             Next
 
-            For Each isolate As Isolate In Isolates
+            For Each isolate As Isolate In AllIsolateSlots()
                 s.Append(isolate.WriteTestResults)
             Next
 
@@ -346,7 +370,7 @@ Friend Class Sample
 
         '----------------------------------------------------------------------
 
-        Friend Class Isolate
+        Public Class Isolate
             Inherits SectionTemplate
 
             Private Const NumTestResults As Integer = 50
@@ -458,10 +482,16 @@ Friend Class Sample
             ''' </summary>
             Public Sub New()
                 TestResults = New List(Of TestResult)
-                For testIdx As Integer = 0 To NumTestResults - 1
-                    TestResults.Add(New TestResult)
-                Next
             End Sub
+
+            ''' <summary>
+            ''' Test results are added as they are read, up to 50.
+            ''' </summary>
+            Public ReadOnly Property TestResultSpaceAvailable As Boolean
+                Get
+                    Return TestResults.Count < NumTestResults
+                End Get
+            End Property
 
             '----------------------------------------------------------------------
 
@@ -494,6 +524,9 @@ Friend Class Sample
                 For Each testResult As TestResult In TestResults
                     s.Append(testResult)
                 Next
+                For emptySlot As Integer = TestResults.Count To NumTestResults - 1
+                    s.Append(New TestResult)
+                Next
 
                 Return s.ToString
             End Function
@@ -511,7 +544,7 @@ Friend Class Sample
 
             '----------------------------------------------------------------------
 
-            Friend Class TestResult
+            Public Class TestResult
                 Inherits SectionTemplate
 
                 ''' <summary>
@@ -532,7 +565,7 @@ Friend Class Sample
                     Public Const TotalSegmentLength As Integer = 16
                 End Class
 
-                Friend Class CALNEVIO_MicEtestSigns
+                Public Class CALNEVIO_MicEtestSigns
                     Public Const LessThan As String = "<"
                     Public Const GreaterThan As String = ">"
                     Public Const LessOrEqual As String = "<="
@@ -750,7 +783,7 @@ Friend Class Sample
 
     '----------------------------------------------------------------------
 
-    Friend Class BasicPatientDataSection
+    Public Class BasicPatientDataSection
         Inherits SectionTemplate
 
         ''' <summary>
@@ -802,7 +835,7 @@ Friend Class Sample
         Public ReadOnly Property FacilityCode As String
             Get
                 ' Unlike the other fields in this section, this one is padded with '0'.
-                Return ClampString(m_FacilityCode.ToString, FieldLengths.FacilityCode, "0"c)
+                Return ClampString(If(FacilityCodeOverride <> -1, FacilityCodeOverride, m_FacilityCode).ToString, FieldLengths.FacilityCode, "0"c)
             End Get
         End Property
 
@@ -815,7 +848,7 @@ Friend Class Sample
             Get
                 ' Hashed for output only. GetKey uses the raw m_PatientID, so the key and the
                 ' written field differ.
-                Dim hashedID As String = CALSAZA_Hasher.HashString(m_PatientID, FieldLengths.PatientID, " "c, False, True)
+                Dim hashedID As String = If(HashPatientID, CALSAZA_Hasher.HashString(m_PatientID, FieldLengths.PatientID, " "c, False, True), m_PatientID)
 
                 Return ClampString(hashedID, FieldLengths.PatientID, " "c)
             End Get

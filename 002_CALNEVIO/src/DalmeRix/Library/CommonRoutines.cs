@@ -1,3 +1,4 @@
+extern alias CalnevioVB;
 using System;
 using System.Data.SQLite;
 using System.Collections.Generic;
@@ -7,6 +8,7 @@ using System.Text;
 using Microsoft.VisualBasic;
 
 using CALNEVIO.DalmeRix.Components;
+using Sample = CalnevioVB::CALNEVIO.CALSAZA.Components.Sample;
 using TorroTec;
 
 namespace CALNEVIO.DalmeRix.Library
