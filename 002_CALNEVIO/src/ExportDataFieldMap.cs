@@ -129,6 +129,22 @@ namespace CALNEVIO
             }
         }
 
+        /// <summary>
+        /// Field widths of the WHO line-listing exports (LorneRia_DataFields): ISO country code,
+        /// four-digit year, identifiers (up to 20), coded categories (up to 5), age, sex and ISO
+        /// dates (yyyy-MM-dd).
+        /// </summary>
+        public static class WHO_FieldSize
+        {
+            public const int Country = 3;
+            public const int Year = 4;
+            public const int ID_10_12_15_20 = 20;
+            public const int Category_Less_5 = 5;
+            public const int Age = 3;
+            public const int Sex_1 = 1;
+            public const int Date = 10;
+        }
+
         public string CALNEVIO_Name { get; private set; }
         public string Export_Name { get; private set; }
         public int MaxLength { get; private set; }

@@ -19,6 +19,7 @@ namespace CALNEVIO.CALTELIO
     using DocumentFormat.OpenXml.Spreadsheet;
 
     using TorroTec;
+    using TorroTec_Resources = TorroTec.TorroTec_Resources;
 
     #endregion
 
@@ -154,7 +155,7 @@ namespace CALNEVIO.CALTELIO
             // Registering it as a temp file lets it be tracked with the other temporary files.
             string tempOutputFileName = $"{Guid.NewGuid()}.sqlite";
 
-            FileHelper.AddTempFile(tempOutputFileName, Globals.s_tempFiles);
+            FileHelper.AddTempFile(tempOutputFileName, Globals.s_tempFiles, Globals.TemporaryFilesPath);
 
             AnalysisExportFiles outputFile = new AnalysisExportFiles
                                              {
@@ -169,7 +170,7 @@ namespace CALNEVIO.CALTELIO
             // later opens this same file name.
             string tempSummaryReportName = $"{Guid.NewGuid()}.sqlite";
 
-            FileHelper.AddTempFile(tempSummaryReportName, Globals.s_tempFiles);
+            FileHelper.AddTempFile(tempSummaryReportName, Globals.s_tempFiles, Globals.TemporaryFilesPath);
 
             #endregion
 

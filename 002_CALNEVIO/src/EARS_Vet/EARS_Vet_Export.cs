@@ -33,7 +33,7 @@ namespace CALNEVIO.EARS_Vet
                 string sqlTempFileName = $"{Guid.NewGuid()}.sqlite";
                 // The temp SQLite file is registered before use so the shared temp list owns its
                 // cleanup; the analysis writes here, never to the final export path.
-                _ = FileHelper.AddTempFile(sqlTempFileName, Globals.s_tempFiles, Globals.TemporaryFilesPath);
+                FileHelper.AddTempFile(sqlTempFileName, Globals.s_tempFiles, Globals.TemporaryFilesPath);
 
 
                 // Instantiate the analysis report structures

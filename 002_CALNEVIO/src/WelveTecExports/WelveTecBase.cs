@@ -744,7 +744,7 @@ namespace CALNEVIO.WelveTecExports
                 {
                     connection.Open();
                     var tables = SQLite_Database.GetTables(connection);
-                    var isolateReportTables = tables.GetTablesMatchingPattern(TorroTec.TorroTec_Resources.Resources.IsolateListing);
+                    var isolateReportTables = DatabaseHelper.GetTablesMatchingPattern(tables, TorroTec.TorroTec_Resources.Resources.IsolateListing);
 
                     using (var sourceFile = new StreamWriter(exportFilePath + exportFileName))
                     {

@@ -86,7 +86,7 @@ namespace CALNEVIO.TelviRen.Library
 										// Every exportable isolate goes into the temp table for
 										// either format. The Model B export and both reports read
 										// from this table, not from the text file.
-										using (SQLiteCommand cmdInsert = Model_A_Record.SetupModelATempTable(cn))
+										using (SQLiteCommand cmdInsert = Model_A_Record.SetupModelATempTable(cn, true))
 										{
 											// One transaction covers every insert into the Model A
 											// temp table. Without it, each row would be written to

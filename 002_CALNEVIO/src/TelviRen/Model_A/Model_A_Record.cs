@@ -55,7 +55,7 @@ namespace CALNEVIO.TelviRen.Model_A
             {
                 if (DataFields.AllFields.ContainsKey(propertyInfo.Name))
                 {
-                    ExportDataFieldMap[] fieldMaps = DataFields.AllFields[propertyInfo.Name];
+                    List<ExportDataFieldMap> fieldMaps = DataFields.AllFields[propertyInfo.Name];
                     foreach (ExportDataFieldMap field in fieldMaps)
                     {
                         // The first mapped name found in the reader is used and the others are
