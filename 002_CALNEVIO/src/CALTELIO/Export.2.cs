@@ -238,7 +238,7 @@ namespace CALNEVIO.CALTELIO
                                         // ordered by column. The map itself is not in column
                                         // order; for example, mgn comes before hsv but maps to a
                                         // later column.
-                                        foreach (Tuple<string, string> column in s_excelColumnMap.OrderBy(fv => fv.Item2.GetExcelColumnNumber()))
+                                        foreach (Tuple<string, string> column in s_excelColumnMap.OrderBy(fv => ExcelLibrary.GetExcelColumnNumber(fv.Item2)))
                                         {
                                             string dataValue = string.Empty;
 

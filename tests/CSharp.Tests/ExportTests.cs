@@ -1,0 +1,68 @@
+using System.Collections.Generic;
+using CALNEVIO.CALSAZA.Components;
+using CALNEVIO.QUARIVAN_AnimalHealth;
+using CALNEVIO;
+using Xunit;
+
+namespace CSharp.Tests
+{
+    // The export record writers and the programme-laboratory dialogs that are in the build.
+    public class ExportTests
+    {
+        // DalmeRix (CALSAZA) record: a sample with one isolate read still writes the fixed
+        // 4680-character layout (five isolate slots), and the run settings apply: the facility
+        // code override replaces the sample's own, and an unhashed patient ID is written as read.
+        [Fact]
+        public void DalmeRixRecordKeepsItsLayoutAndAppliesTheRunSettings()
+        {
+            bool savedHash = Sample.HashPatientID;
+            int savedOverride = Sample.FacilityCodeOverride;
+            try
+            {
+                Sample.HashPatientID = false;
+                Sample.FacilityCodeOverride = 7;
+                var sample = new Sample();
+                sample.BasicPatientData.SetFacilityCode(3);
+                sample.BasicPatientData.PatientID = "P123";
+                var isolate = new Sample.BacterialTestDataSection.Isolate();
+                isolate.SetIsolatedBacterium(123);
+                sample.BacterialTestData.Isolates.Add(isolate);
+
+                string record = sample.ToString();
+
+                Assert.Equal(4680, record.Length);
+                Assert.Equal("00007", record.Substring(1, 5));
+                Assert.Equal("P123".PadLeft(30), record.Substring(6, 30));
+            }
+            finally
+            {
+                Sample.HashPatientID = savedHash;
+                Sample.FacilityCodeOverride = savedOverride;
+            }
+        }
+
+        // A sample holds at most five isolates: the sixth finds no space.
+        [Fact]
+        public void DalmeRixSampleTakesFiveIsolates()
+        {
+            var sample = new Sample();
+            for (int i = 0; i < 5; i++)
+            {
+                Assert.True(sample.BacterialTestData.IsolateSpaceAvailable);
+                sample.BacterialTestData.Isolates.Add(new Sample.BacterialTestDataSection.Isolate());
+            }
+            Assert.False(sample.BacterialTestData.IsolateSpaceAvailable);
+        }
+
+        // QUARIVAN: a laboratory of diseased aquatic animals only is offered the aquatic panel
+        // alone, and all offered panels start ticked.
+        [Fact]
+        public void QuarivanAquaticModuleOffersOnlyTheAquaticPanel()
+        {
+            using (var form = new QUARIVAN_PanelConfiguration(new List<string> { DataFieldModules.QUARIVAN_DiseasedAquaticAnimals }))
+            {
+                Assert.Equal(new[] { "ASAq_GramNegative" }, form.RetrieveFormOptions());
+            }
+        }
+    }
+}
