@@ -47,7 +47,7 @@ Public Class Sample
         Return FormatKey(BasicPatientData.GetKey, SpecimenData.GetKey, OtherData.GetKey)
     End Function
 
-    Public Shared Function GetKey(ByVal facilityCode As Integer, ByVal patientID As String, ByVal specimenCollectionDate As Date, ByVal specimenSource As Integer, ByVal specimenID As String) As String
+    Public Shared Function GetKey(ByVal facilityCode As Long, ByVal patientID As String, ByVal specimenCollectionDate As Date, ByVal specimenSource As Long, ByVal specimenID As String) As String
         Return FormatKey(BasicPatientDataSection.GetKey(facilityCode, patientID), _
                          SpecimenDataSection.GetKey(specimenCollectionDate, specimenSource), _
                          OtherDataSection.GetKey(specimenID))
@@ -216,7 +216,7 @@ Public Class Sample
             End Get
         End Property
 
-        Public Sub SetSpecimenSource(ByVal value As Integer)
+        Public Sub SetSpecimenSource(ByVal value As Long)
             m_SpecimenSource = value
         End Sub
 
@@ -289,7 +289,7 @@ Public Class Sample
         ''' <summary>
         ''' The source code follows the formatted date with no separator.
         ''' </summary>
-        Public Shared Function GetKey(ByVal specimenCollectionDate As Date, ByVal specimenSource As Integer) As String
+        Public Shared Function GetKey(ByVal specimenCollectionDate As Date, ByVal specimenSource As Long) As String
             Return String.Format("{0}{1}", specimenCollectionDate.ToString(DateFormatString), specimenSource)
         End Function
 
@@ -414,7 +414,7 @@ Public Class Sample
                 End Get
             End Property
 
-            Public Sub SetIsolatedBacterium(ByVal value As Integer)
+            Public Sub SetIsolatedBacterium(ByVal value As Long)
                 m_HasData = True
                 m_IsolatedBacterium = value
             End Sub
@@ -627,7 +627,7 @@ Public Class Sample
                     End Get
                 End Property
 
-                Public Sub SetAntimicrobialAgent(ByVal value As Integer)
+                Public Sub SetAntimicrobialAgent(ByVal value As Long)
                     m_HasData = True
                     m_AntimicrobialAgent = value
                 End Sub
@@ -839,7 +839,7 @@ Public Class Sample
             End Get
         End Property
 
-        Public Sub SetFacilityCode(ByVal value As Integer)
+        Public Sub SetFacilityCode(ByVal value As Long)
             m_FacilityCode = value
         End Sub
 
@@ -902,8 +902,20 @@ Public Class Sample
             End Get
         End Property
 
-        Public Sub SetDepartment(ByVal value As Integer)
+        Public Sub SetDepartment(ByVal value As Long)
             m_Department = value
+        End Sub
+
+        ''' <summary>
+        ''' Read from the data file for the record, but the CALSAZA layout has no place for them
+        ''' (they fall in Blank2), so they are kept here and not written.
+        ''' </summary>
+        Public Property AdmissionDate As Date = Date.MinValue
+        Public Property Age As String = String.Empty
+        Public Property Institution As String = String.Empty
+
+        Public Sub SetAdmissionDate(ByVal value As Date)
+            AdmissionDate = value
         End Sub
 
 
@@ -958,7 +970,7 @@ Public Class Sample
         ''' Must match the instance GetKey. The facility code appears here as plain digits, not
         ''' '0'-padded as in the record.
         ''' </summary>
-        Public Shared Function GetKey(ByVal facilityCode As Integer, ByVal patientID As String) As String
+        Public Shared Function GetKey(ByVal facilityCode As Long, ByVal patientID As String) As String
             Return String.Format("{0}{1}", facilityCode, patientID)
         End Function
 
