@@ -99,7 +99,7 @@ namespace CALNEVIO.AMRIS
                 // Breakpoint reference and test method come from the first configured drug only;
                 // later drugs with another guideline are not considered.
                 Globals.Laboratory.BreakpointReference = Globals.s_labDrugs[1].DrugGuideline;
-                Globals.Laboratory.DefaultTestMethod = (int?)Globals.s_labDrugs[1].TestMethod;
+                Globals.Laboratory.DefaultTestMethod = (int)Globals.s_labDrugs[1].TestMethod;
             }
             else
             {

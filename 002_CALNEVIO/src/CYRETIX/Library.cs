@@ -64,14 +64,14 @@ namespace CALNEVIO.CYRETIX
                     string guideline = "CLSI";
                     string disk = string.Empty;
 
-                    workDataView.RowFilter = $"[CALNEVIO_ABX_CODE] = '{EscapeRowFilterTerm(currValue)}' AND [{guideline}] = 1";
+                    workDataView.RowFilter = $"[CALNEVIO_ABX_CODE] = '{currValue.EscapeRowFilterTerm()}' AND [{guideline}] = 1";
                     if (workDataView.Count >= 1)
                     {
                         disk = NullSafeString(workDataView[0]["POTENCY"]);
                     }
                     else if (guideline != "CLSI")
                     {
-                        workDataView.RowFilter = $"[CALNEVIO_ABX_CODE] = '{EscapeRowFilterTerm(currValue)}' AND [CLSI] = 1";
+                        workDataView.RowFilter = $"[CALNEVIO_ABX_CODE] = '{currValue.EscapeRowFilterTerm()}' AND [CLSI] = 1";
                         if (workDataView.Count >= 1)
                         {
                             disk = NullSafeString(workDataView[0]["POTENCY"]);

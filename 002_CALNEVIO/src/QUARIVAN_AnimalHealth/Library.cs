@@ -203,7 +203,7 @@ namespace CALNEVIO.QUARIVAN_AnimalHealth
                     // used as a column name, and a 1 in that column means the drug is listed under
                     // that guideline.
                     workDataView.RowFilter = string.Format("[CALNEVIO_ABX_CODE] = '{0}' AND [{1}] = 1",
-                        EscapeRowFilterTerm(currValue), guideline);
+                        currValue.EscapeRowFilterTerm(), guideline);
                     if (workDataView.Count >= 1)
                     {
                         disk = NullSafeString(workDataView[0]["POTENCY"]);
@@ -211,7 +211,7 @@ namespace CALNEVIO.QUARIVAN_AnimalHealth
                     else if (guideline != "CLSI")
                     {
                         workDataView.RowFilter = string.Format("[CALNEVIO_ABX_CODE] = '{0}' AND [CLSI] = 1",
-                            EscapeRowFilterTerm(currValue));
+                            currValue.EscapeRowFilterTerm());
                         if (workDataView.Count >= 1)
                         {
                             disk = NullSafeString(workDataView[0]["POTENCY"]);

@@ -37,7 +37,7 @@ namespace CALNEVIO.DalmeRix.Library
 
             using (System.Data.SQLite.SQLiteConnection code_connection = new System.Data.SQLite.SQLiteConnection(TorroTec.SQLite_Database.GetSQLiteConnectionString(resource_db_filepath, true)))
             {
-                using (System.Data.SQLite.SQLiteCommand cmd = new System.Data.SQLite.SQLiteCommand($"SELECT [{TorroTec.DalmeRix_To_CALNEVIO.CodeLookup.DalmeRix_Columns.CALNEVIO_Code}], [{TorroTec.DalmeRix_To_CALNEVIO.CodeLookup.DalmeRix_Columns.DalmeRix_Code}] FROM [{SpecimenCodes.SpecimenTableName}]", code_connection))
+                using (System.Data.SQLite.SQLiteCommand cmd = new System.Data.SQLite.SQLiteCommand($"SELECT [{DalmeRix_Columns.CALNEVIO_Code}], [{DalmeRix_Columns.DalmeRix_Code}] FROM [{SpecimenCodes.SpecimenTableName}]", code_connection))
                 {
                     code_connection.Open();
 
@@ -47,8 +47,8 @@ namespace CALNEVIO.DalmeRix.Library
                         {
                             // Null codes read as 0, so several null rows all land on key 0 and
                             // only the first survives.
-                            var calnevio_code = TorroTec.DatabaseHelper.NullSafeLong(reader[TorroTec.DalmeRix_To_CALNEVIO.CodeLookup.DalmeRix_Columns.CALNEVIO_Code], 0);
-                            var dalmerix_code = TorroTec.DatabaseHelper.NullSafeLong(reader[TorroTec.DalmeRix_To_CALNEVIO.CodeLookup.DalmeRix_Columns.DalmeRix_Code], 0);
+                            var calnevio_code = TorroTec.DatabaseHelper.NullSafeLong(reader[DalmeRix_Columns.CALNEVIO_Code], 0);
+                            var dalmerix_code = TorroTec.DatabaseHelper.NullSafeLong(reader[DalmeRix_Columns.DalmeRix_Code], 0);
 
                             // When a CALNEVIO code appears more than once, the first row read wins
                             // and later rows are ignored.

@@ -219,7 +219,7 @@ namespace CALNEVIO.TelviRen.Library
                     string macroCode = macroCodeInfo.Item1;
 					bool interpretIsolates = false;
 					//All possible measurements are now included in the analysis
-					Array dataFilter = Resources.TestMeasurements;
+					string dataFilter = Resources.TestMeasurements;
 					bool macroHasDeterminationFilter = false;
 					bool macroCultivateIsolates = true;
 					OutputModes outputMode = OutputModes.File;

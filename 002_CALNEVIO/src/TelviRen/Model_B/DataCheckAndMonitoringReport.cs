@@ -511,7 +511,7 @@ namespace CALNEVIO.TelviRen.Model_B
                         // Empty and NULL field values are both treated as "no value" and skipped,
                         // because a missing value is handled by the mandatory data checks.
                         command.Parameters.AddWithValue("@emptyString", string.Empty);
-                        return command.GetDataTableFromCommand();
+                        return SQLite_Database.GetDataTableFromCommand(command);
                     }
             }
 
@@ -547,7 +547,7 @@ namespace CALNEVIO.TelviRen.Model_B
                     command.Parameters.AddWithValue("@criteriaCode", interpretationCriteria);
                     command.Parameters.AddWithValue("@emptyString", string.Empty);
                     command.Parameters.AddWithValue("@zero", 0);
-                    return command.GetDataTableFromCommand();
+                    return SQLite_Database.GetDataTableFromCommand(command);
                 }
             }
 
@@ -807,7 +807,7 @@ namespace CALNEVIO.TelviRen.Model_B
                                                                 connection))
                 {
                     command.Parameters.AddWithValue("@emptyString", string.Empty);
-                    return command.GetDataTableFromCommand();
+                    return SQLite_Database.GetDataTableFromCommand(command);
                 }
             }
 
@@ -1134,7 +1134,7 @@ namespace CALNEVIO.TelviRen.Model_B
                 {
                     command.Parameters.AddWithValue("@emptyString", string.Empty);
                     return new List<MessageAndData>(1) { new MessageAndData (TorroTec_Resources.Resources.UnrecognizedAntibioticCode,
-                                                                             command.GetDataTableFromCommand(),
+                                                                             SQLite_Database.GetDataTableFromCommand(command),
                                                                              DataFields.SpecialFields.Model_B_Only.ANTIBIOTIC.Export_Name)};
                 }
             }
@@ -1265,7 +1265,7 @@ namespace CALNEVIO.TelviRen.Model_B
                                                                 connection))
                 {
                     command.Parameters.AddWithValue("@emptyString", string.Empty);
-                    return command.GetDataTableFromCommand();
+                    return SQLite_Database.GetDataTableFromCommand(command);
                 }
             }
 
@@ -1302,7 +1302,7 @@ namespace CALNEVIO.TelviRen.Model_B
                     // anything below -90 or above 90 fails, and ±90 itself passes.
                     command.Parameters.AddWithValue("@negativeMin", -range);
                     command.Parameters.AddWithValue("@positiveMax", range);
-                    return command.GetDataTableFromCommand();
+                    return SQLite_Database.GetDataTableFromCommand(command);
                 }
             }
 
@@ -1335,7 +1335,7 @@ namespace CALNEVIO.TelviRen.Model_B
                 {
                     command.Parameters.AddWithValue("@emptyString", string.Empty);
                     command.Parameters.AddWithValue("@zero", 0);
-                    return command.GetDataTableFromCommand();
+                    return SQLite_Database.GetDataTableFromCommand(command);
                 }
             }
             /// <summary>
@@ -1364,7 +1364,7 @@ namespace CALNEVIO.TelviRen.Model_B
                 {
                     command.Parameters.AddWithValue("@emptyString", string.Empty);
                     command.Parameters.AddWithValue("@zero", 0);
-                    return command.GetDataTableFromCommand();
+                    return SQLite_Database.GetDataTableFromCommand(command);
                 }
             }
 
