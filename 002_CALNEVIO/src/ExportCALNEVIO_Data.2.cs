@@ -234,7 +234,7 @@ namespace CALNEVIO
                                     // SuppressInvalidData works on that table, and the _VALID file
                                     // is generated from it only when the second item of the result
                                     // is above zero.
-                                    Suppression.TransferModelA_DataFileToDatabaseTable(tempDbName, _outputFilePath + _outputFileName);
+                                    Suppression.TransferModelA_DataFileToDatabaseTable(tempDbName, _outputFilePath + _outputFileName, TelviRen_GenerateFeedbackReport);
 
                                     var result = CALNEVIO.TelviRen.Model_A.DataCheckAndMonitoringReport.SuppressInvalidData(tempDbName, TelviRen_SurveillanceProgram, TelviRen_DataYear);
 
@@ -327,7 +327,7 @@ namespace CALNEVIO
                             // combineCaptureAndPass2.
                             FileNameInfo outputFileInfo = new FileNameInfo(_outputFilePath + _outputFileName);
                             List<FileNameInfo> copy_filesToCombine = _combineDataFiles.Skip(1).ToList();
-                            int recordsExported = copy_filesToCombine.MergeMultiple(outputFileInfo, emptyOutputTable: true, encryptPatientInfo: EncryptPatientInformation, secretWord: Globals.Laboratory.EncryptionSettings.SecretWord, encryptedFields: Globals.Laboratory.EncryptionSettings.EncryptedFields, deletedFields: Globals.Laboratory.EncryptionSettings.DeletedFields, encryptedFieldLength: Globals.Laboratory.EncryptionSettings.EncryptedFieldLength, includeUnderscoresInProtectedValue: Globals.Laboratory.EncryptionSettings.IncludeUnderscoresInProtectedValue, hexadecimalProtectedValue: Globals.Laboratory.EncryptionSettings.HexadecimalProtectedValue, ageProtection: Globals.Laboratory.EncryptionSettings.AgeProtection, dateOfBirthProtection: Globals.Laboratory.EncryptionSettings.DateOfBirthProtection, otherDateProtection: Globals.Laboratory.EncryptionSettings.OtherDateProtection, addOrSubtractDays: Globals.Laboratory.EncryptionSettings.AddOrSubtractDays, addDays: Globals.Laboratory.EncryptionSettings.AddDays, shiftDays: Globals.Laboratory.EncryptionSettings.ShiftDays, combineCaptureAndPass2: (_combineFileFormat ?? "") == (DataFileFormats.CAPTURA ?? ""));
+                            int recordsExported = ManipulationLibraryExtension.MergeMultiple(copy_filesToCombine, outputFileInfo, hashPatientInfo: EncryptPatientInformation, saltString: Globals.Laboratory.EncryptionSettings.SecretWord, encryptedTextFields: Globals.Laboratory.EncryptionSettings.EncryptedFields, deletedTextFields: Globals.Laboratory.EncryptionSettings.DeletedFields, hashOutputLength: Globals.Laboratory.EncryptionSettings.EncryptedFieldLength, includeUnderscores: Globals.Laboratory.EncryptionSettings.IncludeUnderscoresInProtectedValue, hexOutput: Globals.Laboratory.EncryptionSettings.HexadecimalProtectedValue, ageOption: Globals.Laboratory.EncryptionSettings.AgeProtection, dobOption: Globals.Laboratory.EncryptionSettings.DateOfBirthProtection, otherDateOption: Globals.Laboratory.EncryptionSettings.OtherDateProtection, addOrSubtractDays: Globals.Laboratory.EncryptionSettings.AddOrSubtractDays, addDays: Globals.Laboratory.EncryptionSettings.AddDays, shiftByDays: Globals.Laboratory.EncryptionSettings.ShiftDays, useCapturaRules: (_combineFileFormat ?? "") == (DataFileFormats.CAPTURA ?? ""));
 
                             // The record count is reported only when the run was not cancelled.
                             // The null-conditional call means an unsubscribed event does nothing.
