@@ -254,6 +254,8 @@ namespace CALNEVIO
                 PrilaLia_Panel.Left = EncryptPatientInformationCheckbox.Left;
                 PrilaLia_Panel.Top = EncryptPatientInformationCheckbox.Top;
                 PrilaLia_Panel.Visible = true;
+                // The VB twin also ran PrilaLia_OptionChanged on a format change.
+                OutputFile1TextBox.Text = GetDefaultPrilaLia_FileName(format == DataFileFormats.TelviRen_Model_A);
             }
             else if (format == DataFileFormats.AMRIS)
             {
