@@ -12,9 +12,9 @@ for dll in tests/*/bin/*/Debug/*.Tests.dll; do
   # System.Data.SQLite needs its native part beside the assemblies under Mono
   cp -f ~/.nuget/packages/system.data.sqlite.core/1.0.111/runtimes/linux-x64/native/netstandard2.0/SQLite.Interop.dll "$dir/" 2>/dev/null || true
   if [ -z "${DISPLAY:-}" ] && command -v xvfb-run >/dev/null; then
-    xvfb-run -a mono "$runner" "$dll" -noappdomain | tee -a "$log" || status=1
+    xvfb-run -a mono "$runner" "$dll" -noappdomain -parallel none | tee -a "$log" || status=1
   else
-    mono "$runner" "$dll" -noappdomain | tee -a "$log" || status=1
+    mono "$runner" "$dll" -noappdomain -parallel none | tee -a "$log" || status=1
   fi
 done
 # one plain closing line for all test assemblies

@@ -86,7 +86,7 @@ namespace CALNEVIO.TelviRen.Library
 										// Every exportable isolate goes into the temp table for
 										// either format. The Model B export and both reports read
 										// from this table, not from the text file.
-										using (SQLiteCommand cmdInsert = Model_A_Record.SetupModelATempTable(cn))
+										using (SQLiteCommand cmdInsert = Model_A_Record.SetupModelATempTable(cn, true))
 										{
 											// One transaction covers every insert into the Model A
 											// temp table. Without it, each row would be written to
@@ -219,7 +219,7 @@ namespace CALNEVIO.TelviRen.Library
                     string macroCode = macroCodeInfo.Item1;
 					bool interpretIsolates = false;
 					//All possible measurements are now included in the analysis
-					Array dataFilter = Resources.TestMeasurements;
+					string dataFilter = Resources.TestMeasurements;
 					bool macroHasDeterminationFilter = false;
 					bool macroCultivateIsolates = true;
 					OutputModes outputMode = OutputModes.File;
