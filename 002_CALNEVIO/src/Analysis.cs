@@ -4,6 +4,7 @@
  * the previous or the default settings and compare them field by field.
  */
 using System.Collections.Generic;
+using TorroTec;
 
 namespace CALNEVIO
 {

@@ -139,49 +139,49 @@ namespace CALNEVIO
                                                 {
                                                     var Results2 = "";
                                                     // Save variables [rows]
-                                                    foreach (SusceptibilitySummaryTypes summaryType in Globals.Analysis.RisSummaryColumnVariables)
+                                                    foreach (TorroTec.SusceptibilitySummaryTypes summaryType in Globals.Analysis.RisSummaryColumnVariables)
                                                     {
                                                         if (!string.IsNullOrEmpty(Results2))
                                                             Results2 += "+";
                                                         switch (summaryType)
                                                         {
-                                                            case SusceptibilitySummaryTypes.Susceptible:
+                                                            case TorroTec.SusceptibilitySummaryTypes.Susceptible:
                                                                 {
                                                                     Results2 += "%Susceptible";
                                                                     break;
                                                                 }
-                                                            case SusceptibilitySummaryTypes.Resistant:
+                                                            case TorroTec.SusceptibilitySummaryTypes.Resistant:
                                                                 {
                                                                     Results2 += "%Resistant";
                                                                     break;
                                                                 }
-                                                            case SusceptibilitySummaryTypes.NonSusceptible:
+                                                            case TorroTec.SusceptibilitySummaryTypes.NonSusceptible:
                                                                 {
                                                                     Results2 += "%Non-Susceptible";
                                                                     break;
                                                                 }
-                                                            case SusceptibilitySummaryTypes.NonResistant:
+                                                            case TorroTec.SusceptibilitySummaryTypes.NonResistant:
                                                                 {
                                                                     Results2 += "%Non-Resistant";
                                                                     break;
                                                                 }
-                                                            case SusceptibilitySummaryTypes.Intermediate:
+                                                            case TorroTec.SusceptibilitySummaryTypes.Intermediate:
                                                                 {
                                                                     Results2 += "%Intermediate";
                                                                     break;
                                                                 }
-                                                            case SusceptibilitySummaryTypes.SusceptibleDoseDependent:
+                                                            case TorroTec.SusceptibilitySummaryTypes.SusceptibleDoseDependent:
                                                                 {
                                                                     Results2 += "%Susceptible-Dose-Dependent";
                                                                     break;
                                                                 }
-                                                            case SusceptibilitySummaryTypes.WildType:
+                                                            case TorroTec.SusceptibilitySummaryTypes.WildType:
                                                                 {
                                                                     Results2 += "%Wild-Type";
                                                                     break;
                                                                 }
 
-                                                            case SusceptibilitySummaryTypes.NonWildType:
+                                                            case TorroTec.SusceptibilitySummaryTypes.NonWildType:
                                                                 {
                                                                     Results2 += "%Non-Wild-Type";
                                                                     break;

@@ -158,7 +158,7 @@ namespace CALNEVIO
                     if (Conversions.ToBoolean(modAnalysisRoutines.IfAntibioticSelectedByUser(ref drugNumber)))
                     {
                             //Any surveillance summary field containing a non-susceptible rate also contains an N prefixed field containing the # of isolates tested for that given drug; since non-susceptible rates include rates of isolates known to be resistant, intermediate, and nonwild_type this must be tested in addition to the susceptibility field.
-                            foreach (SusceptibilitySummaryTypes s in Globals.Analysis.RisSummaryColumnVariables) 
+                            foreach (TorroTec.SusceptibilitySummaryTypes s in Globals.Analysis.RisSummaryColumnVariables) 
                             {
                                 string resultTypeCode = string.Empty;
                                 switch (s)
@@ -240,7 +240,7 @@ namespace CALNEVIO
                     else
                     {
                         // Need to pass NULL if drug does not pass filter
-                        foreach (SusceptibilitySummaryTypes s in Globals.Analysis.RisSummaryColumnVariables) 
+                        foreach (TorroTec.SusceptibilitySummaryTypes s in Globals.Analysis.RisSummaryColumnVariables) 
                         {
                                     string resultTypeCode = string.Empty;
                                     switch (s)

@@ -568,35 +568,35 @@ namespace CALNEVIO
                             // which gives columns named by the drug code alone.
                             switch (Globals.Analysis.RisSummaryColumnVariables[k])
                             {
-                                case SusceptibilitySummaryTypes.Susceptible:
+                                case TorroTec.SusceptibilitySummaryTypes.Susceptible:
                                     SummaryCode = TorroTec.SusceptibilitySummaryTypeCodes.Susceptible;
                                     ColumnNamePrefix = TorroTec.SusceptibilitySummaryTypeColumnNameCodes.Susceptible;
                                     break;
-                                case SusceptibilitySummaryTypes.Resistant:
+                                case TorroTec.SusceptibilitySummaryTypes.Resistant:
                                     SummaryCode = TorroTec.SusceptibilitySummaryTypeCodes.Resistant;
                                     ColumnNamePrefix = TorroTec.SusceptibilitySummaryTypeColumnNameCodes.Resistant;
                                     break;
-                                case SusceptibilitySummaryTypes.NonSusceptible:
+                                case TorroTec.SusceptibilitySummaryTypes.NonSusceptible:
                                     SummaryCode = TorroTec.SusceptibilitySummaryTypeCodes.NonSusceptible;
                                     ColumnNamePrefix = TorroTec.SusceptibilitySummaryTypeColumnNameCodes.NonSusceptible;
                                     break;
-                                case SusceptibilitySummaryTypes.NonResistant:
+                                case TorroTec.SusceptibilitySummaryTypes.NonResistant:
                                     SummaryCode = TorroTec.SusceptibilitySummaryTypeCodes.NonResistant;
                                     ColumnNamePrefix = TorroTec.SusceptibilitySummaryTypeColumnNameCodes.NonResistant;
                                     break;
-                                case SusceptibilitySummaryTypes.Intermediate:
+                                case TorroTec.SusceptibilitySummaryTypes.Intermediate:
                                     SummaryCode = TorroTec.SusceptibilitySummaryTypeCodes.Intermediate;
                                     ColumnNamePrefix = TorroTec.SusceptibilitySummaryTypeColumnNameCodes.Intermediate;
                                     break;
-                                case SusceptibilitySummaryTypes.SusceptibleDoseDependent:
+                                case TorroTec.SusceptibilitySummaryTypes.SusceptibleDoseDependent:
                                     SummaryCode = TorroTec.SusceptibilitySummaryTypeCodes.SusceptibleDoseDependent;
                                     ColumnNamePrefix = TorroTec.SusceptibilitySummaryTypeColumnNameCodes.SusceptibleDoseDependent;
                                     break;
-                                case SusceptibilitySummaryTypes.WildType:
+                                case TorroTec.SusceptibilitySummaryTypes.WildType:
                                     SummaryCode = TorroTec.SusceptibilitySummaryTypeCodes.WildType;
                                     ColumnNamePrefix = TorroTec.SusceptibilitySummaryTypeColumnNameCodes.WildType;
                                     break;
-                                case SusceptibilitySummaryTypes.NonWildType:
+                                case TorroTec.SusceptibilitySummaryTypes.NonWildType:
                                     SummaryCode = TorroTec.SusceptibilitySummaryTypeCodes.NonWildType;
                                     ColumnNamePrefix = TorroTec.SusceptibilitySummaryTypeColumnNameCodes.NonWildType;
                                     break;

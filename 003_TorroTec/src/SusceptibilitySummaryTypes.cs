@@ -2,7 +2,7 @@
  * Columns a susceptibility summary can show: counts, percentages and proportions per
  * interpretation.
  */
-namespace CALNEVIO
+namespace TorroTec
 {
     public enum SusceptibilitySummaryTypes
     {
