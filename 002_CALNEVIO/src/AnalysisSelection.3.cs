@@ -6,6 +6,7 @@ using System.Windows.Forms;
 using TorroTec;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
+using TorroTec_Resources = TorroTec.TorroTec_Resources;
 
 namespace CALNEVIO
 {

@@ -6,6 +6,7 @@ using System;
 using System.Drawing;
 using System.Windows.Forms;
 using System.Windows.Forms.DataVisualization.Charting;
+using TorroTec_Resources = TorroTec.TorroTec_Resources;
 
 
 namespace CALNEVIO

@@ -241,9 +241,11 @@ namespace CALNEVIO
                             // files load.
                             Globals.s_batchMode = true;
                             break;
-                        // RESET_PREFERENCES leaves batch mode off here, so startup continues to
-                        // the main window.
+                        // RESET_PREFERENCES restores the default preferences and reloads them; it
+                        // leaves batch mode off here, so startup continues to the main window.
                         case CommandLineModes.ResetPreferences:
+                            ResetSystemSettings();
+                            modMiscellaneous.LoadApplicationSettings();
                             break;
                         // Any other first argument is read as a path to a macro or report file,
                         // resolved against the default macro folder when relative. Batch mode is

@@ -1,5 +1,6 @@
 using Microsoft.VisualBasic;
 using TorroTec;
+using TorroTec_Resources = TorroTec.TorroTec_Resources;
 
 namespace CALNEVIO
 {

@@ -195,6 +195,9 @@ namespace CALNEVIO
         /// </summary>
         public EncryptionSettingsContainer EncryptionSettings { get; set; } = new EncryptionSettingsContainer();
 
+        /// <summary>A field name of the encrypted or deleted field lists as the configuration file gives it, without surrounding blanks.</summary>
+        public string EncryptDecryptFieldName(string fieldName) => fieldName.Trim();
+
         /// <summary>
         /// Gets or sets the name of this laboratory fetched from the database's configuration table.
         /// </summary>

@@ -2,6 +2,7 @@ using System;
 using System.Windows.Forms;
 using TorroTec;
 using TorroTec.TorroTec_Resources;
+using TorroTec_Resources = TorroTec.TorroTec_Resources;
 
 namespace CALNEVIO
 {

@@ -25,9 +25,9 @@ namespace CALNEVIO
 		/// throwing case Globals can be left partly filled. It returns true in every other case,
 		/// including a file whose first line is not the expected header. modifyLab skips copying
 		/// panels from parent groups and is passed on to the breakpoint dialogs.
-		/// suppressBreakpointCheck skips those dialogs entirely, as batch mode also does.
+		/// _LoadBreakpointsFromFile (the dialogs themselves re-read the file with it) skips those dialogs entirely, as batch mode also does.
 		/// </summary>
-		public static bool ReadConfigurationFile(bool modifyLab = false, bool suppressBreakpointCheck = false)
+		public static bool ReadConfigurationFile(bool modifyLab = false, bool _LoadBreakpointsFromFile = false)
 		{
 			
 			// Runs before the file is checked for existence, so it takes effect even when the
@@ -890,7 +890,7 @@ namespace CALNEVIO
 													// each non-zero value moves one unit inward. For
 													// example, 14 and 21 give a low default of 15 and a
 													// high default of 20, while 0 stays 0.
-													if (Globals.s_labDrugs[Information.UBound(Globals.s_labDrugs, 1)].TestMethod == TorroTec.Drug.TestMethodType.DiskDiffusion)
+													if (Globals.s_labDrugs[Information.UBound(Globals.s_labDrugs, 1)].TestMethod == TorroTec.Drug.TestCodes.DiskDiffusion)
 													{
 														if (stdLow == 0f)
 														{
@@ -2023,7 +2023,7 @@ namespace CALNEVIO
 				
 				// Breakpoint dialogs are shown only interactively and only when the caller does
 				// not suppress them.
-				if (!Globals.s_batchMode && !suppressBreakpointCheck)
+				if (!Globals.s_batchMode && !_LoadBreakpointsFromFile)
 				{
 					if (Globals.Laboratory.UseDynamicBreakpoints)
 					{

@@ -26,6 +26,7 @@ using MessageBox = System.Windows.Forms.MessageBox;
 using MessageBoxButtons = System.Windows.Forms.MessageBoxButtons;
 using Settings = CALNEVIO.Properties.Settings;
 using StringComparison = System.StringComparison;
+using DictionaryEntry = TorroTec.DictionaryInfoEntry;
 namespace CALNEVIO
 {
     internal static partial class modConfigurationRoutines
@@ -290,8 +291,7 @@ namespace CALNEVIO
 
                                         break;
                                     }
-                                case TorroTec.Drug.TestCodes.CLSI_Etest:
-                                case TorroTec.Drug.TestCodes.CLSI_Etest_Detect:
+                                case TorroTec.Drug.TestCodes.ETest:
                                     {
                                         {
                                             // Etest drugs keep their current potency. Only the

@@ -7,12 +7,13 @@ using System.Windows.Forms;
 using Microsoft.VisualBasic;
 using TorroTec;
 using TorroTec.TorroTec_Resources;
+using DictionaryEntry = TorroTec.DictionaryInfoEntry;
 
 namespace CALNEVIO { 
     static partial class modConfigurationRoutines
 {
  // bool flag - true= entries are valid values; false=free text
-	public static bool UpdateValueList(ref int TheFieldNumber, ref DataField[] TheDataFields, ref string ListVariable, ref string VariableType, ref string VariableDescription, ListBox ListControl, string ListLengthSelection, ref int MaxTextLength, ref string SourceType, ref bool SetBreakpoints, ref string TheCurrentOrganismForSerotype, List<string> AdditionalEARSNetCAESAR_Values = null, [System.Runtime.InteropServices.Optional] ref DoubleBufferedDataGridView DataGrid, bool UseGroupList = false) {
+	public static bool UpdateValueList(ref int TheFieldNumber, ref DataField[] TheDataFields, ref string ListVariable, ref string VariableType, ref string VariableDescription, ListBox ListControl, string ListLengthSelection, ref int MaxTextLength, ref string SourceType, ref bool SetBreakpoints, ref string TheCurrentOrganismForSerotype, List<string> AdditionalEARSNetCAESAR_Values, ref DoubleBufferedDataGridView DataGrid, bool UseGroupList = false) {
 		// Returns true when entries must come from the list, false when the field takes free text
 		// and the list only shows help lines. Any exception is passed to the system error handler
 		// and the method returns false, so a failure reads as free text.
@@ -275,7 +276,7 @@ int N;
 							{
 								s_shortSpecTypeListLanguage = SpecimenTranslator.SpecimenLanguage;
 								s_shortSpecTypeListSourceType = SourceType;
-								s_shortSpecTypeList = SpecimenTranslator.FilterSpecimenTypes(Globals.s_specimens, SourceType, true);
+								s_shortSpecTypeList = SpecimenTranslator.FilterSpecimenTypes(Globals.s_specimens, SourceType, true, false);
 							}
 
 							TheValueList.AddRange(s_shortSpecTypeList);
@@ -286,7 +287,7 @@ int N;
 							{
 								s_standardSpecTypeListLanguage = SpecimenTranslator.SpecimenLanguage;
 								s_standardSpecTypeListSourceType = SourceType;
-								s_standardSpecTypeList = SpecimenTranslator.FilterSpecimenTypes(Globals.s_specimens, SourceType);
+								s_standardSpecTypeList = SpecimenTranslator.FilterSpecimenTypes(Globals.s_specimens, SourceType, false, false);
 							}
 
 							TheValueList.AddRange(s_standardSpecTypeList);

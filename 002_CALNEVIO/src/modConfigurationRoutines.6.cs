@@ -20,6 +20,7 @@ using System.Windows.Forms;
 using CALNEVIO.Properties;
 using TorroTec;
 using TorroTec.TorroTec_Resources;
+using DictionaryEntry = TorroTec.DictionaryInfoEntry;
 
 namespace CALNEVIO
 {

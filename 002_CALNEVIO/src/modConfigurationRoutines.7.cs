@@ -7,6 +7,8 @@ using TorroTec;
 using static CALNEVIO.Globals;
 using static CALNEVIO.modDatabaseTools;
 using static TorroTec.String_Ext;
+using DictionaryEntry = TorroTec.DictionaryInfoEntry;
+using DataManipulation = TorroTec.DataManipulation;
 
 namespace CALNEVIO
 {
@@ -470,7 +472,7 @@ namespace CALNEVIO
 						// resolved makes GetEncoding throw before anything is written.
 						using (var TextFileWriter = new StreamWriter(dictInfo.DictFilePath + dictInfo.DictFileName, false, Encoding.GetEncoding(Laboratory.CodeListCodePage)))
 						{
-							TextFileWriter.WriteLine(ToLine(new[] { dictInfo.DictFieldNameCalnevioCode, dictInfo.DictFieldNameDescription }, ","));
+							TextFileWriter.WriteLine(String_Ext.ToLine(new[] { dictInfo.DictFieldNameCalnevioCode, dictInfo.DictFieldNameDescription }, ","));
 						}
 
 						break;
@@ -480,7 +482,7 @@ namespace CALNEVIO
 					{
 						using (var TextFileWriter = new StreamWriter(dictInfo.DictFilePath + dictInfo.DictFileName, false, Encoding.GetEncoding(Laboratory.CodeListCodePage)))
 						{
-							TextFileWriter.WriteLine(ToLine(new[] { dictInfo.DictFieldNameCalnevioCode, dictInfo.DictFieldNameDescription }, $"\t"));
+							TextFileWriter.WriteLine(String_Ext.ToLine(new[] { dictInfo.DictFieldNameCalnevioCode, dictInfo.DictFieldNameDescription }, $"\t"));
 						}
 
 						break;

@@ -571,11 +571,11 @@ namespace CALNEVIO
                 // both kinds have been seen.
                 switch (Globals.s_mic[(int)Globals.s_labDrugs[j].TestMethod])
                 {
-                    case (int)Drug.MicFlagCodes.Disk:
+                    case (int)Drug.TestCodes.Disk:
                         DiskFlag = true;
                         break;
 
-                    case (int)Drug.MicFlagCodes.MIC:
+                    case (int)Drug.TestCodes.MIC:
                         MicFlag = true;
                         break;
                 }

@@ -277,7 +277,7 @@ namespace CALNEVIO
                     // ends "13,14-16,17": low minus 1, the range, high plus 1. Low 0 with high 16
                     // fills only the last column: ",,17". When low > high, e.g. 20 and 18, the
                     // middle column stays empty: "19,,19".
-                    if (Globals.s_labDrugs[i].TestMethod == TestMethodType.Disk)
+                    if (Globals.s_labDrugs[i].TestMethod == Drug.TestCodes.Disk)
                     {
                         if (Globals.s_labDrugs[i].LowBreakpointDefault == 0f & Globals.s_labDrugs[i].HighBreakpointDefault == 0f)
                         {

@@ -14,6 +14,7 @@ using System.IO;
 using System.Linq;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
+using DictionaryEntry = TorroTec.DictionaryInfoEntry;
 
 namespace CALNEVIO
 {
@@ -551,7 +552,7 @@ namespace CALNEVIO
         /// A new string with the matched uppercase letters converted to lowercase,
         /// or the original string if it is already entirely lowercase.
         /// </returns>
-        public static string SmartLowerCase(string Word)
+        public static string SmartLowerCase(this string Word)
         {
 
             // Quick exit: if lower-casing the whole string changes nothing, the string is returned
@@ -630,7 +631,7 @@ namespace CALNEVIO
         /// <paramref name="folderPath"/> with a trailing <see cref="System.IO.Path.DirectorySeparatorChar"/> appended when needed,
         /// or the original string if it is <c>null</c>, empty, or already ends with the separator.
         /// </returns>
-        public static string FixPathName(string folderPath)
+        public static string FixPathName(this string folderPath)
         {
             // Only Path.DirectorySeparatorChar is checked and appended. Example: "C:\Data" becomes
             // "C:\Data\", and "C:\Data\" is returned as it is. A whitespace-only string comes back

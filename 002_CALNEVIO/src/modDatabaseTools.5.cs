@@ -964,5 +964,42 @@ namespace CALNEVIO
       additionalBreakpointsTemp.Insert(0, default(CurrentDrug));
       AdditionalBreakpointsLocal = additionalBreakpointsTemp.ToArray();
     }
+
+    /// <summary>True when any of the given flag tables already marks the drug, for any breakpoint type.</summary>
+    private static bool IsPrimaryBreakpointSet(Dictionary<string, bool[]>[] specialTables, int drugNumber)
+    {
+      return specialTables.Any(table => table.Values.Any(flags => flags[drugNumber]));
+    }
+
+    /// <summary>Makes the breakpoint at index the primary one of its drug.</summary>
+    private static void SetPrimaryBreakpoint(int index, SpecialBreakpoint[] speciesBreakpoints, ref CurrentDrug[] currentDrugs)
+    {
+      SpecialBreakpoint bp = speciesBreakpoints[index];
+      ref CurrentDrug target = ref currentDrugs[bp.DrugNumber];
+      target.LowBreakPoint = bp.LowSpecial;
+      target.HighBreakPoint = bp.HighSpecial;
+      target.IntermediateRange = bp.IntermediateRange;
+      target.SDD_Range = bp.SDD_Range;
+      target.SiteOfInfection = bp.SiteOfInfection;
+      target.Host = bp.Host;
+      target.BreakpointType = bp.BreakpointType;
+    }
+
+    /// <summary>Queues a further breakpoint of the drug.</summary>
+    private static void AppendAdditionalBreakpoint(List<CurrentDrug> additionalBreakpoints, int drugNumber, float low, float high,
+                                                   string intermediateRange, string sddRange, string siteOfInfection, string host, string breakpointType)
+    {
+      additionalBreakpoints.Add(new CurrentDrug
+      {
+        DrugNumber = drugNumber,
+        LowBreakPoint = low,
+        HighBreakPoint = high,
+        IntermediateRange = intermediateRange,
+        SDD_Range = sddRange,
+        SiteOfInfection = siteOfInfection,
+        Host = host,
+        BreakpointType = breakpointType
+      });
+    }
   }
 }

@@ -154,7 +154,7 @@ namespace CALNEVIO.CALTELIO
             // Registering it as a temp file lets it be tracked with the other temporary files.
             string tempOutputFileName = $"{Guid.NewGuid()}.sqlite";
 
-            FileHelper.AddTempFile(tempOutputFileName, Globals.s_tempFiles);
+            FileHelper.AddTempFile(tempOutputFileName, Globals.s_tempFiles, Globals.TemporaryFilesPath);
 
             AnalysisExportFiles outputFile = new AnalysisExportFiles
                                              {
@@ -169,7 +169,7 @@ namespace CALNEVIO.CALTELIO
             // later opens this same file name.
             string tempSummaryReportName = $"{Guid.NewGuid()}.sqlite";
 
-            FileHelper.AddTempFile(tempSummaryReportName, Globals.s_tempFiles);
+            FileHelper.AddTempFile(tempSummaryReportName, Globals.s_tempFiles, Globals.TemporaryFilesPath);
 
             #endregion
 

@@ -190,7 +190,7 @@ namespace CALNEVIO.DataManipulationExtension
                         //Add new fields to the list, carefully preserving original order
                         //Search for magically enlarged fields
                         List<KeyValuePair<string, dBASE_Field>> thisFileNewFields =
-                            ManipulationLibrary.DetermineNewFields(originalFields: thisFileSchema, existingFields: completeOutputSchema);
+                            ManipulationLibrary.DetermineNewFields(thisFileSchema, completeOutputSchema);
                         // New names are appended at the end, so fields keep the order in which
                         // files first introduce them. For example, file A with [X, Y] and then
                         // file B with [Y, Z] give [X, Y, Z].
@@ -201,7 +201,7 @@ namespace CALNEVIO.DataManipulationExtension
                         // the existing entry of the same name, so the output keeps the larger
                         // definition.
                         List<KeyValuePair<string, dBASE_Field>> thisFileEnlargedFields =
-                            ManipulationLibrary.DetermineEnlargedFields(originalFields: thisFileSchema, existingFields: completeOutputSchema);
+                            ManipulationLibrary.DetermineEnlargedFields(thisFileSchema, completeOutputSchema);
                         //Various permutations of Venn Diagrams are possible here
                         thisFileEnlargedFields.ForEach(f =>
                         {

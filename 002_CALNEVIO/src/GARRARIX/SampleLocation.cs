@@ -5,6 +5,7 @@ using System.Data.SQLite;
 using System.IO;
 using System.Linq;
 using TorroTec;
+using TorroTec_Resources = TorroTec.TorroTec_Resources;
 
 namespace CALNEVIO.GARRARIX
 {

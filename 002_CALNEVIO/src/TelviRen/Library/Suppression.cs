@@ -7,6 +7,7 @@ using Microsoft.VisualBasic.FileIO;
 using CALNEVIO.TelviRen.Model_A;
 using CALNEVIO.TelviRen.Model_B;
 using TorroTec;
+using TorroTec_Resources = TorroTec.TorroTec_Resources;
 
 namespace CALNEVIO.TelviRen.Library
 {

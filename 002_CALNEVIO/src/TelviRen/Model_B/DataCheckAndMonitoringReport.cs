@@ -7,6 +7,7 @@ using System.IO;
 using System.Linq;
 using CALNEVIO.FeedbackReports;
 using TorroTec;
+using TorroTec_Resources = TorroTec.TorroTec_Resources;
 
 namespace CALNEVIO.TelviRen.Model_B
 {

@@ -1,0 +1,56 @@
+/*
+ * Starts the current drugs of one organism afresh and gathers the interpretation engine's breakpoints
+ * that apply to it; ExceptionLoop then picks the primary and additional breakpoints from them.
+ */
+using System.Collections.Generic;
+using System.Linq;
+using Microsoft.VisualBasic;
+using TorroTec;
+using Breakpoint = AMR_Engine.Breakpoint;
+using InterpretationConfiguration = AMR_Engine.InterpretationConfiguration;
+using Organism = TorroTec.Organism;
+using Drug = TorroTec.Drug;
+
+namespace CALNEVIO
+{
+  internal static partial class modDatabaseTools
+  {
+    /// <summary>
+    /// Replaces CurrentDrugLocal with one entry per drug of DrugLocal (index 0 unused), holding the drug's
+    /// default breakpoints for TheOrganism. With the interpretation engine, returns the engine's breakpoints
+    /// (of the configured guideline year) and the laboratory's user-defined ones whose organism code, at the
+    /// level its ORGANISM_CODE_TYPE names, is the organism's; without it, an empty list.
+    /// </summary>
+    public static List<Breakpoint> ResetCurrentDrugs(Organism TheOrganism, Drug[] DrugLocal, ref CurrentDrug[] CurrentDrugLocal,
+      bool useInterpretationEngine, InterpretationConfiguration interpretationConfig)
+    {
+      CurrentDrugLocal = new CurrentDrug[Information.UBound(DrugLocal, 1) + 1];
+      for (int i = 1; i <= Information.UBound(DrugLocal, 1); i++)
+      {
+        CurrentDrugLocal[i].DrugNumber = i;
+        CurrentDrugLocal[i].CurrentOrganism = TheOrganism.Code;
+        CurrentDrugLocal[i].LowBreakPoint = DrugLocal[i].LowBreakpointDefault;
+        CurrentDrugLocal[i].HighBreakPoint = DrugLocal[i].HighBreakpointDefault;
+        CurrentDrugLocal[i].TestResultString = string.Empty;
+        CurrentDrugLocal[i].TestInterpretationRaw = string.Empty;
+        CurrentDrugLocal[i].TestInterpretationExpert = string.Empty;
+      }
+
+      var relevantBreakpoints = new List<Breakpoint>();
+      if (!useInterpretationEngine || interpretationConfig == null)
+        return relevantBreakpoints;
+
+      var engineOrganism = AMR_Engine.Organism.AllOrganisms.FirstOrDefault(o => o.CALNEVIO_ORG_CODE == TheOrganism.Code);
+      if (engineOrganism == null)
+        return relevantBreakpoints;
+
+      bool appliesToOrganism(Breakpoint bp) =>
+        (typeof(AMR_Engine.Organism).GetProperty(bp.ORGANISM_CODE_TYPE)?.GetValue(engineOrganism) as string) == bp.ORGANISM_CODE
+        && !(interpretationConfig.DisabledSitesOfInfection?.Contains(bp.SITE_OF_INFECTION) ?? false);
+
+      relevantBreakpoints.AddRange(Breakpoint.Breakpoints.Where(bp => bp.YEAR == interpretationConfig.GuidelineYear && appliesToOrganism(bp)));
+      relevantBreakpoints.AddRange((interpretationConfig.UserDefinedBreakpoints ?? new List<Breakpoint>()).Where(appliesToOrganism));
+      return relevantBreakpoints;
+    }
+  }
+}
