@@ -169,9 +169,8 @@ namespace CALNEVIO
                     UpgradeSystemSettings();
 
                 string[] args = Environment.GetCommandLineArgs();
-                // EPPlus needs its license context set before any ExcelPackage is created, and
-                // several exports below write Excel files.
-                OfficeOpenXml.ExcelPackage.License.SetNonCommercialOrganization(TorroTec.Properties.Resources.NonTranslatedResources.CALNEVIO);
+                // EPPlus 8 needed its license context set here before any ExcelPackage was created;
+                // the EPPlus 4.5 this build uses has no license setting.
 
                 string macroPath = string.Empty;
                 string macroFileName = string.Empty;

@@ -878,7 +878,7 @@ namespace CALNEVIO
                         // them. Other types get only the OleDb type.
                         if (databaseLegacyFields[index - 1].Value.FieldType == typeof(string))
                         {
-                            databaseInsertCommand.Parameters.Add(new OleDbParameter("?", TorroTec.DataManipulation.ManipulationLibrary.MapDataTypeToOleDbDataType(databaseLegacyFields[index - 1].Value.FieldType), databaseLegacyFields[index - 1].Value.MaxStringLength));
+                            databaseInsertCommand.Parameters.Add(new OleDbParameter("?", TorroTec.DataManipulation.ManipulationLibrary.MapDataTypeToOleDbDataType(databaseLegacyFields[index - 1].Value.FieldType), (int)databaseLegacyFields[index - 1].Value.MaxStringLength));
                         }
                         else
                         {
