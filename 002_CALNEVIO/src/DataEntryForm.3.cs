@@ -24,6 +24,7 @@ using TorroTec;
 using static TorroTec.dBASE_Library;
 using TorroTec.TorroTec_Resources;
 using static CALNEVIO.modReports;
+using TorroTec_Resources = TorroTec.TorroTec_Resources;
 
 namespace CALNEVIO
 {

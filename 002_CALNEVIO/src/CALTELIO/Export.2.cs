@@ -19,6 +19,7 @@ namespace CALNEVIO.CALTELIO
     using DocumentFormat.OpenXml.Spreadsheet;
 
     using TorroTec;
+    using TorroTec_Resources = global::TorroTec.TorroTec_Resources;
 
     #endregion
 
