@@ -169,9 +169,8 @@ namespace CALNEVIO
                     UpgradeSystemSettings();
 
                 string[] args = Environment.GetCommandLineArgs();
-                // EPPlus needs its license context set before any ExcelPackage is created, and
-                // several exports below write Excel files.
-                OfficeOpenXml.ExcelPackage.License.SetNonCommercialOrganization(TorroTec.Properties.Resources.NonTranslatedResources.CALNEVIO);
+                // EPPlus 8 needed its license context set here before any ExcelPackage was created;
+                // the EPPlus 4.5 this build uses has no license setting.
 
                 string macroPath = string.Empty;
                 string macroFileName = string.Empty;
@@ -241,9 +240,11 @@ namespace CALNEVIO
                             // files load.
                             Globals.s_batchMode = true;
                             break;
-                        // RESET_PREFERENCES leaves batch mode off here, so startup continues to
-                        // the main window.
+                        // RESET_PREFERENCES restores the default preferences and reloads them; it
+                        // leaves batch mode off here, so startup continues to the main window.
                         case CommandLineModes.ResetPreferences:
+                            ResetSystemSettings();
+                            modMiscellaneous.LoadApplicationSettings();
                             break;
                         // Any other first argument is read as a path to a macro or report file,
                         // resolved against the default macro folder when relative. Batch mode is

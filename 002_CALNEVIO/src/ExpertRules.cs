@@ -17,7 +17,7 @@ using Microsoft.VisualBasic.CompilerServices;
 using System.Data;
 using System.Data.SQLite;
 using TorroTec;
-using TorroTec.CommonFields;
+using static TorroTec.CommonFields;
 using DataColumnNames = TorroTec.CodeLookup.ExpertRuleColumns;
 
 
@@ -40,7 +40,7 @@ namespace CALNEVIO
                 // the name-to-index lookup, so all three stay aligned by position.
                 List<string> tableColumns = new List<string>();
 
-                tableColumns.Add(AnalysisOutput.MacroName.ToUpperInvariant());
+                tableColumns.Add(CommonFields.AnalysisOutput.MacroName.ToUpperInvariant());
                 tableColumns.Add("ALERT_NUM");
                 tableColumns.Add("ALERT_ORG");
                 tableColumns.Add("ALERT_TEXT");

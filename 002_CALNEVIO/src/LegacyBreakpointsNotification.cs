@@ -1,61 +1,63 @@
+/*
+ * Tells a laboratory that uses the breakpoints of its own configuration (not the interpretation
+ * engine's) that a newer breakpoint table revision is available. Yes reloads the drugs' default
+ * breakpoints (UpdateBreakpoints); "Ask me in one month" and No only record the answer. Each answer
+ * stores the revision year and number seen, so ReadConfigurationFile shows the notice again only
+ * for a newer revision or, after "Ask me in one month", once that date is reached.
+ */
 using System;
 using System.Windows.Forms;
 
 namespace CALNEVIO
 {
-    /// <summary>
-    /// Shown by ReadConfigurationFile to a laboratory that keeps static (legacy) breakpoints when the
-    /// breakpoint table has a newer revision than the one the laboratory last answered. Each answer
-    /// records the current revision in the configuration file: Update and Keep with no end date,
-    /// "ask me in one month" with a date one month ahead.
-    /// </summary>
     public class LegacyBreakpointsNotification : TorroTec.FormTemplate
     {
         internal System.Windows.Forms.Button AskMeLaterButton;
-        internal System.Windows.Forms.Button KeepBreakpointsButton;
-        internal System.Windows.Forms.Button UpdateBreakpointsButton;
+        internal System.Windows.Forms.Button NoButton;
+        internal System.Windows.Forms.Button YesButton;
         internal System.Windows.Forms.Label UserPromptLabel;
         [System.Diagnostics.DebuggerStepThrough()]
         private void InitializeComponent()
         {
             this.AskMeLaterButton = new System.Windows.Forms.Button();
-            this.KeepBreakpointsButton = new System.Windows.Forms.Button();
-            this.KeepBreakpointsButton.Click += new System.EventHandler(this.KeepBreakpointsButton_Click);
-            this.UpdateBreakpointsButton = new System.Windows.Forms.Button();
-            this.UpdateBreakpointsButton.Click += new System.EventHandler(this.UpdateBreakpointsButton_Click);
+            this.NoButton = new System.Windows.Forms.Button();
+            this.NoButton.Click += new System.EventHandler(this.NoButton_Click);
+            this.YesButton = new System.Windows.Forms.Button();
+            this.YesButton.Click += new System.EventHandler(this.YesButton_Click);
             this.UserPromptLabel = new System.Windows.Forms.Label();
             this.SuspendLayout();
             // 
             // AskMeLaterButton
             // 
-            this.AskMeLaterButton.Anchor = (System.Windows.Forms.AnchorStyles)(System.Windows.Forms.AnchorStyles.Bottom | System.Windows.Forms.AnchorStyles.Left);
+            this.AskMeLaterButton.Anchor = (System.Windows.Forms.AnchorStyles)(((System.Windows.Forms.AnchorStyles.Bottom | System.Windows.Forms.AnchorStyles.Left) 
+            | System.Windows.Forms.AnchorStyles.Right));
             this.AskMeLaterButton.DialogResult = System.Windows.Forms.DialogResult.Cancel;
-            this.AskMeLaterButton.Location = new System.Drawing.Point(500, 54);
+            this.AskMeLaterButton.Location = new System.Drawing.Point(356, 54);
             this.AskMeLaterButton.Name = "AskMeLaterButton";
-            this.AskMeLaterButton.Size = new System.Drawing.Size(247, 23);
+            this.AskMeLaterButton.Size = new System.Drawing.Size(391, 23);
             this.AskMeLaterButton.TabIndex = 7;
             this.AskMeLaterButton.Text = "Ask me in one month.";
             this.AskMeLaterButton.UseVisualStyleBackColor = true;
             // 
-            // KeepBreakpointsButton
+            // NoButton
             // 
-            this.KeepBreakpointsButton.Anchor = (System.Windows.Forms.AnchorStyles)(System.Windows.Forms.AnchorStyles.Bottom | System.Windows.Forms.AnchorStyles.Left);
-            this.KeepBreakpointsButton.Location = new System.Drawing.Point(184, 54);
-            this.KeepBreakpointsButton.Name = "KeepBreakpointsButton";
-            this.KeepBreakpointsButton.Size = new System.Drawing.Size(310, 23);
-            this.KeepBreakpointsButton.TabIndex = 6;
-            this.KeepBreakpointsButton.Text = "Use the breakpoints from my laboratory configuration";
-            this.KeepBreakpointsButton.UseVisualStyleBackColor = true;
+            this.NoButton.Anchor = (System.Windows.Forms.AnchorStyles)(System.Windows.Forms.AnchorStyles.Bottom | System.Windows.Forms.AnchorStyles.Left);
+            this.NoButton.Location = new System.Drawing.Point(184, 54);
+            this.NoButton.Name = "NoButton";
+            this.NoButton.Size = new System.Drawing.Size(166, 23);
+            this.NoButton.TabIndex = 6;
+            this.NoButton.Text = "&No";
+            this.NoButton.UseVisualStyleBackColor = true;
             // 
-            // UpdateBreakpointsButton
+            // YesButton
             // 
-            this.UpdateBreakpointsButton.Anchor = (System.Windows.Forms.AnchorStyles)(System.Windows.Forms.AnchorStyles.Bottom | System.Windows.Forms.AnchorStyles.Left);
-            this.UpdateBreakpointsButton.Location = new System.Drawing.Point(12, 54);
-            this.UpdateBreakpointsButton.Name = "UpdateBreakpointsButton";
-            this.UpdateBreakpointsButton.Size = new System.Drawing.Size(166, 23);
-            this.UpdateBreakpointsButton.TabIndex = 5;
-            this.UpdateBreakpointsButton.Text = "Update breakpoints";
-            this.UpdateBreakpointsButton.UseVisualStyleBackColor = true;
+            this.YesButton.Anchor = (System.Windows.Forms.AnchorStyles)(System.Windows.Forms.AnchorStyles.Bottom | System.Windows.Forms.AnchorStyles.Left);
+            this.YesButton.Location = new System.Drawing.Point(12, 54);
+            this.YesButton.Name = "YesButton";
+            this.YesButton.Size = new System.Drawing.Size(166, 23);
+            this.YesButton.TabIndex = 5;
+            this.YesButton.Text = "&Yes";
+            this.YesButton.UseVisualStyleBackColor = true;
             // 
             // UserPromptLabel
             // 
@@ -66,15 +68,15 @@ namespace CALNEVIO
             this.UserPromptLabel.Name = "UserPromptLabel";
             this.UserPromptLabel.Size = new System.Drawing.Size(735, 42);
             this.UserPromptLabel.TabIndex = 4;
-            this.UserPromptLabel.Text = "There are new antibiotic breakpoints available.";
+            this.UserPromptLabel.Text = "There are new antibiotic breakpoints available. Do you want to update the antibiotic breakpoints?";
             // 
             // LegacyBreakpointsNotification
             // 
             this.CancelButton = this.AskMeLaterButton;
             this.ClientSize = new System.Drawing.Size(759, 89);
             this.Controls.Add(this.AskMeLaterButton);
-            this.Controls.Add(this.KeepBreakpointsButton);
-            this.Controls.Add(this.UpdateBreakpointsButton);
+            this.Controls.Add(this.NoButton);
+            this.Controls.Add(this.YesButton);
             this.Controls.Add(this.UserPromptLabel);
             this.Name = "LegacyBreakpointsNotification";
             this.Text = "Antibiotic breakpoint updates";
@@ -90,33 +92,17 @@ namespace CALNEVIO
         protected override void ApplyTranslations()
         {
             Text = TorroTec.TorroTec_Resources.Resources.AntibioticBreakpointUpdates;
-            UserPromptLabel.Text = TorroTec.TorroTec_Resources.Resources.ThereAreNewAntibioticBreakpointsAvailable;
-            UpdateBreakpointsButton.Text = TorroTec.TorroTec_Resources.Resources.UpdateBreakpoints1;
-            KeepBreakpointsButton.Text = TorroTec.TorroTec_Resources.Resources.UseTheBreakpointsFromMyLaboratoryConfiguration;
+            UserPromptLabel.Text = TorroTec.TorroTec_Resources.Resources.ThereAreNewAntibioticBreakpointsAvailable + " " + TorroTec.TorroTec_Resources.Resources.DoYouWantToUpdateTheAntibioticBreakpoints;
+            YesButton.Text = TorroTec.TorroTec_Resources.Resources.Yes1;
             AskMeLaterButton.Text = TorroTec.TorroTec_Resources.Resources.AskMeInOneMonth;
+            NoButton.Text = TorroTec.TorroTec_Resources.Resources.No1;
         }
-
-        /// <summary>
-        /// The configuration is read again as stored (modify mode, no breakpoint prompts), the
-        /// answer is recorded with the current breakpoint table revision, and the file is saved.
-        /// </summary>
-        private void SaveAnswer(DateTime askAgainDate, bool updateBreakpoints)
+        private void YesButton_Click(object sender, EventArgs e)
         {
             this.Cursor = Cursors.WaitCursor;
-            modConfigurationRoutines.ReadConfigurationFile(true, suppressBreakpointCheck: true);
-            if (updateBreakpoints)
-            {
-                modConfigurationRoutines.UpdateBreakpoints();
-            }
-            Globals.Laboratory.LegacyBreakpointsNotificationYear = AMR_Engine.Constants.BreakpointTableRevisionYear;
-            Globals.Laboratory.LegacyBreakpointsNotificationRevisionNumber = AMR_Engine.Constants.BreakpointTableRevisionMinorChangeNumber;
-            Globals.Laboratory.LegacyBreakpointsNotificationDate = askAgainDate;
-            modConfigurationRoutines.SaveConfigurationFile(this.ModifyLabMode);
-        }
-
-        private void UpdateBreakpointsButton_Click(object sender, EventArgs e)
-        {
-            SaveAnswer(DateTime.MaxValue, true);
+            modConfigurationRoutines.ReadConfigurationFile(true, _LoadBreakpointsFromFile: true);
+            modConfigurationRoutines.UpdateBreakpoints();
+            SaveAnswer(DateTime.MaxValue);
             this.DialogResult = System.Windows.Forms.DialogResult.Yes;
             this.Close();
         }
@@ -125,15 +111,28 @@ namespace CALNEVIO
         {
             if (DialogResult == System.Windows.Forms.DialogResult.Cancel)
             {
-                SaveAnswer(DateTime.Now.AddMonths(1).Date, false);
+                this.Cursor = Cursors.WaitCursor;
+                modConfigurationRoutines.ReadConfigurationFile(true, _LoadBreakpointsFromFile: true);
+                SaveAnswer(DateTime.Now.AddMonths(1).Date);
             }
         }
 
-        private void KeepBreakpointsButton_Click(object sender, EventArgs e)
+        private void NoButton_Click(object sender, EventArgs e)
         {
-            SaveAnswer(DateTime.MaxValue, false);
+            this.Cursor = Cursors.WaitCursor;
+            modConfigurationRoutines.ReadConfigurationFile(true, _LoadBreakpointsFromFile: true);
+            SaveAnswer(DateTime.MaxValue);
             this.DialogResult = System.Windows.Forms.DialogResult.No;
             this.Close();
+        }
+
+        /// <summary>Records the revision seen and the date from which to ask again, and saves the configuration.</summary>
+        private void SaveAnswer(DateTime askAgainDate)
+        {
+            Globals.Laboratory.LegacyBreakpointsNotificationYear = AMRIE.Library.Constants.BreakpointTableRevisionYear;
+            Globals.Laboratory.LegacyBreakpointsNotificationRevisionNumber = AMRIE.Library.Constants.BreakpointTableRevisionMinorChangeNumber;
+            Globals.Laboratory.LegacyBreakpointsNotificationDate = askAgainDate;
+            modConfigurationRoutines.SaveConfigurationFile(this.ModifyLabMode);
         }
     }
 }

@@ -19,7 +19,7 @@ namespace CALNEVIO.CALTELIO
     using DocumentFormat.OpenXml.Spreadsheet;
 
     using TorroTec;
-    using TorroTec_Resources = TorroTec.TorroTec_Resources;
+    using TorroTec_Resources = global::TorroTec.TorroTec_Resources;
 
     #endregion
 
