@@ -17,7 +17,7 @@ using Microsoft.VisualBasic.CompilerServices;
 using System.Data;
 using System.Data.SQLite;
 using TorroTec;
-using TorroTec.CommonFields;
+using static TorroTec.CommonFields;
 using DataColumnNames = TorroTec.CodeLookup.ExpertRuleColumns;
 
 

@@ -1,5 +1,5 @@
 /*
- * Timing and counters of report and macro runs, written to the trace listeners.
+ * Timing and counter records of report runs, written to the trace listeners.
  */
 using System;
 using System.Diagnostics;
@@ -8,34 +8,19 @@ namespace CALNEVIO
 {
     internal static class ReportPerformance
     {
-        /// <summary>
-        /// Starts timing; disposing the result writes the elapsed time under the given name.
-        /// </summary>
-        public static IDisposable Measure(string name)
+        internal static IDisposable Measure(string name) { return new Measurement(name); }
+
+        internal static void RecordCounters(string name, params long[] counters)
         {
-            return new Measurement(name);
+            Trace.WriteLine("performance " + name + ": " + string.Join(", ", counters));
         }
 
-        public static void RecordCounters(string name, params int[] counters)
+        sealed class Measurement : IDisposable
         {
-            Trace.WriteLine(string.Format("{0}: {1}", name, string.Join(", ", counters)));
-        }
-
-        private sealed class Measurement : IDisposable
-        {
-            private readonly string _name;
-            private readonly Stopwatch _watch = Stopwatch.StartNew();
-
-            public Measurement(string name)
-            {
-                _name = name;
-            }
-
-            public void Dispose()
-            {
-                _watch.Stop();
-                Trace.WriteLine(string.Format("{0}: {1} ms", _name, _watch.ElapsedMilliseconds));
-            }
+            readonly string name;
+            readonly Stopwatch watch = Stopwatch.StartNew();
+            internal Measurement(string name) { this.name = name; }
+            public void Dispose() { RecordCounters(name, watch.ElapsedMilliseconds); }
         }
     }
 }

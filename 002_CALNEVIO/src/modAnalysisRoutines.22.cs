@@ -123,7 +123,7 @@ namespace CALNEVIO
                 }
                 // Only one count column is filled: the isolate count when no
                 // one-isolate-per-patient method is chosen, otherwise the patient count.
-                if (Globals.s_analysisOptions.OnePerPatientOption == AnalysisOneIsolatePerPatientMethods.NoSelection)
+                if (Globals.s_analysisOptions.OnePerPatientOption == AnalysisOptions.OnePerPatientOptions.None)
                 {
                     modAnalysisRoutines.AddParameterByName(s_multiSuscInsertCmd, "@NUM_TESTED", s_multiSuscParameters, numIsolates);
                 }

@@ -139,7 +139,7 @@ namespace CALNEVIO
                 if (s_resistanceProfileSummaryInsertCmd == null)
                 {
                     s_resistanceProfileSummaryInsertCmd = SQLite_Database.CreateInsertCommand(
-                        connection, ProfileSummaryTableName, ProfileSummaryFields, out s_resistanceProfileSummaryParameters);
+                        connection, ProfileSummaryTableName, ProfileSummaryFields, ref s_resistanceProfileSummaryParameters);
                 }
 
                 // The macro-name parameter is upper-cased, while the profile-field names below are

@@ -1,0 +1,131 @@
+/*
+ * The pieces of the analysis engine that the other modAnalysisRoutines files call and that no
+ * file held: the output and SaTScan tables of the run, table naming, sorting, the expansion of
+ * abridged drug criteria and small readers of the current record.
+ */
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.Globalization;
+using System.Linq;
+using Microsoft.VisualBasic;
+using TorroTec;
+
+namespace CALNEVIO
+{
+    internal static partial class modAnalysisRoutines
+    {
+        private const string ModuleName = "modAnalysisRoutines";
+
+        /// <summary>The analysis organism a FindSpecies helper works on (index into s_analysisOrganisms).</summary>
+        private struct cx_AnalysisOrganisms
+        {
+            public int i;
+        }
+
+        // Fields of the output tables, without the row index column, as the insert commands use them
+        internal static DataField[] ProfileListingFields;
+        internal static DataField[] ProfileSummaryFields;
+        internal static DataField[] BacTrackRisDictionaryFields;
+        internal static DataField[] ClusterAlertsDetailsFields;
+        internal static DataField[] ClusterListingFields;
+        internal static DataField[] ClusterAlertsSummaryFields;
+
+        // SaTScan: the row (1-based) of each location/organism code, and its isolate count per day
+        internal static Dictionary<string, int> s_saTScanCodesDictionary = new Dictionary<string, int>();
+        internal static int[,] s_saTScanNumIsolatesByCodeByDay = new int[1, 1];
+
+        /// <summary>
+        /// The name of an output table of the run: the study's base name, the file iteration and the
+        /// organism iteration, so that each file and organism analysed separately has its own table.
+        /// </summary>
+        internal static string AdjustOutputRecordsetName(ref string theRecordsetName, ref int theFileIterationNumber, ref int theOrganismIterationNumber)
+        {
+            return string.Format(CultureInfo.InvariantCulture, "{0}_{1}_{2}", theRecordsetName, theFileIterationNumber, theOrganismIterationNumber);
+        }
+
+        /// <summary>The nosocomial listing study writes one table, whatever the file or organism.</summary>
+        internal static class NosocomialListing
+        {
+            internal static string OutputRecordsetName { get; } = "NosocomialListing";
+        }
+
+        /// <summary>
+        /// ORDER BY text from the sort fields in order: blank fields are left out, plain column
+        /// names are bracketed and expressions (holding brackets or parentheses) kept as written.
+        /// </summary>
+        private static string MakeSortExpression(params string[] sortFields)
+        {
+            return string.Join(", ", sortFields.Where(field => !string.IsNullOrWhiteSpace(field))
+                .Select(field => field.IndexOfAny(new[] { '[', '(' }) >= 0 ? field : "[" + field + "]"));
+        }
+
+        /// <summary>
+        /// Rebuilds the drug criteria of a rule from its abridged form. An abridged criterion holds one
+        /// antibiotic (or list of antibiotics) with all its comparisons in TextValues, as tab-separated
+        /// pairs of comparison type and value; the drug criteria hold one comparison each. Slot 0 of
+        /// both arrays is unused.
+        /// </summary>
+        internal static void ParseDrugCriteriaAbridged(ref Criteria[] theDrugCriteria, ref Criteria[] theDrugCriteriaAbridged)
+        {
+            var expanded = new List<Criteria> { theDrugCriteria != null && theDrugCriteria.Length > 0 ? theDrugCriteria[0] : new Criteria() };
+            for (int x = 1; x <= Information.UBound(theDrugCriteriaAbridged, 1); x++)
+            {
+                Criteria abridged = theDrugCriteriaAbridged[x];
+                string[] values = (abridged.TextValues ?? string.Empty).Split(new[] { '\t' }, StringSplitOptions.RemoveEmptyEntries);
+                for (int pair = 0; pair + 1 < values.Length; pair += 2)
+                {
+                    Criteria criterion = abridged;
+                    criterion.AntibioticComparisonType = (int)Math.Round(Conversion.Val(values[pair]));
+                    criterion.AntibioticComparisonValue = (float)Conversion.Val(values[pair + 1]);
+                    expanded.Add(criterion);
+                }
+            }
+            theDrugCriteria = expanded.ToArray();
+        }
+
+        /// <summary>The laboratory antibiotic (1-based index in s_labDrugs) with this code, or 0.</summary>
+        internal static int GetAntibioticNumber(ref string theAntibioticCode)
+        {
+            string code = (theAntibioticCode ?? string.Empty).Trim();
+            for (int i = 1; i <= Information.UBound(Globals.s_labDrugs, 1); i++)
+            {
+                if (string.Equals(Globals.s_labDrugs[i].DrugCodeComplete, code, StringComparison.OrdinalIgnoreCase) || string.Equals(Globals.s_labDrugs[i].DrugCode, code, StringComparison.OrdinalIgnoreCase))
+                    return i;
+            }
+            return 0;
+        }
+
+        /// <summary>
+        /// Reads a zone diameter as a number: a leading relation sign (&lt;, &gt;, =) is dropped.
+        /// False when no number remains.
+        /// </summary>
+        internal static bool om(ref string theResultString, ref float theValue)
+        {
+            string text = (theResultString ?? string.Empty).Trim().TrimStart('<', '>', '=').Trim();
+            return float.TryParse(text, NumberStyles.Float, CultureInfo.InvariantCulture, out theValue);
+        }
+
+        /// <summary>
+        /// The quarter of a date, as Week gives the week: "Q1-24" stored, or the first letter of the
+        /// localized word for display.
+        /// </summary>
+        public static string Quarter(DateTime theDate, bool ifDisplay)
+        {
+            string quarter = DateAndTime.DatePart(DateInterval.Quarter, theDate).ToString(CultureInfo.InvariantCulture) + $"-{theDate.ToInvarientString("yy")}";
+            return ifDisplay ? Strings.Left(TorroTec.TorroTec_Resources.Resources.Quarter, 1) + quarter : "Q" + quarter;
+        }
+
+        /// <summary>A retrospective signal is kept when its p-value is at most the run's threshold.</summary>
+        private static bool IsRetrospectiveSignalCompliantWithThreshold(double thePValue)
+        {
+            return thePValue <= Globals.s_analysisClusterDetectionOptions.ThresholdPvalue;
+        }
+
+        /// <summary>A prospective signal is kept when its recurrence interval is at least the run's threshold.</summary>
+        private static bool IsProspectiveSignalCompliantWithThreshold(double theRecurrenceInterval)
+        {
+            return theRecurrenceInterval >= Globals.s_analysisClusterDetectionOptions.ThresholdRecurrenceInterval;
+        }
+    }
+}
