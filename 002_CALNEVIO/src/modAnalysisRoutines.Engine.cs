@@ -31,10 +31,6 @@ namespace CALNEVIO
         internal static DataField[] ClusterListingFields;
         internal static DataField[] ClusterAlertsSummaryFields;
 
-        // SaTScan: the row (1-based) of each location/organism code, and its isolate count per day
-        internal static Dictionary<string, int> s_saTScanCodesDictionary = new Dictionary<string, int>();
-        internal static int[,] s_saTScanNumIsolatesByCodeByDay = new int[1, 1];
-
         /// <summary>
         /// The name of an output table of the run: the study's base name, the file iteration and the
         /// organism iteration, so that each file and organism analysed separately has its own table.
@@ -114,18 +110,6 @@ namespace CALNEVIO
         {
             string quarter = DateAndTime.DatePart(DateInterval.Quarter, theDate).ToString(CultureInfo.InvariantCulture) + $"-{theDate.ToInvarientString("yy")}";
             return ifDisplay ? Strings.Left(TorroTec.TorroTec_Resources.Resources.Quarter, 1) + quarter : "Q" + quarter;
-        }
-
-        /// <summary>A retrospective signal is kept when its p-value is at most the run's threshold.</summary>
-        private static bool IsRetrospectiveSignalCompliantWithThreshold(double thePValue)
-        {
-            return thePValue <= Globals.s_analysisClusterDetectionOptions.ThresholdPvalue;
-        }
-
-        /// <summary>A prospective signal is kept when its recurrence interval is at least the run's threshold.</summary>
-        private static bool IsProspectiveSignalCompliantWithThreshold(double theRecurrenceInterval)
-        {
-            return theRecurrenceInterval >= Globals.s_analysisClusterDetectionOptions.ThresholdRecurrenceInterval;
         }
     }
 }

@@ -1,0 +1,106 @@
+/*
+ * The output of a %RIS row group: when the analysis leaves an organism (or a summary row), the
+ * per-drug sums gathered by RisIn and SummaryEpisodePhenotype are turned into percentages of the
+ * isolates (or patients) tested and written, one row per antibiotic, into the RIS table of the
+ * run; the sums then start again from zero for the next group.
+ */
+using System;
+using System.Collections.Generic;
+using System.Data.SQLite;
+using Microsoft.VisualBasic;
+using TorroTec;
+
+namespace CALNEVIO
+{
+    internal static partial class modAnalysisRoutines
+    {
+        internal partial class RisAnalysisRoutines
+        {
+            internal static void RisOut(SQLiteConnection connection, string theOrganism, ref string theSummaryValue1, ref string theSummaryValue2, ref string theSummaryValue3)
+            {
+                int numDrugs = Information.UBound(Globals.s_analysisCurrentLabDrugs, 1) + Information.UBound(Globals.s_analysisCurrentDrugAdditionalBreakpoints, 1);
+                if (Globals.Analysis.Study == AnalysisStudyTypes.RIS && !string.IsNullOrEmpty(s_multiRisTableName))
+                {
+                    var parameters = new Dictionary<string, int>();
+                    using (SQLiteCommand insert = SQLite_Database.CreateInsertCommand(connection, s_multiRisTableName, m1_OutputFileFields, ref parameters))
+                    {
+                        for (int ab = 1; ab <= numDrugs; ab++)
+                        {
+                            int tested = Globals.s_numTestedByDrug[ab];
+                            if (tested == 0) continue;
+                            ConvertSumsToPercentages(ab, tested);
+
+                            CurrentDrug currentDrug = ab <= Information.UBound(Globals.s_analysisCurrentLabDrugs, 1)
+                                ? Globals.s_analysisCurrentLabDrugs[ab]
+                                : Globals.s_analysisCurrentDrugAdditionalBreakpoints[ab - Information.UBound(Globals.s_analysisCurrentLabDrugs, 1)];
+                            Drug drug = s_analysisLabDrugs[currentDrug.DrugNumber];
+                            var index = new DrugIndexState { i = ab };
+
+                            ResetAllParameters(insert);
+                            var values = new Dictionary<string, object>
+                            {
+                                ["@" + CommonFields.AnalysisOutput.MacroName] = Globals.Analysis.MacroName,
+                                ["@Organisms"] = string.IsNullOrEmpty(theOrganism) ? m1_CurrentAnalysisOrg.Name : theOrganism,
+                                ["@DRUG_CODE"] = drug.DrugCodeDisplay,
+                                ["@DRUG_NAME"] = drug.DrugName,
+                                ["@CLASS"] = drug.DrugClass,
+                                ["@SUBCLASS"] = drug.DrugSubClass,
+                                ["@" + CommonFields.RIS.WHO_AWaRe] = drug.DrugWhoAware,
+                                ["@DRUG_NUM"] = ab,
+                                ["@FILENAME"] = s_currentAnalysisFilename?.FileName,
+                                ["@CODE1"] = theSummaryValue1,
+                                ["@CODE2"] = theSummaryValue2,
+                                ["@CODE3"] = theSummaryValue3,
+                                ["@BP_TYPE"] = currentDrug.BreakpointType,
+                                ["@HOST"] = currentDrug.Host,
+                                ["@SITE_INF"] = currentDrug.SiteOfInfection,
+                                ["@" + CommonFields.RIS.NumberTested] = tested,
+                                ["@PERC_RES"] = s_resistantRates[ab],
+                                ["@PERC_RESX"] = s_resistantUnknownRates[ab],
+                                ["@PERC_INT"] = s_intermediateRates[ab],
+                                ["@PERC_INTX"] = s_intermediateUnknownRates[ab],
+                                ["@PERC_NS"] = s_nonSusceptibleRates[ab],
+                                ["@PERC_NSX"] = s_nonSusceptibleUnknownRates[ab],
+                                ["@PERC_SDD"] = s_susceptibleDoseDependentRates[ab],
+                                ["@PERC_SDDX"] = s_susceptibleDoseDependentUnknownRates[ab],
+                                ["@PERC_SUSC"] = s_susceptibleRates[ab],
+                                ["@PERC_SUSCX"] = s_susceptibleUnknownRates[ab],
+                                ["@PERC_UNK"] = s_unknownRates[ab],
+                                ["@PERC_WT"] = s_wildTypeRates[ab],
+                                ["@PERC_WTX"] = s_wildTypeUnknownRates[ab],
+                                ["@PERC_NWT"] = s_nonWildTypeRates[ab],
+                                ["@PERC_NWTX"] = s_nonWildTypeUnknownRates[ab],
+                                ["@RES_CI"] = GetResistantConfidenceInterval(ref index),
+                                ["@SUSC_CI"] = GetSusceptibleConfidenceInterval(ref index),
+                            };
+                            // The table holds the columns its definition chose (percentages or numbers)
+                            foreach (var value in values)
+                            {
+                                if (parameters.ContainsKey(value.Key)) AddParameterByName(insert, value.Key, parameters, value.Value ?? (object)DBNull.Value);
+                            }
+                            insert.ExecuteNonQuery();
+                        }
+                    }
+                }
+
+                // The next organism or summary row starts from zero
+                bool preserveValues = false;
+                InitializeRisStats(ref preserveValues, ref numDrugs);
+            }
+
+            /// <summary>
+            /// The rate arrays hold sums of isolates (or of patients' shares); as percentages of the
+            /// number tested they are what the confidence intervals and the output expect.
+            /// </summary>
+            private static void ConvertSumsToPercentages(int ab, int tested)
+            {
+                foreach (float[] rates in new[] { s_resistantRates, s_resistantUnknownRates, s_intermediateRates, s_intermediateUnknownRates, s_nonSusceptibleRates, s_nonSusceptibleUnknownRates,
+                    s_susceptibleDoseDependentRates, s_susceptibleDoseDependentUnknownRates, s_susceptibleRates, s_susceptibleUnknownRates, s_unknownRates,
+                    s_wildTypeRates, s_wildTypeUnknownRates, s_nonWildTypeRates, s_nonWildTypeUnknownRates })
+                {
+                    rates[ab] = 100f * rates[ab] / tested;
+                }
+            }
+        }
+    }
+}
