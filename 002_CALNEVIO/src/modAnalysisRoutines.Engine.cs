@@ -111,5 +111,48 @@ namespace CALNEVIO
             string quarter = DateAndTime.DatePart(DateInterval.Quarter, theDate).ToString(CultureInfo.InvariantCulture) + $"-{theDate.ToInvarientString("yy")}";
             return ifDisplay ? Strings.Left(TorroTec.TorroTec_Resources.Resources.Quarter, 1) + quarter : "Q" + quarter;
         }
+
+        /// <summary>
+        /// GLASS origin of an infection: an origin given in the record (HO or CO) is kept;
+        /// outpatients are of community origin; otherwise a specimen taken on the third day in
+        /// hospital or later (the day of admission is day 1) is of hospital origin, an earlier one
+        /// of community origin. Without both dates the origin is unknown.
+        /// </summary>
+        internal static string CalculateGLASSInfectionOrigin(DateTime theDateOfAdmission, DateTime theSpecimenDate, string theWardType, string theInfectionOrigin)
+        {
+            string origin = (theInfectionOrigin ?? string.Empty).Trim().ToUpperInvariant();
+            if (origin == TorroTec.GLASS.Library.StratifierCodes.Origin.Hospital || origin == TorroTec.GLASS.Library.StratifierCodes.Origin.Community)
+                return origin;
+            if (string.Equals((theWardType ?? string.Empty).Trim(), "out", StringComparison.OrdinalIgnoreCase))
+                return TorroTec.GLASS.Library.StratifierCodes.Origin.Community;
+            if (theDateOfAdmission == default || theSpecimenDate == default)
+                return TorroTec.GLASS.Library.StratifierCodes.UNKNOWN;
+            return (theSpecimenDate.Date - theDateOfAdmission.Date).TotalDays >= 2
+                ? TorroTec.GLASS.Library.StratifierCodes.Origin.Hospital
+                : TorroTec.GLASS.Library.StratifierCodes.Origin.Community;
+        }
+
+        /// <summary>The distinct phenotypes of an episode, in their first order (both lists 1-based).</summary>
+        private static void DetermineUniquePhenotypes(ref string[] thePhenotypes, ref string[] theUniquePhenotypes)
+        {
+            var unique = new List<string> { null };
+            for (int i = 1; i <= Information.UBound(thePhenotypes, 1); i++)
+            {
+                if (!unique.Skip(1).Contains(thePhenotypes[i] ?? string.Empty)) unique.Add(thePhenotypes[i] ?? string.Empty);
+            }
+            theUniquePhenotypes = unique.ToArray();
+        }
+
+        /// <summary>The organism named in summary rows: the current organism (or group) name.</summary>
+        internal static string SummarizedAnalysisOrganismsName(string theOrganismName)
+        {
+            return (theOrganismName ?? string.Empty).Trim();
+        }
+
+        /// <summary>The isolate criteria of the analysis, as shown to the user, joined for summary rows.</summary>
+        internal static string SummarizedAnalysisCriteria()
+        {
+            return string.Join("; ", (Globals.s_criteria ?? Array.Empty<Criteria>()).Skip(1).Select(criterion => criterion.DisplayText).Where(text => !string.IsNullOrWhiteSpace(text)));
+        }
     }
 }

@@ -77,5 +77,14 @@ namespace CSharp.Tests
                 Assert.Equal("Antibiotics: AMP_ND10=R,<=2", System.Text.Encoding.UTF8.GetString(text.ToArray()).Trim());
             }
         }
+
+        // GLASS origin: the day of admission is day 1, so a specimen on day 3 is of hospital origin, on day 2 of community origin.
+        [Fact]
+        public void GlassOriginTurnsHospitalOnTheThirdDay()
+        {
+            var admitted = new DateTime(2024, 3, 1);
+            Assert.Equal("CO", modAnalysisRoutines.CalculateGLASSInfectionOrigin(admitted, admitted.AddDays(1), "in", ""));
+            Assert.Equal("HO", modAnalysisRoutines.CalculateGLASSInfectionOrigin(admitted, admitted.AddDays(2), "in", ""));
+        }
     }
 }

@@ -1,0 +1,41 @@
+/*
+ * One isolate record that passed the analysis criteria and the one-per-patient rule: its
+ * antibiotic results are read (with the expert interpretations when the analysis uses them) and
+ * it is counted by the routine of the study: RisIn for %RIS and the susceptibility summaries,
+ * ScattIn for the scatterplots, ResistanceProfileListing for the resistance profiles.
+ */
+using System.Data.SQLite;
+using TorroTec;
+
+namespace CALNEVIO
+{
+    internal static partial class modAnalysisRoutines
+    {
+        internal static void ProcessRecord(SQLiteConnection connection, SQLiteDataReader inputReader, ref ExpertRule[] theExpertRulesThisOrganism, Organism currentRecordOrg,
+            bool analysisRequiresInterpretations, bool newPatient)
+        {
+            if (analysisRequiresInterpretations)
+            {
+                GetAllAntibioticResults(inputReader, Globals.s_analysisOptions.UseExpertInterpretations, currentRecordOrg);
+            }
+
+            switch (Globals.Analysis.Study)
+            {
+                case AnalysisStudyTypes.RIS:
+                case AnalysisStudyTypes.MRIS:
+                case AnalysisStudyTypes.SusceptibilitySummary:
+                case AnalysisStudyTypes.MultiFileRisAndDistributions:
+                case AnalysisStudyTypes.MultiFileSusceptibilitySummary:
+                    RisAnalysisRoutines.RisIn(inputReader);
+                    break;
+                case AnalysisStudyTypes.ScatterplotSameTestMethod:
+                case AnalysisStudyTypes.ScatterplotDifferentTestMethod:
+                    ScatterplotAnalysisRoutines.ScattIn(inputReader);
+                    break;
+                case AnalysisStudyTypes.ResistanceProfiles:
+                    ResistanceProfileRoutines.ResistanceProfileListing(connection, inputReader, newPatient, currentRecordOrg);
+                    break;
+            }
+        }
+    }
+}
