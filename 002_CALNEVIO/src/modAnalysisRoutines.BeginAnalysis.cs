@@ -181,6 +181,7 @@ namespace CALNEVIO
             {
                 IsolateListingRoutines.Dispose();
                 ResistanceProfileRoutines.Dispose();
+                IsolateListingRoutines.CompleteListingSummary();
             }
         }
     }

@@ -2,7 +2,8 @@
  * One isolate record that passed the analysis criteria and the one-per-patient rule: its
  * antibiotic results are read (with the expert interpretations when the analysis uses them) and
  * it is counted by the routine of the study: RisIn for %RIS and the susceptibility summaries,
- * ScattIn for the scatterplots, ResistanceProfileListing for the resistance profiles.
+ * ScattIn for the scatterplots, AddIsolateToListing for the isolate listing,
+ * ResistanceProfileListing for the resistance profiles.
  */
 using System.Data.SQLite;
 using TorroTec;
@@ -31,6 +32,9 @@ namespace CALNEVIO
                 case AnalysisStudyTypes.ScatterplotSameTestMethod:
                 case AnalysisStudyTypes.ScatterplotDifferentTestMethod:
                     ScatterplotAnalysisRoutines.ScattIn(inputReader);
+                    break;
+                case AnalysisStudyTypes.IsolateListing:
+                    IsolateListingRoutines.AddIsolateToListing(connection, inputReader);
                     break;
                 case AnalysisStudyTypes.ResistanceProfiles:
                     ResistanceProfileRoutines.ResistanceProfileListing(connection, inputReader, newPatient, currentRecordOrg);
