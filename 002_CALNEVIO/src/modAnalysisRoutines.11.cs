@@ -1024,7 +1024,7 @@ namespace CALNEVIO
                 return true;
             }
 
-            if ((theOriginalID.Left(4).NullSafeLowerInvariant() ?? "") == "atcc" || (theOriginalID.Left(4).NullSafeLowerInvariant() ?? "") == "nctc")
+            if ((Strings.Left(theOriginalID, 4).NullSafeLowerInvariant() ?? "") == "atcc" || (Strings.Left(theOriginalID, 4).NullSafeLowerInvariant() ?? "") == "nctc")
             {
                 return true;
             }
@@ -1042,7 +1042,7 @@ namespace CALNEVIO
             var tempString = theOriginalID.Replace(".", "");
             tempString = tempString.Replace("-", "");
             // The body is everything except the last character.
-            var modCol = tempString.Left(tempString.Length - 1);
+            var modCol = Strings.Left(tempString, tempString.Length - 1);
             // More than 9 characters after stripping, body plus check character, is rejected.
             if (tempString.Length > 9)
             {
@@ -1050,11 +1050,11 @@ namespace CALNEVIO
             }
 
             // The check character is uppercased, so a lowercase k is accepted as K.
-            var check = tempString.Right(1).NullSafeUpperInvariant() ?? "";
+            var check = Strings.Right(tempString, 1).NullSafeUpperInvariant() ?? "";
             string actual;
             if (s_decimalDigit.IsMatch(check))
             {
-                actual = tempString.Right(1);
+                actual = Strings.Right(tempString, 1);
             }
             else if (check == "K")
             {

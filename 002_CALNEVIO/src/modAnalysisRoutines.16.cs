@@ -426,7 +426,7 @@ internal static partial class modAnalysisRoutines
             }
 
             string errorMessage = string.Join(", ", new[] { theFieldName, theDefaultFieldName }.Where(f => !string.IsNullOrEmpty(f)));
-            throw new ArgumentException($"{TorroTec_Resources.Resources.ARequiredFieldIsMissing} ({errorMessage})");
+            throw new ArgumentException($"{TorroTec.TorroTec_Resources.Resources.ARequiredFieldIsMissing} ({errorMessage})");
         }
 
         /// <summary>
@@ -455,7 +455,7 @@ internal static partial class modAnalysisRoutines
             bool IsValidSetup = true;
 
             //now we check based on the info above what the user wants to do and whether they are have a valid setup
-            if (Globals.Analysis.Study == TorroTec.StudyType.AntibioticSelection)
+            if (Globals.Analysis.Study == AnalysisStudyTypes.NotSet)
             {
                 IsValidSetup = false;
             }

@@ -40,8 +40,9 @@ namespace CALNEVIO
             return string.Format(CultureInfo.InvariantCulture, "{0}_{1}_{2}", theRecordsetName, theFileIterationNumber, theOrganismIterationNumber);
         }
 
+
         /// <summary>The nosocomial listing study writes one table, whatever the file or organism.</summary>
-        internal static class NosocomialListing
+        internal static partial class NosocomialListing
         {
             internal static string OutputRecordsetName { get; } = "NosocomialListing";
         }
