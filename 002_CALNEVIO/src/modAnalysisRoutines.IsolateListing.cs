@@ -1,7 +1,7 @@
 /*
  * The isolate listing and its summary. SetupIsolateListingAndSummary creates the tables of the
  * study in the session database ("IsolateListing" with the fields of the records, "ListingSummary"
- * with one row per summary row value); AddIsolateToListing writes each isolate the analysis keeps,
+ * with one row per summary row value; DefineFlaggedLineListingTable the listing alone); AddIsolateToListing writes each isolate the analysis keeps,
  * VariableSumInfo each summary row when the row value changes, and CompleteListingSummary turns
  * the counts into percentages of all isolates and patients when the study is closed. The insert
  * commands are made on the analysis connection at their first use.
@@ -36,6 +36,14 @@ namespace CALNEVIO
                 {
                     s_lineListingSummaryTableName = CreateOutputTable("ListingSummary", out s_lineListingSummaryFields);
                 }
+            }
+
+            /// <summary>The listing of the isolates an alert flags (BacTrack special reports): the isolate listing table alone.</summary>
+            internal static void DefineFlaggedLineListingTable()
+            {
+                Dispose();
+                s_lineListingSummaryTableName = string.Empty;
+                s_lineListingTableName = CreateOutputTable("IsolateListing", out s_lineListingFields);
             }
 
             /// <summary>Defines the study's table (named for the file and organism iteration) and creates it empty.</summary>
