@@ -38,7 +38,7 @@ namespace CALNEVIO
                             if (columns.Contains(CommonFields.RIS.NumberTested)) Globals.s_numIsolatesByOrganismRISLookup = Convert.ToInt32(reader[CommonFields.RIS.NumberTested].NullSafeLong(0));
                             for (int i = 1; i <= lastDrug; i++)
                             {
-                                string drugCode = s_analysisLabDrugs[theCurrentDrugs[i].DrugNumber].DrugCodeComplete;
+                                string drugCode = Globals.s_labDrugs[theCurrentDrugs[i].DrugNumber].DrugCodeComplete;
                                 if (columns.Contains("S" + drugCode)) Globals.s_bacTrackPerctSusceptibleLookup[i] = (float)reader["S" + drugCode].NullSafeDouble();
                                 if (columns.Contains("N" + drugCode)) Globals.s_numTestedByDrugLookup[i] = Convert.ToInt32(reader["N" + drugCode].NullSafeLong(0));
                             }

@@ -33,7 +33,7 @@ namespace CALNEVIO
                             CurrentDrug currentDrug = ab <= Information.UBound(Globals.s_analysisCurrentLabDrugs, 1)
                                 ? Globals.s_analysisCurrentLabDrugs[ab]
                                 : Globals.s_analysisCurrentDrugAdditionalBreakpoints[ab - Information.UBound(Globals.s_analysisCurrentLabDrugs, 1)];
-                            Drug drug = s_analysisLabDrugs[currentDrug.DrugNumber];
+                            Drug drug = Globals.s_labDrugs[currentDrug.DrugNumber];
                             var index = new DrugIndexState { i = ab };
 
                             ResetAllParameters(insert);
