@@ -3,7 +3,8 @@
  * analysis, an export) has set Globals.Analysis and the other analysis settings; BeginAnalysis then
  * drives the existing routines in their order: SetupOverall once, then for each organism iteration
  * SetupOrg, the reading of the data files into the session database (ReadDataRecords, which applies
- * IncludeRecordInAnalysis), SetupStudy, AnalyzeTempFile and the RIS output, and at the end the
+ * IncludeRecordInAnalysis), SetupStudy, AnalyzeTempFile and the RIS output (for cluster alerts then
+ * FinishClusterAlerts, which runs the cluster detection), and at the end the
  * output of the study (PrintStudy: screen, Excel, text, SQLite or DHIS2 as the settings ask).
  * Files are read one by one (ReadDataFilesSeparately) when the study or the user asks for it, or
  * together into one table otherwise.
@@ -33,6 +34,7 @@ namespace CALNEVIO
             Globals.CancelAnalysis = false;
             Globals.s_errorEncounteredDuringAnalysis = false;
             m1_DisplayMessages = ifDisplayMessages;
+            m1_DisplayMessageBoxes = ifDisplayMessages && !Globals.s_batchMode;
             m1_AnalyzingPartTwo = false;
             theIsolateCount = 0;
             temporaryFilesGenerated = false;
@@ -69,6 +71,16 @@ namespace CALNEVIO
                 }
                 temporaryFilesGenerated = true;
                 isolateCount += s_iterationCountOrgSelection;
+
+                // Cluster alerts: cluster detection over the isolates just analysed, then their second pass
+                if (Globals.Analysis.Study == AnalysisStudyTypes.ClusterAlerts && !Globals.CancelAnalysis)
+                {
+                    using (var connection = new SQLiteConnection(SQLite_Database.GetSQLiteConnectionString(Globals.TemporaryFilesPath + Globals.TempFileCalnevioSessionSQLite, false)))
+                    {
+                        connection.Open();
+                        modSatScanRoutines.FinishClusterAlerts(connection);
+                    }
+                }
 
                 if (Globals.CancelAnalysis) break;
             }
