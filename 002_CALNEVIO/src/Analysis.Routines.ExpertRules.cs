@@ -154,7 +154,7 @@ namespace CALNEVIO
             /// treated as empty. Default values therefore never appear in the file, and a reader
             /// must assume the default when a key is missing.
             /// </summary>
-            static void SaveMacroExpertRuleParameter(StreamWriter outputStreamWriter, string theParameterText, string theParameter, string theDefaultParameter)
+            static void SaveMacroExpertRuleParameter(StreamWriter outputStreamWriter, string theParameterText, string theParameter, string theDefaultParameter = "")
             {
                 if ((theParameter ?? "") != (theDefaultParameter ?? ""))
                     outputStreamWriter.WriteLine(string.Format("{0} = {1}", theParameterText, theParameter));

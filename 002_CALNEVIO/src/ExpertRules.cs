@@ -40,7 +40,7 @@ namespace CALNEVIO
                 // the name-to-index lookup, so all three stay aligned by position.
                 List<string> tableColumns = new List<string>();
 
-                tableColumns.Add(AnalysisOutput.MacroName.ToUpperInvariant());
+                tableColumns.Add(CommonFields.AnalysisOutput.MacroName.ToUpperInvariant());
                 tableColumns.Add("ALERT_NUM");
                 tableColumns.Add("ALERT_ORG");
                 tableColumns.Add("ALERT_TEXT");
