@@ -66,15 +66,23 @@ namespace CSharp.Tests
         [Fact]
         public void DrugCriterionIsSavedAsMacroLine()
         {
+            var labDrugs = Globals.s_labDrugs;
             Globals.s_labDrugs = new TorroTec.Drug[2];
             Globals.s_labDrugs[1].DrugCodeComplete = "AMP_ND10";
             var abridged = new Criteria[2];
             abridged[1].AntibioticNumber = 1;
             abridged[1].TextValues = "\t0\t0\t9\t2\t";
-            using (var text = new MemoryStream())
+            try
             {
-                using (var writer = new StreamWriter(text)) modAnalysisRoutines.ExpertRules.SaveMacroExpertRuleDrugCriteriaAbridged(writer, abridged);
-                Assert.Equal("Antibiotics: AMP_ND10=R,<=2", System.Text.Encoding.UTF8.GetString(text.ToArray()).Trim());
+                using (var text = new MemoryStream())
+                {
+                    using (var writer = new StreamWriter(text)) modAnalysisRoutines.ExpertRules.SaveMacroExpertRuleDrugCriteriaAbridged(writer, abridged);
+                    Assert.Equal("Antibiotics: AMP_ND10=R,<=2", System.Text.Encoding.UTF8.GetString(text.ToArray()).Trim());
+                }
+            }
+            finally
+            {
+                Globals.s_labDrugs = labDrugs;
             }
         }
 
