@@ -21,6 +21,7 @@ using System.Runtime.InteropServices;
 using System.Windows.Forms;
 using TorroTec;
 using TorroTec.TorroTec_Resources;
+using TorroTec_Resources = TorroTec.TorroTec_Resources;
 
 namespace CALNEVIO
 {

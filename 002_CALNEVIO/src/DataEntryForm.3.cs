@@ -23,6 +23,7 @@ using Microsoft.VisualBasic.CompilerServices;
 using TorroTec;
 using static TorroTec.dBASE_Library;
 using TorroTec.TorroTec_Resources;
+using TorroTec_Resources = TorroTec.TorroTec_Resources;
 using static CALNEVIO.modReports;
 
 namespace CALNEVIO

@@ -11,6 +11,7 @@ using Microsoft.VisualBasic;
 
 using CALNEVIO.Properties;
 using TorroTec;
+using TorroTec_Resources = TorroTec.TorroTec_Resources;
 
 
 namespace CALNEVIO

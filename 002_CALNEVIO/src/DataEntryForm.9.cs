@@ -427,12 +427,12 @@ namespace CALNEVIO
         {
             switch (DataEntryFields[theFieldNumber].dbType ?? "")
             {
-                case FieldTypes.Text:
+                case var t1 when t1 == FieldTypes.Text:
                     {
                         DataEntryFieldsOtherInfo[theFieldNumber].CurrentText = theTextBoxText;
                         break;
                     }
-                case FieldTypes.Date_:
+                case var t2 when t2 == FieldTypes.Date_:
                     {
                         // A valid date is stored both as a normalised string and as a DateTime.
                         // Invalid or empty input stores an empty string and DateTime.MinValue,
@@ -476,7 +476,7 @@ namespace CALNEVIO
                             ListLengthBox.SelectedItem = "Standard";
                         break;
 
-                    case VetFields.AnimalSpecies:
+                    case var t3 when t3 == VetFields.AnimalSpecies:
                         if (Conversions.ToBoolean(Operators.ConditionalCompareObjectNotEqual(ListLengthBox.SelectedItem, TorroTec.TorroTec_Resources.Resources.All, false)))
                             ListLengthBox.SelectedItem = TorroTec.TorroTec_Resources.Resources.All;
                         break;
@@ -627,15 +627,15 @@ namespace CALNEVIO
                                             {
                                                 switch (DataEntryFields[ctr + 1].dbName ?? "")
                                                 {
-                                                    case DatabaseHelper.RowIndexColumnName:
+                                                    case var t4 when t4 == DatabaseHelper.RowIndexColumnName:
                                                         // don't do anything here
                                                         break;
                                                     default:
                                                         {
                                                             switch (DataEntryFields[ctr + 1].dbType ?? "")
                                                             {
-                                                                case FieldTypes.Text:
-                                                                case FieldTypes.Antibiotic:
+                                                                case var t5 when t5 == FieldTypes.Text:
+                                                                case var t6 when t6 == FieldTypes.Antibiotic:
                                                                     {
                                                                         // A null hidden value stores DBNull. Longer text is
                                                                         // cut to the field's dbLength, so a 12-character
@@ -654,7 +654,7 @@ namespace CALNEVIO
 
                                                                         break;
                                                                     }
-                                                                case FieldTypes.Date_:
+                                                                case var t7 when t7 == FieldTypes.Date_:
                                                                     {
                                                                         // A hidden date is stored only if it is non-null,
                                                                         // parses as a date and is not DateTime.MinValue;

@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Windows.Forms;
 using TorroTec;
+using TorroTec_Resources = TorroTec.TorroTec_Resources;
 
 namespace CALNEVIO
 {

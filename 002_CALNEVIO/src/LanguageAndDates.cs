@@ -4,6 +4,7 @@ using System.Linq;
 using System.Windows.Forms;
 using System.IO;
 using TorroTec;
+using TorroTec_Resources = TorroTec.TorroTec_Resources;
 
 namespace CALNEVIO
 {

@@ -3,6 +3,7 @@ using System.Linq;
 using System.Windows.Forms;
 using Microsoft.VisualBasic;
 using TorroTec;
+using TorroTec_Resources = TorroTec.TorroTec_Resources;
 using static CALNEVIO.modConfigurationRoutines;
 
 namespace CALNEVIO

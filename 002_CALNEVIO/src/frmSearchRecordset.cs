@@ -6,6 +6,7 @@ using System.Windows.Forms;
 using Microsoft.VisualBasic;
 using TorroTec;
 using TorroTec.TorroTec_Resources;
+using TorroTec_Resources = TorroTec.TorroTec_Resources;
 
 namespace CALNEVIO
 {
