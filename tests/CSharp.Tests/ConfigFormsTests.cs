@@ -1,0 +1,56 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Text;
+using TorroTec;
+using Xunit;
+
+namespace CSharp.Tests
+{
+    // Configuration screens, through the routines behind them (forms are built under Xvfb).
+    public class ConfigFormsTests
+    {
+        [Fact]
+        public void CodeDictionaryEditorAddsUnknownCodesOnceAndSavesThemBack()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "cde_" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(folder);
+            try
+            {
+                File.WriteAllText(folder + "org.txt", "LOCAL_CODE\tCALNEVIO_CODE\tDESCRIPTION\r\nEC1\teco\tEscherichia coli\r\n", Encoding.UTF8);
+                var dict = new DictionaryInfo
+                {
+                    DictFileInfo = new FileName("", "", folder, "org.txt"),
+                    DictFileFormat = "TEXT-TAB",
+                    DictFieldNumLocalCode = 1
+                };
+                // "ec1" is the known code in other case; "KP2" is new and comes twice
+                using (var editor = new CodeDictionaryEditor(dict, new Dictionary<string, bool>(), folder, folder,
+                           new[] { "ec1", "KP2", "KP2", "" }, Encoding.UTF8))
+                {
+                    Assert.Equal(2, editor.GridTable.Rows.Count);
+                    Assert.True(editor.SaveFileFromGrid());
+                }
+                string[] lines = File.ReadAllLines(folder + "org.txt", Encoding.UTF8);
+                Assert.Equal(3, lines.Length);
+                Assert.Equal("EC1\teco\tEscherichia coli", lines[1]);
+                Assert.Equal("KP2\t\t", lines[2]);
+            }
+            finally
+            {
+                Directory.Delete(folder, true);
+            }
+        }
+
+        [Fact]
+        public void CaliperReadingLosesOnlyTheIgnoredCharacters()
+        {
+            // no port 99 here: the test screen opens all the same and says the caliper failed
+            using (var test = new CALNEVIO.CaliperSettingsTest(99, 9600, 0, 8, 1, "mM"))
+            {
+                Assert.Equal("23.5", test.CleanReading(" 23.5mm\r"));
+                Assert.Equal("", test.CleanReading(null));
+            }
+        }
+    }
+}
