@@ -8,6 +8,7 @@ using static AMR_Engine.Antibiotic;
 using static AMR_Engine.Constants;
 using TorroTec.TorroTec_Resources;
 using static TorroTec.TorroTec_Resources.Resources;
+using static TorroTec.NumericExtensions;
 using File = System.IO.File;
 using static AMR_Engine.Antibiotic.GuidelineNames;
 using TorroTec;
@@ -554,9 +555,9 @@ namespace CALNEVIO
 
                     "EBC" => "FAMILY_CODE",
 
-                    "AN-" or "AN+" => OrganismGroups.AnaerobePlusSubkingdomCode,
+                    "AN-" or "AN+" => TorroTec.OrganismGroups.AnaerobePlusSubkingdomCode,
 
-                    "ANA" => OrganismGroups.Anaerobes,
+                    "ANA" => TorroTec.OrganismGroups.Anaerobes,
 
                     _ => string.Empty
                 };

@@ -10,6 +10,7 @@ namespace CALNEVIO
         public int DrugNumber;
         public bool DrugFoundInFile;
         public string CurrentOrganism;
+        public int CurrentOrganismType;
         public float LowBreakPoint;
         public float HighBreakPoint;
         public string IntermediateRange;

@@ -34,11 +34,11 @@ namespace CALNEVIO
 			// that drug sits, then takes the drug at an offset from that slot.
 			for (int set_LabDrugNumber = 1, loopTo = Information.UBound(DataEntryDrugs, 1) - 1; set_LabDrugNumber <= loopTo; set_LabDrugNumber++)
 			{
-				if (_drugNumberInPanelSequence[DataEntryDrugs[set_DrugIndex].TestMethod, set_LabDrugNumber] == set_DrugIndex)
+				if (_drugNumberInPanelSequence[(int)DataEntryDrugs[set_DrugIndex].TestMethod, set_LabDrugNumber] == set_DrugIndex)
 				{
 					if (set_LabDrugNumber - Conversions.ToInteger(maxColumns) > 0)
 					{
-						theAntibioticNumber = _drugNumberInPanelSequence[DataEntryDrugs[set_DrugIndex].TestMethod, set_LabDrugNumber - Conversions.ToInteger(maxColumns)];
+						theAntibioticNumber = _drugNumberInPanelSequence[(int)DataEntryDrugs[set_DrugIndex].TestMethod, set_LabDrugNumber - Conversions.ToInteger(maxColumns)];
 					}
 					else
 					{
@@ -651,7 +651,7 @@ namespace CALNEVIO
 											{
 												// Writes the edited row back to the data file only
 												// when the user chose Yes.
-												SetIsolateFields(set_IsolateId, setValues: true, Update_File: true, IsolateDataTable, Globals.s_dataEntryFileInfo);
+												SetIsolateFields(set_IsolateId, true, true, IsolateDataTable, Globals.s_dataEntryFileInfo);
 											}
 											else if (!preserveChangesOnCancel)
 											{
@@ -843,7 +843,7 @@ namespace CALNEVIO
 					DataTable targetTb = IsolateDataTable.Clone();
 					// An id of -1 with no file info writes the on-screen record, with default
 					// values for fields out of view, into the temporary table only.
-					SetIsolateFields(-1, setValues: false, Update_File: false, targetTb, dataEntryFileInfo: null, destinationConn: dbCon);
+					SetIsolateFields(-1, false, false, targetTb, null, dbCon);
 					using (var cmd = new System.Data.SQLite.SQLiteCommand($"SELECT * FROM [{DatabaseHelper.IsolatesTableName}]", dbCon))
 					using (var printRs = cmd.ExecuteReader())
 						PrintIsolates(currentIsolates: true, printRs);

@@ -368,7 +368,7 @@ namespace CALNEVIO
 
             var fieldPositions = new CoreFieldPositions();
             // The return value is not needed. The call fills in fieldPositions.
-            _ = fieldPositions.FindStandardFields(Globals.s_labDataFields);
+            fieldPositions.FindStandardFields(Globals.s_labDataFields, 1);
 
             //****Initialize data grid****
             DataTable LocationData = CreateLocationDataTable(fieldPositions);

@@ -10,6 +10,7 @@ using System.Windows.Forms;
 using Microsoft.VisualBasic;
 using TorroTec;
 using TorroTec_Resources = TorroTec.TorroTec_Resources.Resources;
+using DictionaryEntry = TorroTec.DictionaryInfoEntry;
 
 namespace CALNEVIO
 {

@@ -52,5 +52,24 @@ namespace CSharp.Tests
                 Assert.Equal("", test.CleanReading(null));
             }
         }
+
+        [Fact]
+        public void ExpertRulesConfigurationWithNoRuleCheckedGivesNoRuleListAndLeavesTheOriginal()
+        {
+            var original = AMR_Engine.InterpretationConfiguration.DefaultConfiguration();
+            original.EnabledExpertInterpretationRules = new System.Collections.Generic.List<string> { "MRS", "ICR" };
+            using (var form = new CALNEVIO.ExpertRulesConfiguration(original, true))
+            {
+                var kept = form.RetrieveFormOptions();
+                Assert.Equal(new[] { "MRS", "ICR" }, kept.EnabledExpertInterpretationRules);
+                Assert.NotSame(original.EnabledExpertInterpretationRules, kept.EnabledExpertInterpretationRules);
+            }
+            // the engine reads a missing list as "no expert rule"; an empty one is never handed over
+            original.EnabledExpertInterpretationRules = new System.Collections.Generic.List<string>();
+            using (var form = new CALNEVIO.ExpertRulesConfiguration(original, false))
+            {
+                Assert.Null(form.RetrieveFormOptions().EnabledExpertInterpretationRules);
+            }
+        }
     }
 }
