@@ -8,13 +8,11 @@ using static AMR_Engine.Antibiotic;
 using static AMR_Engine.Constants;
 using TorroTec.TorroTec_Resources;
 using static TorroTec.TorroTec_Resources.Resources;
-using static TorroTec.NumericExtensions;
 using File = System.IO.File;
 using static AMR_Engine.Antibiotic.GuidelineNames;
 using TorroTec;
 using static TorroTec.FormHelper;
 using static TorroTec.String_Ext;
-using static TorroTec.NumericExtensions;
 using static TorroTec.DateTimeExtensions;
 using static TorroTec.Misc;
 using static TorroTec.DynamicTranslator;
@@ -603,7 +601,7 @@ namespace CALNEVIO
                 var newOutputRowValues = new Dictionary<string, string>
                 {
                     ["GUIDELINES"] = ((formMode != FormModes.DeleteOfficialBreakpoint) ? newBP.GUIDELINES : UserDefined).ToString(),
-                    ["YEAR"] = ToInvariant(newBP.YEAR),
+                    ["YEAR"] = NumericExtensions.ToInvariant(newBP.YEAR),
                     ["TEST_METHOD"] = newBP.TEST_METHOD,
                     ["POTENCY"] = newBP.POTENCY,
                     ["ORGANISM_CODE"] = newBP.ORGANISM_CODE,
@@ -615,11 +613,11 @@ namespace CALNEVIO
                     ["REFERENCE_SEQUENCE"] = newBP.REFERENCE_SEQUENCE,
                     ["CALNEVIO_ABX_CODE"] = newBP.CALNEVIO_ABX_CODE,
                     ["CALNEVIO_TEST"] = newBP.CALNEVIO_TEST,
-                    ["R"] = ((formMode != FormModes.DeleteOfficialBreakpoint) && newBP.R > 0) ? ToInvariant(newBP.R) : string.Empty,
+                    ["R"] = ((formMode != FormModes.DeleteOfficialBreakpoint) && newBP.R > 0) ? NumericExtensions.ToInvariant(newBP.R) : string.Empty,
                     ["I"] = ((formMode != FormModes.DeleteOfficialBreakpoint) ? newBP.I : string.Empty).ToString(),
                     ["SDD"] = ((formMode != FormModes.DeleteOfficialBreakpoint) ? newBP.SDD : string.Empty).ToString(),
-                    ["S"] = ((formMode != FormModes.DeleteOfficialBreakpoint) && newBP.S > 0) ? ToInvariant(newBP.S) : string.Empty,
-                    ["ECV_ECOFF"] = ((formMode != FormModes.DeleteOfficialBreakpoint) && newBP.ECV_ECOFF > 0) ? ToInvariant(newBP.ECV_ECOFF) : string.Empty,
+                    ["S"] = ((formMode != FormModes.DeleteOfficialBreakpoint) && newBP.S > 0) ? NumericExtensions.ToInvariant(newBP.S) : string.Empty,
+                    ["ECV_ECOFF"] = ((formMode != FormModes.DeleteOfficialBreakpoint) && newBP.ECV_ECOFF > 0) ? NumericExtensions.ToInvariant(newBP.ECV_ECOFF) : string.Empty,
                     ["ECV_ECOFF_TENTATIVE"] = ((formMode != FormModes.DeleteOfficialBreakpoint) && newBP.ECV_ECOFF_TENTATIVE) ? "X" : string.Empty,
                     ["DATE_ENTERED"] = ((formMode != FormModes.DeleteOfficialBreakpoint) ? newBP.DATE_ENTERED : DateTime.Now).ToInvarientString("yyyy-MM-dd"),
                     ["DATE_MODIFIED"] = string.Empty,

@@ -476,7 +476,7 @@ namespace CALNEVIO
                         // ResetCurrentDrugs must run before ExceptionLoop because the species
                         // breakpoint list it returns is passed on. ExceptionLoop then updates the
                         // current drugs again and fills DataEntryAdditionalBreakpoints.
-                        List<AMRIE.Library.Breakpoint> speciesBreakpoints = modDatabaseTools.ResetCurrentDrugs(_dataEntryOrg, DataEntryDrugs, ref refDataEntryCurrentDrugs, Globals.Laboratory.UseDynamicBreakpoints, Globals.Laboratory.AMR_EngineConfig);
+                        List<AMR_Engine.Breakpoint> speciesBreakpoints = modDatabaseTools.ResetCurrentDrugs(_dataEntryOrg, DataEntryDrugs, ref refDataEntryCurrentDrugs, Globals.Laboratory.UseDynamicBreakpoints, Globals.Laboratory.AMR_EngineConfig);
                         DataEntryCurrentDrugs = refDataEntryCurrentDrugs;
                         CurrentDrug[] refDataEntryCurrentDrugs1 = DataEntryCurrentDrugs;
                         CurrentDrug[] refDataEntryAdditionalBreakpoints = DataEntryAdditionalBreakpoints;

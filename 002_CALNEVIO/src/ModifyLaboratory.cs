@@ -822,7 +822,7 @@ namespace CALNEVIO
 			// restores the original file name and rereads it. Cancel stays open.
 			if (_dataIsModified)
 			{
-				switch (modMiscellaneous.QuerySave(this.Text))
+				switch ((MsgBoxResult)modMiscellaneous.QuerySave(this.Text))
 				{
 					case MsgBoxResult.Yes:
 						// Save the data and exit

@@ -23,7 +23,7 @@ namespace CALNEVIO.DataManipulationExtension
     /// <summary>
     /// Functions for merging data files
     /// </summary>
-    static class ManipulationLibraryExtension
+    static partial class ManipulationLibraryExtension
     {
         #region Events
         /// <summary>
