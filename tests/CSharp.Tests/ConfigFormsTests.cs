@@ -71,5 +71,26 @@ namespace CSharp.Tests
                 Assert.Null(form.RetrieveFormOptions().EnabledExpertInterpretationRules);
             }
         }
+
+        [Fact]
+        public void PrintOptionsKeepTypedValuesAsOneTabDelimitedCriterion()
+        {
+            var fields = new DataField[3];
+            fields[1] = new DataField { dbName = "PATIENT_ID", Description = "Identification number", dbType = FieldTypes.Text, dbLength = 12 };
+            fields[2] = new DataField { dbName = "DATE_DATA", Description = "Date of data entry", dbType = FieldTypes.Date_, dbLength = 8 };
+            using (var form = new CALNEVIO.PrintResultsConfiguration())
+            {
+                form.LoadForm(fields, new[] { 1, 0, 2 }, 2, 0, 1, 1);
+                var values = (System.Windows.Forms.TextBox)form.Controls.Find("txtFieldValues", true)[0];
+                values.Text = " P-7, ,Q8 ";
+                var criteria = form.SelectionCriteria();
+                Assert.Equal(2, criteria.Length);
+                Assert.Equal("PATIENT_ID", criteria[1].FieldName);
+                Assert.Equal("\tP-7\tQ8\t", criteria[1].TextValues);
+                Assert.Equal("P-7, Q8", criteria[1].DisplayText);
+                values.Text = " , ";
+                Assert.Null(form.SelectionCriteria());
+            }
+        }
     }
 }
