@@ -2,6 +2,7 @@ using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
 using System.Diagnostics;
 using TorroTec;
+using TorroTec_Resources = TorroTec.TorroTec_Resources;
 using System;
 using System.Drawing;
 using System.Windows.Forms;
