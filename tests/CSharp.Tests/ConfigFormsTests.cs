@@ -92,5 +92,35 @@ namespace CSharp.Tests
                 Assert.Null(form.SelectionCriteria());
             }
         }
+
+        [Fact]
+        public void InstitutionEditorDropsBlankRowsAndTakesTheCodeLengthOfTheLaboratoryField()
+        {
+            var savedInstitutions = CALNEVIO.Globals.s_institutions;
+            var savedFields = CALNEVIO.Globals.s_labDataFields;
+            try
+            {
+                CALNEVIO.Globals.s_labDataFields = new DataField[2];
+                CALNEVIO.Globals.s_labDataFields[1] = new DataField { dbName = "INSTITUT", dbLength = 5, dbType = FieldTypes.Text };
+                CALNEVIO.Globals.s_institutions = new[] { new CodeText(), new CodeText("H1", "General hospital") };
+                using (var editor = new CALNEVIO.DepartmentAndInstitutionEditor(CALNEVIO.DepartmentAndInstitutionEditor.EditorModes.Institution))
+                {
+                    var grid = (System.Windows.Forms.DataGridView)editor.Controls.Find("PrimaryDataGrid", true)[0];
+                    var table = (System.Data.DataTable)grid.DataSource;
+                    Assert.Equal(5, table.Columns["Code"].MaxLength);
+                    table.Rows.Add("  ", " ");
+                    table.Rows.Add(" Clinic ", "C2");
+                    var institutions = editor.RetrieveFormOptions();
+                    Assert.Equal(3, institutions.Length);
+                    Assert.Equal("H1", institutions[1].Code);
+                    Assert.Equal("Clinic", institutions[2].Text);
+                }
+            }
+            finally
+            {
+                CALNEVIO.Globals.s_institutions = savedInstitutions;
+                CALNEVIO.Globals.s_labDataFields = savedFields;
+            }
+        }
     }
 }
