@@ -83,27 +83,42 @@ namespace CALNEVIO
         }
 
         /// <summary>
-        /// Writes the grid back to the current panel: antibiotics in the panel are numbered 1, 2, 3... in list order;
-        /// an antibiotic taken out of the panel loses its conditional reporting there.
+        /// Writes the grid back to the current panel: antibiotics in the panel are numbered 1, 2, 3... keeping the panel's
+        /// own order, with antibiotics just added coming last in list order; an antibiotic taken out of the panel loses its
+        /// conditional reporting there.
         /// </summary>
         private void SavePanel()
         {
             if (_currentPanelNumber <= 0) return;
             PanelGrid.EndEdit();
-            int position = 0;
+            var inPanel = _panelTable.Rows.Cast<DataRow>().Where(row => (bool)row["IN_PANEL"]).Select(row => (int)row["ABX_NUMBER"])
+                .OrderBy(k => _drugPanels[_currentPanelNumber, k] > 0 ? 0 : 1).ThenBy(k => _drugPanels[_currentPanelNumber, k]).ThenBy(k => k).ToList();
             foreach (DataRow row in _panelTable.Rows)
             {
                 int k = (int)row["ABX_NUMBER"];
-                if ((bool)row["IN_PANEL"])
-                {
-                    position++;
-                    _drugPanels[_currentPanelNumber, k] = position;
-                }
-                else
+                if (!(bool)row["IN_PANEL"])
                 {
                     _drugPanels[_currentPanelNumber, k] = 0;
                     _drugPanelsSelective[_currentPanelNumber, k] = 0;
                 }
+            }
+            for (int position = 1; position <= inPanel.Count; position++)
+                _drugPanels[_currentPanelNumber, inPanel[position - 1]] = position;
+        }
+
+        private void SequenceButton_Click(object sender, EventArgs e)
+        {
+            if (_currentPanelNumber <= 0) return;
+            SavePanel();
+            int lastDrug = Math.Min(Information.UBound(Globals.s_labDrugs, 1), _drugPanels.GetUpperBound(1));
+            int[] sequence = Enumerable.Range(1, Math.Max(0, lastDrug)).Where(k => _drugPanels[_currentPanelNumber, k] > 0)
+                .OrderBy(k => _drugPanels[_currentPanelNumber, k]).ToArray();
+            using (var form = new frmAbxPanelSequence(sequence))
+            {
+                if (FormHelper.ShowModalChild(this, form) != DialogResult.OK) return;
+                int[] ordered = form.RetrieveFormOptions();
+                for (int position = 1; position <= ordered.Length; position++)
+                    _drugPanels[_currentPanelNumber, ordered[position - 1]] = position;
             }
         }
 
@@ -130,6 +145,7 @@ namespace CALNEVIO
         private ListBox PanelList;
         private DataGridView PanelGrid;
         private Button ConditionalReportingButton;
+        private Button SequenceButton;
         private Button OKButton;
         private Button CancelButton_;
 
@@ -138,6 +154,8 @@ namespace CALNEVIO
             PanelList = new ListBox();
             PanelGrid = new DataGridView();
             ConditionalReportingButton = new Button();
+            SequenceButton = new Button { Name = "SequenceButton", Text = "Order in the panel", Location = new Point(244, 392), Size = new Size(150, 25) };
+            SequenceButton.Click += SequenceButton_Click;
             OKButton = new Button();
             CancelButton_ = new Button();
             ((System.ComponentModel.ISupportInitialize)PanelGrid).BeginInit();
@@ -191,6 +209,7 @@ namespace CALNEVIO
             Controls.Add(PanelList);
             Controls.Add(PanelGrid);
             Controls.Add(ConditionalReportingButton);
+            Controls.Add(SequenceButton);
             Controls.Add(OKButton);
             Controls.Add(CancelButton_);
             FormBorderStyle = FormBorderStyle.FixedDialog;
