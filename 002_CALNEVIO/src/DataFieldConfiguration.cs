@@ -10,7 +10,7 @@ namespace CALNEVIO
     /// <summary>
     /// The laboratory's data fields (twin of VB frmConfigFieldsList), opened from ModifyLaboratory: order of the fields, their
     /// data-entry section, origin types, isolate listing, and for user-defined (X_) fields name, description, type and length;
-    /// code lists through frmConfigFieldsCodes, new user-defined fields through frmUserDefinedField. Edits
+    /// code lists through frmConfigFieldsCodes, the list of fields through frmConfigFieldsAdd. Edits
     /// Globals.s_labDataFields (1-based; the non-antibiotic fields come first) and keeps the clinical report's field numbers
     /// in step when fields move.
     /// </summary>
@@ -239,35 +239,11 @@ namespace CALNEVIO
             UpdateCodeDescriptors();
         }
 
-        private void cmdAddField_Click(object sender, EventArgs e)
+        private void cmdModifyList_Click(object sender, EventArgs e)
         {
-            string fieldName = string.Empty;
-            string fieldDescription = string.Empty;
-            string fieldType = string.Empty;
-            int fieldLength = 0;
-            using (var frm = new frmUserDefinedField())
-            {
+            using (var frm = new frmConfigFieldsAdd())
                 FormHelper.ShowModalChild(this, frm);
-                frm.RetrieveFormOptions(ref fieldName, ref fieldDescription, ref fieldType, ref fieldLength);
-            }
-            if (string.IsNullOrEmpty(fieldName)) return;
-
-            // the new field goes after the other non-antibiotic fields; report numbers of the fields behind it move up one
-            int position = Globals.s_numLabDataFieldsWithoutAbx + 1;
-            var fields = Globals.s_labDataFields;
-            Array.Resize(ref fields, fields.Length + 1);
-            Array.Copy(fields, position, fields, position + 1, fields.Length - position - 1);
-            fields[position] = new DataField { dbName = fieldName, Description = fieldDescription, dbType = fieldType, dbLength = fieldLength, Category = "OTHER", Human = true };
-            Globals.s_labDataFields = fields;
-            Globals.s_numLabDataFieldsWithoutAbx = position;
-            foreach (int[] reportFields in new[] { Globals.s_clinicalReportFormat.DataFieldsClinical1, Globals.s_clinicalReportFormat.DataFieldsClinical2, Globals.s_clinicalReportFormat.DataFieldsResults })
-            {
-                if (reportFields == null) continue;
-                for (int i = 1; i < reportFields.Length; i++)
-                    if (reportFields[i] >= position) reportFields[i]++;
-            }
             UpdateLocalFieldList();
-            lstLocalDataFields.SelectedIndex = position - 1;
         }
 
         private void cmdClose_Click(object sender, EventArgs e)
@@ -282,7 +258,7 @@ namespace CALNEVIO
         private Label lblNumberOfFields;
         private Button cmdMoveUp;
         private Button cmdMoveDown;
-        private Button cmdAddField;
+        private Button cmdModifyList;
         private GroupBox fraFieldLabels;
         private TextBox txtFieldName;
         private TextBox txtFieldDescription;
@@ -306,7 +282,7 @@ namespace CALNEVIO
             lblNumberOfFields = new Label { Name = "lblNumberOfFields", Location = new Point(8, 370), Size = new Size(244, 20) };
             cmdMoveUp = new Button { Name = "cmdMoveUp", Text = "Up", Location = new Point(280, 150), Size = new Size(60, 25) };
             cmdMoveDown = new Button { Name = "cmdMoveDown", Text = "Down", Location = new Point(280, 184), Size = new Size(60, 25) };
-            cmdAddField = new Button { Name = "cmdAddField", Text = TorroTec_Resources.Resources.UserDefinedField, Location = new Point(12, 416), Size = new Size(260, 25) };
+            cmdModifyList = new Button { Name = "cmdModifyList", Text = "Modify the list", Location = new Point(12, 416), Size = new Size(260, 25) };
             fraFieldLabels = new GroupBox { Name = "fraFieldLabels", Location = new Point(350, 8), Size = new Size(380, 400) };
             txtFieldName = new TextBox { Name = "txtFieldName", Location = new Point(130, 22), Size = new Size(236, 20) };
             txtFieldDescription = new TextBox { Name = "txtFieldDescription", Location = new Point(130, 50), Size = new Size(236, 20) };
@@ -329,7 +305,7 @@ namespace CALNEVIO
             lstLocalDataFields.SelectedIndexChanged += lstLocalDataFields_SelectedIndexChanged;
             cmdMoveUp.Click += cmdMoveUp_Click;
             cmdMoveDown.Click += cmdMoveDown_Click;
-            cmdAddField.Click += cmdAddField_Click;
+            cmdModifyList.Click += cmdModifyList_Click;
             cmdDataCodes.Click += cmdDataCodes_Click;
             cmdClose.Click += cmdClose_Click;
             chkHuman.CheckedChanged += chkOriginType_CheckedChanged;
@@ -346,7 +322,7 @@ namespace CALNEVIO
             //
             CancelButton = cmdClose;
             ClientSize = new Size(742, 453);
-            Controls.AddRange(new Control[] { fraLocalDataFields, cmdMoveUp, cmdMoveDown, cmdAddField, fraFieldLabels, cmdClose });
+            Controls.AddRange(new Control[] { fraLocalDataFields, cmdMoveUp, cmdMoveDown, cmdModifyList, fraFieldLabels, cmdClose });
             FormBorderStyle = FormBorderStyle.FixedDialog;
             MaximizeBox = false;
             MinimizeBox = false;
