@@ -231,7 +231,7 @@ namespace CALNEVIO
             string bpText;
             List<String> locHostAndSite = new List<string>();
 
-            bpText = string.Format(" {0}\t", TorroTec.modConfigurationRoutines.FormatBreakpoints(thisDrug.LowBreakPoint, thisDrug.HighBreakPoint, testMethod, thisDrug.BreakpointType, !string.IsNullOrEmpty(thisDrug.SDD_Range)));
+            bpText = string.Format(" {0}\t", modConfigurationRoutines.FormatBreakpoints(thisDrug.LowBreakPoint, thisDrug.HighBreakPoint, testMethod, thisDrug.BreakpointType, !string.IsNullOrEmpty(thisDrug.SDD_Range)));
 
             if (!string.IsNullOrWhiteSpace(thisDrug.BreakpointType))
             {
@@ -358,7 +358,7 @@ namespace CALNEVIO
                         //Testing for 5-col values
                         if (string.IsNullOrWhiteSpace(thisDrug.BreakpointType) || thisDrug.BreakpointType.ToLowerInvariant() == "Human".ToLowerInvariant() || thisDrug.BreakpointType.ToLowerInvariant() == "ECOFF".ToLowerInvariant() || (thisDrug.BreakpointType.ToLowerInvariant() == "Intrinsic".ToLowerInvariant()) || (OriginType.ToLowerInvariant() != "Human".ToLowerInvariant()))
                         {
-                            locInterpretationRaw = TorroTec.modAnalysisRoutines.GetRawInterpretation(ref result, ref thisDrug.TestResultString, DataEntryDrugs[locDrugIndex].TestMethod, ref thisDrug.LowBreakPoint, ref thisDrug.HighBreakPoint, thisDrug.BreakpointType, !string.IsNullOrEmpty(thisDrug.SDD_Range));
+                            locInterpretationRaw = modAnalysisRoutines.GetRawInterpretation(ref result, ref thisDrug.TestResultString, DataEntryDrugs[locDrugIndex].TestMethod, ref thisDrug.LowBreakPoint, ref thisDrug.HighBreakPoint, thisDrug.BreakpointType, !string.IsNullOrEmpty(thisDrug.SDD_Range));
                         }
                         else if (!Globals.Laboratory.UseDynamicBreakpoints)
                         {
@@ -368,7 +368,7 @@ namespace CALNEVIO
                             Drug lDrug = Globals.s_labDrugs[locDrugIndex];
                             if (lDrug.HighBreakpointDefault > 0.0F || lDrug.LowBreakpointDefault > 0.0F)
                             {
-                                locInterpretationRaw = TorroTec.modAnalysisRoutines.GetRawInterpretation(ref result, ref thisDrug.TestResultString, DataEntryDrugs[locDrugIndex].TestMethod, ref lDrug.LowBreakpointDefault, ref lDrug.HighBreakpointDefault, string.Empty, false);
+                                locInterpretationRaw = modAnalysisRoutines.GetRawInterpretation(ref result, ref thisDrug.TestResultString, DataEntryDrugs[locDrugIndex].TestMethod, ref lDrug.LowBreakpointDefault, ref lDrug.HighBreakpointDefault, string.Empty, false);
                             }
                         }
                         //If other breakpoints exist add then as well
@@ -389,14 +389,14 @@ namespace CALNEVIO
                                     // no leading comma.
                                     locInterpretationRaw += ",";
                                 }
-                                locInterpretationRaw += TorroTec.modAnalysisRoutines.GetRawInterpretation(ref result, ref additionalBreakpoint.TestResultString, DataEntryDrugs[locDrugIndex].TestMethod, ref additionalBreakpoint.LowBreakPoint, ref additionalBreakpoint.HighBreakPoint, additionalBreakpoint.BreakpointType, !string.IsNullOrEmpty(additionalBreakpoint.SDD_Range));
+                                locInterpretationRaw += modAnalysisRoutines.GetRawInterpretation(ref result, ref additionalBreakpoint.TestResultString, DataEntryDrugs[locDrugIndex].TestMethod, ref additionalBreakpoint.LowBreakPoint, ref additionalBreakpoint.HighBreakPoint, additionalBreakpoint.BreakpointType, !string.IsNullOrEmpty(additionalBreakpoint.SDD_Range));
                             }
                         }
 
                     }
                     else
                     {
-                        locInterpretationRaw = TorroTec.modAnalysisRoutines.GetRawInterpretation(ref result, ref thisDrug.TestResultString, DataEntryDrugs[locDrugIndex].TestMethod, ref thisDrug.LowBreakPoint, ref thisDrug.HighBreakPoint, thisDrug.BreakpointType, !string.IsNullOrEmpty(thisDrug.SDD_Range));
+                        locInterpretationRaw = modAnalysisRoutines.GetRawInterpretation(ref result, ref thisDrug.TestResultString, DataEntryDrugs[locDrugIndex].TestMethod, ref thisDrug.LowBreakPoint, ref thisDrug.HighBreakPoint, thisDrug.BreakpointType, !string.IsNullOrEmpty(thisDrug.SDD_Range));
 
                         //If other breakpoints exist add then as well
                         for (int i = 1; i <= Information.UBound(DataEntryAdditionalBreakpoints, 1); i++)
@@ -408,7 +408,7 @@ namespace CALNEVIO
                                 {
                                     locInterpretationRaw += ",";
                                 }
-                                locInterpretationRaw += TorroTec.modAnalysisRoutines.GetRawInterpretation(ref result, ref additionalBreakpoint.TestResultString, DataEntryDrugs[locDrugIndex].TestMethod, ref additionalBreakpoint.LowBreakPoint, ref additionalBreakpoint.HighBreakPoint, additionalBreakpoint.BreakpointType, !string.IsNullOrEmpty(additionalBreakpoint.SDD_Range));
+                                locInterpretationRaw += modAnalysisRoutines.GetRawInterpretation(ref result, ref additionalBreakpoint.TestResultString, DataEntryDrugs[locDrugIndex].TestMethod, ref additionalBreakpoint.LowBreakPoint, ref additionalBreakpoint.HighBreakPoint, additionalBreakpoint.BreakpointType, !string.IsNullOrEmpty(additionalBreakpoint.SDD_Range));
                             }
                         }
                     }
