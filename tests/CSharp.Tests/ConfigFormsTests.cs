@@ -1,0 +1,126 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Text;
+using TorroTec;
+using Xunit;
+
+namespace CSharp.Tests
+{
+    // Configuration screens, through the routines behind them (forms are built under Xvfb).
+    public class ConfigFormsTests
+    {
+        [Fact]
+        public void CodeDictionaryEditorAddsUnknownCodesOnceAndSavesThemBack()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "cde_" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(folder);
+            try
+            {
+                File.WriteAllText(folder + "org.txt", "LOCAL_CODE\tCALNEVIO_CODE\tDESCRIPTION\r\nEC1\teco\tEscherichia coli\r\n", Encoding.UTF8);
+                var dict = new DictionaryInfo
+                {
+                    DictFileInfo = new FileName("", "", folder, "org.txt"),
+                    DictFileFormat = "TEXT-TAB",
+                    DictFieldNumLocalCode = 1
+                };
+                // "ec1" is the known code in other case; "KP2" is new and comes twice
+                using (var editor = new CodeDictionaryEditor(dict, new Dictionary<string, bool>(), folder, folder,
+                           new[] { "ec1", "KP2", "KP2", "" }, Encoding.UTF8))
+                {
+                    Assert.Equal(2, editor.GridTable.Rows.Count);
+                    Assert.True(editor.SaveFileFromGrid());
+                }
+                string[] lines = File.ReadAllLines(folder + "org.txt", Encoding.UTF8);
+                Assert.Equal(3, lines.Length);
+                Assert.Equal("EC1\teco\tEscherichia coli", lines[1]);
+                Assert.Equal("KP2\t\t", lines[2]);
+            }
+            finally
+            {
+                Directory.Delete(folder, true);
+            }
+        }
+
+        [Fact]
+        public void CaliperReadingLosesOnlyTheIgnoredCharacters()
+        {
+            // no port 99 here: the test screen opens all the same and says the caliper failed
+            using (var test = new CALNEVIO.CaliperSettingsTest(99, 9600, 0, 8, 1, "mM"))
+            {
+                Assert.Equal("23.5", test.CleanReading(" 23.5mm\r"));
+                Assert.Equal("", test.CleanReading(null));
+            }
+        }
+
+        [Fact]
+        public void ExpertRulesConfigurationWithNoRuleCheckedGivesNoRuleListAndLeavesTheOriginal()
+        {
+            var original = AMR_Engine.InterpretationConfiguration.DefaultConfiguration();
+            original.EnabledExpertInterpretationRules = new System.Collections.Generic.List<string> { "MRS", "ICR" };
+            using (var form = new CALNEVIO.ExpertRulesConfiguration(original, true))
+            {
+                var kept = form.RetrieveFormOptions();
+                Assert.Equal(new[] { "MRS", "ICR" }, kept.EnabledExpertInterpretationRules);
+                Assert.NotSame(original.EnabledExpertInterpretationRules, kept.EnabledExpertInterpretationRules);
+            }
+            // the engine reads a missing list as "no expert rule"; an empty one is never handed over
+            original.EnabledExpertInterpretationRules = new System.Collections.Generic.List<string>();
+            using (var form = new CALNEVIO.ExpertRulesConfiguration(original, false))
+            {
+                Assert.Null(form.RetrieveFormOptions().EnabledExpertInterpretationRules);
+            }
+        }
+
+        [Fact]
+        public void PrintOptionsKeepTypedValuesAsOneTabDelimitedCriterion()
+        {
+            var fields = new DataField[3];
+            fields[1] = new DataField { dbName = "PATIENT_ID", Description = "Identification number", dbType = FieldTypes.Text, dbLength = 12 };
+            fields[2] = new DataField { dbName = "DATE_DATA", Description = "Date of data entry", dbType = FieldTypes.Date_, dbLength = 8 };
+            using (var form = new CALNEVIO.PrintResultsConfiguration())
+            {
+                form.LoadForm(fields, new[] { 1, 0, 2 }, 2, 0, 1, 1);
+                var values = (System.Windows.Forms.TextBox)form.Controls.Find("txtFieldValues", true)[0];
+                values.Text = " P-7, ,Q8 ";
+                var criteria = form.SelectionCriteria();
+                Assert.Equal(2, criteria.Length);
+                Assert.Equal("PATIENT_ID", criteria[1].FieldName);
+                Assert.Equal("\tP-7\tQ8\t", criteria[1].TextValues);
+                Assert.Equal("P-7, Q8", criteria[1].DisplayText);
+                values.Text = " , ";
+                Assert.Null(form.SelectionCriteria());
+            }
+        }
+
+        [Fact]
+        public void InstitutionEditorDropsBlankRowsAndTakesTheCodeLengthOfTheLaboratoryField()
+        {
+            var savedInstitutions = CALNEVIO.Globals.s_institutions;
+            var savedFields = CALNEVIO.Globals.s_labDataFields;
+            try
+            {
+                CALNEVIO.Globals.s_labDataFields = new DataField[2];
+                CALNEVIO.Globals.s_labDataFields[1] = new DataField { dbName = "INSTITUT", dbLength = 5, dbType = FieldTypes.Text };
+                CALNEVIO.Globals.s_institutions = new[] { new CodeText(), new CodeText("H1", "General hospital") };
+                using (var editor = new CALNEVIO.DepartmentAndInstitutionEditor(CALNEVIO.DepartmentAndInstitutionEditor.EditorModes.Institution))
+                {
+                    var grid = (System.Windows.Forms.DataGridView)editor.Controls.Find("PrimaryDataGrid", true)[0];
+                    var table = (System.Data.DataTable)grid.DataSource;
+                    Assert.Equal(5, table.Columns["Code"].MaxLength);
+                    table.Rows.Add("  ", " ");
+                    table.Rows.Add(" Clinic ", "C2");
+                    var institutions = editor.RetrieveFormOptions();
+                    Assert.Equal(3, institutions.Length);
+                    Assert.Equal("H1", institutions[1].Code);
+                    Assert.Equal("Clinic", institutions[2].Text);
+                }
+            }
+            finally
+            {
+                CALNEVIO.Globals.s_institutions = savedInstitutions;
+                CALNEVIO.Globals.s_labDataFields = savedFields;
+            }
+        }
+    }
+}
