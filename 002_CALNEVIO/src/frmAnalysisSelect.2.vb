@@ -3,9 +3,7 @@ Namespace CALNEVIO
 Partial Friend NotInheritable Class frmAnalysisSelect
 	Inherits System.Windows.Forms.Form
 
-    Private Property m_AnalysisButton() As Integer
-    Private Property m_FormatButton() As Integer
-    Private Property m_LabHasDateFields() As Boolean
+    ' m_AnalysisButton, m_FormatButton, m_LabHasDateFields: declared in frmAnalysisSelect.vb
 
 
 #Region "Radio Buttons"

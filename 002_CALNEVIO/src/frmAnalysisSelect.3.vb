@@ -6,8 +6,7 @@ Partial Friend NotInheritable Class frmAnalysisSelect
 	
 	Private Const MODULE_NAME As String = "frmGetAnalysis"
 
-    Private m_AnalysisButton As Integer
-    Private m_FormatButton As Integer
+    ' m_AnalysisButton, m_FormatButton: declared in frmAnalysisSelect.vb
 
     Private Sub SetSummaryVariables()
 
