@@ -41,7 +41,7 @@ Partial Friend NotInheritable Class frmAnalysisSelect
                         chkClusterAlertOptions(0).Enabled = Index <> 4 And m_LabHasDateFields
                         cmdClusterAlertType(0).Enabled = (chkClusterAlertOptions(0).CheckState = CheckState.Checked) And m_LabHasDateFields AndAlso chkClusterAlertOptions(0).Enabled
                         lblSummary(0).Enabled = Index <> 4 And m_LabHasDateFields
-                        lblClusterAlertMethod(0).Text = g_ClusterDetectionAlgorithms(g_AnalysisClusterDetectionOptions.AnalysisMethod)
+                        lblClusterAlertMethod(0).Text = s_clusterDetectionAlgorithms(s_analysisClusterDetectionOptions.AnalysisMethod)
                         lblClusterAlertMethod(0).Visible = Index <> 4 And m_LabHasDateFields AndAlso chkClusterAlertOptions(0).CheckState = CheckState.Checked
                     End If
 
@@ -84,7 +84,7 @@ Partial Friend NotInheritable Class frmAnalysisSelect
                         chkClusterAlertOptions(1).Enabled = Index <> 0 And m_LabHasDateFields
                         cmdClusterAlertType(1).Enabled = (chkClusterAlertOptions(1).CheckState = CheckState.Checked) And m_LabHasDateFields AndAlso chkClusterAlertOptions(1).Enabled
                         lblSummary(1).Enabled = Index <> 4 And m_LabHasDateFields
-                        lblClusterAlertMethod(1).Text = g_ClusterDetectionAlgorithms(g_AnalysisClusterDetectionOptions.AnalysisMethod)
+                        lblClusterAlertMethod(1).Text = s_clusterDetectionAlgorithms(s_analysisClusterDetectionOptions.AnalysisMethod)
                         lblClusterAlertMethod(1).Visible = Index <> 4 And m_LabHasDateFields AndAlso chkClusterAlertOptions(1).CheckState = CheckState.Checked
                     End If
 
@@ -106,7 +106,7 @@ Partial Friend NotInheritable Class frmAnalysisSelect
                     ' boxes keep whatever state they had.
                     If g_SaTScan Then
                         cmdClusterAlertType(2).Enabled = m_LabHasDateFields
-                        lblClusterAlertMethod(2).Text = g_ClusterDetectionAlgorithms(g_AnalysisClusterDetectionOptions.AnalysisMethod)
+                        lblClusterAlertMethod(2).Text = s_clusterDetectionAlgorithms(s_analysisClusterDetectionOptions.AnalysisMethod)
                         Select Case Index
                             Case 7 'isolate data
                                 chkTablesGraphs(2).Enabled = True
@@ -244,14 +244,14 @@ Partial Friend NotInheritable Class frmAnalysisSelect
                         ' Checking a radio button here also runs
                         ' optHistogramAntibiotics_CheckedChanged. The next line sets the same
                         ' Enabled state directly.
-                        If g_Analysis.AllAntibiotics Then optHistogramAntibiotics(0).Checked = True Else optHistogramAntibiotics(1).Checked = True
-                        cmdBrowseHistogramAntibiotics.Enabled = Not g_Analysis.AllAntibiotics
+                        If Globals.Analysis.AllAntibiotics Then optHistogramAntibiotics(0).Checked = True Else optHistogramAntibiotics(1).Checked = True
+                        cmdBrowseHistogramAntibiotics.Enabled = Not Globals.Analysis.AllAntibiotics
                         ' These saved choices only last while the form is hidden. Once it is
                         ' visible, all six boxes are checked again below.
-                        chkTablesGraphs(2).Checked = g_Analysis.RisShowTables
-                        chkTablesGraphs(3).Checked = g_Analysis.RisShowGraphs
-                        chkTablesGraphs(4).Checked = g_Analysis.RisSummaryShowTables
-                        chkTablesGraphs(5).Checked = g_Analysis.RisSummaryShowGraphs
+                        chkTablesGraphs(2).Checked = Globals.Analysis.RisShowTables
+                        chkTablesGraphs(3).Checked = Globals.Analysis.RisShowGraphs
+                        chkTablesGraphs(4).Checked = Globals.Analysis.RisSummaryShowTables
+                        chkTablesGraphs(5).Checked = Globals.Analysis.RisSummaryShowGraphs
 
                     Case 2 'antibiotic coverage
                         picAnalysisFormats(0).Visible = True
@@ -444,7 +444,7 @@ Partial Friend NotInheritable Class frmAnalysisSelect
                             ' The array must already be allocated when analysis 6 fills list 4. If
                             ' it has only element 0, the list stays empty and hidden.
                             For L = 1 To UBound(m_LabDateFields)
-                                .Items.Add(ivFieldDictTranslate(g_LabDataFields(m_LabDateFields(L)).Description))
+                                .Items.Add(ivFieldDictTranslate(s_labDataFields(m_LabDateFields(L)).Description))
                             Next
                     End Select
             End Select
@@ -458,10 +458,10 @@ Partial Friend NotInheritable Class frmAnalysisSelect
                             .Items.Add("(" & ivDictTranslate("None") & ")")
                         End If
                         ' Lab data fields are numbered from 1. Only the first
-                        ' g_NumLabDataFields_WithoutAbx are offered, so any fields after that
+                        ' s_numLabDataFieldsWithoutAbx are offered, so any fields after that
                         ' count never appear.
-                        For L = 1 To g_NumLabDataFields_WithoutAbx
-                            .Items.Add(ivFieldDictTranslate(g_LabDataFields(L).Description))
+                        For L = 1 To s_numLabDataFieldsWithoutAbx
+                            .Items.Add(ivFieldDictTranslate(s_labDataFields(L).Description))
                         Next
                     End With
                 Case "SUSCOPTIONS"

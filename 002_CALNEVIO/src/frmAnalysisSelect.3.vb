@@ -11,7 +11,7 @@ Partial Friend NotInheritable Class frmAnalysisSelect
     Private Sub SetSummaryVariables()
 
         'sets lists and picture boxes based in calling procedure
-        'and store values from g_Analysis
+        'and store values from Globals.Analysis
 
         Dim i As Integer
         Dim strRowInterval1 As String
@@ -47,8 +47,8 @@ Partial Friend NotInheritable Class frmAnalysisSelect
 
         'find specimen date and organism fields
         'needed for some listings
-        For i = 1 To UBound(g_LabDataFields)
-            Select Case g_LabDataFields(i).dbName
+        For i = 1 To UBound(s_labDataFields)
+            Select Case s_labDataFields(i).dbName
                 Case "ORGANISM"
                     intOrgField = i
                 Case "SPEC_DATE"
@@ -62,8 +62,8 @@ Partial Friend NotInheritable Class frmAnalysisSelect
 
         'set default summary variables displayed
         'if g_analysis doesn't have values set
-        With g_Analysis
-            ' These defaults are written back into g_Analysis, so they persist after this call. If
+        With Globals.Analysis
+            ' These defaults are written back into Globals.Analysis, so they persist after this call. If
             ' ORGANISM or SPEC_DATE is absent, the default is 0 and the setting stays unset.
             If .ListingSummaryRowVariable1 = 0 Then
                 .ListingSummaryRowVariable1 = intOrgField
@@ -107,9 +107,9 @@ Partial Friend NotInheritable Class frmAnalysisSelect
                     boolIsVisible = True
                 End If
 
-                intRowVariable1 = g_Analysis.ListingSummaryRowVariable1
-                intRowVariable2 = g_Analysis.ListingSummaryRowVariable2
-                intRowVariable3 = g_Analysis.ListingSummaryRowVariable3
+                intRowVariable1 = Globals.Analysis.ListingSummaryRowVariable1
+                intRowVariable2 = Globals.Analysis.ListingSummaryRowVariable2
+                intRowVariable3 = Globals.Analysis.ListingSummaryRowVariable3
                 ' Combo 0 lists fields from field 1 at index 0, so it uses the field number minus
                 ' one and -1 for no selection. Combos 1 to 3 use the field number itself, so 0
                 ' selects their first entry. Both mappings must match the lists that
@@ -119,14 +119,14 @@ Partial Friend NotInheritable Class frmAnalysisSelect
                 intRowIndex3 = intRowVariable3
 
                 'get date formats
-                strRowInterval1 = g_Analysis.ListingSummaryRowTimeInterval1
-                strRowInterval2 = g_Analysis.ListingSummaryRowTimeInterval2
-                strRowInterval3 = g_Analysis.ListingSummaryRowTimeInterval3
+                strRowInterval1 = Globals.Analysis.ListingSummaryRowTimeInterval1
+                strRowInterval2 = Globals.Analysis.ListingSummaryRowTimeInterval2
+                strRowInterval3 = Globals.Analysis.ListingSummaryRowTimeInterval3
 
-                intColVariable = g_Analysis.ListingSummaryColumnVariable
+                intColVariable = Globals.Analysis.ListingSummaryColumnVariable
                 intColIndex = intColVariable - 1
 
-                strColumnInterval = g_Analysis.ListingSummaryColumnTimeInterval
+                strColumnInterval = Globals.Analysis.ListingSummaryColumnTimeInterval
 
             Case 1
                 'get summary variables
@@ -139,9 +139,9 @@ Partial Friend NotInheritable Class frmAnalysisSelect
                     ' In both RIS layouts row 1 is fixed to its first entry and gets no date
                     ' format, because slot 0 is not flagged.
                     intRowVariable1 = 0
-                    intRowVariable2 = g_Analysis.RisRowVariable1
-                    intRowVariable3 = g_Analysis.RisRowVariable2
-                    intRowVariable4 = g_Analysis.RisRowVariable3
+                    intRowVariable2 = Globals.Analysis.RisRowVariable1
+                    intRowVariable3 = Globals.Analysis.RisRowVariable2
+                    intRowVariable4 = Globals.Analysis.RisRowVariable3
                     intRowIndex1 = intRowVariable1
                     intRowIndex2 = intRowVariable2
                     intRowIndex3 = intRowVariable3
@@ -154,26 +154,26 @@ Partial Friend NotInheritable Class frmAnalysisSelect
 
                     'get date formats
                     strRowInterval1 = vbNullString
-                    strRowInterval2 = g_Analysis.RisRowTimeInterval1
-                    strRowInterval3 = g_Analysis.RisRowTimeInterval2
-                    strRow4 = g_Analysis.RisRowTimeInterval3
+                    strRowInterval2 = Globals.Analysis.RisRowTimeInterval1
+                    strRowInterval3 = Globals.Analysis.RisRowTimeInterval2
+                    strRow4 = Globals.Analysis.RisRowTimeInterval3
 
                     intColIndex = -1
                 Else
                     boolIsVisible = True
                     intRowVariable1 = 0
-                    intRowVariable2 = g_Analysis.RisSummaryRowVariable2
-                    intRowVariable3 = g_Analysis.RisSummaryRowVariable3
+                    intRowVariable2 = Globals.Analysis.RisSummaryRowVariable2
+                    intRowVariable3 = Globals.Analysis.RisSummaryRowVariable3
                     intRowIndex1 = intRowVariable1
                     intRowIndex2 = intRowVariable2
                     intRowIndex3 = intRowVariable3
 
                     'get date formats
                     strRowInterval1 = vbNullString
-                    strRowInterval2 = g_Analysis.RisSummaryRowTimeInterval2
-                    strRowInterval3 = g_Analysis.RisSummaryRowTimeInterval3
+                    strRowInterval2 = Globals.Analysis.RisSummaryRowTimeInterval2
+                    strRowInterval3 = Globals.Analysis.RisSummaryRowTimeInterval3
 
-                    intColVariable = g_Analysis.RisSummaryColumnVariable
+                    intColVariable = RisSummaryColumnVariable
                     intColIndex = intColVariable
                 End If
 
@@ -183,9 +183,9 @@ Partial Friend NotInheritable Class frmAnalysisSelect
                 End If
 
                 intRowIndex1 = 0
-                intColVariable = g_Analysis.RisSummaryColumnVariable
+                intColVariable = RisSummaryColumnVariable
                 intColIndex = intColVariable
-                strRowInterval1 = g_Analysis.RisSummaryRowTimeInterval1
+                strRowInterval1 = Globals.Analysis.RisSummaryRowTimeInterval1
 
             Case 3
 
@@ -199,21 +199,21 @@ Partial Friend NotInheritable Class frmAnalysisSelect
                 boolSummaryVariable(2) = True
                 boolSummaryVariable(4) = True
 
-                intRowVariable1 = g_Analysis.ProfileSummaryRowVariable1
-                intRowVariable2 = g_Analysis.ProfileSummaryRowVariable2
-                intRowVariable3 = g_Analysis.ProfileSummaryRowVariable3
+                intRowVariable1 = Globals.Analysis.ProfileSummaryRowVariable1
+                intRowVariable2 = Globals.Analysis.ProfileSummaryRowVariable2
+                intRowVariable3 = Globals.Analysis.ProfileSummaryRowVariable3
                 intRowIndex1 = intRowVariable1
                 intRowIndex2 = intRowVariable2
                 intRowIndex3 = intRowVariable3
 
                 'get date formats
                 strRowInterval1 = vbNullString
-                strRowInterval2 = g_Analysis.ProfileSummaryRowTimeInterval2
-                strRowInterval3 = g_Analysis.ProfileSummaryRowTimeInterval3
+                strRowInterval2 = Globals.Analysis.ProfileSummaryRowTimeInterval2
+                strRowInterval3 = Globals.Analysis.ProfileSummaryRowTimeInterval3
 
-                intColVariable = g_Analysis.ProfileSummaryColumnVariable
+                intColVariable = Globals.Analysis.ProfileSummaryColumnVariable
                 intColIndex = intColVariable - 1
-                strColumnInterval = g_Analysis.ProfileSummaryColumnTimeInterval
+                strColumnInterval = Globals.Analysis.ProfileSummaryColumnTimeInterval
 
             Case 5
 
@@ -221,15 +221,15 @@ Partial Friend NotInheritable Class frmAnalysisSelect
                 boolIsVisible = True
 
                 'summary variables
-                intRowVariable1 = g_Analysis.ClusterAlertsRowVariable1
-                intRowVariable2 = g_Analysis.ClusterAlertsRowVariable2
-                intRowVariable3 = g_Analysis.ClusterAlertsRowVariable3
+                intRowVariable1 = Globals.Analysis.ClusterAlertsRowVariable1
+                intRowVariable2 = Globals.Analysis.ClusterAlertsRowVariable2
+                intRowVariable3 = Globals.Analysis.ClusterAlertsRowVariable3
                 ' A value of -1 selects the entry after the lab data fields. With 50 fields
                 ' without antibiotics, that is index 50 in combo 0 and index 51 in combos 1 and 2,
                 ' because of the one-entry offset those combos carry.
                 Select Case intRowVariable1
                     Case -1
-                        intRowIndex1 = g_NumLabDataFields_WithoutAbx
+                        intRowIndex1 = s_numLabDataFieldsWithoutAbx
                     Case 0
                         intRowIndex1 = -1
                     Case Else
@@ -237,7 +237,7 @@ Partial Friend NotInheritable Class frmAnalysisSelect
                 End Select
                 Select Case intRowVariable2
                     Case -1
-                        intRowIndex2 = g_NumLabDataFields_WithoutAbx + 1
+                        intRowIndex2 = s_numLabDataFieldsWithoutAbx + 1
                     Case 0
                         intRowIndex2 = 0
                     Case Else
@@ -245,25 +245,25 @@ Partial Friend NotInheritable Class frmAnalysisSelect
                 End Select
                 Select Case intRowVariable3
                     Case -1
-                        intRowIndex3 = g_NumLabDataFields_WithoutAbx + 1
+                        intRowIndex3 = s_numLabDataFieldsWithoutAbx + 1
                     Case 0
                         intRowIndex3 = 0
                     Case Else
                         intRowIndex3 = intRowVariable3
                 End Select
-                If g_Analysis.ClusterAlertsColumnVariable = 0 Then
-                    g_Analysis.ClusterAlertsColumnVariable = m_LabDateFields(0)
+                If Globals.Analysis.ClusterAlertsColumnVariable = 0 Then
+                    Globals.Analysis.ClusterAlertsColumnVariable = m_LabDateFields(0)
                 End If
                 ' Combo 4 lists only date fields here, so its index is the position in
                 ' m_LabDateFields minus one. If nothing matches, it stays -1 and nothing is
                 ' selected.
                 For i = 1 To UBound(m_LabDateFields)
-                    If m_LabDateFields(i) = g_Analysis.ClusterAlertsColumnVariable Then
+                    If m_LabDateFields(i) = Globals.Analysis.ClusterAlertsColumnVariable Then
                         intColIndex = i - 1
                         Exit For
                     End If
                 Next i
-                strColumnInterval = g_Analysis.ClusterAlertsColumnTimeInterval
+                strColumnInterval = Globals.Analysis.ClusterAlertsColumnTimeInterval
         End Select
 
         'set list box or combo box based on
@@ -330,9 +330,9 @@ Partial Friend NotInheritable Class frmAnalysisSelect
                 End Select
 
                 ' Only flagged slots reach this lookup, so the -1 row values of case 6 never index
-                ' g_LabDataFields. A field number of 0 reads element 0, which the field search
+                ' s_labDataFields. A field number of 0 reads element 0, which the field search
                 ' above skips.
-                Me.cmbDateSummaryFormat(i).Visible = g_LabDataFields(intLabDataFieldIndex).dbType = FieldTypes.Date_
+                Me.cmbDateSummaryFormat(i).Visible = s_labDataFields(intLabDataFieldIndex).dbType = FieldTypes.Date_
 
             Else
                 'assume that cluster alerts column variable

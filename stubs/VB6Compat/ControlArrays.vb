@@ -136,6 +136,8 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
     Public Class CheckBoxArray
         Inherits BaseControlArray
 
+        Public Event CheckStateChanged As EventHandler
+
         Public Sub New()
         End Sub
         Public Sub New(ByVal Container As IContainer)
@@ -147,6 +149,10 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
                 Return CType(BaseGetItem(Index), CheckBox)
             End Get
         End Property
+
+        Protected Overrides Sub HookUpControlEvents(ByVal o As Object)
+            AddHandler CType(o, CheckBox).CheckStateChanged, Sub(sender, e) RaiseEvent CheckStateChanged(sender, e)
+        End Sub
     End Class
 
     Public Class ComboBoxArray

@@ -1,0 +1,185 @@
+Namespace CALNEVIO
+Partial Friend NotInheritable Class frmAnalysisSelect
+    ' The form's event handlers that none of its pieces holds. The summary lists give back what
+    ' SetSummaryVariables read from the analysis settings (Globals.Analysis), with its index rules.
+
+    ' The %RIS summary column: the list of %S, %R, %NS, %NR, kept by the analysis settings as a summary type.
+    Private Shared ReadOnly SummaryColumnTypes() As SusceptibilitySummaryTypes = {SusceptibilitySummaryTypes.Susceptible, SusceptibilitySummaryTypes.Resistant, SusceptibilitySummaryTypes.NonSusceptible, SusceptibilitySummaryTypes.NonResistant}
+
+    Private Property RisSummaryColumnVariable As Integer
+        Get
+            If Globals.Analysis.RisSummaryColumnVariables Is Nothing OrElse Globals.Analysis.RisSummaryColumnVariables.Count = 0 Then Return 0
+            Return Math.Max(0, Array.IndexOf(SummaryColumnTypes, Globals.Analysis.RisSummaryColumnVariables(0)))
+        End Get
+        Set(ByVal value As Integer)
+            Globals.Analysis.RisSummaryColumnVariables = New List(Of SusceptibilitySummaryTypes) From {SummaryColumnTypes(value)}
+        End Set
+    End Property
+
+    Private Sub frmAnalysisSelect_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Load
+        ' The lab's date fields are listed from 1; slot 0 holds the first, the default cluster column.
+        Dim dateFields As New List(Of Integer)
+        For i As Integer = 1 To s_numLabDataFieldsWithoutAbx
+            If s_labDataFields(i).dbType = FieldTypes.Date_ Then dateFields.Add(i)
+        Next
+        m_LabHasDateFields = dateFields.Count > 0
+        dateFields.Insert(0, If(m_LabHasDateFields, dateFields(0), 0))
+        m_LabDateFields = dateFields.ToArray()
+
+        ' The intervals in the order SetSummaryVariables selects them: d, w, m, q, yyyy.
+        For Each dateCombo As ComboBox In cmbDateSummaryFormat
+            dateCombo.Items.AddRange(New Object() {ivDictTranslate("Day"), ivDictTranslate("Week"), ivDictTranslate("Month"), ivDictTranslate("Quarter"), ivDictTranslate("Year")})
+        Next
+
+        chkLineListingIncludeIsolateAlerts.Checked = Globals.Analysis.LineListingIsolateAlerts
+        chkClusterAlertOptions(0).Checked = Globals.Analysis.LineListingSummaryClusterDetection
+        chkClusterAlertOptions(1).Checked = Globals.Analysis.ProfileSummaryClusterDetection
+        chkIsolateAlertListing.Checked = Globals.Analysis.IsolateAlertListing
+        chkIsolateAlertSummary.Checked = Globals.Analysis.IsolateAlertSummary
+
+        ' Isolate listing and summary, both formats.
+        optAnalysisOptions(0).Checked = True
+        optAnalysisFormat(6).Checked = True
+    End Sub
+
+    Private Sub frmAnalysisSelect_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+        With Globals.Analysis
+            .LineListingIsolateAlerts = chkLineListingIncludeIsolateAlerts.Checked
+            .LineListingSummaryClusterDetection = chkClusterAlertOptions(0).Checked
+            .ProfileSummaryClusterDetection = chkClusterAlertOptions(1).Checked
+            .IsolateAlertListing = chkIsolateAlertListing.Checked
+            .IsolateAlertSummary = chkIsolateAlertSummary.Checked
+            Select Case m_AnalysisButton
+                Case 0
+                    .LineListingSummaryShowTables = chkTablesGraphs(0).Checked
+                    .LineListingSummaryShowGraphs = chkTablesGraphs(1).Checked
+                Case 1
+                    .RisShowTables = chkTablesGraphs(2).Checked
+                    .RisShowGraphs = chkTablesGraphs(3).Checked
+                    .RisSummaryShowTables = chkTablesGraphs(4).Checked
+                    .RisSummaryShowGraphs = chkTablesGraphs(5).Checked
+                Case 4
+                    .ProfileSummaryShowTables = chkTablesGraphs(0).Checked
+                    .ProfileSummaryShowGraphs = chkTablesGraphs(1).Checked
+                Case 6
+                    .ClusterAlertsDetailsShowTables = chkTablesGraphs(2).Checked
+                    .ClusterAlertsDetailsShowGraphs = chkTablesGraphs(3).Checked
+                    .ClusterAlertsSummaryShowTables = chkTablesGraphs(4).Checked
+                    .ClusterAlertsSummaryShowGraphs = chkTablesGraphs(5).Checked
+            End Select
+        End With
+    End Sub
+
+    Private Sub cmdClose_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdClose.Click
+        Me.Close()
+    End Sub
+
+    Private Sub chkClusterAlertOptions_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles chkClusterAlertOptions.CheckStateChanged
+        Dim Index As Integer = chkClusterAlertOptions.GetIndex(eventSender)
+        Dim isChecked As Boolean = chkClusterAlertOptions(Index).CheckState = CheckState.Checked
+        cmdClusterAlertType(Index).Enabled = isChecked And m_LabHasDateFields
+        lblClusterAlertMethod(Index).Visible = isChecked And m_LabHasDateFields
+    End Sub
+
+    Private Sub chkLineListingIncludeIsolateAlerts_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles chkLineListingIncludeIsolateAlerts.CheckStateChanged
+        cmdIsolateAlerts.Enabled = chkLineListingIncludeIsolateAlerts.CheckState = CheckState.Checked
+    End Sub
+
+    Private Sub cmdIsolateAlerts_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdIsolateAlerts.Click
+        Using alertConfigurationForm As New AlertConfigurationForm()
+            FormHelper.ShowModalChild(Me, alertConfigurationForm)
+        End Using
+    End Sub
+
+    Private Sub cmbAnalysisSummaryVariable_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmbAnalysisSummaryVariable.SelectedIndexChanged
+        Dim Index As Integer = cmbAnalysisSummaryVariable.GetIndex(eventSender)
+        Dim listIndex As Integer = cmbAnalysisSummaryVariable(Index).SelectedIndex
+        If listIndex < 0 Then Exit Sub
+        Dim field As Integer = -1
+        With Globals.Analysis
+            Select Case m_AnalysisButton
+                Case 0
+                    Select Case Index
+                        Case 0 : .ListingSummaryRowVariable1 = listIndex + 1 : field = listIndex + 1
+                        Case 1 : .ListingSummaryRowVariable2 = listIndex : field = listIndex
+                        Case 2 : .ListingSummaryRowVariable3 = listIndex : field = listIndex
+                        Case 4 : .ListingSummaryColumnVariable = listIndex + 1 : field = listIndex + 1
+                    End Select
+                Case 1
+                    If m_FormatButton = 7 Then
+                        Select Case Index
+                            Case 1 : .RisRowVariable1 = listIndex : field = listIndex
+                            Case 2 : .RisRowVariable2 = listIndex : field = listIndex
+                            Case 3 : .RisRowVariable3 = listIndex : field = listIndex
+                        End Select
+                    Else
+                        Select Case Index
+                            Case 1 : .RisSummaryRowVariable2 = listIndex : field = listIndex
+                            Case 2 : .RisSummaryRowVariable3 = listIndex : field = listIndex
+                            Case 4 : RisSummaryColumnVariable = listIndex
+                        End Select
+                    End If
+                Case 2
+                    If Index = 4 Then RisSummaryColumnVariable = listIndex
+                Case 4
+                    Select Case Index
+                        Case 0 : .ProfileSummaryRowVariable1 = listIndex
+                        Case 1 : .ProfileSummaryRowVariable2 = listIndex : field = listIndex
+                        Case 2 : .ProfileSummaryRowVariable3 = listIndex : field = listIndex
+                        Case 4 : .ProfileSummaryColumnVariable = listIndex + 1 : field = listIndex + 1
+                    End Select
+                Case 6
+                    Select Case Index
+                        Case 0 : .ClusterAlertsRowVariable1 = If(listIndex = s_numLabDataFieldsWithoutAbx, -1, listIndex + 1) : field = .ClusterAlertsRowVariable1
+                        Case 1 : .ClusterAlertsRowVariable2 = If(listIndex = s_numLabDataFieldsWithoutAbx + 1, -1, listIndex) : field = .ClusterAlertsRowVariable2
+                        Case 2 : .ClusterAlertsRowVariable3 = If(listIndex = s_numLabDataFieldsWithoutAbx + 1, -1, listIndex) : field = .ClusterAlertsRowVariable3
+                        Case 4 : .ClusterAlertsColumnVariable = m_LabDateFields(listIndex + 1) : field = .ClusterAlertsColumnVariable
+                    End Select
+            End Select
+        End With
+        ' A date field is summarized by an interval: its list shows only for a date field.
+        cmbDateSummaryFormat(Index).Visible = field > 0 AndAlso field <= s_numLabDataFieldsWithoutAbx AndAlso s_labDataFields(field).dbType = FieldTypes.Date_
+    End Sub
+
+    Private Sub cmbDateSummaryFormat_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmbDateSummaryFormat.SelectedIndexChanged
+        Dim Index As Integer = cmbDateSummaryFormat.GetIndex(eventSender)
+        Dim listIndex As Integer = cmbDateSummaryFormat(Index).SelectedIndex
+        If listIndex < 0 Then Exit Sub
+        Dim interval As String = {"d", "w", "m", "q", "yyyy"}(listIndex)
+        With Globals.Analysis
+            Select Case m_AnalysisButton
+                Case 0
+                    Select Case Index
+                        Case 0 : .ListingSummaryRowTimeInterval1 = interval
+                        Case 1 : .ListingSummaryRowTimeInterval2 = interval
+                        Case 2 : .ListingSummaryRowTimeInterval3 = interval
+                        Case 4 : .ListingSummaryColumnTimeInterval = interval
+                    End Select
+                Case 1
+                    If m_FormatButton = 7 Then
+                        Select Case Index
+                            Case 1 : .RisRowTimeInterval1 = interval
+                            Case 2 : .RisRowTimeInterval2 = interval
+                            Case 3 : .RisRowTimeInterval3 = interval
+                        End Select
+                    Else
+                        Select Case Index
+                            Case 1 : .RisSummaryRowTimeInterval2 = interval
+                            Case 2 : .RisSummaryRowTimeInterval3 = interval
+                        End Select
+                    End If
+                Case 2
+                    If Index = 0 Then .RisSummaryRowTimeInterval1 = interval
+                Case 4
+                    Select Case Index
+                        Case 1 : .ProfileSummaryRowTimeInterval2 = interval
+                        Case 2 : .ProfileSummaryRowTimeInterval3 = interval
+                        Case 4 : .ProfileSummaryColumnTimeInterval = interval
+                    End Select
+                Case 6
+                    If Index = 4 Then .ClusterAlertsColumnTimeInterval = interval
+            End Select
+        End With
+    End Sub
+End Class
+End Namespace

@@ -1,0 +1,80 @@
+Imports CALNEVIO
+
+' frmAnalysisSelect's handlers, raised through its controls (the form is shown under Xvfb). The check boxes
+' are set by CheckState: Mono raises CheckStateChanged for that, not for Checked.
+Public Class AnalysisSelectTests
+    Implements IDisposable
+
+    Private ReadOnly m_Form As frmAnalysisSelect
+
+    Public Sub New()
+        ' Lab fields 1 to 3: organism, specimen date, ward; no antibiotics.
+        Globals.s_labDataFields = {New DataField(), Field("ORGANISM", "Organism", FieldTypes.Text), Field("SPEC_DATE", "Specimen date", FieldTypes.Date_), Field("WARD", "Location", FieldTypes.Text)}
+        Globals.s_numLabDataFieldsWithoutAbx = 3
+        Globals.s_clusterDetectionAlgorithms = {"", "", "", "", "", "", "", "", "", ""}
+        Globals.Analysis = New Analysis()
+        m_Form = New frmAnalysisSelect()
+        m_Form.Show()
+    End Sub
+
+    Private Shared Function Field(ByVal name As String, ByVal description As String, ByVal type As String) As DataField
+        Dim f As New DataField()
+        f.dbName = name
+        f.Description = description
+        f.dbType = type
+        Return f
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_Form.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub Load_OffersTheFiveDateIntervalsAndDefaultsTheRowsToOrganismAndColumnsToSpecimenDate()
+        Assert.Equal(5, m_Form.cmbDateSummaryFormat(4).Items.Count)
+        Assert.Equal(1, Globals.Analysis.ListingSummaryRowVariable1)
+        Assert.Equal(2, Globals.Analysis.ListingSummaryColumnVariable)
+    End Sub
+
+    <Fact>
+    Public Sub IncludingIsolateAlerts_EnablesTheIsolateAlertsButton()
+        m_Form.chkLineListingIncludeIsolateAlerts.CheckState = CheckState.Checked
+        Assert.True(m_Form.cmdIsolateAlerts.Enabled)
+        m_Form.chkLineListingIncludeIsolateAlerts.CheckState = CheckState.Unchecked
+        Assert.False(m_Form.cmdIsolateAlerts.Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub ClusterAlertOption_EnablesItsAlertTypeButton()
+        m_Form.chkClusterAlertOptions(0).CheckState = CheckState.Checked
+        Assert.True(m_Form.cmdClusterAlertType(0).Enabled)
+        m_Form.chkClusterAlertOptions(0).CheckState = CheckState.Unchecked
+        Assert.False(m_Form.cmdClusterAlertType(0).Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub SummaryVariable_StoresTheChosenFieldAndShowsIntervalsOnlyForADate()
+        m_Form.cmbAnalysisSummaryVariable(4).SelectedIndex = 2 ' third field: Location
+        Assert.Equal(3, Globals.Analysis.ListingSummaryColumnVariable)
+        Assert.False(m_Form.cmbDateSummaryFormat(4).Visible)
+        m_Form.cmbAnalysisSummaryVariable(4).SelectedIndex = 1 ' Specimen date
+        Assert.Equal(2, Globals.Analysis.ListingSummaryColumnVariable)
+        Assert.True(m_Form.cmbDateSummaryFormat(4).Visible)
+    End Sub
+
+    <Fact>
+    Public Sub DateSummaryFormat_StoresTheIntervalCode()
+        m_Form.cmbDateSummaryFormat(4).SelectedIndex = 3
+        Assert.Equal("q", Globals.Analysis.ListingSummaryColumnTimeInterval)
+    End Sub
+
+    <Fact>
+    Public Sub Close_ClosesTheFormAndKeepsItsChoicesInTheAnalysisSettings()
+        m_Form.chkLineListingIncludeIsolateAlerts.CheckState = CheckState.Checked
+        m_Form._chkTablesGraphs_1.Checked = False
+        m_Form.cmdClose.PerformClick()
+        Assert.True(m_Form.IsDisposed)
+        Assert.True(Globals.Analysis.LineListingIsolateAlerts)
+        Assert.False(Globals.Analysis.LineListingSummaryShowGraphs)
+    End Sub
+End Class
