@@ -13,6 +13,7 @@ namespace CALNEVIO
         public bool SectionD;
         public bool SectionE;
         public bool SectionF;
+        public bool SectionG, SectionH, SectionI, SectionJ; // the later sections, chosen in frmQuickAnalysisStandardOptions (VB)
         public DateTime StartValidDate;
         public DateTime EndValidDate;
     }

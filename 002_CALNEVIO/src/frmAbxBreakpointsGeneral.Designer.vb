@@ -35,7 +35,7 @@ Partial Class frmAbxBreakpointsGeneral
         Me._cmdAction_2 = New System.Windows.Forms.Button()
         Me._cmdAction_1 = New System.Windows.Forms.Button()
         Me.fraGeneralBreakpoints = New System.Windows.Forms.GroupBox()
-        Me.DataGridView1 = New CALNEVIO.DoubleBufferedDataGridView()
+        Me.DataGridView1 = New TorroTec.DoubleBufferedDataGridView()
         Me._cmdAction_0 = New System.Windows.Forms.Button()
         Me.Label1 = New System.Windows.Forms.Label()
         Me.Label3 = New System.Windows.Forms.Label()

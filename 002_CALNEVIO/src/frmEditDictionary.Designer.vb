@@ -35,7 +35,7 @@ Partial Class frmEditDictionary
         Me._cmdGridAction_0 = New System.Windows.Forms.Button()
         Me._cmdGridAction_1 = New System.Windows.Forms.Button()
         Me.Frame1 = New System.Windows.Forms.GroupBox()
-        Me.DataGridView1 = New CALNEVIO.DoubleBufferedDataGridView()
+        Me.DataGridView1 = New TorroTec.DoubleBufferedDataGridView()
         Me._cmdAction_1 = New System.Windows.Forms.Button()
         Me._cmdAction_0 = New System.Windows.Forms.Button()
         Me.cmdAction = New Microsoft.VisualBasic.Compatibility.VB6.ButtonArray(Me.components)

@@ -9,7 +9,7 @@ Friend Class frmQuickAnalysisStandardOptions
     Const MODULE_NAME As String = "frmQuickAnalysisStandardOptions"
 
     Private Sub cmdAction_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdAction.Click
-        With g_QuickAnalysisStandardOptions
+        With s_quickAnalysisStandardOptions
             ' Only Checked counts as included, so an Indeterminate box is stored as False. Box 1
             ' feeds SectionC, so indexes and letters shift after 0; keep both handlers in the same
             ' order.
@@ -32,7 +32,7 @@ Friend Class frmQuickAnalysisStandardOptions
     End Sub
 
     Private Sub frmQuickAnalysisStandardOptions_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
-        With g_QuickAnalysisStandardOptions
+        With s_quickAnalysisStandardOptions
             ' CInt(True) is -1 in Visual Basic, so Math.Abs turns True into 1 (Checked) and False
             ' into 0 (Unchecked); Option Strict Off lets the Integer become a CheckState.
             chkIncludeSection.Item(0).CheckState = Math.Abs(CInt(.SectionA))
