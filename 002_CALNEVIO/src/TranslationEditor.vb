@@ -71,7 +71,7 @@ ErrorHandler:
 
         ' The temporary database is deleted only after the recordset and database are closed, so
         ' the file is no longer held open.
-        If FileExists(g_TemporaryFilesPath, g_TempFileTranslationDictionarySession, True, False) Then File.Delete(g_TemporaryFilesPath & g_TempFileTranslationDictionarySession)
+        If FileExists(Globals.TemporaryFilesPath, g_TempFileTranslationDictionarySession, True, False) Then File.Delete(Globals.TemporaryFilesPath & g_TempFileTranslationDictionarySession)
     End Sub
 
     Private Sub ReadjustGrid()
@@ -165,7 +165,7 @@ ErrorHandler:
 
         lngWriteFile = FreeFile
 
-        FileOpen(lngWriteFile, g_TemporaryFilesPath & g_TempFileTranslationsSession, OpenMode.Output)
+        FileOpen(lngWriteFile, Globals.TemporaryFilesPath & g_TempFileTranslationsSession, OpenMode.Output)
 
         PrintLine(lngWriteFile, strHeader)
 
@@ -225,7 +225,7 @@ ErrorHandler:
 
         Kill(m_TranslationPath & m_TranslationFile)
 
-        Rename(g_TemporaryFilesPath & g_TempFileTranslationsSession, m_TranslationPath & m_TranslationFile)
+        Rename(Globals.TemporaryFilesPath & g_TempFileTranslationsSession, m_TranslationPath & m_TranslationFile)
 
         Refresh()
 
@@ -282,7 +282,7 @@ ErrorHandler:
                 Case 6 : m_TranslationFile = "langexp.txt"
             End Select
 
-            m_TranslationPath = FindFilePath(g_ApplicationLanguagePath, m_TranslationFile)
+            m_TranslationPath = FindFilePath(s_applicationLanguagePath, m_TranslationFile)
 
             'No need to check if file exists or not because the user has already been asked
             'if they want to create a new file or cancel.
@@ -290,17 +290,17 @@ ErrorHandler:
             ProtectSecondColumn = False
 
         Else
-            m_TranslationPath = FindFilePath(g_ApplicationCodePath, "SPCLISTE.TXT")
+            m_TranslationPath = FindFilePath(s_applicationCodePath, "SPCLISTE.TXT")
             m_TranslationFile = "SPCLISTE.TXT"
             ProtectSecondColumn = True
         End If
 
         ' If the temporary database cannot be created, rstLanguage stays Nothing and the first
         ' AddNew below raises an error that the handler reports.
-        If CreateAccessFile(g_TemporaryFilesPath, g_TempFileTranslationDictionarySession, False) Then
+        If CreateAccessFile(Globals.TemporaryFilesPath, g_TempFileTranslationDictionarySession, False) Then
 
             'Open database.
-            dbLanguage = myDAODBEngine_definst.OpenDatabase(g_TemporaryFilesPath & g_TempFileTranslationDictionarySession)
+            dbLanguage = myDAODBEngine_definst.OpenDatabase(Globals.TemporaryFilesPath & g_TempFileTranslationDictionarySession)
 
             'Create table.
             tblLanguage = dbLanguage.CreateTableDef("Translation")

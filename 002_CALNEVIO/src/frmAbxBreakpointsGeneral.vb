@@ -8,7 +8,7 @@ Imports System.IO
 Namespace CALNEVIO
 ''' <summary>
 ''' Dialog listing one test method's drugs with their breakpoints; the grid is edited in place and
-''' OK writes the values back into g_LabDrugs.
+''' OK writes the values back into s_labDrugs.
 ''' </summary>
 Friend Class frmAbxBreakpointsGeneral
 	Inherits System.Windows.Forms.Form
@@ -139,17 +139,17 @@ Friend Class frmAbxBreakpointsGeneral
         CreateGridRecordset(dbConfigTempFile, rstGridList, RecordsetName, aDataField)
 
         With rstGridList
-            ' Rows are added in g_LabDrugs order using the same filter the OK handler uses, so the
+            ' Rows are added in s_labDrugs order using the same filter the OK handler uses, so the
             ' two can be matched by position.
-            For i = 1 To UBound(g_LabDrugs)
-                If MIC(g_LabDrugs(i).TestMethod) = locTestMethod Then
+            For i = 1 To UBound(s_labDrugs)
+                If MIC(s_labDrugs(i).TestMethod) = locTestMethod Then
 
                     .AddNew()
 
                     'UPGRADE_WARNING: Couldn't resolve default property of object .Fields().Value. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                    .Fields("Antibiotic").Value = g_LabDrugs(i).DrugNameComplete
+                    .Fields("Antibiotic").Value = s_labDrugs(i).DrugNameComplete
 
-                    DisplayBreakpoints(locTestMethod, g_LabDrugs(i).LowBreakpointDefault, g_LabDrugs(i).HighBreakpointDefault, LoBreak, HiBreak, T)
+                    DisplayBreakpoints(locTestMethod, s_labDrugs(i).LowBreakpointDefault, s_labDrugs(i).HighBreakpointDefault, LoBreak, HiBreak, T)
                     'UPGRADE_WARNING: Couldn't resolve default property of object .Fields().Value. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                     .Fields("R").Value = LoBreak
                     If locTestMethod = 0 Then
@@ -293,25 +293,25 @@ HandleError:
                     If .RecordCount > 0 Then
                         .MoveFirst()
 
-                        ' The rows are walked in step with the filtered g_LabDrugs entries.
+                        ' The rows are walked in step with the filtered s_labDrugs entries.
                         ' MoveNext runs only on a match, so the row order must not change.
-                        For i = 1 To UBound(g_LabDrugs)
-                            If MIC(g_LabDrugs(i).TestMethod) = locTestMethod Then
+                        For i = 1 To UBound(s_labDrugs)
+                            If MIC(s_labDrugs(i).TestMethod) = locTestMethod Then
                                 Select Case locTestMethod
                                     Case 0
                                         ' Stored low is R+1, e.g. R<=14 gives 15. An empty or null
                                         ' cell reads as 0 and gives 1, which the next line turns
                                         ' back into 0. A value beyond Short range raises an error
                                         ' and goes to Cmd_Error.
-                                        g_LabDrugs(i).LowBreakpointDefault = CShort(Val($"{.Fields("R").Value}")) + 1
-                                        If g_LabDrugs(i).LowBreakpointDefault = 1 Then g_LabDrugs(i).LowBreakpointDefault = 0
+                                        s_labDrugs(i).LowBreakpointDefault = CShort(Val($"{.Fields("R").Value}")) + 1
+                                        If s_labDrugs(i).LowBreakpointDefault = 1 Then s_labDrugs(i).LowBreakpointDefault = 0
                                         ' Stored high is S-1, e.g. S>=18 gives 17.
-                                        g_LabDrugs(i).HighBreakpointDefault = CShort(Val($"{.Fields("S").Value}")) - 1
+                                        s_labDrugs(i).HighBreakpointDefault = CShort(Val($"{.Fields("S").Value}")) - 1
                                     Case 1
                                         ' Val stops at a comma, so commas are turned into periods
                                         ' to read "0,5" as 0.5 and not 0.
-                                        g_LabDrugs(i).LowBreakpointDefault = Val(Replace($"{.Fields("S").Value}", ",", "."))
-                                        g_LabDrugs(i).HighBreakpointDefault = Val(Replace($"{.Fields("R").Value}", ",", "."))
+                                        s_labDrugs(i).LowBreakpointDefault = Val(Replace($"{.Fields("S").Value}", ",", "."))
+                                        s_labDrugs(i).HighBreakpointDefault = Val(Replace($"{.Fields("R").Value}", ",", "."))
                                 End Select
                                 .MoveNext()
                             End If

@@ -82,13 +82,13 @@ Partial Friend Class frmAnalysisOptions
 							lDiskValue = lDiskValue + 2
 						Loop 
 					Case 2, 3
-						' Only every other entry of MicUsualValues is listed: indices 3, 5, 7 and
+						' Only every other entry of s_micUsualValues is listed: indices 3, 5, 7 and
 						' so on, up to UBound - 1. This runs after DefineAcceptableMicValues
 						' above.
-						k = UBound(MicUsualValues) - 1
+						k = UBound(s_micUsualValues) - 1
 						lMicValue = 3
 						Do While lMicValue <= k
-							.Items.Add(Trim(MicUsualValues(lMicValue)))
+							.Items.Add(Trim(s_micUsualValues(lMicValue)))
 							lMicValue = lMicValue + 2
 						Loop 
 				End Select
@@ -97,7 +97,7 @@ Partial Friend Class frmAnalysisOptions
 		Loop 
 		
 		'read analysis options into form
-		With g_AnalysisOptions
+		With s_analysisOptions
 			chkUseExpertInterpretations.CheckState = System.Math.Abs(CInt(.UseExpertInterpretations))
 			' A VB True converts to -1, so Abs gives 1 and selects the second button of the pair.
 			' False selects the first. The same holds for each Abs(CInt(...)) below.
@@ -124,8 +124,8 @@ Partial Friend Class frmAnalysisOptions
 			' The disk low bound is shown as the stored value plus 2, and FormClosed subtracts 2
 			' again. For example, a stored 4 shows as "6" and saves back as 4. Keep the two
 			' offsets paired.
-			cmbMeasurementRange(0).text = CStr(CShort(g_AnalysisOptions.LowDiskValue) + 2)
-			cmbMeasurementRange(1).text = CStr(CShort(g_AnalysisOptions.HighDiskValue))
+			cmbMeasurementRange(0).text = CStr(CShort(s_analysisOptions.LowDiskValue) + 2)
+			cmbMeasurementRange(1).text = CStr(CShort(s_analysisOptions.HighDiskValue))
 			j = 2
 			Do While j <=  3
 				With cmbMeasurementRange(j)
@@ -139,12 +139,12 @@ Partial Friend Class frmAnalysisOptions
 								' selects that item. For example, a stored 0.125 gives a threshold
 								' of 0.11875. If no item reaches the threshold, no selection is
 								' made.
-								If ((g_AnalysisOptions.LowMicValue) * 0.95) <= Val(GetItemString(cmbMeasurementRange(j), lMicValue)) Then
+								If ((s_analysisOptions.LowMicValue) * 0.95) <= Val(GetItemString(cmbMeasurementRange(j), lMicValue)) Then
 									.SelectedIndex = lMicValue
 									Exit Do
 								End If
 							Case 3
-								If ((g_AnalysisOptions.HighMicValue) * 0.95) <= Val(GetItemString(cmbMeasurementRange(j), lMicValue)) Then
+								If ((s_analysisOptions.HighMicValue) * 0.95) <= Val(GetItemString(cmbMeasurementRange(j), lMicValue)) Then
 									.SelectedIndex = lMicValue
 									Exit Do
 								End If
@@ -245,9 +245,9 @@ ProcErr:
 		Dim lTmp As Integer
         Dim sTmp As Single
 
-		With g_AnalysisOptions
+		With s_analysisOptions
 			' The check boxes, the text box and the combos are written back only here. The option
-			' buttons write g_AnalysisOptions as soon as they change, including while
+			' buttons write s_analysisOptions as soon as they change, including while
 			' GetAnalysisOptions sets them.
 			.UseExpertInterpretations = chkUseExpertInterpretations.CheckState = System.Windows.Forms.CheckState.Checked
 			' CShort needs numeric text within the Short range.
@@ -289,16 +289,16 @@ ProcErr:
 		' sets the option.
 		If eventSender.Checked Then
 			Dim Index As Integer = optHalfDilutions.GetIndex(eventSender)
-			g_AnalysisOptions.DoNotRoundHalfDilutions = CBool(Index = 1)
+			s_analysisOptions.DoNotRoundHalfDilutions = CBool(Index = 1)
 		End If
 	End Sub
 	
 	Private Sub optHistogramQCLines_CheckedChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles optHistogramQCLines.CheckedChanged
 		If eventSender.Checked Then
 			Dim Index As Integer = optHistogramQCLines.GetIndex(eventSender)
-			g_AnalysisOptions.HistogramQCLines = CBool(Index = 1)
+			s_analysisOptions.HistogramQCLines = CBool(Index = 1)
 			' The QC strain choice is enabled only when quality-control lines are chosen.
-			cmbQCStrains.Enabled = g_AnalysisOptions.HistogramQCLines
+			cmbQCStrains.Enabled = s_analysisOptions.HistogramQCLines
 			If cmbQCStrains.Enabled Then
 				cmbQCStrains.BackColor = System.Drawing.SystemColors.Window
 			Else
@@ -310,7 +310,7 @@ ProcErr:
 	Private Sub optLineListResultFormat_CheckedChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles optLineListResultFormat.CheckedChanged
 		If eventSender.Checked Then
 			Dim Index As Integer = optLineListResultFormat.GetIndex(eventSender)
-			g_AnalysisOptions.LineListTestInterpretations = CBool(Index = 1)
+			s_analysisOptions.LineListTestInterpretations = CBool(Index = 1)
 		End If
 	End Sub
 	
@@ -341,21 +341,21 @@ ProcErr:
 	Private Sub optLineListSummaryByIsolate_CheckedChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles optLineListSummaryByIsolate.CheckedChanged
 		If eventSender.Checked Then
 			Dim Index As Integer = optLineListSummaryByIsolate.GetIndex(eventSender)
-			g_AnalysisOptions.LineListSummaryByIsolate = CBool(Index = 1)
+			s_analysisOptions.LineListSummaryByIsolate = CBool(Index = 1)
 		End If
 	End Sub
 	
 	Private Sub optProfileIntermediates_CheckedChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles optProfileIntermediates.CheckedChanged
 		If eventSender.Checked Then
 			Dim Index As Integer = optProfileIntermediates.GetIndex(eventSender)
-			g_AnalysisOptions.ProfileIntWithSusc = CBool(Index = 1)
+			s_analysisOptions.ProfileIntWithSusc = CBool(Index = 1)
 		End If
 	End Sub
 	
 	Private Sub optProfileSummaryByIsolate_CheckedChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles optProfileSummaryByIsolate.CheckedChanged
 		If eventSender.Checked Then
 			Dim Index As Integer = optProfileSummaryByIsolate.GetIndex(eventSender)
-			g_AnalysisOptions.ProfileSummaryByIsolate = CBool(Index = 1)
+			s_analysisOptions.ProfileSummaryByIsolate = CBool(Index = 1)
 		End If
 	End Sub
 	
@@ -363,9 +363,9 @@ ProcErr:
 		If eventSender.Checked Then
 			Dim Index As Integer = optResistancePatternsOmit.GetIndex(eventSender)
 			If Index = 0 Then
-				g_AnalysisOptions.ProfilesOmitWithMissingAbx = False
+				s_analysisOptions.ProfilesOmitWithMissingAbx = False
 			Else
-				g_AnalysisOptions.ProfilesOmitWithMissingAbx = True
+				s_analysisOptions.ProfilesOmitWithMissingAbx = True
 			End If
 		End If
 	End Sub
@@ -373,14 +373,14 @@ ProcErr:
 	Private Sub optRISPerctCount_CheckedChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles optRISPerctCount.CheckedChanged
 		If eventSender.Checked Then
 			Dim Index As Integer = optRISPerctCount.GetIndex(eventSender)
-			g_AnalysisOptions.RISCounts = CBool(Index = 1)
+			s_analysisOptions.RISCounts = CBool(Index = 1)
 		End If
 	End Sub
 	
 	Private Sub optScatterPlotPerctCount_CheckedChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles optScatterplotPerctCount.CheckedChanged
 		If eventSender.Checked Then
 			Dim Index As Integer = optScatterplotPerctCount.GetIndex(eventSender)
-			g_AnalysisOptions.ScatterPlotCounts = CBool(Index = 1)
+			s_analysisOptions.ScatterPlotCounts = CBool(Index = 1)
 		End If
 	End Sub
 	

@@ -35,18 +35,18 @@ Friend Class frmBrowseOrganisms
 
 		On Error GoTo ErrorHandler
 
-		If g_Analysis.GroupOrganismsUser = False Then
+		If Globals.Analysis.GroupOrganismsUser = False Then
 			chkGroupOrganisms.CheckState = System.Windows.Forms.CheckState.Unchecked
-		ElseIf g_Analysis.GroupOrganismsUser = True Then 
+		ElseIf Globals.Analysis.GroupOrganismsUser = True Then 
 			chkGroupOrganisms.CheckState = System.Windows.Forms.CheckState.Checked
 		End If
 
-		' g_AnalysisOrganisms is used from index 1, and slot 0 is never shown. After ReDim(0) the
+		' s_analysisOrganisms is used from index 1, and slot 0 is never shown. After ReDim(0) the
 		' UBound is 0 and the loop adds nothing.
-		For i = 1 To UBound(g_AnalysisOrganisms)
+		For i = 1 To UBound(s_analysisOrganisms)
 			' Every list entry is "code<Tab>name". Code elsewhere takes the text before the first
 			' tab as the code.
-			lstAnalysisOrganisms.Items.Add(g_AnalysisOrganisms(i).Code & Chr(9) & ivOrganismDictTranslate(g_AnalysisOrganisms(i).Name))
+			lstAnalysisOrganisms.Items.Add(s_analysisOrganisms(i).Code & Chr(9) & ivOrganismDictTranslate(s_analysisOrganisms(i).Name))
 		Next i
 
 		txtOrganismCode.Select()
@@ -112,7 +112,7 @@ ErrorHandler:
 
 		Dim OrganismName As String = String.Empty
 
-		AddOrganismToAnalysisList(g_AnalysisOrganisms, TheOrganismCode, OrganismName, True)
+		AddOrganismToAnalysisList(s_analysisOrganisms, TheOrganismCode, OrganismName, True)
 		' The entry is shown only if the code is still non-empty after AddOrganismToAnalysisList,
 		' which receives it and OrganismName by reference.
 		If TheOrganismCode <> String.Empty Then
@@ -124,12 +124,12 @@ ErrorHandler:
 	End Sub
 
 	Private Sub chkExtendedList_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles chkExtendedList.CheckStateChanged
-		UpdateValueList(0, g_LabDataFields, "ORGANISM", FieldTypes.Text, String.Empty, lstOrganismList, chkExtendedList.CheckState, 0, "HUMAN", False, String.Empty)
+		UpdateValueList(0, s_labDataFields, "ORGANISM", FieldTypes.Text, String.Empty, lstOrganismList, chkExtendedList.CheckState, 0, "HUMAN", False, String.Empty)
 	End Sub
 
 	Private Sub chkGroupOrganisms_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles chkGroupOrganisms.CheckStateChanged
 
-		g_Analysis.GroupOrganismsUser = (chkGroupOrganisms.CheckState = System.Windows.Forms.CheckState.Checked)
+		Globals.Analysis.GroupOrganismsUser = (chkGroupOrganisms.CheckState = System.Windows.Forms.CheckState.Checked)
 
 	End Sub
 
@@ -138,12 +138,12 @@ ErrorHandler:
 		Select Case chkOrganismGroups.CheckState
 			Case System.Windows.Forms.CheckState.Unchecked
 				chkExtendedList.Enabled = True
-				Call UpdateValueList(0, g_LabDataFields, "ORGANISM", FieldTypes.Text, String.Empty, lstOrganismList, chkExtendedList.CheckState, 0, "HUMAN", False, String.Empty)
+				Call UpdateValueList(0, s_labDataFields, "ORGANISM", FieldTypes.Text, String.Empty, lstOrganismList, chkExtendedList.CheckState, 0, "HUMAN", False, String.Empty)
 			Case System.Windows.Forms.CheckState.Checked
 				chkExtendedList.Enabled = False
 				' The group list ignores the extended setting, so 0 is passed and the check box is
 				' disabled.
-				Call UpdateValueList(0, g_LabDataFields, "ORGANISMGROUPS", FieldTypes.Text, String.Empty, lstOrganismList, 0, 0, "HUMAN", False, String.Empty)
+				Call UpdateValueList(0, s_labDataFields, "ORGANISMGROUPS", FieldTypes.Text, String.Empty, lstOrganismList, 0, 0, "HUMAN", False, String.Empty)
 		End Select
 
 	End Sub
@@ -151,7 +151,7 @@ ErrorHandler:
     Private Sub cmdClearList_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdClearList.Click
 
         ' This keeps the array and the list box empty together, leaving only the unused slot 0.
-        ReDim g_AnalysisOrganisms(0)
+        ReDim s_analysisOrganisms(0)
         lstAnalysisOrganisms.Items.Clear()
 
     End Sub
@@ -178,12 +178,12 @@ ErrorHandler:
                     ' copies slot 2 to 1 and slot 3 to 2, and the ReDim drops slot 3.
                     For n = i + 1 To .Items.Count - 1
                         'Copy values down one
-                        g_AnalysisOrganisms(n) = g_AnalysisOrganisms(n + 1)
+                        s_analysisOrganisms(n) = s_analysisOrganisms(n + 1)
                     Next n
                     ' The item is removed only after copying, because the copy loop's bound uses
                     ' the count before removal.
                     .Items.RemoveAt(i)
-                    ReDim Preserve g_AnalysisOrganisms(UBound(g_AnalysisOrganisms) - 1)
+                    ReDim Preserve s_analysisOrganisms(UBound(s_analysisOrganisms) - 1)
                 End If
             Next i
             'Maintain the current selected index
@@ -211,9 +211,9 @@ ErrorHandler:
         txtSearchValue.Text = String.Empty
 
         'Load the organismlist.
-        Call UpdateValueList(0, g_LabDataFields, "ORGANISM", FieldTypes.Text, ivFieldDictTranslate("Organism"), lstOrganismList, chkExtendedList.Checked, 0, String.Empty, False, String.Empty) 'Load Organism value list.
+        Call UpdateValueList(0, s_labDataFields, "ORGANISM", FieldTypes.Text, ivFieldDictTranslate("Organism"), lstOrganismList, chkExtendedList.Checked, 0, String.Empty, False, String.Empty) 'Load Organism value list.
 
-        Call SearchValueList(0, g_LabDataFields, "ORGANISM", FieldTypes.Text, "Organism", 3, SearchText, txtSearchValue, lstOrganismList, chkExtendedList.Checked, "HUMAN")
+        Call SearchValueList(0, s_labDataFields, "ORGANISM", FieldTypes.Text, "Organism", 3, SearchText, txtSearchValue, lstOrganismList, chkExtendedList.Checked, "HUMAN")
 
         Me.Top = m_top
         Me.Left = m_left
@@ -284,7 +284,7 @@ ErrorHandler:
     Private Sub txtSearchValue_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtSearchValue.TextChanged
 
         ' The search runs again on every change, including the clearing done after each add.
-        SearchValueList(0, g_LabDataFields, "ORGANISM", FieldTypes.Text, "Organism", 3, SearchText, txtSearchValue, lstOrganismList, chkExtendedList.Checked, "HUMAN")
+        SearchValueList(0, s_labDataFields, "ORGANISM", FieldTypes.Text, "Organism", 3, SearchText, txtSearchValue, lstOrganismList, chkExtendedList.Checked, "HUMAN")
 
     End Sub
 

@@ -13,7 +13,7 @@ Friend Class frmDataEntryReportFooter
 	Private m_ReportFooterAlignment() As Integer
 	
 	''' <summary>
-	''' Tries the requested font first, then g_PrinterReportFont, then Times 10 in the language
+	''' Tries the requested font first, then s_printerReportFont, then Times 10 in the language
 	''' character set. Errors end the routine silently.
 	''' </summary>
 	Private Sub SetControlFont(ByRef TheControl As System.Windows.Forms.Control, ByRef TheFont As FontInfo)
@@ -26,10 +26,10 @@ Friend Class frmDataEntryReportFooter
 		
 		If LookForPrinterOrScreenFont(DataFileFormats.Screen, TheFont, ScreenFont, False) = True Then
 			FoundPrinterFont = True
-		ElseIf LookForPrinterOrScreenFont(DataFileFormats.Screen, g_PrinterReportFont, ScreenFont, False) = True Then 
+		ElseIf LookForPrinterOrScreenFont(DataFileFormats.Screen, s_printerReportFont, ScreenFont, False) = True Then 
 			FoundPrinterFont = True
 		Else
-			DefineFont(PrinterFont, "TIMES", 10, g_LanguageCharacterSet, False, False, False)
+			DefineFont(PrinterFont, "TIMES", 10, s_languageCharacterSet, False, False, False)
 			
 			If LookForPrinterOrScreenFont(DataFileFormats.Screen, PrinterFont, ScreenFont, False) = True Then FoundPrinterFont = True
 		End If
@@ -60,13 +60,13 @@ NoFont:
 
         Select Case Index
             Case 0
-                With g_ClinicalReportFormatTemporary
+                With s_clinicalReportFormatTemporary
                     ' ReDim without Preserve clears the old lines; both are then refilled from the
                     ' text boxes.
                     ReDim .ReportFooter(2)
                     .ReportFooterInclude = chkIncludeReportFooter.CheckState = CheckState.Checked
                     ' Copies of the working arrays are stored, so Cancel leaves
-                    ' g_ClinicalReportFormatTemporary unchanged.
+                    ' s_clinicalReportFormatTemporary unchanged.
                     .ReportFooterFont = m_ReportFooterFont.ToArray()
                     .ReportFooterAlignment = m_ReportFooterAlignment.ToArray()
 
@@ -128,7 +128,7 @@ ErrHandler:
 			End With
 		Next I
 		
-		With g_ClinicalReportFormatTemporary
+		With s_clinicalReportFormatTemporary
 			' Guarantees slots 0 to 2 exist, keeping any existing values.
 			ReDim Preserve .ReportFooter(2)
 			ReDim Preserve .ReportFooterFont(2)
@@ -161,8 +161,8 @@ ErrHandler:
 			
 			For I = 1 To UBound(.ReportFooter)
 				With txtReportFooter(I - 1)
-					.Text = g_ClinicalReportFormatTemporary.ReportFooter(I)
-					.TextAlign = g_ClinicalReportFormatTemporary.ReportFooterAlignment(I)
+					.Text = s_clinicalReportFormatTemporary.ReportFooter(I)
+					.TextAlign = s_clinicalReportFormatTemporary.ReportFooterAlignment(I)
 					' Setting SelectedIndex fires cmbAlignment_SelectedIndexChanged, which copies
 					' the alignment into m_ReportFooterAlignment.
 					Select Case .TextAlign
@@ -176,7 +176,7 @@ ErrHandler:
 				End With
 			Next I
 			
-			With g_ClinicalReportFormatTemporary
+			With s_clinicalReportFormatTemporary
 				For I = 1 To UBound(m_ReportFooterFont)
 					oControl = txtReportFooter(I - 1)
 					SetControlFont(oControl, m_ReportFooterFont(I))

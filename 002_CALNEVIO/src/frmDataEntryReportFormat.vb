@@ -20,29 +20,29 @@ Friend Class frmDataEntryReportFormat
         ' On error the message is shown and execution carries on at the next statement.
         On Error GoTo ErrorHandler
 
-        'UPGRADE_WARNING: Couldn't resolve default property of object g_ClinicalReportFormatTemporary.NumberOfReportsPerPage. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-        g_ClinicalReportFormatTemporary.NumberOfReportsPerPage = Val(cmbNumReportsPerPage.Text)
+        'UPGRADE_WARNING: Couldn't resolve default property of object s_clinicalReportFormatTemporary.NumberOfReportsPerPage. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
+        s_clinicalReportFormatTemporary.NumberOfReportsPerPage = Val(cmbNumReportsPerPage.Text)
 
         Select Case Index
             Case 0
-                'UPGRADE_WARNING: Couldn't resolve default property of object g_ClinicalReportFormatTemporary.NumberOfReportsPerPage. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                g_ClinicalReportFormatTemporary.NumberOfReportsPerPage = Val(cmbNumReportsPerPage.Text)
+                'UPGRADE_WARNING: Couldn't resolve default property of object s_clinicalReportFormatTemporary.NumberOfReportsPerPage. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
+                s_clinicalReportFormatTemporary.NumberOfReportsPerPage = Val(cmbNumReportsPerPage.Text)
                 ' The edited format goes live before SaveConfigurationFile, so the file holds the
                 ' edits.
-                g_ClinicalReportFormat = g_ClinicalReportFormatTemporary
+                s_clinicalReportFormat = s_clinicalReportFormatTemporary
                 SaveConfigurationFile()
                 Me.Close()
-            ' Closes without assigning g_ClinicalReportFormat or saving the file.
+            ' Closes without assigning s_clinicalReportFormat or saving the file.
             Case 1
                 Me.Close()
             Case 2
-                ' The print routine sizes its sample table from g_ClinicalReportFormat, so the
+                ' The print routine sizes its sample table from s_clinicalReportFormat, so the
                 ' edited format is swapped in for the print and the previous one put back
                 ' afterwards.
-                Dim tempClinicalReportFormat As ClinicalReportFormat = g_ClinicalReportFormat
-                g_ClinicalReportFormat = g_ClinicalReportFormatTemporary
+                Dim tempClinicalReportFormat As ClinicalReportFormat = s_clinicalReportFormat
+                s_clinicalReportFormat = s_clinicalReportFormatTemporary
                 PrintSampleClinicalReport()
-                g_ClinicalReportFormat = tempClinicalReportFormat
+                s_clinicalReportFormat = tempClinicalReportFormat
         End Select
 
         Exit Sub
@@ -75,18 +75,18 @@ ErrorHandler:
         Try
             Dim tempOtherInfo() As DataFieldOtherInfo
 
-            AdjustNumberOfFields(g_LabDataFields, tempLabDataFields)
+            AdjustNumberOfFields(s_labDataFields, tempLabDataFields)
             ' One info entry per data field, with the same upper bound.
             ReDim tempOtherInfo(UBound(tempLabDataFields))
             'Create temporary session database for sample report
-            If CreateDatabaseFile(g_TemporaryFilesPath, g_TempFileSampleReportDataSession, DataFileFormats.DBASEIII, tempLabDataFields, False) Then
+            If CreateDatabaseFile(Globals.TemporaryFilesPath, g_TempFileSampleReportDataSession, DataFileFormats.DBASEIII, tempLabDataFields, False) Then
                 ' tempIsOpen records that both objects exist, so cleanup closes only what was
                 ' opened.
-                If OpenDatabaseFile(tempDatabase, tempRecordset, 1, g_TemporaryFilesPath, g_TempFileSampleReportDataSession, DataFileFormats.DBASEIII, False) Then
+                If OpenDatabaseFile(tempDatabase, tempRecordset, 1, Globals.TemporaryFilesPath, g_TempFileSampleReportDataSession, DataFileFormats.DBASEIII, False) Then
                     tempIsOpen = True
                     With tempRecordset
                         'Create sample databases for reports
-                        For tempReportCounter = 1 To g_ClinicalReportFormat.NumberOfReportsPerPage
+                        For tempReportCounter = 1 To s_clinicalReportFormat.NumberOfReportsPerPage
                             .AddNew()
                             For clsFd = 0 To .Fields.Count - 1
                                 Select Case tempReportCounter
@@ -174,7 +174,7 @@ ErrorHandler:
             ReDim tempExpertRules_ANT_1(0)
             ReDim tempExpertRules_ANT_2(0)
 
-            tempDrugs = g_LabDrugs.ToArray()
+            tempDrugs = s_labDrugs.ToArray()
             ReDim tempCurrDrugs(UBound(tempDrugs))
             ReDim tempValidEntryField(0, UBound(tempDrugs))
             ' At most indices 0 to 8 are kept, e.g. 20 drugs (upper bound 19) become 9 entries;
@@ -197,7 +197,7 @@ ErrorHandler:
                 While Not .EOF
                     ' The edited format is passed explicitly, and every report is appended to
                     ' tempStringBuilder for a single print job.
-                    PrintClinicalReport(g_ClinicalReportFormatTemporary, False, tempRecordset, tempLabDataFields, tempOtherInfo, tempDrugs, tempCurrDrugs, tempSpecialBreakpoints, tempSpecialBreakpointRecord, tempStdDrVersions, tempDrgMask, tempOrganismLabel, tempExpertRules_ORG_1, tempExpertRules_ANT_1, tempExpertRules_ANT_2, False, tempValidEntryField, tempSampleAge, tempStringBuilder)
+                    PrintClinicalReport(s_clinicalReportFormatTemporary, False, tempRecordset, tempLabDataFields, tempOtherInfo, tempDrugs, tempCurrDrugs, tempSpecialBreakpoints, tempSpecialBreakpointRecord, tempStdDrVersions, tempDrgMask, tempOrganismLabel, tempExpertRules_ORG_1, tempExpertRules_ANT_1, tempExpertRules_ANT_2, False, tempValidEntryField, tempSampleAge, tempStringBuilder)
                     .MoveNext()
                 End While
             End With
@@ -214,7 +214,7 @@ ErrorHandler:
 
             Using filestr As StreamReader = New StreamReader(DataEntryFileInfo.FilePath & "~myrptTemp.txt")
                 ' The configured printer font name is kept but set to 6 points.
-                Using prtFont As Font = New Font(g_PrinterReportFont.TheFontName.ToString(), 6)
+                Using prtFont As Font = New Font(s_printerReportFont.TheFontName.ToString(), 6)
                     Using pd As New PrintDocument()
                         Dim data As New PrintHelper(prtFont, filestr)
                         AddHandler pd.PrintPage, AddressOf data.Print_This_Page
@@ -230,8 +230,8 @@ ErrorHandler:
                 tempDatabase.Close()
             End If
             'Delete temporary session database for sample report
-            If FileExists(g_TemporaryFilesPath, g_TempFileSampleReportDataSession, False, False) Then
-                File.Delete(g_TemporaryFilesPath & g_TempFileSampleReportDataSession)
+            If FileExists(Globals.TemporaryFilesPath, g_TempFileSampleReportDataSession, False, False) Then
+                File.Delete(Globals.TemporaryFilesPath & g_TempFileSampleReportDataSession)
             End If
         Catch ex As Exception
             ' The cursor is reset before the message box so it is not left busy.
@@ -273,11 +273,11 @@ ErrorHandler:
         Dim tempCurrentNumberOfReportsPerPage As Integer
         On Error GoTo ErrorHandler
 
-        'UPGRADE_WARNING: Couldn't resolve default property of object g_ClinicalReportFormatTemporary. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-        g_ClinicalReportFormatTemporary = g_ClinicalReportFormat
+        'UPGRADE_WARNING: Couldn't resolve default property of object s_clinicalReportFormatTemporary. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
+        s_clinicalReportFormatTemporary = s_clinicalReportFormat
         ' Read before ReadConfigurationFile so the combo shows the count in effect when the form
         ' opened, not whatever the file reload sets.
-        tempCurrentNumberOfReportsPerPage = g_ClinicalReportFormatTemporary.NumberOfReportsPerPage
+        tempCurrentNumberOfReportsPerPage = s_clinicalReportFormatTemporary.NumberOfReportsPerPage
 
         'Get configuration variables
         ReadConfigurationFile()
@@ -307,8 +307,8 @@ ErrorHandler:
     ''' </summary>
     Private Sub frmDataEntryReportFormat_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
         'Delete temporary pick list file
-        If FileExists(g_TemporaryFilesPath, g_TempFileValidEntriesSession, True, False) Then
-            File.Delete(g_TemporaryFilesPath & g_TempFileValidEntriesSession)
+        If FileExists(Globals.TemporaryFilesPath, Globals.TempFileValidEntriesSession, True, False) Then
+            File.Delete(Globals.TemporaryFilesPath & Globals.TempFileValidEntriesSession)
         End If
     End Sub
 

@@ -27,10 +27,10 @@ Friend Class frmDataEntryReportHeader
         ' then Times 10. Errors are skipped silently.
         If LookForPrinterOrScreenFont(DataFileFormats.Screen, TheFont, eScrnFont, False) Then
             bRetVal = True
-        ElseIf LookForPrinterOrScreenFont(DataFileFormats.Screen, g_PrinterReportFont, eScrnFont, False) Then
+        ElseIf LookForPrinterOrScreenFont(DataFileFormats.Screen, s_printerReportFont, eScrnFont, False) Then
             bRetVal = True
         Else
-            Call DefineFont(eOutputDevice, "TIMES", 10, g_LanguageCharacterSet, False, False, False)
+            Call DefineFont(eOutputDevice, "TIMES", 10, s_languageCharacterSet, False, False, False)
 
             If LookForPrinterOrScreenFont(DataFileFormats.Screen, eOutputDevice, eScrnFont, False) Then
                 bRetVal = True
@@ -57,7 +57,7 @@ Friend Class frmDataEntryReportHeader
         Select Case Index
 
             Case 0
-                With g_ClinicalReportFormatTemporary
+                With s_clinicalReportFormatTemporary
                     .BeginReport = CInt(Val(Me.cmbBeginReport.Text))
 
                     ' Without Preserve this clears the old headings, so all four lines are rebuilt
@@ -147,7 +147,7 @@ PROC_ERR:
                 Next lCtr
             End With
 
-            With g_ClinicalReportFormatTemporary
+            With s_clinicalReportFormatTemporary
                 lBeginReport = CInt(Val(CStr(.BeginReport)))
                 With cmbBeginReport
                     If lBeginReport >= 1 And lBeginReport <= 10 Then
@@ -189,10 +189,10 @@ PROC_ERR:
                 'NB: .ReportHeadingAlignment() and ReportHeadingFont() array subscript starts at 1 (do not change!)
                 For lCtr = 1 To UBound(.ReportHeading)
                     With txtReportHeading.Item(lCtr - 1)
-                        .Text = g_ClinicalReportFormatTemporary.ReportHeading(lCtr)
+                        .Text = s_clinicalReportFormatTemporary.ReportHeading(lCtr)
 
                         'NB: .ReportHeadingAlignment() and ReportHeadingFont() array subscript starts at 1 (do not change!)
-                        .TextAlign = CType(g_ClinicalReportFormatTemporary.ReportHeadingAlignment(lCtr), System.Windows.Forms.HorizontalAlignment)
+                        .TextAlign = CType(s_clinicalReportFormatTemporary.ReportHeadingAlignment(lCtr), System.Windows.Forms.HorizontalAlignment)
                         ' The combo items were added as Left, Right, Center, so SelectedIndex 0, 1
                         ' and 2 line up with those enum values. Any other stored value matches no
                         ' case and leaves the combo unselected.
@@ -209,7 +209,7 @@ PROC_ERR:
             End With
 
 
-            With g_ClinicalReportFormatTemporary
+            With s_clinicalReportFormatTemporary
                 For lCtr = 1 To UBound(m_ReportHeadingFont)
                     Call SetControlFont(txtReportHeading.Item(lCtr - 1), m_ReportHeadingFont(lCtr))
                 Next lCtr

@@ -88,7 +88,7 @@ ErrHandler:
         If Index = 0 Then
             With CommonDialogBoxOpen
                 .Filter = MainModule.Laboratory.LaboratoryCode & " " & ivDictTranslate("files") & " (*." & Microsoft.VisualBasic.LCase$(MainModule.Laboratory.LaboratoryCode) & ")|*." & MainModule.Laboratory.LaboratoryCode & "|" & ivDictTranslate("All files") & " (*.*)|*.*"
-                .InitialDirectory = MainModule.g_CommonDialogPath
+                .InitialDirectory = s_commonDialogPath
                 .FileName = txtFileNameAndPath(Index).Text
                 .ShowReadOnly = False
                 .ShowDialog()
@@ -99,12 +99,12 @@ ErrHandler:
                 If Cancel Then
                     Exit Sub
                 End If
-                ExtractFileNamePath(.FileName, Path, FileName, MainModule.g_CommonDialogPath)
+                ExtractFileNamePath(.FileName, Path, FileName, s_commonDialogPath)
             End With
         Else
             With CommonDialogBoxSave
                 .Filter = MainModule.Laboratory.LaboratoryCode & " " & ivDictTranslate("files") & " (*." & Microsoft.VisualBasic.LCase$(MainModule.Laboratory.LaboratoryCode) & ")|*." & MainModule.Laboratory.LaboratoryCode & "|" & ivDictTranslate("All files") & " (*.*)|*.*"
-                .InitialDirectory = MainModule.g_CommonDialogPath
+                .InitialDirectory = s_commonDialogPath
                 .FileName = txtFileNameAndPath(Index).Text
                 .ShowDialog()
                 If .FileName = String.Empty Then
@@ -113,12 +113,12 @@ ErrHandler:
                 If Cancel Then
                     Exit Sub
                 End If
-                ExtractFileNamePath(.FileName, Path, FileName, MainModule.g_CommonDialogPath)
+                ExtractFileNamePath(.FileName, Path, FileName, s_commonDialogPath)
             End With
         End If
 
 		' The chosen folder becomes the starting folder for the next dialog.
-		MainModule.g_CommonDialogPath = Path
+		s_commonDialogPath = Path
 		
 		txtFileNameAndPath(Index).Text = Microsoft.VisualBasic.LCase$(Path & FileName)
 		
@@ -209,7 +209,7 @@ ErrHandler:
 			GoTo ProcessConversion
 		End If
 
-        ExtractFileNamePath(SelectedFile, Path, FileName, MainModule.UsePath(MainModule.g_ApplicationDataPathCurrent))
+        ExtractFileNamePath(SelectedFile, Path, FileName, MainModule.UsePath(s_applicationDataPathCurrent))
         txtFileNameAndPath(0).Text = Path & FileName
 
 		If UCase$(Path & FileName) = UCase$(NewPath & NewFileName) Then
@@ -256,7 +256,7 @@ ErrHandler:
             GoTo ProcessConversion
         End If
 
-        ExtractFileNamePath(NewSelectedFile, NewPath, NewFileName, MainModule.UsePath(MainModule.g_ApplicationDataPathCurrent))
+        ExtractFileNamePath(NewSelectedFile, NewPath, NewFileName, MainModule.UsePath(s_applicationDataPathCurrent))
         txtFileNameAndPath(1).Text = NewPath & NewFileName
 
         If FileExists(NewPath, NewFileName, True, WasFileFound) Then
@@ -378,7 +378,7 @@ ErrHandler:
 		
         If Index = 0 Then
             With txtFileNameAndPath(0)
-                ExtractFileNamePath(.Text, Path, FileName, MainModule.UsePath(MainModule.g_ApplicationDataPathCurrent))
+                ExtractFileNamePath(.Text, Path, FileName, MainModule.UsePath(s_applicationDataPathCurrent))
 
                 If FileName <> String.Empty And Path <> String.Empty Then
                     NewPath = Path
@@ -428,7 +428,7 @@ ErrHandler:
                 FileOpen(FileNumber, OldPath & OldName, OpenMode.Input)
 
                 ' NewArray defines the fields of the new file created next.
-                AdjustNumberOfFields(MainModule.g_LabDataFields, NewArray)
+                AdjustNumberOfFields(s_labDataFields, NewArray)
 
                 If Not CreateDatabaseFile(NewPath, NewName, DataFileFormats.DBASEIII, NewArray, True) Then
                     ReturnValue = False

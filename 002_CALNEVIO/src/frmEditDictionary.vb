@@ -187,7 +187,7 @@ LoadTextFileToGrid_err:
     End Function
 
     Private Sub CreateGridTable(ByRef ThedbBaclinkTempFile As Database, ByRef TherstGridList As Recordset)
-        If OpenAccessFile(g_TemporaryFilesPath, g_TempFileCalnevioSession, ThedbBaclinkTempFile, False) = False Then
+        If OpenAccessFile(Globals.TemporaryFilesPath, g_TempFileCalnevioSession, ThedbBaclinkTempFile, False) = False Then
             Exit Sub
         End If
 
@@ -363,8 +363,8 @@ cmdAction_Click_err:
         lCodeFieldNumber = p_DictFieldNumber
 
         ' p_DictFieldNumber must be set before the form loads; it selects the code list in
-        ' g_LabDataFields.
-        m_Dictionary = g_LabDataFields(lCodeFieldNumber).CodeList
+        ' s_labDataFields.
+        m_Dictionary = s_labDataFields(lCodeFieldNumber).CodeList
         ' Delete stays disabled until the grid shows at least one row.
         cmdGridAction(1).Enabled = False
         Me.Text = ivDictTranslate(Me.Text) & "      " & m_Dictionary.DictFileInfo.FileName

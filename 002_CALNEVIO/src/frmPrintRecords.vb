@@ -51,8 +51,8 @@ Partial Friend Class frmPrintRecords
     End Sub
     Private Sub cmbDataField_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmbDataField.SelectedIndexChanged
         ' Any change of field drops the drug criteria.
-        ReDim g_DrugCriteriaAbridged(0)
-        ReDim g_DrugCriteria(0)
+        ReDim s_drugCriteriaAbridged(0)
+        ReDim s_drugCriteria(0)
         ' Shift by one because element 0 of m_DataFieldListFieldNumber is a placeholder.
         m_SelectedFieldNumber = m_DataFieldListFieldNumber(cmbDataField.SelectedIndex + 1)
         If m_DataEntryFields(m_SelectedFieldNumber).dbType = FieldTypes.Date_ Then
@@ -60,9 +60,9 @@ Partial Friend Class frmPrintRecords
             Dim TheStartDate, TheEndDate As Date
             ' Reuse the dates only when exactly one criterion exists; otherwise both dates stay
             ' unset.
-            If UBound(g_Criteria) = 1 Then
-                TheStartDate = g_Criteria(1).StartDate
-                TheEndDate = g_Criteria(1).EndDate
+            If UBound(s_criteria) = 1 Then
+                TheStartDate = s_criteria(1).StartDate
+                TheEndDate = s_criteria(1).EndDate
             End If
             'use the top parameters from the selection form as defaults
             If TheStartDate.Year = 1899 OrElse TheStartDate = Date.MinValue Then
@@ -71,10 +71,10 @@ Partial Friend Class frmPrintRecords
             If TheEndDate.Year = 1899 OrElse TheEndDate = Date.MinValue Then
                 TheEndDate = System.DateTime.Now.Date
             End If
-            ' A date field always replaces g_Criteria with a single range criterion, even while
+            ' A date field always replaces s_criteria with a single range criterion, even while
             ' the form is loading.
-            ReDim g_Criteria(1)
-            With g_Criteria(1)
+            ReDim s_criteria(1)
+            With s_criteria(1)
                 .VariableFieldNumber = m_SelectedFieldNumber
                 .StartDate = TheStartDate
                 .EndDate = TheEndDate
@@ -85,10 +85,10 @@ Partial Friend Class frmPrintRecords
         Else
             'the selected field is not of date type
             If Not m_LoadingForm Then
-                ReDim g_Criteria(0)
+                ReDim s_criteria(0)
             End If
             ' Shows the last criterion; after a clear this is element 0.
-            lblFieldValues.Text = g_Criteria(UBound(g_Criteria)).DisplayText
+            lblFieldValues.Text = s_criteria(UBound(s_criteria)).DisplayText
         End If
     End Sub
     Private Sub cmdCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCancel.Click
@@ -112,7 +112,7 @@ ErrorHandler:
             Case 0 'print
                 ' With selected isolates, at least one criterion is required, because UBound 0
                 ' means only the placeholder exists.
-                If m_PrintIsolatesOption = nPRINT_SELECTED_ISOLATES And UBound(g_Criteria) = 0 Then
+                If m_PrintIsolatesOption = nPRINT_SELECTED_ISOLATES And UBound(s_criteria) = 0 Then
                     MsgBox(ivDictTranslate("You have not selected any isolates to print."))
                     Exit Sub
                 End If
@@ -138,10 +138,10 @@ ErrorHandler:
         End Using
         ' Cancelling the criteria dialog discards every criterion, not just the new one.
         If CancelSelection Then
-            ReDim g_Criteria(0)
+            ReDim s_criteria(0)
         End If
-        If UBound(g_Criteria) > 0 Then
-            lblFieldValues.Text = g_Criteria(1).DisplayText
+        If UBound(s_criteria) > 0 Then
+            lblFieldValues.Text = s_criteria(1).DisplayText
         Else
             lblFieldValues.Text = String.Empty
         End If
@@ -198,7 +198,7 @@ ByRef IfSelectiveAntibioticReporting As Boolean)
         If AlreadyInLoadForm Then Exit Sub
         AlreadyInLoadForm = True
         On Error GoTo ErrorHandler
-        ' Keeps combo selection events from clearing g_Criteria while the list is filled.
+        ' Keeps combo selection events from clearing s_criteria while the list is filled.
         m_LoadingForm = True
         PutDataFieldInfoInVariable(m_DataEntryFields, TheFieldNames, TheFieldTypes, TheFieldLengths, TheFieldDescriptions)
         ' The p_ positions must be set before LoadForm; a position of 0 means the field is absent

@@ -191,7 +191,7 @@ PROC_ERR:
             ' no file name is rejected.
             If InStr(txtFileName.Text, "\") <> 0 Or InStr(txtFileName.Text, ":") <> 0 Then
                 'the specified file includes path
-                modDatabaseTools.ExtractFileNamePath(txtFileName.Text, m_OutputFilePath, m_OutputFileName, g_ApplicationPath)
+                modDatabaseTools.ExtractFileNamePath(txtFileName.Text, m_OutputFilePath, m_OutputFileName, Globals.ApplicationPath)
                 If m_OutputFileName = String.Empty Then
                     m_AcceptFileName = False
                 End If
@@ -327,7 +327,7 @@ Path_Error:
 
         ' Graphs and tables start in the current output folder. CALNEVIO files start in the data
         ' folder instead.
-        m_OutputFilePath = UsePath(g_ApplicationOutputPathCurrent)
+        m_OutputFilePath = UsePath(s_applicationOutputPathCurrent)
         m_OutputFileName = String.Empty
         With cmbFileFormats
             'UPGRADE_WARNING: Couldn't resolve default property of object m_OutputFileType. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
@@ -361,7 +361,7 @@ Path_Error:
                     m_DefaultFileExtension(3) = "*.dbf"
                     ' Studies 9 and 10 add extra export formats after the three standard ones. The
                     ' array is grown with Preserve so the first entries are kept.
-                    If g_Analysis.Study = 9 Or g_Analysis.Study = 10 Then
+                    If Globals.Analysis.Study = 9 Or Globals.Analysis.Study = 10 Then
                         ReDim Preserve m_DefaultFileExtension(9)
                         .Items.Add("CALNEVIO (dBASE)")
                         m_DefaultFileExtension(4) = "*.*"
@@ -375,8 +375,8 @@ Path_Error:
                         m_DefaultFileExtension(8) = "*.txt"
                     End If
                 Case DataFileFormats.CALNEVIO
-                    dirFileDirectory.Path = g_ApplicationDataPathCurrent
-                    drvFileDrive.Drive = g_ApplicationDataPathCurrent
+                    dirFileDirectory.Path = s_applicationDataPathCurrent
+                    drvFileDrive.Drive = s_applicationDataPathCurrent
                     ReDim m_DefaultFileExtension(2)
                     ' The laboratory code serves as the file extension, e.g. code "ABC" gives
                     ' "*.ABC".

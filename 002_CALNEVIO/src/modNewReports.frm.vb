@@ -25,10 +25,10 @@ Partial Friend Class DataFields
                 With TheScreenFontInfo
 
                     'Check for screen or printer font
-                    If Not LookForPrinterOrScreenFont(DataFileFormats.Screen, g_PrinterAnalysisFont, TheScreenFontInfo, False) Then
+                    If Not LookForPrinterOrScreenFont(DataFileFormats.Screen, s_printerAnalysisFont, TheScreenFontInfo, False) Then
 
                         'Printer font not defined for screen display
-                        Call DefineFont(TheFontInfo, "COURIER", 6, g_LanguageCharacterSet, False, False, False)
+                        Call DefineFont(TheFontInfo, "COURIER", 6, s_languageCharacterSet, False, False, False)
 
                         'Look for screen font of this name
                         Call LookForPrinterOrScreenFont(DataFileFormats.Screen, TheFontInfo, TheScreenFontInfo, False)
