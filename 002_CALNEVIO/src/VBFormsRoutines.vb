@@ -30,6 +30,13 @@ Friend Module VBFormsRoutines
     End Function
 
     ''' <summary>
+    ''' Translates the English name of an organism.
+    ''' </summary>
+    Friend Function ivOrganismDictTranslate(ByVal EnglishName As String) As String
+        Return DynamicTranslator.Organism(EnglishName)
+    End Function
+
+    ''' <summary>
     ''' Reports a run-time error of a routine; with AskCancel the user may cancel, which IfUserCancel returns.
     ''' </summary>
     Friend Sub errMsg(ByVal TheError As ErrObject, ByVal SubName As String, ByVal ModuleName As String, Optional ByVal AskCancel As Boolean = False, Optional ByRef IfUserCancel As Boolean = False)

@@ -88,7 +88,7 @@ ErrorHandler:
 							' The entry must contain a tab. With no tab, InStr returns 0 and Left
 							' is called with -1.
 							TabLocation = InStr(GetItemString(lstOrganismList, i), vbTab)
-							theOrganism = Left(GetItemString(lstOrganismList, i), TabLocation - 1)
+							theOrganism = Microsoft.VisualBasic.Left(GetItemString(lstOrganismList, i), TabLocation - 1)
 							AddOrganismToAnalysisListAndDisplay(theOrganism)
 						End If 'LB selected index
 						' Deselecting each entry as it is added stops the same pick from being
@@ -247,7 +247,7 @@ ErrorHandler:
         'Populate the work text box with the choice
         vartest = InStr(lstOrganismList.Text, Chr(9))
         If lstOrganismList.SelectedIndex >= 0 Then  'LB selected index
-            txtOrganismCode.Text = Left(GetItemString(lstOrganismList, lstOrganismList.SelectedIndex), vartest - 1)
+            txtOrganismCode.Text = Microsoft.VisualBasic.Left(GetItemString(lstOrganismList, lstOrganismList.SelectedIndex), vartest - 1)
         End If
 
     End Sub
