@@ -87,7 +87,7 @@ ErrHandler:
 
         If Index = 0 Then
             With CommonDialogBoxOpen
-                .Filter = MainModule.Laboratory.LaboratoryCode & " " & ivDictTranslate("files") & " (*." & Microsoft.VisualBasic.LCase$(MainModule.Laboratory.LaboratoryCode) & ")|*." & MainModule.Laboratory.LaboratoryCode & "|" & ivDictTranslate("All files") & " (*.*)|*.*"
+                .Filter = Globals.Laboratory.LaboratoryCode & " " & ivDictTranslate("files") & " (*." & Microsoft.VisualBasic.LCase$(Globals.Laboratory.LaboratoryCode) & ")|*." & Globals.Laboratory.LaboratoryCode & "|" & ivDictTranslate("All files") & " (*.*)|*.*"
                 .InitialDirectory = s_commonDialogPath
                 .FileName = txtFileNameAndPath(Index).Text
                 .ShowReadOnly = False
@@ -103,7 +103,7 @@ ErrHandler:
             End With
         Else
             With CommonDialogBoxSave
-                .Filter = MainModule.Laboratory.LaboratoryCode & " " & ivDictTranslate("files") & " (*." & Microsoft.VisualBasic.LCase$(MainModule.Laboratory.LaboratoryCode) & ")|*." & MainModule.Laboratory.LaboratoryCode & "|" & ivDictTranslate("All files") & " (*.*)|*.*"
+                .Filter = Globals.Laboratory.LaboratoryCode & " " & ivDictTranslate("files") & " (*." & Microsoft.VisualBasic.LCase$(Globals.Laboratory.LaboratoryCode) & ")|*." & Globals.Laboratory.LaboratoryCode & "|" & ivDictTranslate("All files") & " (*.*)|*.*"
                 .InitialDirectory = s_commonDialogPath
                 .FileName = txtFileNameAndPath(Index).Text
                 .ShowDialog()
@@ -209,7 +209,7 @@ ErrHandler:
 			GoTo ProcessConversion
 		End If
 
-        ExtractFileNamePath(SelectedFile, Path, FileName, MainModule.UsePath(s_applicationDataPathCurrent))
+        ExtractFileNamePath(SelectedFile, Path, FileName, CALNEVIO_Main.UsePath(s_applicationDataPathCurrent))
         txtFileNameAndPath(0).Text = Path & FileName
 
 		If UCase$(Path & FileName) = UCase$(NewPath & NewFileName) Then
@@ -256,7 +256,7 @@ ErrHandler:
             GoTo ProcessConversion
         End If
 
-        ExtractFileNamePath(NewSelectedFile, NewPath, NewFileName, MainModule.UsePath(s_applicationDataPathCurrent))
+        ExtractFileNamePath(NewSelectedFile, NewPath, NewFileName, CALNEVIO_Main.UsePath(s_applicationDataPathCurrent))
         txtFileNameAndPath(1).Text = NewPath & NewFileName
 
         If FileExists(NewPath, NewFileName, True, WasFileFound) Then
@@ -378,7 +378,7 @@ ErrHandler:
 		
         If Index = 0 Then
             With txtFileNameAndPath(0)
-                ExtractFileNamePath(.Text, Path, FileName, MainModule.UsePath(s_applicationDataPathCurrent))
+                ExtractFileNamePath(.Text, Path, FileName, CALNEVIO_Main.UsePath(s_applicationDataPathCurrent))
 
                 If FileName <> String.Empty And Path <> String.Empty Then
                     NewPath = Path
