@@ -745,7 +745,7 @@ namespace CALNEVIO
 			string infectionOrigin;
 			// The result starts as unknown and stays unknown for an empty or unrecognised location
 			// type, or for inpatient rows whose dates do not both parse.
-			if (TextBoxFieldNumber.PAHO_InfectionOrigin > 0)
+			if (TextBoxFieldNumber.SOLVORA_InfectionOrigin > 0)
 			{
 				infectionOrigin = StratifierCodes.UNKNOWN;
 			}
@@ -781,7 +781,7 @@ namespace CALNEVIO
 
 								if (calculatedOrigin == (StratifierCodes.Origin.Hospital ?? ""))
 								{
-									if (TextBoxFieldNumber.PAHO_InfectionOrigin > 0)
+									if (TextBoxFieldNumber.SOLVORA_InfectionOrigin > 0)
 									{
 										infectionOrigin = StratifierCodes.Origin.Hospital;
 									}
@@ -792,7 +792,7 @@ namespace CALNEVIO
 								}
 								else if (calculatedOrigin == (StratifierCodes.Origin.Community ?? ""))
 								{
-									if (TextBoxFieldNumber.PAHO_InfectionOrigin > 0)
+									if (TextBoxFieldNumber.SOLVORA_InfectionOrigin > 0)
 									{
 										infectionOrigin = StratifierCodes.Origin.Community;
 									}
@@ -813,7 +813,7 @@ namespace CALNEVIO
 					case "nur":
 					case "o":
 						{
-							if (TextBoxFieldNumber.PAHO_InfectionOrigin > 0)
+							if (TextBoxFieldNumber.SOLVORA_InfectionOrigin > 0)
 							{
 								infectionOrigin = StratifierCodes.Origin.Community;
 							}
@@ -827,9 +827,9 @@ namespace CALNEVIO
 				}
 			}
 
-			if (TextBoxFieldNumber.PAHO_InfectionOrigin > 0)
+			if (TextBoxFieldNumber.SOLVORA_InfectionOrigin > 0)
 			{
-				_standardTextBoxes[TextBoxFieldNumber.PAHO_InfectionOrigin].Text = infectionOrigin;
+				_standardTextBoxes[TextBoxFieldNumber.SOLVORA_InfectionOrigin].Text = infectionOrigin;
 			}
 			else
 			{

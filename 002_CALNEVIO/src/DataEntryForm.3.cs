@@ -25,7 +25,6 @@ using static TorroTec.dBASE_Library;
 using TorroTec.TorroTec_Resources;
 using TorroTec_Resources = TorroTec.TorroTec_Resources;
 using static CALNEVIO.modReports;
-using TorroTec_Resources = TorroTec.TorroTec_Resources;
 
 namespace CALNEVIO
 {

@@ -5,7 +5,6 @@ using Microsoft.VisualBasic;
 using TorroTec;
 using TorroTec_Resources = TorroTec.TorroTec_Resources;
 using static CALNEVIO.modConfigurationRoutines;
-using TorroTec_Resources = TorroTec.TorroTec_Resources;
 
 namespace CALNEVIO
 {

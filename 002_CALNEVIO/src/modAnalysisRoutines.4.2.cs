@@ -283,7 +283,7 @@ namespace CALNEVIO
                     theLocationType = inputReader[TorroTec.CommonFields.Location.WardType].NullSafeString();
                 }
 
-                if (s_labFieldsFieldNumber.PAHO_InfectionOrigin > 0)
+                if (s_labFieldsFieldNumber.SOLVORA_InfectionOrigin > 0)
                 {
                     theLocationOriginInfection = inputReader[TorroTec.CommonFields.Location.InfectionOrigin].NullSafeString();
                 }
