@@ -8,7 +8,6 @@ using System.Text;
 using Microsoft.VisualBasic.FileIO;
 using System.IO.Compression;
 using TorroTec;
-using static TorroTec.modProperCase;
 
 namespace BacLink
 {

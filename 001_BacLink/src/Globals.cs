@@ -44,7 +44,7 @@ namespace BacLink
         internal static string OutputFileName = string.Empty;
 
         // CALNEVIO codes read for matching
-        internal static DataTable CountriesTable = CodeLookup.CountryColumns.NewTable();
+        internal static DataTable CountriesTable = new DataTable(); // filled by SetupDefaults (CountryColumns.NewTable can make its table only once)
         internal static Specimen[] CalnevioSpecimens = new Specimen[1];
         /// <summary>Positions in CalnevioSpecimens of each specimen type number</summary>
         internal static Dictionary<int, List<int>> SpecimenTypeNumberListPositions = new Dictionary<int, List<int>>();

@@ -242,8 +242,8 @@ namespace BacLink
                                 using (var dt = new dBASE_Library.Reader($"{TheInputFilePath}{TheInputFileName}", MainModule.WindowsSystemDefaultOemEncoding(Globals.BaclinkConfig.CountryCode), null, false, false, null))
                                 {
                                     // Reader field 0 is not imported; slot i holds reader field i.
-                                    importNormalFields = new Type_ImportNormalFields[dt.Fields.Count];
-                                    for (int fieldIndex = 1; fieldIndex < dt.Fields.Count; fieldIndex++)
+                                    importNormalFields = new Type_ImportNormalFields[dt.Fields.Length];
+                                    for (int fieldIndex = 1; fieldIndex < dt.Fields.Length; fieldIndex++)
                                         importNormalFields[fieldIndex].LocalFieldName = dt.Fields[fieldIndex].dbName;
                                     MatchDataFieldNamesWithHeader(importNormalFields);
                                     bool initPatient = true, initSpecimen = true;
@@ -256,7 +256,7 @@ namespace BacLink
                                     while (rec != null)
                                     {
                                         lineData.Clear();
-                                        for (int fieldIndex = 1; fieldIndex < dt.Fields.Count; fieldIndex++)
+                                        for (int fieldIndex = 1; fieldIndex < dt.Fields.Length; fieldIndex++)
                                             lineData.Add(rec[dt.Fields[fieldIndex].dbName]);
                                         importAnyRecords = true;
                                         Process(inputLine, null, lineData, -1);

@@ -47,6 +47,7 @@ Public Structure DataField
     ''' CodeList is itself a structure, so it is copied along with the DataField rather than shared.
     ''' </summary>
     Dim CodeList As DictionaryInfo
+    Dim CodeDictionary As DictionaryInfo
     Dim IsolateListing As Boolean
 End Structure
 

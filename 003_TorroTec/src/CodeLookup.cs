@@ -7,7 +7,7 @@ using System.Reflection;
 
 namespace TorroTec
 {
-    public static class CodeLookup
+    public static partial class CodeLookup
     {
         /// <summary>
         /// Builds the display name from its optional parts. For example, "Ampicillin" with "CLSI"

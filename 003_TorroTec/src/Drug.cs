@@ -16,7 +16,12 @@ namespace TorroTec
 
 			Zone = 0, // Note that start index for enum is 0 by default.
 			MIC = 1,
-			ETest = 2
+			ETest = 2,
+
+			// Other names the callers use for the same three methods (disk/zone, MIC/dilution, Etest/gradient)
+			Disk = Zone, DISK = Zone, tstDisk = Zone, DD = Zone, B = Zone, DiskDiffusion = Zone, Disk_Diffusion = Zone, Disc_Diffusion = Zone, NCCLS_Disk = Zone, KirbyBauer = Zone, StandardDisk = Zone, MethodDisk = Zone,
+			Mic = MIC, Micro = MIC, tstMIC = MIC, M = MIC, MD = MIC, NCCLS_MIC = MIC, Dilution = MIC, BrothDilution = MIC, MethodDilution = MIC, BrothMicrodilutionTest = MIC,
+			Etest = ETest, ETEST = ETest, tstEtest = ETest, E = ETest, ET = ETest, GD = ETest, GradientDiffusion = ETest, GradientConcentrationTest = ETest
 		}
 
 		// Information stored in instrument_abx.ddo

@@ -17,6 +17,7 @@ namespace CSharp.Tests
             Directory.CreateDirectory(dir);
             Globals.ApplicationPath = Globals.ApplicationDataPath = Globals.ApplicationCodePath = Globals.TemporaryFilesPath = dir;
             Globals.BatchMode = true;
+            UseNoCountryTable();
 
             ImportRoutines.InitializeConfiguration();
             ref Type_BacLinkConfiguration config = ref Globals.BaclinkConfig;
@@ -36,12 +37,12 @@ namespace CSharp.Tests
             Globals.ImportFileDrugs = new Type_ImportAntibioticFields[2];
             Globals.ImportFileDrugs[1] = new Type_ImportAntibioticFields { DrugResultField = "AMPICILLIN", DrugCalnevioCode = "AMP", DrugCalnevioPotency = "10", DrugTestMethod = 0 };
 
-            Assert.True(BacLinkConfigurationLibrary.SaveConfigurationFile(config, Globals.BacLinkFields, Globals.Criteria, Globals.ImportFileDrugs, dir + Globals.ValidEntriesTempFile));
+            Assert.True(BacLinkConfigurationLibrary.SaveConfigurationFile(config, Globals.BacLinkFields, Globals.Criteria, Globals.ImportFileDrugs, dir + Globals.ValidEntriesTempFile), "saved");
             ImportRoutines.InitializeConfiguration();
             Globals.BaclinkConfig.ConfigurationFilePath = dir;
             Globals.BaclinkConfig.ConfigurationFileName = "lab.cfg";
             bool noMessages = true, versionAndNameOnly = false;
-            Assert.True(ImportRoutines.ReadBaclinkConfigurationFile(ref noMessages, ref versionAndNameOnly));
+            Assert.True(ImportRoutines.ReadBaclinkConfigurationFile(ref noMessages, ref versionAndNameOnly), "read back");
 
             Assert.Equal("Hospital (North)", Globals.BaclinkConfig.LaboratoryName);
             Assert.Equal("\t", Globals.BaclinkConfig.ImportFile.FieldDelimiter);
@@ -51,6 +52,15 @@ namespace CSharp.Tests
             Assert.Equal("AMP", Globals.ImportFileDrugs[1].DrugCalnevioCode);
             Assert.Equal("10", Globals.ImportFileDrugs[1].DrugCalnevioPotency);
             Assert.Equal(0, Globals.ImportFileDrugs[1].DrugTestMethod);
+        }
+
+        // The program fills Globals.CountriesTable at its start (SetupDefaults); here an empty one
+        // keyed as the code-page lookups expect (countries then take the machine's code pages).
+        private static void UseNoCountryTable()
+        {
+            var countries = new System.Data.DataTable();
+            countries.PrimaryKey = new[] { countries.Columns.Add("ISO3_97", typeof(string)) };
+            Globals.CountriesTable = countries;
         }
 
         // A date format without delimiters is read by character position.
