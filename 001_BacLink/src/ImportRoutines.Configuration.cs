@@ -112,6 +112,11 @@ namespace BacLink
                 config.ExportFile.FilterOrCriteria = false;
                 config.ExportFile.DataFilter = 0;
 
+                // Each code list is reduced to a single element, index 0, so loops see an empty list.
+                s_betaCodes = s_esblCodes = s_inducibleClindamycinCodes = s_diskCodes = s_micCodes = s_etestCodes = new string[1];
+                s_resistantCodes = s_intermediateCodes = s_susceptibleCodes = s_susceptibleDoseDependentCodes = s_nonSusceptibleCodes = new string[1];
+                s_wildTypeCodes = s_nonWildTypeCodes = s_carbapenemaseCodes = s_betaPositiveCodes = s_betaNegativeCodes = new string[1];
+
                 Globals.FieldNumber = default;
                 // After this the field list is empty, so DefineStandardImportFields must run
                 // before any import.

@@ -47,14 +47,15 @@ namespace BacLink
         }
 
         /// <summary>
-        /// True when the file exists. An empty or invalid name gives false and sets
-        /// invalidFilename; with giveMessage (outside batch mode) the user is told so.
+        /// True when the file exists. pathIsValid tells a missing file (true) from an empty or
+        /// invalid name (false), as BacLink's callers read it; with giveMessage (outside batch
+        /// mode) the user is told of an invalid name.
         /// </summary>
-        internal static bool FileExists(string filePath, string fileName, ref bool giveMessage, ref bool invalidFilename)
+        internal static bool FileExists(string filePath, string fileName, ref bool pathIsValid, ref bool giveMessage)
         {
-            invalidFilename = string.IsNullOrWhiteSpace(fileName) || fileName.IndexOfAny(Path.GetInvalidFileNameChars()) >= 0
-                || (filePath ?? string.Empty).IndexOfAny(Path.GetInvalidPathChars()) >= 0;
-            if (invalidFilename)
+            pathIsValid = !(string.IsNullOrWhiteSpace(fileName) || fileName.IndexOfAny(Path.GetInvalidFileNameChars()) >= 0
+                || (filePath ?? string.Empty).IndexOfAny(Path.GetInvalidPathChars()) >= 0);
+            if (!pathIsValid)
             {
                 if (giveMessage && !Globals.BatchMode)
                     MessageBox.Show(filePath + fileName + "\r\n\r\n" + TorroTec.TorroTec_Resources.Resources.ThisIsNotAValidFileName);
