@@ -30,6 +30,8 @@ namespace BacLink
             {
                 case "DELIMITED":
                     {
+                        int fieldCount = 0;
+                        Misc.ParseDelimitedLine(dddd, Globals.BaclinkConfig.ImportFile.FieldDelimiter, checkquotes, ref fieldCount, ref localvalue, 0, true);
                         break;
                     }
 

@@ -54,6 +54,78 @@ namespace CSharp.Tests
             Assert.Equal(0, Globals.ImportFileDrugs[1].DrugTestMethod);
         }
 
+        // Converting a small tab-delimited file gives an output SQLite file with one isolate per
+        // line, the organism translated through the laboratory's dictionary and the disk result
+        // kept; a code the dictionary lacks is listed as unrecognised, and once the user defines
+        // it in the dictionary the next conversion recognises it.
+        [Fact]
+        public void DelimitedFileIsConvertedToSQLite()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "baclink" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(dir);
+            Globals.ApplicationPath = Globals.ApplicationDataPath = Globals.ApplicationCodePath = Globals.TemporaryFilesPath = dir;
+            Globals.BatchMode = true;
+            UseNoCountryTable();
+            File.Copy(Path.Combine(Path.GetDirectoryName(typeof(CodeLookup).Assembly.Location), "Codes", "LEGACY_GENERAL_BREAKPOINTS.txt"), dir + "LEGACY_GENERAL_BREAKPOINTS.txt");
+            Assert.True(CodeLookup.LoadAntibiotics(dir, ref Globals.AntibioticsTable));
+
+            ImportRoutines.InitializeConfiguration();
+            ref Type_BacLinkConfiguration config = ref Globals.BaclinkConfig;
+            config.ConfigurationFilePath = dir;
+            config.ConfigurationFileName = "lab.cfg";
+            config.LaboratoryName = "Hospital";
+            config.LaboratoryCode = "LAB";
+            config.CountryCode = "FRA";
+            config.ImportFile.FileFormat = BacLinkInputFileFormats.TextDelimited;
+            config.ImportFile.FieldDelimiter = "\t";
+            config.ImportFile.Header = true;
+            config.ImportFile.MethodTested[0] = true;
+            config.SpecimenDate.DateFormat = "DD/MM/YYYY";
+            ImportRoutines.DefineStandardImportFields();
+            ImportRoutines.FindStandardExportFields();
+            Globals.BacLinkFields[Globals.FieldNumber.PatientNumber].ImportField.LocalFieldName = "PATIENT";
+            Globals.BacLinkFields[Globals.FieldNumber.SpecimenDate].ImportField.LocalFieldName = "DATE";
+            Globals.BacLinkFields[Globals.FieldNumber.Organism].ImportField.LocalFieldName = "ORG";
+            Globals.ImportFileDrugs = new Type_ImportAntibioticFields[2];
+            Globals.ImportFileDrugs[1] = new Type_ImportAntibioticFields { DrugResultField = "AMP", DrugCalnevioCode = "AMP", DrugCalnevioPotency = "10", DrugTestMethod = 0 };
+            config.OrganismDictionary.DictFilePath = dir;
+            config.OrganismDictionary.DictFileName = "CodeDict_Organism_LAB.txt";
+            File.WriteAllText(dir + "CodeDict_Organism_LAB.txt", "LOCAL ORGANISM CODE\tCALNEVIO ORGANISM CODE\tORGANISM NAME\r\nE.COLI\teco\tEscherichia coli\r\n");
+            Assert.True(BacLinkConfigurationLibrary.SaveConfigurationFile(config, Globals.BacLinkFields, Globals.Criteria, Globals.ImportFileDrugs, dir + Globals.ValidEntriesTempFile), "saved");
+            File.WriteAllText(dir + "lab.txt", "PATIENT\tDATE\tORG\tAMP\r\nP1\t03/02/2024\tE.COLI\t25\r\nP2\t04/02/2024\tKLEB\t12\r\n");
+
+            var args = new System.ComponentModel.DoWorkEventArgs(new AnalysisLaunchOptions(dir + "lab.txt", string.Empty, dir + "out.sqlite", null));
+            ImportRoutines.BeginImport(null, args);
+
+            Assert.True(((Tuple<bool, long>)args.Result).Item1, "unrecognised codes");
+            Assert.Equal(2L, ((Tuple<bool, long>)args.Result).Item2);
+            var isolates = ReadIsolates(dir + "out.sqlite");
+            Assert.Equal("eco", isolates.Rows[0]["ORGANISM"]);
+            Assert.Equal("25", isolates.Rows[0]["AMP_ND10"]);
+            Assert.Equal("P2", isolates.Rows[1]["PATIENT_ID"]);
+            Assert.Equal("KLEB", isolates.Rows[1]["LOCAL_ORG"]);
+            Assert.Equal("Organism\tKLEB\t1\tP2\t", File.ReadAllText(dir + "out_" + Globals.BaclinkNewCodeFile).Trim('\r', '\n'));
+
+            // The user defines the new code; the next conversion recognises it.
+            var entry = new DictionaryInfoEntry { DictLocalCode = "KLEB", DictCalnevioCode = "kpn", DictFullText = "Klebsiella pneumoniae" };
+            ImportRoutines.SaveCodeToDictionary(ref Globals.BaclinkConfig.OrganismDictionary, ref entry);
+            args = new System.ComponentModel.DoWorkEventArgs(new AnalysisLaunchOptions(dir + "lab.txt", string.Empty, dir + "out.sqlite", null));
+            ImportRoutines.BeginImport(null, args);
+            Assert.False(((Tuple<bool, long>)args.Result).Item1, "all codes recognised");
+            Assert.Equal("kpn", ReadIsolates(dir + "out.sqlite").Rows[1]["ORGANISM"]);
+        }
+
+        private static System.Data.DataTable ReadIsolates(string file)
+        {
+            using (var conn = new System.Data.SQLite.SQLiteConnection("Data Source=" + file))
+            {
+                conn.Open();
+                var isolates = new System.Data.DataTable();
+                new System.Data.SQLite.SQLiteDataAdapter("SELECT * FROM Isolates ORDER BY PATIENT_ID", conn).Fill(isolates);
+                return isolates;
+            }
+        }
+
         // The program fills Globals.CountriesTable at its start (SetupDefaults); here an empty one
         // keyed as the code-page lookups expect (countries then take the machine's code pages).
         private static void UseNoCountryTable()
