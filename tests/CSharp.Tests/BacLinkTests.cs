@@ -8,6 +8,13 @@ namespace CSharp.Tests
 {
     // BacLink keeps a conversion format in a .cfg file: what SaveConfigurationFile writes must come
     // back the same through ReadBaclinkConfigurationFile, or a saved format loses its mapping.
+    [CollectionDefinition("BacLink", DisableParallelization = true)]
+    public class BacLinkCollection
+    {
+    }
+
+    // BacLink keeps its whole state in static Globals: its tests do not run beside the others.
+    [Collection("BacLink")]
     public class BacLinkTests
     {
         [Fact]
@@ -81,6 +88,7 @@ namespace CSharp.Tests
             config.ImportFile.Header = true;
             config.ImportFile.MethodTested[0] = true;
             config.SpecimenDate.DateFormat = "DD/MM/YYYY";
+            config.ImportFile.CodePage = config.DictionaryFileCodePage = 65001;
             ImportRoutines.DefineStandardImportFields();
             ImportRoutines.FindStandardExportFields();
             Globals.BacLinkFields[Globals.FieldNumber.PatientNumber].ImportField.LocalFieldName = "PATIENT";
