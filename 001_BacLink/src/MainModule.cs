@@ -47,6 +47,8 @@ namespace BacLink
         /// </summary>
         internal static void LoadCalnevioCodes()
         {
+            // Specimen names in the language of the messages (BacLink has no setting of its own for them)
+            SpecimenTranslator.SetSpecimenLanguage(Properties.Settings.Default.MessagesCultureCode);
             Globals.CalnevioSpecimens = SpecimenTranslator.GenerateExternalSpecimenList(Globals.BaclinkConfig.CountryCode ?? string.Empty, Globals.ApplicationPath + "Language" + Path.DirectorySeparatorChar);
             Globals.SpecimenTypeNumberListPositions = Enumerable.Range(1, Globals.CalnevioSpecimens.Length - 1)
                 .GroupBy(i => int.Parse(Globals.CalnevioSpecimens[i].SpecimenTypeNumber, CultureInfo.InvariantCulture))
