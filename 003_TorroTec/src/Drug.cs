@@ -19,9 +19,10 @@ namespace TorroTec
 			ETest = 2,
 
 			// Other names the callers use for the same three methods (disk/zone, MIC/dilution, Etest/gradient)
-			Disk = Zone, DISK = Zone, tstDisk = Zone, DD = Zone, B = Zone, DiskDiffusion = Zone, Disk_Diffusion = Zone, Disc_Diffusion = Zone, NCCLS_Disk = Zone, KirbyBauer = Zone, StandardDisk = Zone, MethodDisk = Zone,
-			Mic = MIC, Micro = MIC, tstMIC = MIC, M = MIC, MD = MIC, NCCLS_MIC = MIC, Dilution = MIC, BrothDilution = MIC, MethodDilution = MIC, BrothMicrodilutionTest = MIC,
-			Etest = ETest, ETEST = ETest, tstEtest = ETest, E = ETest, ET = ETest, GD = ETest, GradientDiffusion = ETest, GradientConcentrationTest = ETest
+			Disk = Zone, DISK = Zone, tstDisk = Zone, DD = Zone, B = Zone, DiskDiffusion = Zone, Disk_Diffusion = Zone, Disc_Diffusion = Zone, NCCLS_Disk = Zone, KirbyBauer = Zone, StandardDisk = Zone, MethodDisk = Zone, TestCodeAll = Zone, SIRTest = Zone,
+			Mic = MIC, Micro = MIC, tstMIC = MIC, M = MIC, MD = MIC, NCCLS_MIC = MIC, Dilution = MIC, BrothDilution = MIC, MethodDilution = MIC, BrothMicrodilutionTest = MIC, SelectiveReportVariable = MIC, AntiMicrobial_Measurement = MIC, CondLessThan_Broth = MIC,
+			Etest = ETest, ETEST = ETest, tstEtest = ETest, E = ETest, ET = ETest, GD = ETest, GradientDiffusion = ETest, GradientConcentrationTest = ETest,
+			SelectiveReportFixed = ETest, ANIM_BKPNT = ETest, MIC_Disk_Images = ETest, MIC_Disk_Diffusion = ETest, CondLessThan_Disk = ETest, ETESTMIC = ETest, EtestAgar = ETest
 		}
 
 		// Information stored in instrument_abx.ddo
