@@ -108,10 +108,11 @@ namespace CALNEVIO
             string listVariable = OrganismGroupsCheckbox.Checked ? "ORGANISMGROUPS" : "ORGANISM";
             string variableType = FieldTypes.Text, description = Resources.Organism, sourceType = string.Empty, organismForSerotype = string.Empty;
             bool setBreakpoints = false;
+            TorroTec.DoubleBufferedDataGridView dataGrid = null;
             // The group list ignores the extended setting.
             string listLength = !OrganismGroupsCheckbox.Checked && ExtendedListCheckbox.Checked ? "1" : "0";
             modConfigurationRoutines.UpdateValueList(ref fieldNumber, ref Globals.s_labDataFields, ref listVariable, ref variableType, ref description,
-                OrganismListBox, listLength, ref maxTextLength, ref sourceType, ref setBreakpoints, ref organismForSerotype);
+                OrganismListBox, listLength, ref maxTextLength, ref sourceType, ref setBreakpoints, ref organismForSerotype, null, ref dataGrid);
         }
 
         private void SelectOrganismsForm_Load(object sender, EventArgs e)

@@ -705,7 +705,11 @@ namespace CALNEVIO
                         if (!includeFields[dataFieldCounter])
                         {
                             int columnFirstRow = col + (dataFieldCounter - 2);
-                            worksheet.Cells[row, columnFirstRow, lastDataRow, columnFirstRow].Delete(OfficeOpenXml.eShiftTypeDelete.Left);
+                            // EPPlus 4.5 has no range delete with shift-left: the cells to the right move one column left and the last column is cleared.
+                            int lastDataColumn = dataRange.End.Column;
+                            if (columnFirstRow < lastDataColumn)
+                                worksheet.Cells[row, columnFirstRow + 1, lastDataRow, lastDataColumn].Copy(worksheet.Cells[row, columnFirstRow]);
+                            worksheet.Cells[row, lastDataColumn, lastDataRow, lastDataColumn].Clear();
                         }
                     }
                 }

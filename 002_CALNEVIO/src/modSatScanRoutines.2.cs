@@ -708,7 +708,7 @@ namespace CALNEVIO
 
                 var success = false;
                 var strExecutableFilePath = Globals.ApplicationPath;
-                parameterFile = (Globals.TemporaryFilesPath + parameterFile).Quote(); // We need to string_ext.quote the input file, as a path could contain whitespace
+                parameterFile = (Globals.TemporaryFilesPath + parameterFile).Quote(" "); // We need to string_ext.quote the input file, as a path could contain whitespace
 
                 // The 64-bit executable is used only when the setting allows it and the operating
                 // system is 64-bit; otherwise the 32-bit one is chosen. Either name is appended
@@ -726,7 +726,7 @@ namespace CALNEVIO
 
                 // The executable path is quoted too, so a folder name containing spaces stays a
                 // single argument.
-                strExecutableFilePath = strExecutableFilePath.Quote();
+                strExecutableFilePath = strExecutableFilePath.Quote(" ");
                 string args = $"{parameterFile} --StartDate {startDate.ToSaTScanString()} --EndDate {endDate.ToSaTScanString()} --MaxTemporalSize {maxTemporalSize}";
                 string errMessage = string.Empty;
                 // RunSaTScanProcess reports whether the process succeeded, and it fills errMessage
