@@ -41,6 +41,28 @@ namespace CSharp.Tests
             }
         }
 
+        // AMRIS drug result: the column texts it writes. A blank interpretation is "no
+        // interpretation", an unknown code "invalid" (kept apart); a MIC result is named broth
+        // microdilution, a test code without an AMRIS name gives an empty column; any guideline
+        // other than CLSI/EUCAST is "Other", a blank one empty.
+        [Fact]
+        public void AmrisDrugResultWritesItsColumnTexts()
+        {
+            var mic = new CALNEVIO.AMRIS.DrugResult("Ampicillin", "X", TorroTec.Drug.TestCodes.MIC, "8", AMRIE.Library.Constants.InterpretationCodes.NonSusceptible);
+            var blank = new CALNEVIO.AMRIS.DrugResult("Ampicillin", " ", TorroTec.Drug.TestCodes.None, null, "");
+            var unknown = new CALNEVIO.AMRIS.DrugResult("Ampicillin", null, TorroTec.Drug.TestCodes.Zone, "20", "Q");
+
+            Assert.Equal("non-susceptible", mic.Interpretation);
+            Assert.Equal("no interpretation", blank.Interpretation);
+            Assert.Equal("invalid", unknown.Interpretation);
+            Assert.Equal("Broth microdilution (Sensititre, MicroScan)", mic.TestMethod);
+            Assert.Equal("Disk diffusion", unknown.TestMethod);
+            Assert.Equal(string.Empty, blank.TestMethod);
+            Assert.Equal("Other", mic.Guideline);
+            Assert.Equal(string.Empty, blank.Guideline);
+            Assert.Equal(string.Empty, blank.Measurement);
+        }
+
         // A sample holds at most five isolates: the sixth finds no space.
         [Fact]
         public void DalmeRixSampleTakesFiveIsolates()
