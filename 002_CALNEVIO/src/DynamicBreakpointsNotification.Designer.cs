@@ -95,7 +95,7 @@ namespace CALNEVIO
         private void YesButton_Click(object sender, EventArgs e)
         {
             this.Cursor = Cursors.WaitCursor;
-            modConfigurationRoutines.ReadConfigurationFile(true, suppressBreakpointCheck: true);
+            modConfigurationRoutines.ReadConfigurationFile(true, _LoadBreakpointsFromFile: true);
             Globals.Laboratory.AMR_EngineConfig.GuidelineYear = AMR_Engine.Constants.BreakpointTableRevisionYear;
             Globals.Laboratory.DynamicBreakpointsNotificationYear = AMR_Engine.Constants.BreakpointTableRevisionYear;
             Globals.Laboratory.DynamicBreakpointsNotificationDate = DateTime.MaxValue;
@@ -109,7 +109,7 @@ namespace CALNEVIO
             if (DialogResult == System.Windows.Forms.DialogResult.Cancel)
             {
                 this.Cursor = Cursors.WaitCursor;
-                modConfigurationRoutines.ReadConfigurationFile(true, suppressBreakpointCheck: true);
+                modConfigurationRoutines.ReadConfigurationFile(true, _LoadBreakpointsFromFile: true);
                 Globals.Laboratory.DynamicBreakpointsNotificationYear = AMR_Engine.Constants.BreakpointTableRevisionYear;
                 Globals.Laboratory.DynamicBreakpointsNotificationDate = DateTime.Now.AddMonths(1).Date;
                 modConfigurationRoutines.SaveConfigurationFile(this.ModifyLabMode);
@@ -119,7 +119,7 @@ namespace CALNEVIO
         private void NoButton_Click(object sender, EventArgs e)
         {
             this.Cursor = Cursors.WaitCursor;
-            modConfigurationRoutines.ReadConfigurationFile(true, suppressBreakpointCheck: true);
+            modConfigurationRoutines.ReadConfigurationFile(true, _LoadBreakpointsFromFile: true);
             Globals.Laboratory.DynamicBreakpointsNotificationYear = AMR_Engine.Constants.BreakpointTableRevisionYear;
             Globals.Laboratory.DynamicBreakpointsNotificationDate = DateTime.MaxValue;
             modConfigurationRoutines.SaveConfigurationFile(this.ModifyLabMode);

@@ -127,7 +127,7 @@ namespace CALNEVIO
         private void YesButton_Click(object sender, EventArgs e)
         {
             this.Cursor = Cursors.WaitCursor;
-            modConfigurationRoutines.ReadConfigurationFile(true, suppressBreakpointCheck: true);
+            modConfigurationRoutines.ReadConfigurationFile(true, _LoadBreakpointsFromFile: true);
             Globals.Laboratory.UseDynamicBreakpoints = true;
             if (Globals.Laboratory.AMR_EngineConfig is null)
             {
@@ -143,7 +143,7 @@ namespace CALNEVIO
             if (DialogResult == System.Windows.Forms.DialogResult.Cancel)
             {
                 this.Cursor = Cursors.WaitCursor;
-                modConfigurationRoutines.ReadConfigurationFile(true, suppressBreakpointCheck: true);
+                modConfigurationRoutines.ReadConfigurationFile(true, _LoadBreakpointsFromFile: true);
                 Globals.Laboratory.DynamicBreakpointsRecommendationYear = AMR_Engine.Constants.BreakpointTableRevisionYear;
                 Globals.Laboratory.DynamicBreakpointsRecommendationDate = DateTime.Now.AddMonths(1).Date;
                 modConfigurationRoutines.SaveConfigurationFile(this.ModifyLabMode);
@@ -153,7 +153,7 @@ namespace CALNEVIO
         private void NoButton_Click(object sender, EventArgs e)
         {
             this.Cursor = Cursors.WaitCursor;
-            modConfigurationRoutines.ReadConfigurationFile(true, suppressBreakpointCheck: true);
+            modConfigurationRoutines.ReadConfigurationFile(true, _LoadBreakpointsFromFile: true);
             Globals.Laboratory.DynamicBreakpointsRecommendationYear = AMR_Engine.Constants.BreakpointTableRevisionYear;
             Globals.Laboratory.DynamicBreakpointsRecommendationDate = DateTime.MaxValue;
             modConfigurationRoutines.SaveConfigurationFile(this.ModifyLabMode);

@@ -8,6 +8,7 @@ using TorroTec.TorroTec_Resources;
 using static TorroTec.String_Ext;
 using static TorroTec.TorroTec_Resources.Resources;
 using Information = Microsoft.VisualBasic.Information;
+using OrganismGroups = TorroTec.OrganismGroups;
 
 namespace CALNEVIO
 {
@@ -17,7 +18,7 @@ namespace CALNEVIO
         /// This must be assigned before SetupOrg runs, because SetupOrg writes to its fields
         /// without checking.
         /// </summary>
-        public static Organism m1_CurrentAnalysisOrg = null;
+        public static Organism m1_CurrentAnalysisOrg = default;
         public static bool m1_DisplayMessageBoxes = false;
 
         // Common Lab Data Analysis Options

@@ -258,7 +258,7 @@ namespace CALNEVIO
                         // could/must CHANGE that flagged status -- and the processing of which 'first found' isolate had a 'non-included' drug 
                         // occurs while one is also processing this set of a patient's isolates
                         if (Globals.s_analysisOptions.OnePerPatientOption > AnalysisOptions.OnePerPatientOptions.Hospital_Isolate)
-                            RisAnalysisRoutines.InitializeRisOnePerPatientFlags(resetOnlyNonInclusions: false, Microsoft.VisualBasic.Information.UBound(Globals.s_analysisCurrentLabDrugs) + Microsoft.VisualBasic.Information.UBound(Globals.s_analysisCurrentDrugAdditionalBreakpoints));
+                            RisAnalysisRoutines.InitializeRisOnePerPatientFlags(false, Microsoft.VisualBasic.Information.UBound(Globals.s_analysisCurrentLabDrugs) + Microsoft.VisualBasic.Information.UBound(Globals.s_analysisCurrentDrugAdditionalBreakpoints));
 
                         // In phenotype-based duplicate mode, the list of phenotypes seen in the
                         // current episode starts fresh as a one-element array, with slot 0 unused.

@@ -633,7 +633,7 @@ namespace CALNEVIO
                     // The error handler can report that the user asked to cancel. That result is
                     // stored in the global flag so the caller's loop can see it.
                     bool userRequestedCancellation = false;
-                    modMiscellaneous.SystemErrorHandler(ex, "RisIn", "RisAnalysisRoutines", doReset: true, ref userRequestedCancellation);
+                    modMiscellaneous.SystemErrorHandler(ex, "RisIn", "RisAnalysisRoutines", true, ref userRequestedCancellation);
                     Globals.s_userRequestedCancellation = userRequestedCancellation;
                 }
             }

@@ -710,7 +710,7 @@ namespace CALNEVIO
         /// <param name="TheDate">The input date to parse</param>
         /// <param name="IfDisplay">Prefix the result with the localized initial of "Week" instead of "W"</param>
         /// <returns>The (week)-(year) formatted result</returns>
-        public static string Week(DateTime TheDate, bool IfDisplay)
+        public static string Week(DateTime TheDate, bool IfDisplay = false)
         {
             // Strings.DateDiff with DateInterval.Weekday counts whole weeks since 1 January of the
             // date's year in the current culture's calendar, and 1 is added so the first seven

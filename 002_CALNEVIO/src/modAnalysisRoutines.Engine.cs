@@ -107,7 +107,7 @@ namespace CALNEVIO
         /// The quarter of a date, as Week gives the week: "Q1-24" stored, or the first letter of the
         /// localized word for display.
         /// </summary>
-        public static string Quarter(DateTime theDate, bool ifDisplay)
+        public static string Quarter(DateTime theDate, bool ifDisplay = false)
         {
             string quarter = DateAndTime.DatePart(DateInterval.Quarter, theDate).ToString(CultureInfo.InvariantCulture) + $"-{theDate.ToInvarientString("yy")}";
             return ifDisplay ? Strings.Left(TorroTec.TorroTec_Resources.Resources.Quarter, 1) + quarter : "Q" + quarter;

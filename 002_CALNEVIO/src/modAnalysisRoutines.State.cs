@@ -23,6 +23,7 @@ namespace CALNEVIO
         internal static int[] m1_ProfileDrugsPrimaryCurrent;
         internal static int[] m1_ProfileDrugsTotalCurrent;
         internal static string[] m1_SummaryColumnHeadings;
+        internal static NHSN_MDRO m_MDROOrganisms;
 
         internal static long s_iterationCountTotal;
         internal static long s_iterationCountOrg;

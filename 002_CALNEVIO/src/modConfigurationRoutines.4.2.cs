@@ -12,6 +12,12 @@ using DictionaryEntry = TorroTec.DictionaryInfoEntry;
 namespace CALNEVIO { 
     static partial class modConfigurationRoutines
 {
+ // The form without a grid: the VB optional ByRef DataGrid is then an unused temporary.
+	public static bool UpdateValueList(ref int TheFieldNumber, ref DataField[] TheDataFields, ref string ListVariable, ref string VariableType, ref string VariableDescription, ListBox ListControl, string ListLengthSelection, ref int MaxTextLength, ref string SourceType, ref bool SetBreakpoints, ref string TheCurrentOrganismForSerotype, List<string> AdditionalEARSNetCAESAR_Values = null) {
+		DoubleBufferedDataGridView noDataGrid = null;
+		return UpdateValueList(ref TheFieldNumber, ref TheDataFields, ref ListVariable, ref VariableType, ref VariableDescription, ListControl, ListLengthSelection, ref MaxTextLength, ref SourceType, ref SetBreakpoints, ref TheCurrentOrganismForSerotype, AdditionalEARSNetCAESAR_Values, ref noDataGrid);
+	}
+
  // bool flag - true= entries are valid values; false=free text
 	public static bool UpdateValueList(ref int TheFieldNumber, ref DataField[] TheDataFields, ref string ListVariable, ref string VariableType, ref string VariableDescription, ListBox ListControl, string ListLengthSelection, ref int MaxTextLength, ref string SourceType, ref bool SetBreakpoints, ref string TheCurrentOrganismForSerotype, List<string> AdditionalEARSNetCAESAR_Values, ref DoubleBufferedDataGridView DataGrid, bool UseGroupList = false) {
 		// Returns true when entries must come from the list, false when the field takes free text
