@@ -92,7 +92,7 @@ namespace TorroTec
             return str;
         }
 
-        public static string Quote(this string input, string disallowedCharacters, bool quoteAllStrings = false, string quoteEscapeSequence = "\"\"")
+        public static string Quote(this string input, string disallowedCharacters = " ", bool quoteAllStrings = false, string quoteEscapeSequence = "\"\"")
         {
             if (!quoteAllStrings)
             {
