@@ -7,6 +7,7 @@ using Microsoft.VisualBasic;
 using TorroTec;
 using TorroTec.DataManipulation;
 using TorroTec.TorroTec_Resources;
+using DictionaryEntry = TorroTec.DictionaryInfoEntry;
 
 namespace CALNEVIO
 {
