@@ -555,7 +555,7 @@ namespace CALNEVIO
 
                     "AN-" or "AN+" => TorroTec.OrganismGroups.AnaerobePlusSubkingdomCode,
 
-                    "ANA" => TorroTec.OrganismGroups.Anaerobes,
+                    "ANA" => "ANAEROBE",
 
                     _ => string.Empty
                 };

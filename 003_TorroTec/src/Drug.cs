@@ -22,7 +22,12 @@ namespace TorroTec
 			Disk = Zone, DISK = Zone, tstDisk = Zone, DD = Zone, B = Zone, DiskDiffusion = Zone, Disk_Diffusion = Zone, Disc_Diffusion = Zone, NCCLS_Disk = Zone, KirbyBauer = Zone, StandardDisk = Zone, MethodDisk = Zone, TestCodeAll = Zone, SIRTest = Zone,
 			Mic = MIC, Micro = MIC, tstMIC = MIC, M = MIC, MD = MIC, NCCLS_MIC = MIC, Dilution = MIC, BrothDilution = MIC, MethodDilution = MIC, BrothMicrodilutionTest = MIC, SelectiveReportVariable = MIC, AntiMicrobial_Measurement = MIC, CondLessThan_Broth = MIC,
 			Etest = ETest, ETEST = ETest, tstEtest = ETest, E = ETest, ET = ETest, GD = ETest, GradientDiffusion = ETest, GradientConcentrationTest = ETest,
-			SelectiveReportFixed = ETest, ANIM_BKPNT = ETest, MIC_Disk_Images = ETest, MIC_Disk_Diffusion = ETest, CondLessThan_Disk = ETest, ETESTMIC = ETest, EtestAgar = ETest
+			SelectiveReportFixed = ETest, ANIM_BKPNT = ETest, MIC_Disk_Images = ETest, MIC_Disk_Diffusion = ETest, CondLessThan_Disk = ETest, ETESTMIC = ETest, EtestAgar = ETest,
+
+			// Method names of the animal and national exports, on the same three slots: EARS-Vet labs test by dilution, disk
+			// and agar (the third slot, whose results ED leaves out of the export); GARRARIX reports the quantitative MIC (MQ)
+			// as its first method and the disk (PCR) or gradient (MQCoNS) result as its second.
+			Agar = ETest, ED = ETest, MQ = MIC, PCR = Zone, MQCoNS = ETest
 		}
 
 		// Information stored in instrument_abx.ddo

@@ -19,6 +19,12 @@ namespace TorroTec
         public static Organism OtherOrganisms { get; } = new Organism("OTH", "o", 7, "Other organisms");
 
         /// <summary>
+        /// Organism code type of a breakpoint for the anaerobe groups AN- and AN+: the anaerobe flag together with
+        /// the subkingdom (Gram) code.
+        /// </summary>
+        public const string AnaerobePlusSubkingdomCode = "ANAEROBE+SUBKINGDOM_CODE";
+
+        /// <summary>
         /// A new array on every call, indexed by TypeValue.
         /// </summary>
         public static Organism[] GetOrganismTypes()

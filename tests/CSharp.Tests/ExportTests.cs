@@ -86,5 +86,27 @@ namespace CSharp.Tests
                 Assert.Equal(new[] { "ASAq_GramNegative" }, form.RetrieveFormOptions());
             }
         }
+
+        // EARS-Vet antibiotic line: a disk test is "disk diffusion" with its disk load, a MIC
+        // "broth microdilution" without one, and a result of the lab's third (agar) method gets
+        // no technique name; a guideline outside CLSI/EUCAST/SFM is "Other", SFM is the vet name.
+        [Fact]
+        public void EarsVetAntibioticNamesItsTechniqueAndStandard()
+        {
+            var disk = new TorroTec.Drug { DrugNameEnglish = "Ampicillin", DrugGuideline = "SFM", TestMethod = TorroTec.Drug.TestCodes.Disk, DiskPotency = "10" };
+            var mic = new TorroTec.Drug { DrugNameEnglish = "Ampicillin", DrugGuideline = "DIN", TestMethod = TorroTec.Drug.TestCodes.Dilution, DiskPotency = "10" };
+            var agar = new TorroTec.Drug { DrugNameEnglish = "Ampicillin", DrugGuideline = "CLSI", TestMethod = TorroTec.Drug.TestCodes.Agar };
+
+            var diskLine = new CALNEVIO.EARS_Vet.Antibiotic(disk, "18", "").Export();
+            var micLine = new CALNEVIO.EARS_Vet.Antibiotic(mic, "4", "").Export();
+            var agarLine = new CALNEVIO.EARS_Vet.Antibiotic(agar, "2", "").Export();
+
+            Assert.Equal("disk diffusion", diskLine.Item1);
+            Assert.Equal(new[] { "CA-SFM Vet", "", "Ampicillin", "18", "10" }, diskLine.Item2);
+            Assert.Equal("broth microdilution", micLine.Item1);
+            Assert.Equal(new[] { "Other", "", "Ampicillin", "4", "" }, micLine.Item2);
+            Assert.Equal(string.Empty, agarLine.Item1);
+            Assert.Equal("CLSI", agarLine.Item2[0]);
+        }
     }
 }
