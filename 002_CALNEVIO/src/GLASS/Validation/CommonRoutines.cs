@@ -108,9 +108,9 @@ namespace CALNEVIO.GLASS.Validation
         }
 
         /// <summary>
-        /// Sums the count columns of the rows over the grouping columns (given as GLASS column and
-        /// heading), one row per group in the order met. Missing counts count as 0; a grouping
-        /// column the rows lack groups as empty.
+        /// Sums the count columns of the rows per value of the grouping columns: one entry (group
+        /// values, sums) per group, in the order met. A missing or empty count counts as 0; a
+        /// grouping column the rows lack groups as empty.
         /// </summary>
         internal static List<KeyValuePair<string[], decimal[]>> Sum(DataTable rows, string[] groupColumns, string[] countColumns)
         {
