@@ -147,7 +147,7 @@ namespace CALNEVIO.TelviRen.Model_B
             string missingDataSheetName = string.Format("{0} - {1}", currentSheetNumber, TorroTec_Resources.Resources.AnalysisSummary);
             ExcelWorksheet missingDataSheet = modExcelRoutines.ExcelAddWorksheet(wb, missingDataSheetName, true);
             int excelRowIndex = 1;
-            modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 1, TorroTec_Resources.Resources.TheDataFileHasPassedAllDataQualityChecks, bold: true);
+            modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 1, TorroTec_Resources.Resources.TheDataFileHasPassedAllDataQualityChecks, isBold: true);
             // Dimension is null on a worksheet with no cells, and AutoFit would then have no
             // address to work on.
             if (missingDataSheet.Dimension != null)
@@ -295,9 +295,9 @@ namespace CALNEVIO.TelviRen.Model_B
                 string missingDataSheetName = string.Format("{0} - {1}", currentSheetNumber, TorroTec_Resources.Resources.ConsistencySummary);
                 ExcelWorksheet missingDataSheet = modExcelRoutines.ExcelAddWorksheet(wb, missingDataSheetName, true);
                 int excelRowIndex = 1;
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 1, TorroTec_Resources.Resources.Message, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 2, TorroTec_Resources.Resources.DataField, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 3, TorroTec_Resources.Resources.Number, bold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 1, TorroTec_Resources.Resources.Message, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 2, TorroTec_Resources.Resources.DataField, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 3, TorroTec_Resources.Resources.Number, isBold: true);
 
                 // Entries with the most failing combinations come first. Ties are broken by
                 // message, then by field label, so the order is stable between runs.
@@ -349,18 +349,18 @@ namespace CALNEVIO.TelviRen.Model_B
                 string missingDataSheetName = string.Format("{0} - {1}", currentSheetNumber, TorroTec_Resources.Resources.ConsistencyDetails);
                 ExcelWorksheet missingDataSheet = modExcelRoutines.ExcelAddWorksheet(wb, missingDataSheetName, true);
                 int excelRowIndex = 1;
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 1, TorroTec_Resources.Resources.Message, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 2, TorroTec_Resources.Resources.DataField, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 3, DataFields.ORIGIN.Export_Name, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 4, DataFields.SPECIES.Export_Name, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 5, DataFields.SPECIES_SCALE.Export_Name, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 6, DataFields.SPECIES_PROD.Export_Name, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 7, DataFields.MARKET_CAT.Export_Name, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 8, DataFields.REASON.Export_Name, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 9, DataFields.SPECIMEN.Export_Name, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 10, DataFields.MICROORG.Export_Name, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 11, DataFields.MICROORG_SEROTYPE.Export_Name, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 12, DataFields.RES_PHENOTYPE.Export_Name, bold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 1, TorroTec_Resources.Resources.Message, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 2, TorroTec_Resources.Resources.DataField, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 3, DataFields.ORIGIN.Export_Name, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 4, DataFields.SPECIES.Export_Name, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 5, DataFields.SPECIES_SCALE.Export_Name, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 6, DataFields.SPECIES_PROD.Export_Name, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 7, DataFields.MARKET_CAT.Export_Name, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 8, DataFields.REASON.Export_Name, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 9, DataFields.SPECIMEN.Export_Name, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 10, DataFields.MICROORG.Export_Name, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 11, DataFields.MICROORG_SEROTYPE.Export_Name, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 12, DataFields.RES_PHENOTYPE.Export_Name, isBold: true);
 
                 IOrderedEnumerable<MessageAndData> processedData = consistencyData
                                                                 .OrderByDescending(md => md.Data.Rows.Count).ThenBy(md => md.Message).ThenBy(md => md.FieldName);
@@ -654,9 +654,9 @@ namespace CALNEVIO.TelviRen.Model_B
                 string missingDataSheetName = string.Format("{0} - {1}", currentSheetNumber, TorroTec_Resources.Resources.MissingDataSummary);
                 ExcelWorksheet missingDataSheet = modExcelRoutines.ExcelAddWorksheet(wb, missingDataSheetName, true);
                 int excelRowIndex = 1;
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 1, TorroTec_Resources.Resources.Message, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 2, TorroTec_Resources.Resources.DataField, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 3, TorroTec_Resources.Resources.Number, bold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 1, TorroTec_Resources.Resources.Message, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 2, TorroTec_Resources.Resources.DataField, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 3, TorroTec_Resources.Resources.Number, isBold: true);
 
                 // Sorted by number of failing combinations, then message, then field name, so the
                 // sheet order is repeatable.
@@ -702,18 +702,18 @@ namespace CALNEVIO.TelviRen.Model_B
                 string missingDataSheetName = string.Format("{0} - {1}", currentSheetNumber, TorroTec_Resources.Resources.MissingDataDetails);
                 ExcelWorksheet missingDataSheet = modExcelRoutines.ExcelAddWorksheet(wb, missingDataSheetName, true);
                 int excelRowIndex = 1;
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 1, TorroTec_Resources.Resources.Message, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 2, TorroTec_Resources.Resources.DataField, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 3, DataFields.ORIGIN.Export_Name, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 4, DataFields.SPECIES.Export_Name, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 5, DataFields.SPECIES_SCALE.Export_Name, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 6, DataFields.SPECIES_PROD.Export_Name, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 7, DataFields.MARKET_CAT.Export_Name, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 8, DataFields.REASON.Export_Name, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 9, DataFields.SPECIMEN.Export_Name, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 10, DataFields.MICROORG.Export_Name, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 11, DataFields.MICROORG_SEROTYPE.Export_Name, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 12, DataFields.RES_PHENOTYPE.Export_Name, bold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 1, TorroTec_Resources.Resources.Message, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 2, TorroTec_Resources.Resources.DataField, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 3, DataFields.ORIGIN.Export_Name, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 4, DataFields.SPECIES.Export_Name, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 5, DataFields.SPECIES_SCALE.Export_Name, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 6, DataFields.SPECIES_PROD.Export_Name, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 7, DataFields.MARKET_CAT.Export_Name, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 8, DataFields.REASON.Export_Name, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 9, DataFields.SPECIMEN.Export_Name, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 10, DataFields.MICROORG.Export_Name, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 11, DataFields.MICROORG_SEROTYPE.Export_Name, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 12, DataFields.RES_PHENOTYPE.Export_Name, isBold: true);
 
                 IOrderedEnumerable<MessageAndData> processedData = validityData
                                                                 .OrderByDescending(md => md.Data.Rows.Count).ThenBy(md => md.Message).ThenBy(md => md.FieldName);
@@ -981,9 +981,9 @@ namespace CALNEVIO.TelviRen.Model_B
                 string missingDataSheetName = string.Format("{0} - {1}", currentSheetNumber, TorroTec_Resources.Resources.ValidationSummary);
                 ExcelWorksheet missingDataSheet = modExcelRoutines.ExcelAddWorksheet(wb, missingDataSheetName, true);
                 int excelRowIndex = 1;
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 1, TorroTec_Resources.Resources.Message, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 2, TorroTec_Resources.Resources.DataField, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 3, TorroTec_Resources.Resources.Number, bold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 1, TorroTec_Resources.Resources.Message, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 2, TorroTec_Resources.Resources.DataField, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 3, TorroTec_Resources.Resources.Number, isBold: true);
 
                 // Ordered by number of failing combinations, then message, then field, for a
                 // stable layout.
@@ -1029,18 +1029,18 @@ namespace CALNEVIO.TelviRen.Model_B
                 string missingDataSheetName = string.Format("{0} - {1}", currentSheetNumber, TorroTec_Resources.Resources.ValidationDetails);
                 ExcelWorksheet missingDataSheet = modExcelRoutines.ExcelAddWorksheet(wb, missingDataSheetName, true);
                 int excelRowIndex = 1;
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 1, TorroTec_Resources.Resources.Message, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 2, TorroTec_Resources.Resources.DataField, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 3, DataFields.ORIGIN.Export_Name, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 4, DataFields.SPECIES.Export_Name, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 5, DataFields.SPECIES_SCALE.Export_Name, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 6, DataFields.SPECIES_PROD.Export_Name, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 7, DataFields.MARKET_CAT.Export_Name, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 8, DataFields.REASON.Export_Name, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 9, DataFields.SPECIMEN.Export_Name, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 10, DataFields.MICROORG.Export_Name, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 11, DataFields.MICROORG_SEROTYPE.Export_Name, bold: true);
-                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 12, DataFields.RES_PHENOTYPE.Export_Name, bold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 1, TorroTec_Resources.Resources.Message, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 2, TorroTec_Resources.Resources.DataField, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 3, DataFields.ORIGIN.Export_Name, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 4, DataFields.SPECIES.Export_Name, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 5, DataFields.SPECIES_SCALE.Export_Name, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 6, DataFields.SPECIES_PROD.Export_Name, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 7, DataFields.MARKET_CAT.Export_Name, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 8, DataFields.REASON.Export_Name, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 9, DataFields.SPECIMEN.Export_Name, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 10, DataFields.MICROORG.Export_Name, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 11, DataFields.MICROORG_SEROTYPE.Export_Name, isBold: true);
+                modExcelRoutines.ExcelSaveText(missingDataSheet, ref excelRowIndex, 0, 12, DataFields.RES_PHENOTYPE.Export_Name, isBold: true);
 
                 IOrderedEnumerable<MessageAndData> processedData = validityData
                                                                 .OrderByDescending(md => md.Data.Rows.Count).ThenBy(md => md.Message).ThenBy(md => md.FieldName);
