@@ -10,7 +10,7 @@ log=$(mktemp)
 for dll in tests/*/bin/*/Debug/*.Tests.dll; do
   dir=$(dirname "$dll")
   # System.Data.SQLite needs its native part beside the assemblies under Mono
-  cp -f ~/.nuget/packages/system.data.sqlite.core/1.0.111/runtimes/linux-x64/native/netstandard2.0/SQLite.Interop.dll "$dir/" 2>/dev/null || true
+  cp -f ~/.nuget/packages/stub.system.data.sqlite.core.netstandard/1.0.119/runtimes/linux-x64/native/SQLite.Interop.dll "$dir/" 2>/dev/null || true
   if [ -z "${DISPLAY:-}" ] && command -v xvfb-run >/dev/null; then
     xvfb-run -a mono "$runner" "$dll" -noappdomain -parallel none | tee -a "$log" || status=1
   else
