@@ -5,7 +5,7 @@ namespace TorroTec.DHIS2
 	/// <summary>
 	/// Helpers for the exports to the DHIS2 health platform.
 	/// </summary>
-	public static class Library
+	public static partial class Library
 	{
 		/// <summary>
 		/// A DHIS2 identifier (UID): eleven letters or digits, starting with a letter.
