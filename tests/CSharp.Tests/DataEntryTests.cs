@@ -39,5 +39,32 @@ namespace CSharp.Tests
                 Globals.s_expertRulesAlertCombinedDataEntry = saved;
             }
         }
+
+        // A typed date is rewritten in the short date form; a date after today is refused and
+        // marked out of range, and the entry is left as typed.
+        [Fact]
+        public void CheckValidEntryRewritesDatesAndRefusesFutureOnes()
+        {
+            var fields = new TorroTec.DataField[2];
+            fields[1].dbName = "SPEC_DATE";
+            fields[1].dbType = TorroTec.FieldTypes.Date_;
+            int field = 1;
+            bool showMessage = false, outOfRange = false;
+            string description = "", inst = "", dept = "", loc = "", spec = "";
+            var organism = new TorroTec.Organism();
+            System.Windows.Forms.ListBox list = null;
+            TorroTec.DoubleBufferedDataGridView grid = null;
+
+            string entry = new System.DateTime(2024, 3, 5).ToString("d") + " ";
+            Assert.True(modAnalysisRoutines.CheckValidEntry(ref entry, ref field, ref showMessage, ref description, ref outOfRange, ref fields, ref inst, ref dept, ref loc, ref spec, ref organism, default, default, ref list, ref grid));
+            Assert.Equal(new System.DateTime(2024, 3, 5).ToShortDateString(), entry);
+            Assert.False(outOfRange);
+
+            string future = System.DateTime.Today.AddDays(2).ToString("d");
+            entry = future;
+            Assert.False(modAnalysisRoutines.CheckValidEntry(ref entry, ref field, ref showMessage, ref description, ref outOfRange, ref fields, ref inst, ref dept, ref loc, ref spec, ref organism, default, default, ref list, ref grid));
+            Assert.True(outOfRange);
+            Assert.Equal(future, entry);
+        }
     }
 }
