@@ -18,11 +18,12 @@ namespace CALNEVIO
         /// Checks theEntry for the field theDataFields[theFieldNumber] and returns true when it can
         /// be stored. A blank entry is valid. Dates and numbers must parse (a date is rewritten in
         /// the short date form, and a date after today sets outOfRange); an organism code must be
-        /// known, and then fills the organism and its name into dataDescription; institution,
-        /// department, location type and specimen type are kept in their by-ref values (the
-        /// specimen type also gives its type number). An invalid entry is reported in a message
-        /// box when showMessage is set. The dates and the code lists are passed on by the callers
-        /// and not needed here.
+        /// known, and then fills the organism and its name into dataDescription; a ward fills its
+        /// name, institution, department and location type; institution, department and location
+        /// type are kept in their by-ref values, and a specimen type gives its name and type number.
+        /// Other coded fields take their description from the code grid. An invalid entry is
+        /// reported in a message box when showMessage is set. The two dates and the list box are
+        /// passed on by the callers and not needed here.
         /// </summary>
         public static bool CheckValidEntry(ref string theEntry, ref int theFieldNumber, ref bool showMessage, ref string dataDescription, ref bool outOfRange, ref DataField[] theDataFields, ref string dataEntryInstitution, ref string dataEntryDepartment, ref string dataEntryLocationType, ref string dataEntrySpecimenCodeNumber, ref Organism dataEntryOrganism, DateTime startDate, DateTime endDate, ref ListBox codeValueListBox, ref DoubleBufferedDataGridView codeDataGridView)
         {
@@ -79,6 +80,21 @@ namespace CALNEVIO
                             break;
                         }
 
+                    case CommonFields.Location.Ward:
+                        {
+                            // A known ward also gives its institution, department and location type.
+                            string code = entry;
+                            Location location = (Globals.s_locations ?? new Location[0]).Skip(1).FirstOrDefault(l => string.Equals(l.LocationCode, code, StringComparison.OrdinalIgnoreCase));
+                            if (!string.IsNullOrEmpty(location.LocationCode))
+                            {
+                                dataDescription = location.LocationName;
+                                dataEntryInstitution = location.LocationInstitution;
+                                dataEntryDepartment = location.PatientDepartment;
+                                dataEntryLocationType = location.LocationType;
+                            }
+                            break;
+                        }
+
                     case CommonFields.Location.Institution:
                         dataEntryInstitution = entry;
                         break;
@@ -96,6 +112,26 @@ namespace CALNEVIO
                             string code = entry;
                             Specimen specimen = (Globals.s_specimens ?? new Specimen[0]).FirstOrDefault(s => string.Equals(s.SpecimenCode, code, StringComparison.OrdinalIgnoreCase));
                             dataEntrySpecimenCodeNumber = specimen.SpecimenTypeNumber ?? string.Empty;
+                            if (!string.IsNullOrEmpty(specimen.SpecimenName))
+                            {
+                                dataDescription = specimen.SpecimenName;
+                            }
+                            break;
+                        }
+
+                    default:
+                        {
+                            // A coded field shows its codes in the code grid (CODE, DESCRIPTION); a
+                            // code found there gives its description.
+                            if (codeDataGridView?.DataSource is System.Data.DataTable codes && codes.Columns.Contains("CODE") && codes.Columns.Contains("DESCRIPTION"))
+                            {
+                                string code = entry;
+                                System.Data.DataRow row = codes.Rows.Cast<System.Data.DataRow>().FirstOrDefault(r => string.Equals(Convert.ToString(r["CODE"]), code, StringComparison.OrdinalIgnoreCase));
+                                if (row != null)
+                                {
+                                    dataDescription = Convert.ToString(row["DESCRIPTION"]);
+                                }
+                            }
                             break;
                         }
                 }

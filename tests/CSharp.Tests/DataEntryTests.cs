@@ -66,5 +66,39 @@ namespace CSharp.Tests
             Assert.True(outOfRange);
             Assert.Equal(future, entry);
         }
+
+        // A known ward fills its name and its institution, department and location type.
+        [Fact]
+        public void CheckValidEntryFillsTheWardsInstitutionDepartmentAndLocationType()
+        {
+            var saved = Globals.s_locations;
+            try
+            {
+                Globals.s_locations = new Location[2];
+                Globals.s_locations[1].Initialize();
+                Globals.s_locations[1].LocationCode = "ICU1";
+                Globals.s_locations[1].LocationName = "Intensive care 1";
+                Globals.s_locations[1].LocationInstitution = "GEN";
+                Globals.s_locations[1].PatientDepartment = "med";
+                Globals.s_locations[1].LocationType = "icu";
+                var fields = new TorroTec.DataField[2];
+                fields[1].dbName = "WARD";
+                fields[1].dbType = TorroTec.FieldTypes.Text;
+                fields[1].dbLength = 10;
+                int field = 1;
+                bool showMessage = false, outOfRange = false;
+                string entry = "icu1", description = "", inst = "", dept = "", loc = "", spec = "";
+                var organism = new TorroTec.Organism();
+                System.Windows.Forms.ListBox list = null;
+                TorroTec.DoubleBufferedDataGridView grid = null;
+
+                Assert.True(modAnalysisRoutines.CheckValidEntry(ref entry, ref field, ref showMessage, ref description, ref outOfRange, ref fields, ref inst, ref dept, ref loc, ref spec, ref organism, default, default, ref list, ref grid));
+                Assert.Equal(new[] { "Intensive care 1", "GEN", "med", "icu" }, new[] { description, inst, dept, loc });
+            }
+            finally
+            {
+                Globals.s_locations = saved;
+            }
+        }
     }
 }
