@@ -63,8 +63,9 @@ namespace CSharp.Tests
             }
         }
 
-        // %S summary: a drug column is found by the drug code, the specimen date row variable gives
-        // the quarter, and a row whose date is no date or period is left out.
+        // %S summary: the drug's column is the summary type's letter and the drug's complete code,
+        // the specimen date row variable (quarter "20242") gives the period, and a row whose date
+        // is no quarter is left out.
         [Fact]
         public void PercentSusceptibilitySummaryWritesOneValuePerDrugAndQuarter()
         {
@@ -74,11 +75,11 @@ namespace CSharp.Tests
                 var options = new Options();
                 Options.Initailize(ref options);
                 options.OutputFileName1 = file;
-                var drug = new Drug { DrugCode = "AMP", DrugNameEnglish = "Ampicillin" };
-                using (var connection = OpenTable("CREATE TABLE R (ORGANISM TEXT, SPEC_TYPE TEXT, SPEC_DATE TEXT, AMP REAL, CIP REAL);" +
-                    "INSERT INTO R VALUES ('eco','ur','2024-05-10',40.5,10), ('eco','ur','All',50,12);"))
+                var drug = new Drug { DrugCode = "AMP", DrugCodeComplete = "AMP_ND10", DrugCodeDisplay = "AMP" };
+                using (var connection = OpenTable("CREATE TABLE R (ORGANISM TEXT, CODE1 TEXT, CODE2 TEXT, RAMP_ND10 REAL, SAMP_ND10 REAL);" +
+                    "INSERT INTO R VALUES ('eco','ur','20242',40.5,59.5), ('eco','ur','All',50,50);"))
                 {
-                    Library.PercentSusceptibilitySummaryExport(connection, "R", options, null, null, "FRA", "LAB", SusceptibilitySummaryTypes.PercentResistant,
+                    Library.PercentSusceptibilitySummaryExport(connection, "R", options, null, null, "FRA", "LAB", SusceptibilitySummaryTypes.Resistant,
                         new[] { drug }, "SPEC_TYPE", "", "SPEC_DATE", "q");
                 }
 
@@ -88,6 +89,32 @@ namespace CSharp.Tests
                 Assert.Equal("2024Q2", value[1]);
                 Assert.Equal(Library.GenerateUid("OU:FRA-LAB"), value[2]);
                 Assert.Equal("40.5", value[5]);
+            }
+            finally
+            {
+                File.Delete(file);
+            }
+        }
+
+        // Listing summary: COLUMN1.. are the intervals from the lowest date on (months here, over a
+        // year end); COLUMN0 (unknown date) has no period and blank counts write nothing.
+        [Fact]
+        public void IsolateSummaryWritesTheIntervalColumnsFromTheLowestDate()
+        {
+            string file = Path.GetTempFileName();
+            try
+            {
+                var options = new Options();
+                Options.Initailize(ref options);
+                using (var connection = OpenTable("CREATE TABLE S (CODE1 TEXT, DESCRIPT1 TEXT, COLUMN0 INTEGER, COLUMN1 INTEGER, COLUMN2 INTEGER, COLUMN3 INTEGER);" +
+                    "INSERT INTO S VALUES ('ur','Urine',7,3,NULL,5);"))
+                {
+                    Library.IsolateSummaryExport(connection, "S", options, null, null, file, "FRA", "LAB", "SPEC_TYPE", "", "", "m", 3, new DateTime(2024, 11, 20), true);
+                }
+
+                string[] lines = File.ReadAllLines(file);
+                Assert.Equal(new[] { "202411", "202501" }, lines.Skip(1).Select(l => l.Split(',')[1]).ToArray());
+                Assert.Equal(new[] { "3", "5" }, lines.Skip(1).Select(l => l.Split(',')[5]).ToArray());
             }
             finally
             {

@@ -25,32 +25,15 @@ namespace TorroTec.DHIS2
 
 		/// <summary>
 		/// Number of isolates (or patients) per combination of the row variables, one data value per
-		/// summary column (time interval). With numberOfSummaryColumns set, the last columns of the
-		/// table are the intervals counted on from lowestDate; otherwise a column counts when its
-		/// heading is a date or period.
+		/// summary column. The table is the listing summary: the row variables' values in CODE1 to
+		/// CODE3, and the counts per time interval in COLUMN1 to COLUMN{numberOfSummaryColumns},
+		/// COLUMN1 being the interval of lowestDate (COLUMN0, unknown date, and COLUMN200, other,
+		/// have no period and are left out).
 		/// </summary>
 		public static void IsolateSummaryExport(SQLiteConnection connection, string tableName, Options options, DataTable allOrganismsTable, Specimen[] specimens, string outputFileName, string countryCode, string laboratoryCode, string rowVariable1, string rowVariable2, string rowVariable3, string columnTimeInterval, int numberOfSummaryColumns, DateTime lowestDate, bool countPatients)
 		{
 			DataTable table = ReadTable(connection, tableName);
-			var rowVariables = new[] { rowVariable1, rowVariable2, rowVariable3 }.Where(v => !string.IsNullOrEmpty(v) && table.Columns.Contains(v)).ToList();
-			var valueColumns = table.Columns.Cast<DataColumn>().Where(c => !rowVariables.Contains(c.ColumnName)).ToList();
-			var periods = new Dictionary<DataColumn, string>();
-			for (int i = 0; i < valueColumns.Count; i++)
-			{
-				if (numberOfSummaryColumns > 0)
-				{
-					int interval = i - (valueColumns.Count - numberOfSummaryColumns);
-					if (interval >= 0)
-					{
-						periods[valueColumns[i]] = PeriodOf(AddIntervals(lowestDate, columnTimeInterval, interval), columnTimeInterval);
-					}
-				}
-				else if (TryParsePeriod(valueColumns[i].ColumnName, columnTimeInterval, out string period))
-				{
-					periods[valueColumns[i]] = period;
-				}
-			}
-
+			var rowVariables = new[] { rowVariable1, rowVariable2, rowVariable3 };
 			var metadata = new Metadata();
 			OrganisationUnit orgUnit = LaboratoryOrgUnit(options, countryCode, laboratoryCode);
 			metadata.organisationUnits.Add(orgUnit);
@@ -58,13 +41,22 @@ namespace TorroTec.DHIS2
 			string unit = countPatients ? "Patients" : "Isolates";
 			foreach (DataRow row in table.Rows)
 			{
-				string name = unit + " - " + string.Join(" - ", rowVariables.Select(v => DescribeValue(v, row[v], allOrganismsTable, specimens)));
-				DataElement element = AddAggregateElement(metadata, name);
-				foreach (var pair in periods)
+				var names = new List<string>();
+				for (int v = 0; v < rowVariables.Length; v++)
 				{
-					if (row[pair.Key] != DBNull.Value && !string.IsNullOrWhiteSpace(row[pair.Key].ToString()))
+					string codeColumn = "CODE" + (v + 1);
+					if (!string.IsNullOrEmpty(rowVariables[v]) && table.Columns.Contains(codeColumn))
 					{
-						lines.Add(DataValueLine(element.id, pair.Value, orgUnit.id, Convert.ToString(row[pair.Key], CultureInfo.InvariantCulture)));
+						names.Add(DescribeValue(rowVariables[v], row[codeColumn], allOrganismsTable, specimens));
+					}
+				}
+				DataElement element = AddAggregateElement(metadata, unit + " - " + string.Join(" - ", names));
+				for (int i = 1; i <= numberOfSummaryColumns && table.Columns.Contains("COLUMN" + i); i++)
+				{
+					object value = row["COLUMN" + i];
+					if (value != DBNull.Value && !string.IsNullOrWhiteSpace(value.ToString()))
+					{
+						lines.Add(DataValueLine(element.id, PeriodOf(AddIntervals(lowestDate, columnTimeInterval, i - 1), columnTimeInterval), orgUnit.id, Convert.ToString(value, CultureInfo.InvariantCulture)));
 					}
 				}
 			}
@@ -93,35 +85,20 @@ namespace TorroTec.DHIS2
 
 		/// <summary>
 		/// The chosen summary value (e.g. % resistant) per organism, drug and the row variable other
-		/// than the specimen date; the specimen date row variable gives the period. A drug's column
-		/// is found by its code, its complete code or its displayed code.
+		/// than the specimen date; the specimen date row variable gives the period. The table is the
+		/// susceptibility summary: ORGANISM, row variables 2 and 3 in CODE1 and CODE2, and per drug a
+		/// column named by the summary type's letter and the drug's complete code (e.g. "R" for
+		/// resistant).
 		/// </summary>
 		public static void PercentSusceptibilitySummaryExport(SQLiteConnection connection, string tableName, Options options, DataTable allOrganismsTable, Specimen[] specimens, string countryCode, string laboratoryCode, SusceptibilitySummaryTypes summaryType, Drug[] labDrugs, string rowVariable2, string rowTimeInterval2, string rowVariable3, string rowTimeInterval3)
 		{
 			DataTable table = ReadTable(connection, tableName);
 			bool dateIs2 = rowVariable2 == CommonFields.Specimen.SpecimenDate;
-			string dateVariable = dateIs2 ? rowVariable2 : rowVariable3;
+			string dateColumn = dateIs2 ? "CODE1" : "CODE2";
 			string timeInterval = dateIs2 ? rowTimeInterval2 : rowTimeInterval3;
 			string otherVariable = dateIs2 ? rowVariable3 : rowVariable2;
-			var keyVariables = new List<string>();
-			if (table.Columns.Contains(CommonFields.Microbiology.Organism))
-			{
-				keyVariables.Add(CommonFields.Microbiology.Organism);
-			}
-			if (!string.IsNullOrEmpty(otherVariable) && table.Columns.Contains(otherVariable))
-			{
-				keyVariables.Add(otherVariable);
-			}
-
-			var drugColumns = new List<KeyValuePair<Drug, DataColumn>>();
-			foreach (Drug drug in labDrugs ?? new Drug[0])
-			{
-				DataColumn column = table.Columns.Cast<DataColumn>().FirstOrDefault(c => string.Equals(c.ColumnName, drug.DrugCode, StringComparison.OrdinalIgnoreCase) || string.Equals(c.ColumnName, drug.DrugCodeComplete, StringComparison.OrdinalIgnoreCase) || string.Equals(c.ColumnName, drug.DrugCodeDisplay, StringComparison.OrdinalIgnoreCase));
-				if (column != null && !drugColumns.Any(d => d.Value == column))
-				{
-					drugColumns.Add(new KeyValuePair<Drug, DataColumn>(drug, column));
-				}
-			}
+			string otherColumn = dateIs2 ? "CODE2" : "CODE1";
+			string prefix = ColumnNameCode(summaryType);
 
 			var metadata = new Metadata();
 			OrganisationUnit orgUnit = LaboratoryOrgUnit(options, countryCode, laboratoryCode);
@@ -129,26 +106,90 @@ namespace TorroTec.DHIS2
 			var lines = new List<string> { DataValueHeader };
 			foreach (DataRow row in table.Rows)
 			{
-				if (!TryParsePeriod(Convert.ToString(row[dateVariable], CultureInfo.InvariantCulture), timeInterval, out string period))
+				if (!TryParsePeriodCode(Convert.ToString(row[dateColumn], CultureInfo.InvariantCulture), timeInterval, out string period))
 				{
 					continue;
 				}
-				string key = string.Join(" - ", keyVariables.Select(v => DescribeValue(v, row[v], allOrganismsTable, specimens)));
-				foreach (var drugColumn in drugColumns)
+				string key = DescribeValue(CommonFields.Microbiology.Organism, row[CommonFields.Microbiology.Organism], allOrganismsTable, specimens);
+				if (table.Columns.Contains(otherColumn))
 				{
-					object value = row[drugColumn.Value];
-					if (value == DBNull.Value || string.IsNullOrWhiteSpace(value.ToString()))
+					key += " - " + DescribeValue(otherVariable, row[otherColumn], allOrganismsTable, specimens);
+				}
+				foreach (Drug drug in labDrugs ?? new Drug[0])
+				{
+					string column = prefix + drug.DrugCodeComplete;
+					if (string.IsNullOrEmpty(drug.DrugCodeComplete) || !table.Columns.Contains(column) || row[column] == DBNull.Value || string.IsNullOrWhiteSpace(row[column].ToString()))
 					{
 						continue;
 					}
-					DataElement element = AddAggregateElement(metadata, summaryType + " - " + key + " - " + (drugColumn.Key.DrugNameEnglish ?? drugColumn.Key.DrugCode));
-					lines.Add(DataValueLine(element.id, period, orgUnit.id, Convert.ToString(value, CultureInfo.InvariantCulture)));
+					DataElement element = AddAggregateElement(metadata, summaryType + " - " + key + " - " + (drug.DrugCodeDisplay ?? drug.DrugCodeComplete));
+					lines.Add(DataValueLine(element.id, period, orgUnit.id, Convert.ToString(row[column], CultureInfo.InvariantCulture)));
 				}
 			}
 
 			AddDataSet(metadata, "Susceptibility summary", PeriodTypeOf(timeInterval), orgUnit);
 			File.WriteAllLines(options.OutputFileName1, lines);
 			WriteMetadata(options, metadata);
+		}
+
+		/// <summary>
+		/// The letter that names a summary type's columns in the susceptibility summary.
+		/// </summary>
+		private static string ColumnNameCode(SusceptibilitySummaryTypes summaryType)
+		{
+			switch (summaryType)
+			{
+				case SusceptibilitySummaryTypes.Susceptible: return SusceptibilitySummaryTypeColumnNameCodes.Susceptible;
+				case SusceptibilitySummaryTypes.Resistant: return SusceptibilitySummaryTypeColumnNameCodes.Resistant;
+				case SusceptibilitySummaryTypes.NonSusceptible: return SusceptibilitySummaryTypeColumnNameCodes.NonSusceptible;
+				case SusceptibilitySummaryTypes.NonResistant: return SusceptibilitySummaryTypeColumnNameCodes.NonResistant;
+				case SusceptibilitySummaryTypes.Intermediate: return SusceptibilitySummaryTypeColumnNameCodes.Intermediate;
+				case SusceptibilitySummaryTypes.SusceptibleDoseDependent: return SusceptibilitySummaryTypeColumnNameCodes.SusceptibleDoseDependent;
+				case SusceptibilitySummaryTypes.WildType: return SusceptibilitySummaryTypeColumnNameCodes.WildType;
+				case SusceptibilitySummaryTypes.NonWildType: return SusceptibilitySummaryTypeColumnNameCodes.NonWildType;
+				default: return string.Empty;
+			}
+		}
+
+		/// <summary>
+		/// The period of a summary row's date value, written per interval as the analysis groups
+		/// it: a date (d), "05-2021" (m), "20212" (q, year and quarter), "2021" (yyyy). A week
+		/// number alone has no year and gives no period.
+		/// </summary>
+		private static bool TryParsePeriodCode(string text, string interval, out string period)
+		{
+			text = (text ?? string.Empty).Trim();
+			period = null;
+			switch ((interval ?? string.Empty).ToLowerInvariant())
+			{
+				case "m":
+					if (System.Text.RegularExpressions.Regex.IsMatch(text, "^[0-9]{2}-[0-9]{4}$"))
+					{
+						period = text.Substring(3, 4) + text.Substring(0, 2);
+					}
+					break;
+				case "q":
+					if (System.Text.RegularExpressions.Regex.IsMatch(text, "^[0-9]{4}[1-4]$"))
+					{
+						period = text.Substring(0, 4) + "Q" + text.Substring(4, 1);
+					}
+					break;
+				case "yyyy":
+					if (System.Text.RegularExpressions.Regex.IsMatch(text, "^[0-9]{4}$"))
+					{
+						period = text;
+					}
+					break;
+				case "w":
+					break;
+				default:
+					if (DateTime.TryParse(text, CultureInfo.InvariantCulture, DateTimeStyles.None, out DateTime date))
+					{
+						period = PeriodOf(date, "d");
+					}
+					break;
+			}
+			return period != null;
 		}
 
 		/// <summary>
@@ -378,26 +419,6 @@ namespace TorroTec.DHIS2
 				case "Yearly": return date.AddYears(count);
 				default: return date.AddMonths(count);
 			}
-		}
-
-		/// <summary>
-		/// A date, or a text already in DHIS2 period form (2024, 202401, 2024Q1, 2024W5, 20240131).
-		/// </summary>
-		private static bool TryParsePeriod(string text, string interval, out string period)
-		{
-			text = (text ?? string.Empty).Trim();
-			if (System.Text.RegularExpressions.Regex.IsMatch(text, "^[0-9]{4}([0-9]{2}|Q[1-4]|W[0-9]{1,2}|[0-9]{4})?$"))
-			{
-				period = text;
-				return true;
-			}
-			if (DateTime.TryParse(text, CultureInfo.InvariantCulture, DateTimeStyles.None, out DateTime date))
-			{
-				period = PeriodOf(date, interval);
-				return true;
-			}
-			period = null;
-			return false;
 		}
 
 		/// <summary>
