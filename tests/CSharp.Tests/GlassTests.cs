@@ -122,16 +122,16 @@ namespace CSharp.Tests
                 Library.GenerateGLASS_RIS_Export(risFile, options, null, null, null, "XYZ", "LAB1");
                 Library.GenerateGLASS_SamplesExport(samplesFile, options, null, null, "XYZ", "LAB1");
 
-                string orgUnit = Library.NewUid("ORGUNIT XYZ LAB1");
-                string resistant = Library.NewUid("GLASS RIS - URINE - ESCCOL - CIP - RESISTANT");
+                string orgUnit = Library.GenerateUid("OU:XYZ-LAB1");
+                string resistant = Library.GenerateUid("DE:GLASS RIS - URINE - ESCCOL - CIP - RESISTANT");
                 Assert.Contains($"{resistant},2024,{orgUnit},,,5", File.ReadAllLines(options.OutputFileName1));
                 Assert.Equal(6 + 1, File.ReadAllLines(options.OutputFileName1).Length);
-                Assert.Contains($"{Library.NewUid("GLASS Samples - URINE - NUMSAMPLEDPATIENTS")},2024,{orgUnit},,,40", File.ReadAllLines(options.OutputFileName2));
+                Assert.Contains($"{Library.GenerateUid("DE:GLASS Samples - URINE - NUMSAMPLEDPATIENTS")},2024,{orgUnit},,,40", File.ReadAllLines(options.OutputFileName2));
 
                 string metadata = File.ReadAllText(options.MetadataFileName);
                 Assert.Single(metadata.Split(new[] { "\"level\":" }, StringSplitOptions.None).Skip(1));
-                Assert.Contains("\"name\":\"GLASS RIS\"", metadata);
-                Assert.Contains("\"name\":\"GLASS Samples\"", metadata);
+                Assert.Contains("\"name\":\"CALNEVIO - GLASS RIS\"", metadata);
+                Assert.Contains("\"name\":\"CALNEVIO - GLASS Samples\"", metadata);
                 Assert.Contains("\"parent\":{\"id\":\"Abcdefghij1\"}", metadata);
             }
             finally

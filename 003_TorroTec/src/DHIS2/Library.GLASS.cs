@@ -3,10 +3,6 @@ using System.Collections.Generic;
 using System.Data;
 using System.IO;
 using System.Linq;
-using System.Runtime.Serialization;
-using System.Runtime.Serialization.Json;
-using System.Security.Cryptography;
-using System.Text;
 using Microsoft.VisualBasic.FileIO;
 
 namespace TorroTec.DHIS2
@@ -22,9 +18,6 @@ namespace TorroTec.DHIS2
 	/// </summary>
 	public static partial class Library
 	{
-		// The combination DHIS2 has for data without disaggregation.
-		private const string DefaultCategoryComboUid = "bjDvmb4bfuf";
-
 		private static readonly string[] GLASS_RIS_Counts = { "RESISTANT", "INTERMEDIATE", "SUSCEPTIBLE", "NONSUSCEPTIBLE", "UNKNOWN_NO_BRKP", "UNKNOWN_NO_AST" };
 
 		/// <summary>
@@ -47,7 +40,8 @@ namespace TorroTec.DHIS2
 
 		private static void GenerateGLASS_Export(string glassFile, string outputFile, Options options, string dataSetName, string[] keyColumns, string[] countColumns, string countryCode, string laboratoryCode)
 		{
-			var orgUnit = new OrganisationUnit($"{countryCode} {laboratoryCode}", NewUid($"ORGUNIT {countryCode} {laboratoryCode}"), options.ParentOrgUnitID, options.ParentOrgUnitLevel + 1);
+			var metadata = new Metadata();
+			OrganisationUnit orgUnit = AddOrgUnit(metadata, options, string.Format("{0}-{1}", countryCode, laboratoryCode));
 
 			// data element name -> (period -> value), in the order met
 			var values = new Dictionary<string, Dictionary<string, decimal>>();
@@ -75,60 +69,20 @@ namespace TorroTec.DHIS2
 				}
 			}
 
-			var dataElements = new List<DataElement>();
 			using (var writer = new StreamWriter(outputFile, false))
 			{
 				writer.WriteLine("dataelement,period,orgunit,catoptcombo,attroptcombo,value");
 				foreach (var item in values)
 				{
-					// The short name leaves out the data set name, as DHIS2 takes 50 characters.
-					var element = new DataElement(NewUid(item.Key), item.Key, item.Key.Substring(dataSetName.Length + 3), "SUM", DataElementDomainTypes.Aggregate, DataElementValueTypes.Number);
-					dataElements.Add(element);
+					DataElement element = AddAggregateElement(metadata, item.Key);
 					foreach (var period in item.Value)
-						writer.WriteLine($"{element.id},{period.Key},{orgUnit.id},,,{period.Value.ToString(System.Globalization.CultureInfo.InvariantCulture)}");
+						writer.WriteLine(DataValueLine(element.id, period.Key, orgUnit.id, period.Value.ToString(System.Globalization.CultureInfo.InvariantCulture)));
 				}
 			}
 
 			// The RIS and the sample export share one metadata file.
-			var serializer = new DataContractJsonSerializer(typeof(GLASS_Metadata), new DataContractJsonSerializerSettings { DateTimeFormat = new DateTimeFormat("yyyy-MM-dd") });
-			GLASS_Metadata metadata = new GLASS_Metadata();
-			if (File.Exists(options.MetadataFileName))
-			{
-				using (var stream = File.OpenRead(options.MetadataFileName))
-					metadata = (GLASS_Metadata)serializer.ReadObject(stream);
-			}
-			if (!metadata.organisationUnits.Any(o => o.id == orgUnit.id))
-				metadata.organisationUnits.Add(orgUnit);
-			metadata.dataElements.AddRange(dataElements.Where(e => !metadata.dataElements.Any(m => m.id == e.id)));
-			metadata.dataSets.RemoveAll(d => d.name == dataSetName);
-			metadata.dataSets.Add(new DataSet(NewUid("DATASET " + dataSetName), dataSetName, dataSetName, "Yearly", DefaultCategoryComboUid, dataElements.Select(e => e.id).ToList(), new List<string> { orgUnit.id }));
-			using (var stream = new FileStream(options.MetadataFileName, FileMode.Create, FileAccess.Write))
-				serializer.WriteObject(stream, metadata);
-		}
-
-		/// <summary>
-		/// A DHIS2 identifier made from the text: a letter, then ten letters or digits.
-		/// </summary>
-		internal static string NewUid(string text)
-		{
-			const string letters = "abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZ";
-			const string alphanumerics = letters + "0123456789";
-			byte[] hash;
-			using (var sha = SHA256.Create())
-				hash = sha.ComputeHash(Encoding.UTF8.GetBytes(text));
-			var uid = new StringBuilder();
-			uid.Append(letters[hash[0] % letters.Length]);
-			for (int i = 1; i < 11; i++)
-				uid.Append(alphanumerics[hash[i] % alphanumerics.Length]);
-			return uid.ToString();
-		}
-
-		[DataContract]
-		private class GLASS_Metadata
-		{
-			[DataMember] public List<OrganisationUnit> organisationUnits { get; set; } = new List<OrganisationUnit>();
-			[DataMember] public List<DataElement> dataElements { get; set; } = new List<DataElement>();
-			[DataMember] public List<DataSet> dataSets { get; set; } = new List<DataSet>();
+			AddDataSet(metadata, dataSetName, "Yearly", orgUnit);
+			WriteMetadata(options, metadata);
 		}
 	}
 }
