@@ -564,7 +564,7 @@ namespace CALNEVIO.CLUSTER
 
             // The input database is opened only to read its cluster details. The signals and their
             // analysis types are bound to outputDatabaseConnection, and nothing is written here.
-            using (SQLiteConnection connection = new SQLiteConnection(inputDatabase.GetSQLiteConnectionString(false)))
+            using (SQLiteConnection connection = new SQLiteConnection(SQLite_Database.GetSQLiteConnectionString(inputDatabase, false)))
             {
                 using (SQLiteCommand command = new SQLiteCommand("SELECT"
                     + " [MACRONAME] AS [AnalysisName],"
