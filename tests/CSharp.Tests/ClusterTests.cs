@@ -31,8 +31,8 @@ namespace CSharp.Tests
         }
 
         // A cluster alerts database with three signals: signals 1 and 2 share the isolate of patient P1,
-        // signal 3 has an isolate of its own. The first two make one signal series, the third another;
-        // synchronizing the same database again stores nothing new.
+        // signal 3 has an isolate of its own (without a specimen date). The first two make one signal
+        // series, the third another; synchronizing the same database again stores nothing new.
         [Fact]
         public void SignalsSharingAnIsolateFormOneSeries()
         {
@@ -51,7 +51,7 @@ namespace CSharp.Tests
                 foreach (var (signal, patient, specimen) in isolates)
                 {
                     Execute(connection, "INSERT INTO [2 - Isolate listing] VALUES (1, @n, @patient, 'H1', 'ICU', 'kpn', @spec, @date)",
-                        ("@n", signal), ("@patient", patient), ("@spec", specimen), ("@date", new DateTime(2024, 1, 2)));
+                        ("@n", signal), ("@patient", patient), ("@spec", specimen), ("@date", signal == 3 ? (object)DBNull.Value : new DateTime(2024, 1, 2)));
                 }
             }
 
@@ -63,6 +63,7 @@ namespace CSharp.Tests
 
             Assert.True(modAnalysisRoutines.SynchronizeClustersAnalysisRoutines.SynchronizeClusters(input, output));
             Assert.Equal(3, Scalar(output, "SELECT COUNT(*) FROM [Signals]"));
+            Assert.Equal(3, Scalar(output, "SELECT COUNT(*) FROM [Isolates]"));
             Assert.Equal(2, Scalar(output, "SELECT COUNT(*) FROM [SignalSeries]"));
         }
 

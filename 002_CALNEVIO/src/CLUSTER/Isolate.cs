@@ -50,8 +50,10 @@ namespace CALNEVIO.CLUSTER
 
             bool success = SaveChildren();
 
+            // DateTime.MinValue is stored as NULL, which "=" never matches (as in Patient.Save).
+            string dateCondition = SpecimenDate == DateTime.MinValue ? "[SpecimenDate] IS NULL" : "[SpecimenDate] = @specDate";
             using (SQLiteCommand cmd = new SQLiteCommand($"SELECT [ID] FROM [{TableName}] WHERE [PatientID] = @patientID AND [OrganismID] = @orgID AND [WardID] = @wardID " +
-                "AND [SpecimenTypeID] = @specTypeID AND [SpecimenNumber] = @specNum AND [SpecimenDate] = @specDate AND [IsolateNumber] = @isolNum", Connection))
+                $"AND [SpecimenTypeID] = @specTypeID AND [SpecimenNumber] = @specNum AND {dateCondition} AND [IsolateNumber] = @isolNum", Connection))
             {
                 AddParameters(cmd.Parameters);
                 using (SQLiteDataReader dr = cmd.ExecuteReader())
