@@ -318,7 +318,8 @@ namespace CALNEVIO
                     TimeFrameStart = startDate,
                     TimeFrameEnd = endDate,
                     NumberOfLocations = Convert.ToInt32(DatabaseHelper.NullSafeLong(Column(row, "NUMLOCS"), 1L)),
-                    ObservedCasesCluster = Convert.ToInt32(DatabaseHelper.NullSafeLong(Column(row, "OBSCLUSTS"), 0L)),
+                    // The control-chart layout has no observed count but the period total of the signal day.
+                    ObservedCasesCluster = row.Table.Columns.Contains("OBSCLUSTS") ? Convert.ToInt32(DatabaseHelper.NullSafeLong(row["OBSCLUSTS"], 0L)) : (int)Conversion.Val(DatabaseHelper.NullSafeString(Column(row, "PER_TOTAL"))),
                     ExpectedCasesCluster = (float)DatabaseHelper.NullSafeDouble(Column(row, "EXPCLUSTS")),
                     pvalue = DatabaseHelper.NullSafeDouble(Column(row, "PVALUE")),
                     RecurrenceInterval = DatabaseHelper.NullSafeDouble(Column(row, "REC_INTERV")),
