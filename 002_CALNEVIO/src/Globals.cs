@@ -160,7 +160,7 @@ namespace CALNEVIO
         public static DataTable s_expertRulesTable;
         public static DataTable s_micPanelsTable;
         public static DataTable s_distinctModules;
-        public static Dictionary<string, Dictionary<string, List<DataRow>>> s_speciesSpecificBreakpointLookup;
+        public static Dictionary<string, Dictionary<string, List<DataRow>>> s_speciesSpecificBreakpointLookup = new Dictionary<string, Dictionary<string, List<DataRow>>>();
 
         #endregion
 
