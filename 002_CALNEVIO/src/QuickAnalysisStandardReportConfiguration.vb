@@ -22,7 +22,7 @@ Class QuickAnalysisStandardReportConfiguration
     End Sub
 
     Private Sub Form_Load(eventSender As Object, EventArgs As EventArgs) Handles MyBase.Load
-        With CALNEVIO_Main.s_quickAnalysisStandardOptions
+        With Globals.s_quickAnalysisStandardOptions
             AnalysisSummaryCheckbox.Checked = .SectionA
             StatisticsDataFieldsCheckbox.Checked = .SectionB
             StatisticsOrganismsCheckbox.Checked = .SectionC
@@ -42,7 +42,7 @@ Class QuickAnalysisStandardReportConfiguration
     ''' focused, and what was already written to the shared options stays written.
     ''' </summary>
     Private Sub OkButton_Click(eventSender As Object, eventArgs As EventArgs) Handles OkButton.Click
-        With CALNEVIO_Main.s_quickAnalysisStandardOptions
+        With Globals.s_quickAnalysisStandardOptions
             ' The six section flags are saved before any check, so they are kept even if a later
             ' check fails.
             .SectionA = AnalysisSummaryCheckbox.Checked

@@ -282,7 +282,7 @@ ErrorHandler:
                 Case 6 : m_TranslationFile = "langexp.txt"
             End Select
 
-            m_TranslationPath = FindFilePath(s_applicationLanguagePath, m_TranslationFile)
+            m_TranslationPath = CALNEVIO_Main.FindFilePath(s_applicationLanguagePath, m_TranslationFile)
 
             'No need to check if file exists or not because the user has already been asked
             'if they want to create a new file or cancel.
@@ -290,7 +290,7 @@ ErrorHandler:
             ProtectSecondColumn = False
 
         Else
-            m_TranslationPath = FindFilePath(s_applicationCodePath, "SPCLISTE.TXT")
+            m_TranslationPath = CALNEVIO_Main.FindFilePath(s_applicationCodePath, "SPCLISTE.TXT")
             m_TranslationFile = "SPCLISTE.TXT"
             ProtectSecondColumn = True
         End If

@@ -142,7 +142,7 @@ Friend Class frmAbxBreakpointsGeneral
             ' Rows are added in s_labDrugs order using the same filter the OK handler uses, so the
             ' two can be matched by position.
             For i = 1 To UBound(s_labDrugs)
-                If MIC(s_labDrugs(i).TestMethod) = locTestMethod Then
+                If s_mic(s_labDrugs(i).TestMethod) = locTestMethod Then
 
                     .AddNew()
 
@@ -296,7 +296,7 @@ HandleError:
                         ' The rows are walked in step with the filtered s_labDrugs entries.
                         ' MoveNext runs only on a match, so the row order must not change.
                         For i = 1 To UBound(s_labDrugs)
-                            If MIC(s_labDrugs(i).TestMethod) = locTestMethod Then
+                            If s_mic(s_labDrugs(i).TestMethod) = locTestMethod Then
                                 Select Case locTestMethod
                                     Case 0
                                         ' Stored low is R+1, e.g. R<=14 gives 15. An empty or null

@@ -261,7 +261,7 @@ ErrHandler:
 
         If FileExists(NewPath, NewFileName, True, WasFileFound) Then
             ResultCode = True
-            If Not ReplaceFile(NewPath, NewFileName, ResultCode) Then
+            If Not FileHelper.ReplaceFile(NewPath, NewFileName, ResultCode) Then
                 GoTo Skip_Convert
             End If
         End If

@@ -197,13 +197,13 @@ PROC_ERR:
                 End If
             Else
                 'the specified file in current path
-                m_OutputFilePath = modDatabaseTools.ValidPath(dirFileDirectory.Path)
+                m_OutputFilePath = modDatabaseTools.FixPathName(dirFileDirectory.Path)
                 m_OutputFileName = Trim(txtFileName.Text)
             End If
             'test that a name was typed in before OK button was selected
         ElseIf filFileList.FileName <> String.Empty Then
             'user selected a name from list box
-            m_OutputFilePath = modDatabaseTools.ValidPath(filFileList.Path)
+            m_OutputFilePath = modDatabaseTools.FixPathName(filFileList.Path)
             m_OutputFileName = filFileList.FileName
             ' Case-insensitive, so "C:\DATA\x.xls" still matches "c:\data\X.XLS" as the source
             ' file.
@@ -211,7 +211,7 @@ PROC_ERR:
                 MsgBox(m_ForbiddenFilePath & m_ForbiddenFileName & vbCr & vbCr & ivDictTranslate("You cannot give the same name to both files."))
                 m_AcceptFileName = False
                 fileExtension = m_DefaultFileExtension(cmbFileFormats.SelectedIndex + 1)
-            ElseIf ReplaceFile(m_OutputFilePath, m_OutputFileName, True) = False Then 'Allow user to replace this file
+            ElseIf FileHelper.ReplaceFile(m_OutputFilePath, m_OutputFileName, True) = False Then 'Allow user to replace this file
                 m_AcceptFileName = False
                 fileExtension = LCase(filFileList.Pattern)
             Else
@@ -327,7 +327,7 @@ Path_Error:
 
         ' Graphs and tables start in the current output folder. CALNEVIO files start in the data
         ' folder instead.
-        m_OutputFilePath = UsePath(s_applicationOutputPathCurrent)
+        m_OutputFilePath = CALNEVIO_Main.UsePath(s_applicationOutputPathCurrent)
         m_OutputFileName = String.Empty
         With cmbFileFormats
             'UPGRADE_WARNING: Couldn't resolve default property of object m_OutputFileType. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
