@@ -85,19 +85,15 @@ Friend Module VBFormsRoutines
     End Function
 
     ''' <summary>
-    ''' Makes an empty Access work file FilePath &amp; FileName (an existing one is replaced, asked first
-    ''' when PromptOverwrite); False when it could not be made. DAO then opens it empty.
+    ''' Makes the empty Access work file FilePath &amp; FileName that DAO then opens (an existing one is
+    ''' replaced, asked first when PromptOverwrite); False when the user keeps the existing file. The DAO
+    ''' stand-in holds the work database in memory under that name: no Access file can be written here
+    ''' (TorroTec's empty Access template is not shipped).
     ''' </summary>
     Friend Function CreateAccessFile(ByVal FilePath As String, ByVal FileName As String, ByVal PromptOverwrite As Boolean) As Boolean
         If IO.File.Exists(FilePath & FileName) AndAlso Not TorroTec.FileHelper.ReplaceFile(FilePath, FileName, PromptOverwrite) Then Return False
-        Try
-            LegacyDatabaseLibrary.CreateAccessFile(FilePath, FileName)
-            myDAODBEngine_definst.Workspaces(0).CreateDatabase(FilePath & FileName, String.Empty)
-            Return True
-        Catch ex As Exception
-            MsgBox(FilePath & FileName & vbCr & ex.Message, MsgBoxStyle.Critical)
-            Return False
-        End Try
+        myDAODBEngine_definst.Workspaces(0).CreateDatabase(FilePath & FileName, String.Empty)
+        Return True
     End Function
 
     ''' <summary>
