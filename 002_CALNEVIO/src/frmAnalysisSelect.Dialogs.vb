@@ -25,14 +25,5 @@ Partial Friend NotInheritable Class frmAnalysisSelect
             FormHelper.ShowModalChild(Me, profileForm)
         End Using
     End Sub
-
-    Private Sub cmdBrowseHistogramAntibiotics_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdBrowseHistogramAntibiotics.Click
-        Using abxSelectionForm As New frmBrowseAntibiotics()
-            abxSelectionForm.p_BrowseAntibioticsReason = "ANALYSIS: HISTOGRAMS"
-            abxSelectionForm.GetAntibiotics()
-            FormHelper.ShowModalChild(Me, abxSelectionForm)
-            abxSelectionForm.RetrieveFormOptions()
-        End Using
-    End Sub
 End Class
 End Namespace

@@ -85,6 +85,15 @@ Partial Friend NotInheritable Class frmAnalysisSelect
         cmdIsolateAlerts.Enabled = chkLineListingIncludeIsolateAlerts.CheckState = CheckState.Checked
     End Sub
 
+    Private Sub cmdBrowseHistogramAntibiotics_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdBrowseHistogramAntibiotics.Click
+        Using abxSelectionForm As New frmBrowseAntibiotics()
+            abxSelectionForm.p_BrowseAntibioticsReason = "ANALYSIS: HISTOGRAMS"
+            abxSelectionForm.GetAntibiotics()
+            FormHelper.ShowModalChild(Me, abxSelectionForm)
+            abxSelectionForm.RetrieveFormOptions()
+        End Using
+    End Sub
+
     Private Sub cmdIsolateAlerts_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdIsolateAlerts.Click
         Using alertConfigurationForm As New AlertConfigurationForm()
             FormHelper.ShowModalChild(Me, alertConfigurationForm)
