@@ -1,0 +1,205 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using BacLink;
+using TorroTec;
+using Xunit;
+
+namespace CSharp.Tests
+{
+    // The jobs a user runs through BacLink's screens, driven through the screens' own handlers.
+    [Collection("BacLink")]
+    public class BacLinkJobsTests
+    {
+        private static System.Data.DataTable s_countries;
+
+        private static string NewFolder()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "baclinkjob" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(dir);
+            Globals.ApplicationPath = Globals.ApplicationDataPath = Globals.ApplicationCodePath = Globals.TemporaryFilesPath = dir;
+            Globals.BatchMode = true;
+            // the country table (its columns are shared) is read once, as the program's start does
+            if (s_countries == null)
+                Assert.True(CodeLookup.LoadCountryTable(Path.Combine(Path.GetDirectoryName(typeof(CodeLookup).Assembly.Location), "Codes") + Path.DirectorySeparatorChar, ref s_countries));
+            Globals.CountriesTable = s_countries;
+            return dir;
+        }
+
+        private static object Call(object target, string handler, params object[] args)
+        {
+            var method = target.GetType().GetMethod(handler, BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public);
+            if (args.Length == 0 && method.GetParameters().Length == 2)
+                args = new object[] { target, EventArgs.Empty };
+            try
+            {
+                return method.Invoke(target, args);
+            }
+            catch (TargetInvocationException ex)
+            {
+                throw ex.InnerException;
+            }
+        }
+
+        // Answers every dialog that opens while the action runs (message boxes included) by
+        // running the given reply for its type name, or closing it with OK/Yes; returns the texts seen.
+        private static List<string> AnswerDialogs(Action action, Dictionary<string, Action<Form>> replies = null)
+        {
+            var seen = new List<string>();
+            var done = new HashSet<Form>(Application.OpenForms.Cast<Form>());
+            Exception failure = null;
+            var timer = new Timer { Interval = 100 };
+            timer.Tick += (s, e) =>
+            {
+                foreach (Form f in Application.OpenForms.Cast<Form>().ToList())
+                {
+                    if (!f.Modal || done.Contains(f))
+                        continue;
+                    done.Add(f);
+                    var text = f.GetType().GetField("msgbox_text", BindingFlags.Instance | BindingFlags.NonPublic)?.GetValue(f) as string;
+                    seen.Add(f.GetType().Name + ": " + f.Text + " " + (text ?? string.Join(" ", AllControls(f).OfType<Label>().Select(l => l.Text))) + " [" + string.Join(",", AllControls(f).OfType<Button>().Select(b => b.Text + "=" + b.DialogResult)) + "]");
+                    File.AppendAllText("/tmp/bl/log.txt", seen.Last() + "\n");
+                    Action<Form> reply;
+                    if (replies != null && replies.TryGetValue(f.GetType().Name, out reply))
+                    {
+                        try
+                        {
+                            reply(f);
+                        }
+                        catch (Exception ex)
+                        {
+                            failure = failure ?? ex;
+                            f.Close();
+                        }
+                    }
+                    else
+                    {
+                        var yes = AllControls(f).OfType<Button>().FirstOrDefault(b => b.Text.Replace("&", "") == "Yes");
+                        if (yes != null)
+                            yes.PerformClick();
+                        else
+                            f.DialogResult = DialogResult.OK;
+                    }
+                }
+            };
+            timer.Start();
+            try
+            {
+                action();
+            }
+            finally
+            {
+                timer.Stop();
+                timer.Dispose();
+            }
+            if (failure != null)
+                throw new Exception("in a dialog", failure);
+            return seen;
+        }
+
+        private static IEnumerable<Control> AllControls(Control c)
+        {
+            foreach (Control child in c.Controls)
+            {
+                yield return child;
+                foreach (Control grandChild in AllControls(child))
+                    yield return grandChild;
+            }
+        }
+
+        // New format: the configuration screen opened with no file starts from the defaults; the
+        // laboratory code names the code dictionaries; Save writes a .cfg the main list shows.
+        [Fact]
+        public void NewFormatIsSavedAndListed()
+        {
+            string dir = NewFolder();
+            Globals.BaclinkConfig.ConfigurationFilePath = dir;
+            Globals.BaclinkConfig.ConfigurationFileName = string.Empty;
+            using (var screen = new ConfigurationMainScreen())
+            {
+                Call(screen, "ConfigurationMainScreen_Load");
+                screen.CountryNameComboBox.SelectedItem = screen.CountryNameComboBox.Items.Cast<Tuple<string, string>>().Single(c => c.Item2 == "FRA");
+                screen.LaboratoryNameTextBox.Text = "North Hospital";
+                screen.LaboratoryCodeTextBox.Text = " nh1 ";
+                Call(screen, "LaboratoryCodeTextBox_Leave");
+                Globals.BaclinkConfig.ImportFile.FileFormat = BacLinkInputFileFormats.TextDelimited;
+                Globals.BaclinkConfig.ConfigurationFileName = "north.cfg";
+                var seen = AnswerDialogs(() => Call(screen, "SaveButton_Click"));
+                Assert.Single(seen);
+            }
+            Assert.Equal("CodeDict_Organism_nh1.txt", Globals.BaclinkConfig.OrganismDictionary.DictFileName);
+            Assert.True(File.Exists(dir + "north.cfg"));
+
+            Globals.BaclinkConfig.ConfigurationFileName = string.Empty;
+            using (var main = new BacLinkMainForm())
+            {
+                var list = main.ConfigurationsListView;
+                Assert.NotEqual(IntPtr.Zero, list.Handle);
+                Call(main, "UpdateConfigList");
+                Assert.Equal("North Hospital", list.Items.Cast<ListViewItem>().Single().Text);
+                Call(main, "OnChange");
+            }
+            Assert.Equal("NH1", Globals.BaclinkConfig.LaboratoryCode);
+            Assert.Equal("FRA", Globals.BaclinkConfig.CountryCode);
+        }
+
+        private static void SaveFormat(string dir, string fileName, string labName)
+        {
+            ImportRoutines.InitializeConfiguration();
+            ref Type_BacLinkConfiguration config = ref Globals.BaclinkConfig;
+            config.ConfigurationFilePath = dir;
+            config.ConfigurationFileName = fileName;
+            config.LaboratoryName = labName;
+            config.LaboratoryCode = "LAB";
+            config.CountryCode = "FRA";
+            config.ImportFile.FileFormat = BacLinkInputFileFormats.TextDelimited;
+            config.ImportFile.FieldDelimiter = "\t";
+            config.ImportFile.Header = true;
+            ImportRoutines.DefineStandardImportFields();
+            ImportRoutines.FindStandardExportFields();
+            Globals.ImportFileDrugs = new Type_ImportAntibioticFields[1];
+            Assert.True(BacLinkConfigurationLibrary.SaveConfigurationFile(config, Globals.BacLinkFields, Globals.Criteria, Globals.ImportFileDrugs, dir + Globals.ValidEntriesTempFile));
+        }
+
+        // Edit format: the selected format opens in the configuration screen; a new laboratory
+        // name saved there is what the list shows afterwards. Delete format removes the file.
+        [Fact]
+        public void FormatIsEditedThenDeleted()
+        {
+            string dir = NewFolder();
+            SaveFormat(dir, "a.cfg", "Alpha");
+            SaveFormat(dir, "b.cfg", "Beta");
+            Globals.BaclinkConfig.ConfigurationFileName = "b.cfg";
+            using (var main = new BacLinkMainForm())
+            {
+                var list = main.ConfigurationsListView;
+                Assert.NotEqual(IntPtr.Zero, list.Handle);
+                Call(main, "UpdateConfigList");
+                Assert.Equal("Beta", list.SelectedItems[0].Text);
+                Call(main, "OnChange");
+
+                var seen = AnswerDialogs(() => Call(main, "EditFormatButton_Click"), new Dictionary<string, Action<Form>>
+                {
+                    ["ConfigurationMainScreen"] = f =>
+                    {
+                        var screen = (ConfigurationMainScreen)f;
+                        Assert.Equal("Beta", screen.LaboratoryNameTextBox.Text);
+                        screen.LaboratoryNameTextBox.Text = "Gamma";
+                        var saved = AnswerDialogs(() => Call(screen, "SaveButton_Click"));
+                        Assert.Single(saved);
+                        screen.Close();
+                    }
+                });
+                Assert.Equal(new[] { "Alpha", "Gamma" }, list.Items.Cast<ListViewItem>().Select(item => item.Text));
+                Assert.Equal("b.cfg", list.SelectedItems[0].Tag);
+
+                AnswerDialogs(() => Call(main, "DeleteFormatButton_Click"));
+                Assert.False(File.Exists(dir + "b.cfg"));
+                Assert.Equal("Alpha", list.Items.Cast<ListViewItem>().Single().Text);
+            }
+        }
+    }
+}
