@@ -902,7 +902,7 @@ namespace BacLink
 
         private void FileStructureButton_Click(object sender, EventArgs e)
         {
-            using (var form = new MatchDataFieldsType())
+            using (var form = new SourceFileStructure())
             {
                 ShowModalChild(this, form);
             }

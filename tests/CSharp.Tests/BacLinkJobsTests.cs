@@ -125,7 +125,19 @@ namespace CSharp.Tests
                 screen.LaboratoryNameTextBox.Text = "North Hospital";
                 screen.LaboratoryCodeTextBox.Text = " nh1 ";
                 Call(screen, "LaboratoryCodeTextBox_Leave");
-                Globals.BaclinkConfig.ImportFile.FileFormat = BacLinkInputFileFormats.TextDelimited;
+                AnswerDialogs(() => Call(screen, "FileStructureButton_Click"), new Dictionary<string, Action<Form>>
+                {
+                    ["SourceFileStructure"] = f =>
+                    {
+                        var structure = (SourceFileStructure)f;
+                        structure.FileFormatComboBox.SelectedItem = BacLinkInputFileFormats.TextDelimited;
+                        structure.FieldDelimiterComboBox.SelectedIndex = 1;
+                        structure.HeaderCheckBox.Checked = true;
+                        structure.FileOriginComboBox.SelectedIndex = 1;
+                        structure.MicCheckBox.Checked = true;
+                        structure.OKButton.PerformClick();
+                    }
+                });
                 Globals.BaclinkConfig.ConfigurationFileName = "north.cfg";
                 var seen = AnswerDialogs(() => Call(screen, "SaveButton_Click"));
                 Assert.Single(seen);
@@ -143,6 +155,11 @@ namespace CSharp.Tests
                 Call(main, "OnChange");
             }
             Assert.Equal("NH1", Globals.BaclinkConfig.LaboratoryCode);
+            Assert.Equal(BacLinkInputFileFormats.TextDelimited, Globals.BaclinkConfig.ImportFile.FileFormat);
+            Assert.Equal(",", Globals.BaclinkConfig.ImportFile.FieldDelimiter);
+            Assert.True(Globals.BaclinkConfig.ImportFile.Header);
+            Assert.Equal(1252, Globals.BaclinkConfig.ImportFile.CodePage);
+            Assert.Equal(new[] { false, true, false }, Globals.BaclinkConfig.ImportFile.MethodTested.Take(3));
             Assert.Equal("FRA", Globals.BaclinkConfig.CountryCode);
         }
 
