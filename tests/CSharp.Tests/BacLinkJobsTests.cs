@@ -163,7 +163,7 @@ namespace CSharp.Tests
             Assert.Equal("FRA", Globals.BaclinkConfig.CountryCode);
         }
 
-        private static void SaveFormat(string dir, string fileName, string labName)
+        private static void SaveFormat(string dir, string fileName, string labName, Action more = null)
         {
             ImportRoutines.InitializeConfiguration();
             ref Type_BacLinkConfiguration config = ref Globals.BaclinkConfig;
@@ -178,6 +178,7 @@ namespace CSharp.Tests
             ImportRoutines.DefineStandardImportFields();
             ImportRoutines.FindStandardExportFields();
             Globals.ImportFileDrugs = new Type_ImportAntibioticFields[1];
+            more?.Invoke();
             Assert.True(BacLinkConfigurationLibrary.SaveConfigurationFile(config, Globals.BacLinkFields, Globals.Criteria, Globals.ImportFileDrugs, dir + Globals.ValidEntriesTempFile));
         }
 
@@ -216,6 +217,74 @@ namespace CSharp.Tests
                 AnswerDialogs(() => Call(main, "DeleteFormatButton_Click"));
                 Assert.False(File.Exists(dir + "b.cfg"));
                 Assert.Equal("Alpha", list.Items.Cast<ListViewItem>().Single().Text);
+            }
+        }
+
+        // Convert: Begin conversion runs the selected format on the input file in the background,
+        // shows the progress, the first isolate and the completion, then offers the codes it did
+        // not understand for review; the output data file holds every isolate.
+        [Fact]
+        public void ConversionRunsFromTheMainWindow()
+        {
+            string dir = NewFolder();
+            File.Copy(Path.Combine(Path.GetDirectoryName(typeof(CodeLookup).Assembly.Location), "Codes", "LEGACY_GENERAL_BREAKPOINTS.txt"), dir + "LEGACY_GENERAL_BREAKPOINTS.txt");
+            Assert.True(CodeLookup.LoadAntibiotics(dir, ref Globals.AntibioticsTable));
+            SaveFormat(dir, "lab.cfg", "Hospital", () =>
+            {
+                Globals.BaclinkConfig.ImportFile.MethodTested[0] = true;
+                Globals.BaclinkConfig.SpecimenDate.DateFormat = "DD/MM/YYYY";
+                Globals.BaclinkConfig.ImportFile.CodePage = Globals.BaclinkConfig.DictionaryFileCodePage = 65001;
+                Globals.BaclinkConfig.OrganismDictionary.DictFilePath = dir;
+                Globals.BaclinkConfig.OrganismDictionary.DictFileName = "CodeDict_Organism_LAB.txt";
+                Globals.BacLinkFields[Globals.FieldNumber.PatientNumber].ImportField.LocalFieldName = "PATIENT";
+                Globals.BacLinkFields[Globals.FieldNumber.SpecimenDate].ImportField.LocalFieldName = "DATE";
+                Globals.BacLinkFields[Globals.FieldNumber.Organism].ImportField.LocalFieldName = "ORG";
+                Globals.ImportFileDrugs = new Type_ImportAntibioticFields[2];
+                Globals.ImportFileDrugs[1] = new Type_ImportAntibioticFields { DrugResultField = "AMP", DrugCalnevioCode = "AMP", DrugCalnevioPotency = "10", DrugTestMethod = 0 };
+            });
+            File.WriteAllText(dir + "CodeDict_Organism_LAB.txt", "LOCAL ORGANISM CODE\tCALNEVIO ORGANISM CODE\tORGANISM NAME\r\nE.COLI\teco\tEscherichia coli\r\n");
+            File.WriteAllText(dir + "lab.txt", "PATIENT\tDATE\tORG\tAMP\r\nP1\t03/02/2024\tE.COLI\t25\r\nP2\t04/02/2024\tKLEB\t12\r\n");
+            Globals.BatchMode = false;
+            // the conversion's events are static: windows of the tests before no longer listen
+            foreach (var field in typeof(ImportRoutines).GetFields(BindingFlags.Static | BindingFlags.NonPublic).Where(f => typeof(Delegate).IsAssignableFrom(f.FieldType)))
+                field.SetValue(null, null);
+            try
+            {
+                using (var main = new BacLinkMainForm())
+                {
+                    Assert.NotEqual(IntPtr.Zero, main.BeginConversionButton.Handle);
+                    Assert.NotEqual(IntPtr.Zero, main.ConfigurationsListView.Handle);
+                    Assert.NotEqual(IntPtr.Zero, main.Handle);
+                    Globals.BaclinkConfig.ConfigurationFilePath = dir;
+                    Globals.BaclinkConfig.ConfigurationFileName = "lab.cfg";
+                    Call(main, "UpdateConfigList");
+                    Call(main, "OnChange");
+                    main.InputFileNameTextBox.Text = dir + "lab.txt";
+                    main.OutputFileNameTextBox.Text = dir + "out.sqlite";
+
+                    var seen = AnswerDialogs(() =>
+                    {
+                        Call(main, "BeginConversionButton_Click");
+                        var until = DateTime.Now.AddSeconds(60);
+                        do
+                            Application.DoEvents();
+                        while (!main.Enabled && DateTime.Now < until);
+                    }, new Dictionary<string, Action<Form>> { ["NewCodeSummary"] = f => f.Close() });
+
+                    Assert.DoesNotContain(seen, d => d.StartsWith("ErrorDialog"));
+                    Assert.Contains(seen, d => d.StartsWith("ConversionCompletedForm"));
+                    Assert.Contains(seen, d => d.StartsWith("NewCodeSummary"));
+                    Assert.True(main.Enabled);
+                }
+            }
+            finally
+            {
+                Globals.BatchMode = true;
+            }
+            using (var conn = new System.Data.SQLite.SQLiteConnection("Data Source=" + dir + "out.sqlite"))
+            {
+                conn.Open();
+                Assert.Equal(2L, new System.Data.SQLite.SQLiteCommand("SELECT COUNT(*) FROM Isolates", conn).ExecuteScalar());
             }
         }
     }
