@@ -469,6 +469,7 @@ namespace BacLink
 				string filePath, workingDictionaryPath, fileName;
 				filePath = string.Empty; workingDictionaryPath = string.Empty; fileName = string.Empty;
 				string ApplicationPath = Globals.ApplicationPath;
+				workingDictionaryPath = new[] { CodeDict_LocationTextBox, CodeDict_SpecimenTypeTextBox, CodeDict_OrganismTextBox, CodeDict_AntibioticTextBox }[index].Text;
 				modDatabaseRoutines.ExtractFileNamePath(ref workingDictionaryPath, ref filePath, ref fileName, ref ApplicationPath);
 				Globals.ApplicationPath = ApplicationPath;
 				switch (index)

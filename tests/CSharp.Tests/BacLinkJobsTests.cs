@@ -287,5 +287,36 @@ namespace CSharp.Tests
                 Assert.Equal(2L, new System.Data.SQLite.SQLiteCommand("SELECT COUNT(*) FROM Isolates", conn).ExecuteScalar());
             }
         }
+
+        // Codes and dates: the screen shows the format's codes; a dictionary named in its box is
+        // taken as soon as the box is left, and OK keeps the date format and the result codes.
+        [Fact]
+        public void CodesAndDatesAreSet()
+        {
+            string dir = NewFolder();
+            SaveFormat(dir, "lab.cfg", "Hospital", () => Globals.BaclinkConfig.MaleCodes = "H,HOMME");
+            using (var screen = new ConfigurationMainScreen())
+            {
+                AnswerDialogs(() => Call(screen, "CodesAndDatesButton_Click"), new Dictionary<string, Action<Form>>
+                {
+                    ["ConfigureLaboratoryCodesForm"] = f =>
+                    {
+                        var codes = (ConfigureLaboratoryCodesForm)f;
+                        Assert.Equal("H,HOMME", codes.Sex_MaleTextBox.Text);
+                        codes.CodeDict_OrganismTextBox.Text = dir + "orgs.txt";
+                        Call(codes, "TxtCodeDictionary_2_Leave");
+                        Assert.Equal("orgs.txt", Globals.BaclinkConfig.OrganismDictionary.DictFileName);
+                        codes.Dates_SpecimenDateComboBox.Text = "YYYY-MM-DD";
+                        Call(codes, "CmbDateFormat_0_Leave");
+                        codes.AbxResults_ResistantTextBox.Text = "R,RES";
+                        codes.OkButton.PerformClick();
+                    }
+                });
+            }
+            Assert.Equal("YYYY-MM-DD", Globals.BaclinkConfig.SpecimenDate.DateFormat);
+            Assert.Equal("YYYY-MM-DD", Globals.BacLinkFields[Globals.FieldNumber.SpecimenDate].ImportField.DateField.DateFormat);
+            Assert.Equal("R,RES", Globals.BaclinkConfig.ResistantCodes);
+            Assert.Equal(dir, Globals.BaclinkConfig.OrganismDictionary.DictFilePath);
+        }
     }
 }
