@@ -318,5 +318,45 @@ namespace CSharp.Tests
             Assert.Equal("R,RES", Globals.BaclinkConfig.ResistantCodes);
             Assert.Equal(dir, Globals.BaclinkConfig.OrganismDictionary.DictFilePath);
         }
+
+        // Data fields: a sample of the laboratory's file is opened and its columns are matched
+        // to the program's fields (patient, a date with its format).
+        [Fact]
+        public void DataFieldsAreMatchedOnASampleFile()
+        {
+            string dir = NewFolder();
+            SaveFormat(dir, "lab.cfg", "Hospital", () => Globals.BaclinkConfig.ImportFile.CodePage = 1252);
+            File.WriteAllBytes(dir + "sample.txt", System.Text.Encoding.GetEncoding(1252).GetBytes("N\u00b0 PATIENT\tDATE\r\nP1\t2024-02-03\r\n"));
+            using (var fields = new MatchDataFieldsType())
+            {
+                Call(fields, "frmConfigFields_Load");
+                var seen = AnswerDialogs(() => Call(fields, "CmdSampleFile_0_Click"), new Dictionary<string, Action<Form>>
+                {
+                    ["DialogForm"] = f =>
+                    {
+                        // Mono's file dialog: the file name box, then Open
+                        AllControls(f).OfType<ComboBox>().Last(c => c.GetType() == typeof(ComboBox)).Text = dir + "sample.txt";
+                        AllControls(f).OfType<Button>().Single(b => b.Text == "Open").PerformClick();
+                    }
+                });
+                Assert.Equal(new[] { "N\u00b0 PATIENT = P1", "DATE = 2024-02-03" }, fields.lstLocalFields.Items.Cast<object>().Skip(1).Select(i => i.ToString()));
+                Assert.NotEqual(IntPtr.Zero, fields.lvCalnevioFields.Handle);
+                Match(fields, 1, Globals.FieldNumber.PatientNumber);
+                Match(fields, 2, Globals.FieldNumber.SpecimenDate, "YYYY-MM-DD");
+            }
+            Assert.Equal("N\u00b0 PATIENT", Globals.BacLinkFields[Globals.FieldNumber.PatientNumber].ImportField.LocalFieldName);
+            Assert.Equal("DATE", Globals.BacLinkFields[Globals.FieldNumber.SpecimenDate].ImportField.LocalFieldName);
+            Assert.Equal("YYYY-MM-DD", Globals.BaclinkConfig.SpecimenDate.DateFormat);
+        }
+
+        private static void Match(MatchDataFieldsType fields, int localField, int bacLinkField, string dateFormat = null)
+        {
+            fields.lstLocalFields.SelectedIndex = localField;
+            fields.lvCalnevioFields.SelectedItems.Clear();
+            fields.lvCalnevioFields.Items.Cast<ListViewItem>().Single(item => Microsoft.VisualBasic.Conversion.Val(item.Tag) == bacLinkField).Selected = true;
+            if (dateFormat != null)
+                fields.cmbDateFormats.Text = dateFormat;
+            Call(fields, "cmdMatchFields_Click");
+        }
     }
 }
