@@ -29,6 +29,13 @@ namespace CSharp.Tests
             return dir;
         }
 
+        private static object Get(object target, string name)
+        {
+            const BindingFlags all = BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public;
+            var field = target.GetType().GetField(name, all);
+            return field != null ? field.GetValue(target) : target.GetType().GetProperty(name, all).GetValue(target);
+        }
+
         private static object Call(object target, string handler, params object[] args)
         {
             var method = target.GetType().GetMethod(handler, BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public);
@@ -61,7 +68,6 @@ namespace CSharp.Tests
                     done.Add(f);
                     var text = f.GetType().GetField("msgbox_text", BindingFlags.Instance | BindingFlags.NonPublic)?.GetValue(f) as string;
                     seen.Add(f.GetType().Name + ": " + f.Text + " " + (text ?? string.Join(" ", AllControls(f).OfType<Label>().Select(l => l.Text))) + " [" + string.Join(",", AllControls(f).OfType<Button>().Select(b => b.Text + "=" + b.DialogResult)) + "]");
-                    File.AppendAllText("/tmp/bl/log.txt", seen.Last() + "\n");
                     Action<Form> reply;
                     if (replies != null && replies.TryGetValue(f.GetType().Name, out reply))
                     {
@@ -262,19 +268,44 @@ namespace CSharp.Tests
                     main.InputFileNameTextBox.Text = dir + "lab.txt";
                     main.OutputFileNameTextBox.Text = dir + "out.sqlite";
 
-                    var seen = AnswerDialogs(() =>
+                    Action convert = () =>
                     {
                         Call(main, "BeginConversionButton_Click");
                         var until = DateTime.Now.AddSeconds(60);
                         do
                             Application.DoEvents();
                         while (!main.Enabled && DateTime.Now < until);
-                    }, new Dictionary<string, Action<Form>> { ["NewCodeSummary"] = f => f.Close() });
+                    };
+                    // The review lists the organism column with its code KLEB. (Defining it goes on in
+                    // TorroTec's BacLinkDefineGenericCode, whose search filter fails under Mono.)
+                    var seen = AnswerDialogs(convert, new Dictionary<string, Action<Form>>
+                    {
+                        ["NewCodeSummary"] = summary =>
+                        {
+                            var chosen = AnswerDialogs(() => Call(summary, "DefineThisCode"), new Dictionary<string, Action<Form>>
+                            {
+                                ["ChooseNewCodeToDefine"] = choose =>
+                                {
+                                    var codes = (ListBox)Get(choose, "CodesListBox");
+                                    Assert.Equal(new[] { "KLEB" }, codes.Items.Cast<string>());
+                                    choose.Close();
+                                }
+                            });
+                            Assert.Single(chosen);
+                            summary.Close();
+                        }
+                    });
 
                     Assert.DoesNotContain(seen, d => d.StartsWith("ErrorDialog"));
                     Assert.Contains(seen, d => d.StartsWith("ConversionCompletedForm"));
                     Assert.Contains(seen, d => d.StartsWith("NewCodeSummary"));
                     Assert.True(main.Enabled);
+
+                    // The user defines the code; the second conversion recognises it.
+                    var entry = new DictionaryInfoEntry { DictLocalCode = "KLEB", DictCalnevioCode = "kpn", DictFullText = "Klebsiella pneumoniae" };
+                    ImportRoutines.SaveCodeToDictionary(ref Globals.BaclinkConfig.OrganismDictionary, ref entry);
+                    seen = AnswerDialogs(convert);
+                    Assert.DoesNotContain(seen, d => d.StartsWith("ErrorDialog") || d.Contains("Define Codes"));
                 }
             }
             finally
@@ -284,7 +315,7 @@ namespace CSharp.Tests
             using (var conn = new System.Data.SQLite.SQLiteConnection("Data Source=" + dir + "out.sqlite"))
             {
                 conn.Open();
-                Assert.Equal(2L, new System.Data.SQLite.SQLiteCommand("SELECT COUNT(*) FROM Isolates", conn).ExecuteScalar());
+                Assert.Equal("kpn", new System.Data.SQLite.SQLiteCommand("SELECT ORGANISM FROM Isolates WHERE PATIENT_ID = 'P2'", conn).ExecuteScalar());
             }
         }
 
