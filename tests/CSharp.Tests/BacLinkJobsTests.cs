@@ -389,5 +389,41 @@ namespace CSharp.Tests
                 fields.cmbDateFormats.Text = dateFormat;
             Call(fields, "cmdMatchFields_Click");
         }
+
+        // Data filter: user-defined criteria open the criteria list, which offers to leave out
+        // the quality-control specimens (found by their type numbers in the specimen list).
+        [Fact]
+        public void DataFilterOffersToExcludeQualityControl()
+        {
+            string dir = NewFolder();
+            SaveFormat(dir, "lab.cfg", "Hospital");
+            Globals.ApplicationPath = Path.GetDirectoryName(typeof(CodeLookup).Assembly.Location) + Path.DirectorySeparatorChar;
+            Globals.ApplicationCodePath = Globals.ApplicationPath + "Codes" + Path.DirectorySeparatorChar;
+            MainModule.LoadCalnevioCodes();
+            Globals.ApplicationPath = Globals.ApplicationCodePath = dir;
+            using (var screen = new ConfigurationMainScreen())
+            {
+                var seen = AnswerDialogs(() => Call(screen, "FilterButton_Click"), new Dictionary<string, Action<Form>>
+                {
+                    ["DataFilterConfiguration"] = f =>
+                    {
+                        var filter = (DataFilterConfiguration)f;
+                        filter.cboIsolateFilter.SelectedIndex = 2;
+                        var lists = AnswerDialogs(() => Call(filter, "cmdIsolates_Click"), new Dictionary<string, Action<Form>>
+                        {
+                            ["IsolateCriteriaList"] = l =>
+                            {
+                                Assert.Contains("'qc' , 'eq' , 'iq'", ((IsolateCriteriaList)l).chkExcludeQC.Text);
+                                Call(l, "CloseButton_Click");
+                            }
+                        });
+                        Assert.Single(lists);
+                        Call(filter, "CmdAction_0_Click");
+                    }
+                });
+                Assert.DoesNotContain(seen, d => d.StartsWith("ErrorDialog"));
+            }
+            Assert.Equal(2, Globals.BaclinkConfig.ExportFile.DataFilter);
+        }
     }
 }
