@@ -425,5 +425,36 @@ namespace CSharp.Tests
             }
             Assert.Equal(2, Globals.BaclinkConfig.ExportFile.DataFilter);
         }
+
+        // New data file: the output name and folder set in the editor are what the main window
+        // proposes as the output file of the format.
+        [Fact]
+        public void NewDataFileSettingsReachTheMainWindow()
+        {
+            string dir = NewFolder();
+            SaveFormat(dir, "lab.cfg", "Hospital");
+            using (var screen = new ConfigurationMainScreen())
+            {
+                AnswerDialogs(() => Call(screen, "NewFileButton_Click"), new Dictionary<string, Action<Form>>
+                {
+                    ["DefaultOutputFileSettings"] = f =>
+                    {
+                        Assert.Equal("*.sqlite", ((TextBox)Get(f, "OutputFileNameTemplateTextBox")).Text);
+                        ((TextBox)Get(f, "OutputFileNameTemplateTextBox")).Text = "hospital.sqlite";
+                        ((TextBox)Get(f, "DataFileLocationTextBox")).Text = dir + "out";
+                        Call(f, "OkButton_Click");
+                    }
+                });
+                Globals.BaclinkConfig.ConfigurationFileName = "lab.cfg";
+                AnswerDialogs(() => Call(screen, "SaveButton_Click"));
+            }
+            using (var main = new BacLinkMainForm())
+            {
+                Assert.NotEqual(IntPtr.Zero, main.ConfigurationsListView.Handle);
+                Call(main, "UpdateConfigList");
+                Call(main, "OnChange");
+                Assert.Equal(dir + "out" + Path.DirectorySeparatorChar + "hospital.sqlite", main.OutputFileNameTextBox.Text);
+            }
+        }
     }
 }
