@@ -14,18 +14,20 @@ namespace CSharp.Tests
     [Collection("BacLink")]
     public class BacLinkJobsTests
     {
-        private static System.Data.DataTable s_countries;
-
         private static string NewFolder()
         {
             string dir = Path.Combine(Path.GetTempPath(), "baclinkjob" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
             Directory.CreateDirectory(dir);
             Globals.ApplicationPath = Globals.ApplicationDataPath = Globals.ApplicationCodePath = Globals.TemporaryFilesPath = dir;
             Globals.BatchMode = true;
-            // the country table (its columns are shared) is read once, as the program's start does
-            if (s_countries == null)
-                Assert.True(CodeLookup.LoadCountryTable(Path.Combine(Path.GetDirectoryName(typeof(CodeLookup).Assembly.Location), "Codes") + Path.DirectorySeparatorChar, ref s_countries));
-            Globals.CountriesTable = s_countries;
+            // the country table of the program's start, with one country (its columns are read by name)
+            var countries = new System.Data.DataTable();
+            countries.PrimaryKey = new[] { countries.Columns.Add("ISO3_97", typeof(string)) };
+            countries.Columns.Add("COUNTRY", typeof(string));
+            countries.Columns.Add("DEFAULT_ANSI_CODE_PAGE", typeof(int));
+            countries.Columns.Add("DEFAULT_OEM_CODE_PAGE", typeof(int));
+            countries.Rows.Add("FRA", "France", 1252, 850);
+            Globals.CountriesTable = countries;
             return dir;
         }
 
