@@ -458,5 +458,31 @@ namespace CSharp.Tests
                 Assert.Equal(dir + "out" + Path.DirectorySeparatorChar + "hospital.sqlite", main.OutputFileNameTextBox.Text);
             }
         }
+
+        // Formats of the same laboratory name are all listed (the sorted list is keyed by the
+        // shown name), and a delete the user does not confirm leaves the file.
+        [Fact]
+        public void SameNamedFormatsAreListedAndAnUnconfirmedDeleteKeepsTheFile()
+        {
+            string dir = NewFolder();
+            SaveFormat(dir, "a.cfg", "Lab");
+            SaveFormat(dir, "b.cfg", "Lab");
+            Globals.BaclinkConfig.ConfigurationFileName = "a.cfg";
+            using (var main = new BacLinkMainForm())
+            {
+                Assert.NotEqual(IntPtr.Zero, main.ConfigurationsListView.Handle);
+                Call(main, "UpdateConfigList");
+                Assert.Equal(new[] { "a.cfg", "b.cfg" }, main.ConfigurationsListView.Items.Cast<ListViewItem>().Select(item => (string)item.Tag).OrderBy(t => t));
+                Assert.All(main.ConfigurationsListView.Items.Cast<ListViewItem>(), item => Assert.Equal("Lab", item.Text));
+
+                var asked = AnswerDialogs(() => Call(main, "DeleteFormatButton_Click"), new Dictionary<string, Action<Form>>
+                {
+                    ["MessageBoxForm"] = box => AllControls(box).OfType<Button>().Single(b => b.Text.Replace("&", "") == "No").PerformClick()
+                });
+                Assert.Single(asked);
+                Assert.True(File.Exists(dir + "a.cfg"));
+                Assert.Equal(2, main.ConfigurationsListView.Items.Count);
+            }
+        }
     }
 }
