@@ -146,9 +146,18 @@ namespace CSharp.Tests
                         structure.OKButton.PerformClick();
                     }
                 });
-                Globals.BaclinkConfig.ConfigurationFileName = "north.cfg";
-                var seen = AnswerDialogs(() => Call(screen, "SaveButton_Click"));
-                Assert.Single(seen);
+                // Save without a file name asks for one (the proposed name is laboratory and format).
+                var seen = AnswerDialogs(() => Call(screen, "SaveButton_Click"), new Dictionary<string, Action<Form>>
+                {
+                    ["DialogForm"] = f =>
+                    {
+                        var name = AllControls(f).OfType<ComboBox>().Last(c => c.GetType() == typeof(ComboBox));
+                        Assert.Equal("North Hospital-TEXT.cfg", name.Text);
+                        name.Text = dir + "north.cfg";
+                        AllControls(f).OfType<Button>().Single(b => b.Text == "Save").PerformClick();
+                    }
+                });
+                Assert.Equal(2, seen.Count);
             }
             Assert.Equal("CodeDict_Organism_nh1.txt", Globals.BaclinkConfig.OrganismDictionary.DictFileName);
             Assert.True(File.Exists(dir + "north.cfg"));
