@@ -493,5 +493,27 @@ namespace CSharp.Tests
                 Assert.Equal(2, main.ConfigurationsListView.Items.Count);
             }
         }
+
+        // Choosing the input file proposes the output file: country, laboratory and input name.
+        [Fact]
+        public void ChosenInputFileNamesTheOutputFile()
+        {
+            string dir = NewFolder();
+            SaveFormat(dir, "lab.cfg", "Hospital");
+            File.WriteAllText(dir + "march.txt", "PATIENT\r\n");
+            using (var main = new BacLinkMainForm())
+            {
+                AnswerDialogs(() => Call(main, "BrowseForInputFileButton_Click"), new Dictionary<string, Action<Form>>
+                {
+                    ["DialogForm"] = f =>
+                    {
+                        AllControls(f).OfType<ComboBox>().Last(c => c.GetType() == typeof(ComboBox)).Text = dir + "march.txt";
+                        AllControls(f).OfType<Button>().Single(b => b.Text == "Open").PerformClick();
+                    }
+                });
+                Assert.Equal(dir + "march.txt", main.InputFileNameTextBox.Text);
+                Assert.Equal(dir + "FRA-LAB-march.sqlite", main.OutputFileNameTextBox.Text);
+            }
+        }
     }
 }
