@@ -14,6 +14,8 @@ namespace TorroTec
         private readonly TreeView _folderTree = new TreeView { Dock = DockStyle.Fill, HideSelection = false };
         private readonly Label _descriptionLabel = new Label { Dock = DockStyle.Top, AutoSize = false, Height = 36 };
         private readonly FlowLayoutPanel _buttonPanel = new FlowLayoutPanel { Dock = DockStyle.Bottom, FlowDirection = FlowDirection.RightToLeft, Height = 36 };
+        // The last folder selected: Mono's tree has no selected node once its window is gone.
+        private string _chosenPath = string.Empty;
 
         public SelectFolderDialog(string startPath, string description = "", bool allowNewFolder = true)
         {
@@ -40,6 +42,7 @@ namespace TorroTec
             Controls.Add(_buttonPanel);
 
             _folderTree.BeforeExpand += (sender, e) => LoadChildren(e.Node);
+            _folderTree.AfterSelect += (sender, e) => _chosenPath = e.Node?.Tag as string ?? string.Empty;
             foreach (DriveInfo drive in DriveInfo.GetDrives())
                 _folderTree.Nodes.Add(NewNode(drive.RootDirectory.FullName, drive.Name));
             SelectPath(startPath);
@@ -52,7 +55,7 @@ namespace TorroTec
         {
             get
             {
-                string path = _folderTree.SelectedNode?.Tag as string ?? string.Empty;
+                string path = _folderTree.SelectedNode?.Tag as string ?? _chosenPath;
                 return path.Length == 0 || path.EndsWith(Path.DirectorySeparatorChar.ToString()) ? path : path + Path.DirectorySeparatorChar;
             }
         }
@@ -114,7 +117,10 @@ namespace TorroTec
                 }
             }
             if (found != null)
+            {
                 _folderTree.SelectedNode = found;
+                _chosenPath = (string)found.Tag;
+            }
         }
 
         private void NewFolderButton_Click(object sender, EventArgs e)
