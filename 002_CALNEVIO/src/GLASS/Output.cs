@@ -18,7 +18,6 @@ namespace CALNEVIO.GLASS
     internal static class Output
     {
         // The validation form shows the RIS tables by antibiotic; the sample tables have no antibiotic.
-        private const string AntibioticColumn = "ANTIBIOTIC";
 
         // Columns that every GLASS file row carries (the validation form's "Country", "Year", "Batch ID").
         private const string CountryColumn = "COUNTRY";
@@ -71,28 +70,8 @@ namespace CALNEVIO.GLASS
         /// </summary>
         internal static void WriteGlassFiles(string sqliteDatabase, string countryCode, int year, string dataSet, string risOutputFile, string samplesOutputFile)
         {
-            var risTables = new List<DataTable>();
-            var samplesTables = new List<DataTable>();
-            using (var connection = new SQLiteConnection(string.Format(SQLite_Database.SQLiteConnectionStringTemplate_NonPooling, sqliteDatabase)))
-            {
-                connection.Open();
-                var tableNames = new List<string>();
-                using (var command = new SQLiteCommand("SELECT name FROM sqlite_master WHERE type = 'table' ORDER BY name", connection))
-                using (var reader = command.ExecuteReader())
-                {
-                    while (reader.Read()) tableNames.Add(reader.GetString(0));
-                }
-
-                foreach (string tableName in tableNames)
-                {
-                    var table = new DataTable(tableName);
-                    using (var adapter = new SQLiteDataAdapter($"SELECT * FROM [{tableName}]", connection))
-                    {
-                        adapter.Fill(table);
-                    }
-                    (table.Columns.Contains(AntibioticColumn) ? risTables : samplesTables).Add(table);
-                }
-            }
+            List<DataTable> risTables = Validation.CommonRoutines.ReadTables(sqliteDatabase, true);
+            List<DataTable> samplesTables = Validation.CommonRoutines.ReadTables(sqliteDatabase, false);
 
             if (!string.IsNullOrEmpty(risOutputFile)) WriteFile(risOutputFile, risTables, countryCode, year, dataSet);
             if (!string.IsNullOrEmpty(samplesOutputFile)) WriteFile(samplesOutputFile, samplesTables, countryCode, year, dataSet);

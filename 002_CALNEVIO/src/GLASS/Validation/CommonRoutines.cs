@@ -49,7 +49,7 @@ namespace CALNEVIO.GLASS.Validation
         /// <summary>
         /// The RIS (or sample) tables of the database, one macro each.
         /// </summary>
-        private static List<DataTable> ReadTables(string databaseFile, bool ris)
+        internal static List<DataTable> ReadTables(string databaseFile, bool ris)
         {
             var tables = new List<DataTable>();
             using (var connection = new SQLiteConnection(string.Format(SQLite_Database.SQLiteConnectionStringTemplate_NonPooling, databaseFile)))
