@@ -21,6 +21,33 @@ namespace CSharp.Tests
             Assert.Equal(Globals.SessionKey + "_RIS - sau.txt", new SessionFile("RIS - sau.txt").FileName);
         }
 
+        // Institutions.INI: the first line names the current institution (any letter case); a folder that does not
+        // exist gives way to the program folder.
+        [Fact]
+        public void InstitutionFileSelectsTheCurrentInstitutionAndItsFolders()
+        {
+            string fileName = Path.GetRandomFileName() + ".INI";
+            string folder = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
+            Directory.CreateDirectory(folder);
+            try
+            {
+                File.WriteAllLines(Globals.ApplicationPath + fileName, new[] { "lab b", $"Lab A,{folder},{folder},{folder}", $"Lab B,{folder},{folder}{Path.DirectorySeparatorChar}none,{folder}" });
+                InstitutionPaths[] paths = Array.Empty<InstitutionPaths>();
+                int current = -1;
+
+                Assert.True(modMiscellaneous.ReadInstitutionINIFile(ref paths, ref current, fileName));
+
+                Assert.Equal(1, current);
+                Assert.Equal(folder + Path.DirectorySeparatorChar, paths[current].DataPath);
+                Assert.Equal(Globals.ApplicationPath, paths[current].OutputPath);
+            }
+            finally
+            {
+                File.Delete(Globals.ApplicationPath + fileName);
+                Directory.Delete(folder);
+            }
+        }
+
         // A locked update is saved, so a fresh copy of the settings reads the new value.
         [Fact]
         public void LockedSettingsUpdateIsSaved()
