@@ -62,7 +62,7 @@ namespace CSharp.Tests
         }
 
         // Runs the job, asserts its exit code and returns the text of the document it wrote.
-        private string Run(string mode, int expectedExitCode = 0)
+        private string Run(string mode, int expectedExitCode = 0, bool documentExpected = true)
         {
             string document = _folder + mode + ".docx";
             var start = new ProcessStartInfo("mono", string.Format("--debug \"{0}CALNEVIO.exe\" {1} {2} \"{3}\" \"{4}data.sqlite\"", s_programFolder, mode, _configurationFile, document, _folder))
@@ -79,16 +79,59 @@ namespace CSharp.Tests
                 Assert.True(program.WaitForExit(60000), mode + " did not end");
                 Assert.True(expectedExitCode == program.ExitCode, mode + " ended with " + program.ExitCode + ": " + errors);
             }
-            Assert.True(File.Exists(document), mode + " wrote no document");
+            Assert.True(documentExpected == File.Exists(document), mode + (documentExpected ? " wrote no document" : " wrote a document"));
+            if (!documentExpected)
+                return null;
             using (WordprocessingDocument written = WordprocessingDocument.Open(document, false))
                 return written.MainDocumentPart.Document.Body.InnerText;
         }
 
+        // EPI: the human wording, and the location table by sex (the laboratory has location and
+        // sex fields) stands in section 2, with its caption.
         [Fact]
-        public void EpidemiologyReport()
+        public void EpidemiologyReportWritesTheHumanReport()
         {
             string text = Run("EPI");
-            Assert.Contains("Epidemiology", text);
+            Assert.Contains("Epidemiology Report", text);
+            Assert.Contains("the number of isolate records and the number of patients over time", text);
+            Assert.Contains("The distribution of isolates and patients by location.", text);
+        }
+
+        // QUARIVAN: the same sections under its own title, in the wording for animals.
+        [Fact]
+        public void QuarivanReportWritesTheAnimalWording()
+        {
+            string text = Run("QUARIVAN");
+            Assert.Contains("QUARIVAN Animal Health", text);
+            Assert.Contains("the number of isolate records and the number of animals over time", text);
+            Assert.DoesNotContain("number of patients over time", text);
+        }
+
+        // CYRETIX: the human epidemiology report of its own saved report; the job ends with exit code 0.
+        [Fact]
+        public void CyretixReportWritesTheEpidemiologySections()
+        {
+            string text = Run("CYRETIX");
+            Assert.Contains("Cluster detection by organism", text);
+            Assert.Contains("Appendix A. Antibiograms", text);
+        }
+
+        // ANTIBIOGRAM: one numbered table per Gram group and stratification, each with its legend.
+        [Fact]
+        public void AntibiogramReportNumbersItsTables()
+        {
+            string text = Run("ANTIBIOGRAM");
+            Assert.Contains("Antibiogram Report", text);
+            // the caption number is a sequence field; its shown value is the table's place
+            Assert.Matches("Table[^:]*3: Gram-negative antibiogram", text);
+        }
+
+        // PNG (MIMETIA) needs the GLASS macro templates (MacroTemplates\GLASS\GLASS.rpt), which are
+        // not shipped: the job ends with the error exit and writes no document.
+        [Fact]
+        public void MimetiaReportWithoutTheGlassTemplatesWritesNoDocument()
+        {
+            Assert.False(Run("PNG", 1, false) != null);
         }
     }
 }
