@@ -1,9 +1,13 @@
 using System;
+using System.Collections.Generic;
 using System.Data.SQLite;
 using System.Diagnostics;
 using System.IO;
+using System.Linq;
+using System.Reflection;
 using CALNEVIO;
 using DocumentFormat.OpenXml.Packaging;
+using DocumentFormat.OpenXml.Wordprocessing;
 using Xunit;
 
 namespace CSharp.Tests
@@ -46,7 +50,7 @@ namespace CSharp.Tests
             using (var connection = new SQLiteConnection("Data Source=" + _folder + "data.sqlite"))
             {
                 connection.Open();
-                using (var command = new SQLiteCommand("CREATE TABLE Isolates (ROW_IDX INTEGER, LABORATORY TEXT, COUNTRY_A TEXT, PATIENT_ID TEXT, SEX TEXT, AGE TEXT, WARD TEXT, SPEC_DATE TEXT, SPEC_TYPE TEXT, ORGANISM TEXT, AMP_ND10 TEXT);" +
+                using (var command = new SQLiteCommand("CREATE TABLE Isolates (ROW_IDX INTEGER, LABORATORY TEXT, COUNTRY_A TEXT, PATIENT_ID TEXT, SEX TEXT, AGE TEXT, WARD TEXT, SPEC_DATE DATE, SPEC_TYPE TEXT, ORGANISM TEXT, AMP_ND10 TEXT);" +
                     "INSERT INTO Isolates VALUES (1, 'TST', 'XYZ', 'P1', 'f', '30', 'W1', '2026-01-05', 'ur', 'eco', '6');" +
                     "INSERT INTO Isolates VALUES (2, 'TST', 'XYZ', 'P2', 'm', '40', 'W1', '2026-02-05', 'bl', 'eco', '20');" +
                     "INSERT INTO Isolates VALUES (3, 'TST', 'XYZ', 'P3', 'f', '', 'W2', '2026-03-05', 'ur', 'sau', '');", connection))
@@ -124,6 +128,49 @@ namespace CSharp.Tests
             Assert.Contains("Antibiogram Report", text);
             // the caption number is a sequence field; its shown value is the table's place
             Assert.Matches("Table[^:]*3: Gram-negative antibiogram", text);
+        }
+
+        // DQ: the command line publishes the document through Microsoft Word (WordFieldFinalizer),
+        // which cannot be had here, so the document the job builds is checked before that step.
+        // Data completeness is counted from the data file itself: age is filled in two of the
+        // three isolates.
+        [Fact]
+        public void DataQualityDocumentCountsTheCompletenessOfTheDataFile()
+        {
+            string configPath = Globals.s_applicationConfigPath, codePath = Globals.s_applicationCodePath, languagePath = Globals.s_applicationLanguagePath;
+            bool batchMode = Globals.s_batchMode;
+            try
+            {
+                // the program's start as Main makes it for a command-line job
+                Globals.Laboratory = new LaboratoryInfo();
+                modMiscellaneous.LoadApplicationSettings();
+                Globals.s_applicationCodePath = s_programFolder + "Codes" + Path.DirectorySeparatorChar;
+                Globals.s_applicationLanguagePath = s_programFolder + "Language" + Path.DirectorySeparatorChar;
+                Globals.s_applicationConfigPath = s_programFolder;
+                foreach (string step in new[] { "ReadCodeFiles", "SetGlobalVariables" })
+                    typeof(CALNEVIO_Main).GetMethod(step, BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null);
+                modConfigurationRoutines.SetGlobalVariablesWithLanguage();
+                Globals.s_batchMode = true;
+                Globals.Laboratory.ConfigurationFile = _configurationFile;
+                Assert.True(modConfigurationRoutines.ReadConfigurationFile(false, false));
+
+                EPI_DQ_ReportLibrary.DataQualityReport.GenerateDataQualityWordDocument(new AnalysisExportFiles { OutputFileFormat = TorroTec.DataFileFormats.Word, NumExportFiles = 1, FirstExportFilePath = _folder, FirstExportFileName = "DQ.docx" }, new List<string> { _folder + "data.sqlite" });
+
+                using (WordprocessingDocument written = WordprocessingDocument.Open(_folder + "DQ.docx", false))
+                {
+                    TableRow age = written.MainDocumentPart.Document.Body.Descendants<TableRow>().First(row => row.Elements<TableCell>().First().InnerText == "Age");
+                    Assert.Equal("67 %", age.Elements<TableCell>().ElementAt(1).InnerText);
+                }
+            }
+            finally
+            {
+                Globals.s_applicationConfigPath = configPath;
+                Globals.s_applicationCodePath = codePath;
+                Globals.s_applicationLanguagePath = languagePath;
+                Globals.s_batchMode = batchMode;
+                Globals.CancelAnalysis = false;
+                WordLibrary.CleanupWord();
+            }
         }
 
         // PNG (MIMETIA) needs the GLASS macro templates (MacroTemplates\GLASS\GLASS.rpt), which are
