@@ -46,7 +46,7 @@ namespace CALNEVIO
         /// </summary>
         private static string ApplicationMacroTemplatePath => Path.GetFullPath(ApplicationPath + @"MacroTemplates\");
 
-        public static string ApplicationStandardReportsMacroTemplatePath => ApplicationMacroTemplatePath + @"StandardReports\";
+        public static string ApplicationStandardReportsMacroTemplatePath => Path.GetFullPath(ApplicationMacroTemplatePath + @"StandardReports\");
         public static string ApplicationGLASSMacroTemplatePath => ApplicationMacroTemplatePath + @"GLASS\";
         public static string ApplicationGLASS_FungalMacroTemplatePath => ApplicationMacroTemplatePath + @"GLASS_Fungal\";
         public static string ApplicationGLASS_IndividualMacroTemplatePath => ApplicationMacroTemplatePath + @"GLASS_Individual\";

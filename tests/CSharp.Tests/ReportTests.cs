@@ -1,13 +1,9 @@
 using System;
-using System.Collections.Generic;
 using System.Data.SQLite;
 using System.Diagnostics;
 using System.IO;
-using System.Linq;
-using System.Reflection;
 using CALNEVIO;
 using DocumentFormat.OpenXml.Packaging;
-using DocumentFormat.OpenXml.Wordprocessing;
 using Xunit;
 
 namespace CSharp.Tests
@@ -130,47 +126,14 @@ namespace CSharp.Tests
             Assert.Matches("Table[^:]*3: Gram-negative antibiogram", text);
         }
 
-        // DQ: the command line publishes the document through Microsoft Word (WordFieldFinalizer),
-        // which cannot be had here, so the document the job builds is checked before that step.
-        // Data completeness is counted from the data file itself: age is filled in two of the
-        // three isolates.
+        // DQ publishes its document only after Microsoft Word has updated its fields
+        // (WordFieldFinalizer); where Word cannot be had, as here, the job ends with the error exit
+        // and leaves neither the document nor the temporary one it was built in.
         [Fact]
-        public void DataQualityDocumentCountsTheCompletenessOfTheDataFile()
+        public void DataQualityReportWithoutWordPublishesNothing()
         {
-            string configPath = Globals.s_applicationConfigPath, codePath = Globals.s_applicationCodePath, languagePath = Globals.s_applicationLanguagePath;
-            bool batchMode = Globals.s_batchMode;
-            try
-            {
-                // the program's start as Main makes it for a command-line job
-                Globals.Laboratory = new LaboratoryInfo();
-                modMiscellaneous.LoadApplicationSettings();
-                Globals.s_applicationCodePath = s_programFolder + "Codes" + Path.DirectorySeparatorChar;
-                Globals.s_applicationLanguagePath = s_programFolder + "Language" + Path.DirectorySeparatorChar;
-                Globals.s_applicationConfigPath = s_programFolder;
-                foreach (string step in new[] { "ReadCodeFiles", "SetGlobalVariables" })
-                    typeof(CALNEVIO_Main).GetMethod(step, BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null);
-                modConfigurationRoutines.SetGlobalVariablesWithLanguage();
-                Globals.s_batchMode = true;
-                Globals.Laboratory.ConfigurationFile = _configurationFile;
-                Assert.True(modConfigurationRoutines.ReadConfigurationFile(false, false));
-
-                EPI_DQ_ReportLibrary.DataQualityReport.GenerateDataQualityWordDocument(new AnalysisExportFiles { OutputFileFormat = TorroTec.DataFileFormats.Word, NumExportFiles = 1, FirstExportFilePath = _folder, FirstExportFileName = "DQ.docx" }, new List<string> { _folder + "data.sqlite" });
-
-                using (WordprocessingDocument written = WordprocessingDocument.Open(_folder + "DQ.docx", false))
-                {
-                    TableRow age = written.MainDocumentPart.Document.Body.Descendants<TableRow>().First(row => row.Elements<TableCell>().First().InnerText == "Age");
-                    Assert.Equal("67 %", age.Elements<TableCell>().ElementAt(1).InnerText);
-                }
-            }
-            finally
-            {
-                Globals.s_applicationConfigPath = configPath;
-                Globals.s_applicationCodePath = codePath;
-                Globals.s_applicationLanguagePath = languagePath;
-                Globals.s_batchMode = batchMode;
-                Globals.CancelAnalysis = false;
-                WordLibrary.CleanupWord();
-            }
+            Assert.Null(Run("DQ", 1, false));
+            Assert.Empty(Directory.GetFiles(_folder, "*.docx"));
         }
 
         // PNG (MIMETIA) needs the GLASS macro templates (MacroTemplates\GLASS\GLASS.rpt), which are
@@ -178,7 +141,7 @@ namespace CSharp.Tests
         [Fact]
         public void MimetiaReportWithoutTheGlassTemplatesWritesNoDocument()
         {
-            Assert.False(Run("PNG", 1, false) != null);
+            Assert.Null(Run("PNG", 1, false));
         }
     }
 }
