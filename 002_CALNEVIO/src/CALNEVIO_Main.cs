@@ -339,7 +339,10 @@ namespace CALNEVIO
                         {
                             string configurationFile = args[2];
                             if (Path.IsPathRooted(configurationFile) && File.Exists(configurationFile))
+                            {
+                                Globals.s_applicationConfigPath = Path.GetDirectoryName(Path.GetFullPath(configurationFile)) + Path.DirectorySeparatorChar;
                                 Globals.Laboratory.ConfigurationFile = Path.GetFileName(Path.GetFullPath(configurationFile));
+                            }
                             else if (File.Exists(Globals.s_applicationConfigPath + configurationFile))
                                 Globals.Laboratory.ConfigurationFile = Path.GetFileName(Path.GetFullPath(Globals.s_applicationConfigPath + configurationFile));
                             else
@@ -1036,7 +1039,11 @@ namespace CALNEVIO
                 return false;
 
             if (Path.IsPathRooted(configurationFile))
+            {
+                // ReadConfigurationFile reads from the config folder: a full path names its own folder
+                Globals.s_applicationConfigPath = Path.GetDirectoryName(Path.GetFullPath(configurationFile)) + Path.DirectorySeparatorChar;
                 Globals.Laboratory.ConfigurationFile = Path.GetFileName(Path.GetFullPath(configurationFile));
+            }
             else
                 Globals.Laboratory.ConfigurationFile = Path.GetFileName(Path.GetFullPath(Globals.s_applicationConfigPath + configurationFile));
 

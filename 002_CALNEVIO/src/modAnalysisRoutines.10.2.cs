@@ -54,6 +54,10 @@ namespace CALNEVIO
 
             string newDisk = string.Empty;
             string methodString = string.Empty;
+            // the analysis runs on the fields and drugs of the laboratory loaded
+            m1_AnalysisLabDataFields = Globals.s_labDataFields;
+            s_analysisLabDrugs = Globals.s_labDrugs;
+            m1_AnalysisLabDataFieldsOtherInfo = new DataFieldOtherInfo[Information.UBound(m1_AnalysisLabDataFields) + 1];
             s_labFieldsFieldNumber.FindStandardFields(m1_AnalysisLabDataFields, 1);
 
             // The arrays are sized UBound + 1 so drugs can be indexed from 1, matching

@@ -194,6 +194,11 @@ namespace TorroTec
             {
                 return (bool)value;
             }
+            else if (value is string text)
+            {
+                // code-table flags are text: "X" or "1" (or True) is set, an empty cell is not
+                return text.Trim() == "X" || text.Trim() == "1" || (bool.TryParse(text.Trim(), out bool flag) && flag);
+            }
             else
             {
                 System.Type typeOfObject = value.GetType();
