@@ -1,0 +1,141 @@
+using System;
+using System.Diagnostics;
+using System.IO;
+using Xunit;
+using R = TorroTec.TorroTec_Resources.Resources;
+
+namespace CSharp.Tests
+{
+    // The command-line modes of CALNEVIO_Main.Main, run as a user runs them: `mono CALNEVIO.exe
+    // MODE args` on a laboratory configuration and a data file made here (given by full path, in
+    // a folder that is not the configuration folder), with fresh user settings. Each run must end
+    // with the program's own exit code and message.
+    public class CommandLineTests : IDisposable
+    {
+        private readonly string _dir = Path.Combine(Path.GetTempPath(), "cl_" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+        private readonly string _lab;
+        private readonly string _data;
+
+        public CommandLineTests()
+        {
+            Directory.CreateDirectory(_dir + "home");
+            _lab = _dir + "LABGBR.TST";
+            File.WriteAllLines(_lab, new[]
+            {
+                "[CALNEVIO Configuration File]", "Configuration Version = G", "Laboratory Name = Test lab",
+                "Laboratory Types = Human", "", "[Antibiotics]", "AMP_ND10,Ampicillin,,,",
+            });
+            _data = _dir + "data.sqlite";
+            File.WriteAllText(_data, string.Empty);
+        }
+
+        public void Dispose() => Directory.Delete(_dir, true);
+
+        private (int exitCode, string error) Run(params string[] args)
+        {
+            string program = Path.Combine(Path.GetDirectoryName(typeof(CALNEVIO.Globals).Assembly.Location), "CALNEVIO.exe");
+            var start = new ProcessStartInfo("mono", "\"" + program + "\" " + string.Join(" ", Array.ConvertAll(args, a => "\"" + a + "\"")))
+            {
+                UseShellExecute = false,
+                RedirectStandardError = true,
+                RedirectStandardOutput = true,
+                WorkingDirectory = Path.GetDirectoryName(program),
+            };
+            start.EnvironmentVariables["HOME"] = _dir + "home";
+            start.EnvironmentVariables["MONO_IOMAP"] = "all";
+            using (var process = Process.Start(start))
+            {
+                process.StandardOutput.ReadToEndAsync();
+                string error = process.StandardError.ReadToEnd();
+                Assert.True(process.WaitForExit(60000), "the run ended");
+                return (process.ExitCode, error);
+            }
+        }
+
+        // EARS-NET: the laboratory (full path) loads and the data file is found, then a data year
+        // before 2025 ends the run with its own message.
+        [Fact]
+        public void EarsNetRefusesADataYearBefore2025()
+        {
+            var (exitCode, error) = Run("EARS-NET", _lab, "X1", "2024", "true", _data, _dir + "out.txt");
+            Assert.Equal(1, exitCode);
+            Assert.Contains(R.DataYear + " " + R.InvalidEntry, error);
+        }
+
+        // A known mode with too few arguments is a configuration problem (INFECT-AMR needs 5).
+        [Fact]
+        public void TooFewArgumentsIsAConfigurationProblem()
+        {
+            var (exitCode, error) = Run("INFECT-AMR", _lab, "none", _dir + "out.csv");
+            Assert.Equal(1, exitCode);
+            Assert.Contains(R.ConfigurationProblem, error);
+            Assert.False(File.Exists(_dir + "out.csv"));
+        }
+
+        // WHO_FUNGAL finds its configuration file itself: a missing one is named in the message.
+        [Fact]
+        public void WhoFungalNamesAMissingConfigurationFile()
+        {
+            var (exitCode, error) = Run("WHO_FUNGAL", _dir + "LABXXX.TST", "true", "2024", "20240101", "20241231", _data, _dir + "out.txt");
+            Assert.Equal(1, exitCode);
+            Assert.Contains(R.TheFileWasNotFound + " \"" + _dir + "LABXXX.TST\"", error);
+        }
+
+        // GLASS-Fungi: a start date after the end date is reported and the run fails.
+        [Fact]
+        public void WhoCandidaRefusesAStartAfterTheEnd()
+        {
+            var (exitCode, error) = Run("WHO_CANDIDA", _lab, "true", "2024", "20241231", "20240101", _data, _dir + "out.txt");
+            Assert.Equal(1, exitCode);
+            Assert.Contains(R.TheEndDateCannotPrecedeTheStartDate, error);
+        }
+
+        // GARRARIX writes a set of files into an empty folder: a folder holding a file is refused.
+        [Fact]
+        public void GarrarixNeedsAnEmptyOutputFolder()
+        {
+            Directory.CreateDirectory(_dir + "garrarix");
+            File.WriteAllText(_dir + "garrarix" + Path.DirectorySeparatorChar + "old.txt", "x");
+            var (exitCode, error) = Run("GARRARIX", _lab, "2025/01/31", "LAB1", "X", "true", "false", "1", "2024/01/01", "2024/12/31", _dir + "garrarix", _data);
+            Assert.Equal(1, exitCode);
+            Assert.Contains(R.TheOutputDirectoryMustBeEmpty, error);
+        }
+
+        // DALMERIX (and its old name CALSAZA): a facility code must be 1000 to 99999.
+        [Fact]
+        public void CalsazaRefusesAFacilityCodeBelow1000()
+        {
+            var (exitCode, error) = Run("CALSAZA", _lab, "false", "false", _data, _dir + "out.txt", "999");
+            Assert.Equal(1, exitCode);
+            Assert.Contains(R.ConfigurationProblem, error);
+            Assert.False(File.Exists(_dir + "out.txt"));
+        }
+
+        // TELVIREN_A/B: an unknown surveillance programme ends the run naming it.
+        [Fact]
+        public void PrilaLiaRefusesAnUnknownSurveillanceProgramme()
+        {
+            var (exitCode, error) = Run("TELVIREN_A", _lab, "2024", "true", "X", "true", "NOPROGRAMME", "true", "true", "true", _dir + "out.txt", _data);
+            Assert.Equal(1, exitCode);
+            Assert.Contains(R.InvalidValues + " - " + R.SurveillanceProgram, error);
+        }
+
+        // CALTELIO (EGASP): the Excel template must exist; a missing one is named.
+        [Fact]
+        public void CaltelioNeedsAnEgaspTemplate()
+        {
+            var (exitCode, error) = Run("CALTELIO_NO_REPORT", _lab, _dir + "template.xlsx", _dir + "report.xlsx", "20240101", "20241231", _data);
+            Assert.Equal(1, exitCode);
+            Assert.Contains(R.YouMustChooseAnEgaspExcelTemplateFile, error);
+        }
+
+        // ENCRYPT: a data file that is not there ends the run with "file not found".
+        [Fact]
+        public void EncryptNeedsItsDataFile()
+        {
+            var (exitCode, error) = Run("ENCRYPT", _dir + "missing.sqlite");
+            Assert.Equal(1, exitCode);
+            Assert.Contains(R.TheFileWasNotFound, error);
+        }
+    }
+}
