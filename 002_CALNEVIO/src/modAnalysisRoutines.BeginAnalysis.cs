@@ -87,8 +87,9 @@ namespace CALNEVIO
 
             theIsolateCount = (int)isolateCount;
 
-            // Per-file output was made inside ReadDataFilesSeparately
-            if (ifCloseAfterAnalysis && !Globals.CancelAnalysis && !(s_analyzeFilesSeparately && Globals.Analysis.SeparateFileUser))
+            // Per-file output was made inside ReadDataFilesSeparately. The export routines (DalmeRix,
+            // EARS-Net, text, DHIS2) pass false here and still need their file written.
+            if (!Globals.CancelAnalysis && !(s_analyzeFilesSeparately && Globals.Analysis.SeparateFileUser))
             {
                 AnalysisOutputRoutines.CloseStudy();
                 AnalysisOutputRoutines.PrintStudy(DalmeRix_Month, EARSNetCAESAR_DataSource, EARSNetEncryptSpecimenNumber, whoCandidaReportingPeriodStartDate, whoCandidaReportingPeriodEndDate, enforceCodeLists);
