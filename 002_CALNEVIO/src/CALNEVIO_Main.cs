@@ -641,7 +641,6 @@ namespace CALNEVIO
             }
             catch (Exception ex)
             {
-                Console.Error.WriteLine(ex); // TEMPDEBUG
                 bool errorHandled = false;
                 modMiscellaneous.SystemErrorHandler(ex, "Main", "CALNEVIO_Main", Globals.s_batchMode, ref errorHandled, false);
                 // Exit codes: 3 when the output destination is in use, 4 when a shared resource is

@@ -1,4 +1,5 @@
 using System;
+using System.Data.SQLite;
 using System.Diagnostics;
 using System.IO;
 using Xunit;
@@ -127,6 +128,38 @@ namespace CSharp.Tests
             var (exitCode, error) = Run("CALTELIO_NO_REPORT", _lab, _dir + "template.xlsx", _dir + "report.xlsx", "20240101", "20241231", _data);
             Assert.Equal(1, exitCode);
             Assert.Contains(R.YouMustChooseAnEgaspExcelTemplateFile, error);
+        }
+
+        // ENCRYPT with no output name writes <name>_ENC_1 beside the data file: the patient ID is
+        // replaced by its protected value, the patient's name is deleted, the organism is kept.
+        [Fact]
+        public void EncryptWritesAProtectedCopyBesideTheDataFile()
+        {
+            string data = _dir + "isolates.sqlite";
+            using (var connection = new SQLiteConnection($"Data Source={data}"))
+            {
+                connection.Open();
+                new SQLiteCommand("CREATE TABLE Isolates (PATIENT_ID TEXT, LAST_NAME TEXT, ORGANISM TEXT);" +
+                    "INSERT INTO Isolates VALUES ('P123', 'Smith', 'eco');", connection).ExecuteNonQuery();
+            }
+            SQLiteConnection.ClearAllPools();
+
+            var (exitCode, error) = Run("ENCRYPT", data);
+
+            Assert.True(exitCode == 0, error);
+            using (var connection = new SQLiteConnection($"Data Source={_dir}isolates_ENC_1.sqlite"))
+            {
+                connection.Open();
+                using (var reader = new SQLiteCommand("SELECT PATIENT_ID, LAST_NAME, ORGANISM FROM Isolates", connection).ExecuteReader())
+                {
+                    Assert.True(reader.Read());
+                    Assert.NotEqual("P123", reader.GetString(0));
+                    Assert.False(string.IsNullOrEmpty(reader.GetString(0)));
+                    Assert.True(reader.IsDBNull(1));
+                    Assert.Equal("eco", reader.GetString(2));
+                }
+            }
+            SQLiteConnection.ClearAllPools();
         }
 
         // ENCRYPT: a data file that is not there ends the run with "file not found".
