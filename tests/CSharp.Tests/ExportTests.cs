@@ -108,5 +108,27 @@ namespace CSharp.Tests
             Assert.Equal(string.Empty, agarLine.Item1);
             Assert.Equal("CLSI", agarLine.Item2[0]);
         }
+
+        // INFECT-AMR result columns: a ">" MIC is the next doubling dilution, "<=" is dropped and a
+        // bare "<" gives no value; a zone is clamped to 6..60 and fills only the disk column;
+        // NS is written "r", SDD "i", an unknown interpretation nothing.
+        [Fact]
+        public void InfectAmrResultWritesItsMeasurementAndInterpretationColumns()
+        {
+            var above = new CALNEVIO.INFECT_AMR.INFECT_AMR_Record.DrugResult("Ampicillin", TorroTec.Drug.TestCodes.MIC, ">32", "NS");
+            var atMost = new CALNEVIO.INFECT_AMR.INFECT_AMR_Record.DrugResult("Ampicillin", TorroTec.Drug.TestCodes.ETest, "<=0.5", "SDD");
+            var below = new CALNEVIO.INFECT_AMR.INFECT_AMR_Record.DrugResult("Ampicillin", TorroTec.Drug.TestCodes.MIC, "<0.5", "Q");
+            var zone = new CALNEVIO.INFECT_AMR.INFECT_AMR_Record.DrugResult("Ampicillin", TorroTec.Drug.TestCodes.Zone, "75", "");
+
+            Assert.Equal("64", above.resistance_quantitative_mic);
+            Assert.Equal("0.5", atMost.resistance_quantitative_mic);
+            Assert.Equal(string.Empty, below.resistance_quantitative_mic);
+            Assert.Equal("60", zone.resistance_quantitative_disc_diffusion);
+            Assert.Equal(string.Empty, zone.resistance_quantitative_mic);
+            Assert.Equal(string.Empty, above.resistance_quantitative_disc_diffusion);
+            Assert.Equal("r", above.resistance_qualitative);
+            Assert.Equal("i", atMost.resistance_qualitative);
+            Assert.Equal(string.Empty, below.resistance_qualitative);
+        }
     }
 }
