@@ -1,4 +1,6 @@
 using System.Collections.Generic;
+using System.IO;
+using System.Linq;
 using CALNEVIO.CALSAZA.Components;
 using CALNEVIO.QUARIVAN_AnimalHealth;
 using CALNEVIO;
@@ -129,6 +131,41 @@ namespace CSharp.Tests
             Assert.Equal("r", above.resistance_qualitative);
             Assert.Equal("i", atMost.resistance_qualitative);
             Assert.Equal(string.Empty, below.resistance_qualitative);
+        }
+
+        // The combine/export form (Data entry > Combine or export data files): its Load reads the
+        // EARS-Vet partner list from the code database beside the program and offers every
+        // export target.
+        [Fact]
+        public void ExportFormOpensWithEveryExportTarget()
+        {
+            string savedCodePath = Globals.s_applicationCodePath;
+            var savedFields = Globals.s_labDataFields;
+            try
+            {
+                Globals.s_applicationCodePath = Path.Combine(Path.GetDirectoryName(typeof(Globals).Assembly.Location), "Codes") + Path.DirectorySeparatorChar;
+                Globals.s_labDataFields = new TorroTec.DataField[1];
+                using (var form = new ExportCALNEVIO_Data())
+                {
+                    form.Show();
+                    var formats = ((KeyValuePair<string, string>[])form.CombineFileFormatComboBox.DataSource).Select(p => p.Value).ToList();
+                    form.Close();
+
+                    Assert.Equal(new[]
+                    {
+                        TorroTec.DataFileFormats.CALNEVIO, TorroTec.DataFileFormats.EARSNetCAESAR, TorroTec.DataFileFormats.EARSVet, TorroTec.DataFileFormats.GLASS,
+                        TorroTec.DataFileFormats.WHO_IndividualStudy, TorroTec.DataFileFormats.GLASS_Fungi, TorroTec.DataFileFormats.CALTELIO_Study,
+                        TorroTec.DataFileFormats.PAHO_ReLAVRA, TorroTec.DataFileFormats.TelviRen_Model_A, TorroTec.DataFileFormats.TelviRen_Model_B,
+                        TorroTec.DataFileFormats.CAPTURA, TorroTec.DataFileFormats.AMRIS, TorroTec.DataFileFormats.GARRARIX, TorroTec.DataFileFormats.DalmeRix,
+                        TorroTec.DataFileFormats.INFECT_AMR, TorroTec.DataFileFormats.DHIS2, TorroTec.DataFileFormats.Text,
+                    }.OrderBy(f => f), formats.OrderBy(f => f));
+                }
+            }
+            finally
+            {
+                Globals.s_applicationCodePath = savedCodePath;
+                Globals.s_labDataFields = savedFields;
+            }
         }
     }
 }
