@@ -167,5 +167,28 @@ namespace CSharp.Tests
                 Globals.s_labDataFields = savedFields;
             }
         }
+
+        // GLASS individual record: its gender comes through the WHO line-listing code map beside
+        // the program: a mapped code is written as mapped, an unmapped one as "O", a blank "UNK".
+        [Fact]
+        public void GlassIndividualRecordMapsTheGenderThroughTheCodeDatabase()
+        {
+            string savedCodePath = Globals.s_applicationCodePath;
+            try
+            {
+                Globals.s_applicationCodePath = Path.Combine(Path.GetDirectoryName(typeof(Globals).Assembly.Location), "Codes") + Path.DirectorySeparatorChar;
+                var female = new CALNEVIO.WelveTecExports.IndividualExportType { GENDER = "f" };
+                var other = new CALNEVIO.WelveTecExports.IndividualExportType { GENDER = "x" };
+                var blank = new CALNEVIO.WelveTecExports.IndividualExportType { GENDER = " " };
+
+                Assert.Equal("F", female.GENDER);
+                Assert.Equal("O", other.GENDER);
+                Assert.Equal("UNK", blank.GENDER);
+            }
+            finally
+            {
+                Globals.s_applicationCodePath = savedCodePath;
+            }
+        }
     }
 }
