@@ -1,6 +1,10 @@
 using System.Collections.Generic;
+using System.ComponentModel;
+using System.Data.SQLite;
+using System.Globalization;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using CALNEVIO.CALSAZA.Components;
 using CALNEVIO.QUARIVAN_AnimalHealth;
 using CALNEVIO;
@@ -133,38 +137,97 @@ namespace CSharp.Tests
             Assert.Equal(string.Empty, below.resistance_qualitative);
         }
 
-        // The combine/export form (Data entry > Combine or export data files): its Load reads the
-        // EARS-Vet partner list from the code database beside the program and offers every
-        // export target.
-        [Fact]
-        public void ExportFormOpensWithEveryExportTarget()
+        // Opens the combine/export form as the menu does, over a laboratory with no fields, with
+        // the code databases beside the program.
+        private static void WithExportForm(System.Action<ExportCALNEVIO_Data> use)
         {
             string savedCodePath = Globals.s_applicationCodePath;
             var savedFields = Globals.s_labDataFields;
+            var savedLaboratory = Globals.Laboratory;
             try
             {
                 Globals.s_applicationCodePath = Path.Combine(Path.GetDirectoryName(typeof(Globals).Assembly.Location), "Codes") + Path.DirectorySeparatorChar;
                 Globals.s_labDataFields = new TorroTec.DataField[1];
+                Globals.Laboratory = new LaboratoryInfo();
                 using (var form = new ExportCALNEVIO_Data())
                 {
                     form.Show();
-                    var formats = ((KeyValuePair<string, string>[])form.CombineFileFormatComboBox.DataSource).Select(p => p.Value).ToList();
+                    use(form);
                     form.Close();
-
-                    Assert.Equal(new[]
-                    {
-                        TorroTec.DataFileFormats.CALNEVIO, TorroTec.DataFileFormats.EARSNetCAESAR, TorroTec.DataFileFormats.EARSVet, TorroTec.DataFileFormats.GLASS,
-                        TorroTec.DataFileFormats.WHO_IndividualStudy, TorroTec.DataFileFormats.GLASS_Fungi, TorroTec.DataFileFormats.CALTELIO_Study,
-                        TorroTec.DataFileFormats.PAHO_ReLAVRA, TorroTec.DataFileFormats.TelviRen_Model_A, TorroTec.DataFileFormats.TelviRen_Model_B,
-                        TorroTec.DataFileFormats.CAPTURA, TorroTec.DataFileFormats.AMRIS, TorroTec.DataFileFormats.GARRARIX, TorroTec.DataFileFormats.DalmeRix,
-                        TorroTec.DataFileFormats.INFECT_AMR, TorroTec.DataFileFormats.DHIS2, TorroTec.DataFileFormats.Text,
-                    }.OrderBy(f => f), formats.OrderBy(f => f));
                 }
             }
             finally
             {
                 Globals.s_applicationCodePath = savedCodePath;
                 Globals.s_labDataFields = savedFields;
+                Globals.Laboratory = savedLaboratory;
+            }
+        }
+
+        // The combine/export form (Data entry > Combine or export data files): its Load reads the
+        // EARS-Vet partner list from the code database beside the program and offers every
+        // export target.
+        [Fact]
+        public void ExportFormOpensWithEveryExportTarget()
+        {
+            List<string> formats = null;
+            WithExportForm(form => formats = ((KeyValuePair<string, string>[])form.CombineFileFormatComboBox.DataSource).Select(p => p.Value).ToList());
+
+            Assert.Equal(new[]
+            {
+                TorroTec.DataFileFormats.CALNEVIO, TorroTec.DataFileFormats.EARSNetCAESAR, TorroTec.DataFileFormats.EARSVet, TorroTec.DataFileFormats.GLASS,
+                TorroTec.DataFileFormats.WHO_IndividualStudy, TorroTec.DataFileFormats.GLASS_Fungi, TorroTec.DataFileFormats.CALTELIO_Study,
+                TorroTec.DataFileFormats.PAHO_ReLAVRA, TorroTec.DataFileFormats.TelviRen_Model_A, TorroTec.DataFileFormats.TelviRen_Model_B,
+                TorroTec.DataFileFormats.CAPTURA, TorroTec.DataFileFormats.AMRIS, TorroTec.DataFileFormats.GARRARIX, TorroTec.DataFileFormats.DalmeRix,
+                TorroTec.DataFileFormats.INFECT_AMR, TorroTec.DataFileFormats.DHIS2, TorroTec.DataFileFormats.Text,
+            }.OrderBy(f => f), formats.OrderBy(f => f));
+        }
+
+        // The form's run for "CALNEVIO (combine or encrypt)" with protection off: the records of
+        // both data files go into the one new file as they were.
+        [Fact]
+        public void ExportFormCombinesTwoDataFilesIntoOne()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "combine_" + System.Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(dir);
+            try
+            {
+                foreach (var file in new[] { "a", "b" })
+                {
+                    using (var connection = new SQLiteConnection($"Data Source={dir}{file}.sqlite"))
+                    {
+                        connection.Open();
+                        new SQLiteCommand($"CREATE TABLE Isolates (PATIENT_ID TEXT, ORGANISM TEXT); INSERT INTO Isolates VALUES ('P-{file}', 'eco');", connection).ExecuteNonQuery();
+                    }
+                }
+                WithExportForm(form =>
+                {
+                    void Set(string name, object value) => typeof(ExportCALNEVIO_Data).GetField(name, BindingFlags.Instance | BindingFlags.NonPublic).SetValue(form, value);
+                    Set("_combineFileFormat", TorroTec.DataFileFormats.CALNEVIO);
+                    Set("_combineDataFiles", new[] { null, new TorroTec.FileNameInfo("a.sqlite", dir), new TorroTec.FileNameInfo("b.sqlite", dir) });
+                    Set("_outputFilePath", dir);
+                    Set("_outputFileName", "all.sqlite");
+                    typeof(ExportCALNEVIO_Data).GetProperty("EncryptPatientInformation", BindingFlags.Instance | BindingFlags.NonPublic).SetValue(form, false);
+
+                    typeof(ExportCALNEVIO_Data).GetMethod("RunProcess", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form, new object[] { null, new DoWorkEventArgs(CultureInfo.InvariantCulture) });
+                });
+                SQLiteConnection.ClearAllPools();
+
+                using (var connection = new SQLiteConnection($"Data Source={dir}all.sqlite"))
+                {
+                    connection.Open();
+                    using (var reader = new SQLiteCommand("SELECT PATIENT_ID FROM Isolates ORDER BY PATIENT_ID", connection).ExecuteReader())
+                    {
+                        var ids = new List<string>();
+                        while (reader.Read()) ids.Add(reader.GetString(0));
+                        Assert.Equal(new[] { "P-a", "P-b" }, ids);
+                    }
+                }
+            }
+            finally
+            {
+                SQLiteConnection.ClearAllPools();
+                Directory.Delete(dir, true);
             }
         }
 

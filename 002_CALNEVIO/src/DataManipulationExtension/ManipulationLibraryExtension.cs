@@ -1413,7 +1413,9 @@ namespace CALNEVIO.DataManipulationExtension
 
             public int GetHashCode(KeyValuePair<string, dBASE_Field> obj)
             {
-                return obj.GetHashCode();
+                // the hash of what Equals compares: the upper-cased name (the pair's own hash
+                // takes in the field object, so equal names of two files did not meet)
+                return obj.Key.ToUpperInvariant().GetHashCode();
             }
         }
         #endregion Private Classes
