@@ -253,5 +253,18 @@ namespace CSharp.Tests
                 Globals.s_applicationCodePath = savedCodePath;
             }
         }
+
+        // GARRARIX quantities: a comma decimal separator; a ">" value is raised by one unit past
+        // its last decimal, a "<=" value written as its number, a bare "<" or a zero dropped.
+        [Fact]
+        public void GarrarixQuantityUsesACommaAndRaisesAGreaterThanValue()
+        {
+            Assert.Equal("2,5", CALNEVIO.GARRARIX.OutputValueTypes.QuantityValue("2.50"));
+            Assert.Equal("32,1", CALNEVIO.GARRARIX.OutputValueTypes.QuantityValue(">32"));
+            Assert.Equal("0,251", CALNEVIO.GARRARIX.OutputValueTypes.QuantityValue(">0.25"));
+            Assert.Equal("0,5", CALNEVIO.GARRARIX.OutputValueTypes.QuantityValue("<=0.5"));
+            Assert.Equal(string.Empty, CALNEVIO.GARRARIX.OutputValueTypes.QuantityValue("<0.5"));
+            Assert.Equal(string.Empty, CALNEVIO.GARRARIX.OutputValueTypes.QuantityValue("<=0"));
+        }
     }
 }
