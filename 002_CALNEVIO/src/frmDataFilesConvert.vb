@@ -470,14 +470,14 @@ ErrHandler:
                     If FileExists(NewPath, NewName, True, False) Then Kill(NewPath & NewName)
                 End If
             Case "HASH"
-                If MainModule.g_UseADO Then
+                If g_UseADO Then
                     ReturnValue = HashDataFileADO(OldPath, OldName, NewPath, NewName, True, _
                                                   TheIdentifierLength, TheSecretWord, Me)
                 Else
                     ReturnValue = HashDataFile(OldPath, OldName, NewPath, NewName, True, _
                                                TheIdentifierLength, TheSecretWord, Me)
                     ' Temporary analysis files are cleaned up only after the non-ADO hash.
-                    FileHelper.CleanUpTemporaryAnalysisFiles()
+                    FileHelper.CleanUpTemporaryFiles(Globals.s_tempFiles, Globals.TemporaryFilesPath)
                 End If
                 ' A HASH run that was cancelled reports failure even if the hash routine returned
                 ' True. The new file is not deleted here.
