@@ -1426,6 +1426,7 @@ namespace CALNEVIO
             {
                 case AnalysisStudyTypes.RatesPerSiteType:
                 case AnalysisStudyTypes.ResistanceMarkersPerSiteType:
+                case AnalysisStudyTypes.IsolateListing: case AnalysisStudyTypes.IsolateListingSummary: case AnalysisStudyTypes.LineListingAndSummary:
                     string matchedData = DynamicTranslator.DataField(Globals.s_labDataFields[RowVar1Index].Description);
                     if (RowVar2Index > 0)
                     {

@@ -77,4 +77,23 @@ Public Class AnalysisSelectTests
         Assert.True(Globals.Analysis.LineListingIsolateAlerts)
         Assert.False(Globals.Analysis.LineListingSummaryShowGraphs)
     End Sub
+
+    <Fact>
+    Public Sub ClusterAlertType_ShowsTheMethodChosenInTheClusterOptions()
+        Globals.s_clusterDetectionAlgorithms = {"m0", "m1", "m2", "m3", "m4", "m5", "m6", "m7", "m8", "m9"}
+        m_Form.chkClusterAlertOptions(0).CheckState = CheckState.Checked
+        Dim dialog As Form = AnswerNextWindow(Sub(f)
+                                                  CType(f.Controls.Find("cboClusterAlgorithm", True)(0), ComboBox).SelectedIndex = 2
+                                                  CType(f.Controls.Find("Ok_Button", True)(0), Button).PerformClick()
+                                              End Sub, Sub() m_Form.cmdClusterAlertType(0).PerformClick())
+        Assert.IsType(Of ClusterDetectionOptions)(dialog)
+        Assert.Equal("m2", m_Form.lblClusterAlertMethod(0).Text)
+    End Sub
+
+    <Fact>
+    Public Sub EditProfiles_OpensTheProfileConfiguration()
+        Globals.s_profileNames = {String.Empty}
+        Dim dialog As Form = AnswerNextWindow(Sub(f) f.Close(), Sub() m_Form.cmdEditProfiles.PerformClick())
+        Assert.IsType(Of ProfileConfiguration)(dialog)
+    End Sub
 End Class
