@@ -179,7 +179,7 @@ ErrorHandler:
                     'Parse original line.
                     strOriginalString = LineInput(lngTranslationFile)
 
-                    ParseDelimitedLine(strOriginalString, vbTab, False, lngFieldCount, arrLine, 0, False)
+                    ParseDelimitedLine(strOriginalString, vbTab, False, lngFieldCount, arrLine, 0, True)
 
                     Select Case locTranslationList
                         Case 0, 2, 3, 4, 5
@@ -355,7 +355,7 @@ ErrorHandler:
                 strOriginalString = LineInput(lngTranslationFile)
 
                 lngFieldCount = 0
-                ParseDelimitedLine(strOriginalString, " ", False, lngFieldCount, arrString, 0, False)
+                ParseDelimitedLine(strOriginalString, " ", False, lngFieldCount, arrString, 0, True)
 
                 'Prepare record.
                 .AddNew()
@@ -418,7 +418,8 @@ ErrorHandler:
 
     Private Sub Translat2_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Resize
 
-        ReadjustGrid()
+        ' The designer sizes the form before the grid has its columns (Load gives them).
+        If DataGridView1.Columns.Count > 0 Then ReadjustGrid()
 
     End Sub
 
