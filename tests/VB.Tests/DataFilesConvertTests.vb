@@ -64,4 +64,17 @@ Public Class DataFilesConvertTests
             IO.Directory.Delete(folder, True)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub LeavingTheDosFileName_NamesTheNewFileWithAWInPlaceOfItsFirstLetter()
+        Dim folder As String = IO.Path.GetTempPath()
+        Using form As New frmDataFilesConvert()
+            form.LoadConvertDataFile(1)
+            form.Show()
+            form.txtFileNameAndPath(0).Text = folder & "A1234.LAB"
+            GetType(Control).GetMethod("OnLeave", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form.txtFileNameAndPath(0), {EventArgs.Empty})
+            Assert.Equal(LCase(IO.Path.GetFullPath(folder)) & "w1234.lab", form.txtFileNameAndPath(1).Text)
+            Assert.True(form.cmdConvertDataFile.Enabled)
+        End Using
+    End Sub
 End Class
