@@ -120,7 +120,7 @@ namespace CALNEVIO
                         int itemIndex = 0;
                         // The first line is a header. The series name comes from its description
                         // column, and its column count sizes the "All others" row later.
-                        TorroTec.Misc.ParseDelimitedLine(reader.ReadLine(), Conversions.ToString(','), true, ref itemIndex, ref item, 0);
+                        TorroTec.Misc.ParseDelimitedLine(reader.ReadLine(), Conversions.ToString(','), true, ref itemIndex, ref item, 0, false);
                         seriesName = item[descriptionColumnIndex];
 
                         // Create series
@@ -133,7 +133,7 @@ namespace CALNEVIO
                         {
                             string[] fields = { };
                             int fieldIndex = 0;
-                            TorroTec.Misc.ParseDelimitedLine(reader.ReadLine(), Conversions.ToString(','), true, ref fieldIndex, ref fields, 0);
+                            TorroTec.Misc.ParseDelimitedLine(reader.ReadLine(), Conversions.ToString(','), true, ref fieldIndex, ref fields, 0, false);
                             data.Add(fields);
                         }
                     }

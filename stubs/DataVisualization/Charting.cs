@@ -75,7 +75,7 @@ namespace System.Windows.Forms.DataVisualization.Charting
 
     public class TitleCollection : ChartNamedElementCollection<Title>
     {
-        public Title Add(string name) { var t = new Title { Name = name }; Add(t); return t; }
+        public Title Add(string text) { var t = new Title(text); Add(t); return t; }
     }
 
     public class Chart : Control, ISupportInitialize

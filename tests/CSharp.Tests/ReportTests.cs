@@ -97,6 +97,27 @@ namespace CSharp.Tests
             Assert.Contains("The distribution of isolates and patients by location.", text);
         }
 
+        // EPI with a specimen code field (SPEC_CODE): the specimen category pie charts are drawn
+        // (the charts stand-in under Mono) from the category totals file and put in the document.
+        [Fact]
+        public void EpidemiologyReportDrawsTheSpecimenCategoryPies()
+        {
+            var lines = new System.Collections.Generic.List<string>(File.ReadAllLines(s_programFolder + _configurationFile));
+            lines.Insert(lines.IndexOf("Organism,ORGANISM,3,Text,Microbiology"), "Specimen code,SPEC_CODE,15,Text,Specimen");
+            File.WriteAllLines(s_programFolder + _configurationFile, lines);
+            using (var connection = new SQLiteConnection("Data Source=" + _folder + "data.sqlite"))
+            {
+                connection.Open();
+                using (var command = new SQLiteCommand("ALTER TABLE Isolates ADD COLUMN SPEC_CODE TEXT", connection))
+                    command.ExecuteNonQuery();
+            }
+            SQLiteConnection.ClearAllPools();
+
+            Assert.Contains("The figure shows the percentage of isolates stratified by specimen category.", Run("EPI"));
+            using (WordprocessingDocument written = WordprocessingDocument.Open(_folder + "EPI.docx", false))
+                Assert.NotEmpty(written.MainDocumentPart.ImageParts);
+        }
+
         // QUARIVAN: the same sections under its own title, in the wording for animals.
         [Fact]
         public void QuarivanReportWritesTheAnimalWording()
