@@ -83,17 +83,18 @@ namespace CALNEVIO
                 }
 
                 if (Globals.CancelAnalysis) break;
+
+                // Per-file output was made inside ReadDataFilesSeparately. The export routines (DalmeRix,
+                // EARS-Net, text, DHIS2) pass false here and still need their file written.
+                // Each organism iteration's tables are named with its number, so they are printed in the loop.
+                if (!(s_analyzeFilesSeparately && Globals.Analysis.SeparateFileUser))
+                {
+                    AnalysisOutputRoutines.CloseStudy();
+                    AnalysisOutputRoutines.PrintStudy(DalmeRix_Month, EARSNetCAESAR_DataSource, EARSNetEncryptSpecimenNumber, whoCandidaReportingPeriodStartDate, whoCandidaReportingPeriodEndDate, enforceCodeLists);
+                }
             }
 
             theIsolateCount = (int)isolateCount;
-
-            // Per-file output was made inside ReadDataFilesSeparately. The export routines (DalmeRix,
-            // EARS-Net, text, DHIS2) pass false here and still need their file written.
-            if (!Globals.CancelAnalysis && !(s_analyzeFilesSeparately && Globals.Analysis.SeparateFileUser))
-            {
-                AnalysisOutputRoutines.CloseStudy();
-                AnalysisOutputRoutines.PrintStudy(DalmeRix_Month, EARSNetCAESAR_DataSource, EARSNetEncryptSpecimenNumber, whoCandidaReportingPeriodStartDate, whoCandidaReportingPeriodEndDate, enforceCodeLists);
-            }
 
             ifErrorFound = Globals.s_errorEncounteredDuringAnalysis;
         }

@@ -63,6 +63,32 @@ namespace CSharp.Tests
             Assert.Contains(R.DataYear + " " + R.InvalidEntry, error);
         }
 
+        // EARS-NET with a data year in range runs the isolate listing through the analysis output
+        // (its window, with the charts stand-in under Mono) and writes the EARS-Net/CAESAR file.
+        [Fact]
+        public void EarsNetWritesItsFile()
+        {
+            File.WriteAllLines(_lab, new[]
+            {
+                "[CALNEVIO Configuration File]", "Laboratory Name = Test lab", "Laboratory Types = Human", "", "[Data Fields]",
+                "Laboratory,LABORATORY,10,Text,Hidden", "Country,COUNTRY_A,3,Text,Hidden", "Identification number,PATIENT_ID,12,Text,Origin",
+                "Specimen number,SPEC_NUM,12,Text,Specimen", "Specimen date,SPEC_DATE,8,Date,Specimen", "Specimen type,SPEC_TYPE,15,Text,Specimen",
+                "Organism,ORGANISM,3,Text,Microbiology", "", "[Antibiotics]", "AMP_ND10,Ampicillin,,,",
+            });
+            using (var connection = new SQLiteConnection($"Data Source={_data}"))
+            {
+                connection.Open();
+                new SQLiteCommand("CREATE TABLE Isolates (LABORATORY TEXT, COUNTRY_A TEXT, PATIENT_ID TEXT, SPEC_NUM TEXT, SPEC_DATE DATE, SPEC_TYPE TEXT, ORGANISM TEXT, AMP_ND10 TEXT);" +
+                    "INSERT INTO Isolates VALUES ('TST', 'GBR', 'P1', 'S1', '2025-02-05', 'bl', 'eco', '20');", connection).ExecuteNonQuery();
+            }
+            SQLiteConnection.ClearAllPools();
+
+            var (exitCode, error) = Run("EARS-NET", _lab, "X1", "2025", "true", _data, _dir + "out.txt");
+
+            Assert.True(exitCode == 0, error);
+            Assert.StartsWith("RecordID,RecordType,", File.ReadAllLines(_dir + "out.txt")[0]);
+        }
+
         // A known mode with too few arguments is a configuration problem (INFECT-AMR needs 5).
         [Fact]
         public void TooFewArgumentsIsAConfigurationProblem()
