@@ -464,7 +464,7 @@ namespace CALNEVIO
 
                     // This SELECT has no FROM clause, so it returns the column names as literal
                     // values rather than table data. Those names are used as the sizing text.
-                    using (var command = new SQLiteCommand($"SELECT {string.Join(", ", headers.Select(h => h.dbName))}", connection))
+                    using (var command = new SQLiteCommand($"SELECT {string.Join(", ", headers.Select(h => $"'{h.dbName}' AS [{h.dbName}]"))}", connection))
                     {
                         using (var reader = command.ExecuteReader())
                         {

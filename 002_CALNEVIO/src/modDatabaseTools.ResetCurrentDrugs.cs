@@ -19,7 +19,7 @@ namespace CALNEVIO
     /// Replaces CurrentDrugLocal with one entry per drug of DrugLocal (index 0 unused), holding the drug's
     /// default breakpoints for TheOrganism. With the interpretation engine, returns the engine's breakpoints
     /// (of the configured guideline year) and the laboratory's user-defined ones whose organism code, at the
-    /// level its ORGANISM_CODE_TYPE names, is the organism's; without it, an empty list.
+    /// level its ORGANISM_CODE_TYPE names, is the organism's, for the drugs of DrugLocal; without it, an empty list.
     /// </summary>
     public static List<Breakpoint> ResetCurrentDrugs(Organism TheOrganism, Drug[] DrugLocal, ref CurrentDrug[] CurrentDrugLocal,
       bool useInterpretationEngine, InterpretationConfiguration interpretationConfig)
@@ -44,8 +44,11 @@ namespace CALNEVIO
       if (engineOrganism == null)
         return relevantBreakpoints;
 
+      // Only breakpoints of the drugs given (an MIC row also for the drug's Etest code): ExceptionLoop looks each up by its code.
+      var drugCodes = new HashSet<string>(DrugLocal.Skip(1).Select(drug => drug.DrugCodeComplete));
       bool appliesToOrganism(Breakpoint bp) =>
-        (typeof(AMR_Engine.Organism).GetProperty(bp.ORGANISM_CODE_TYPE)?.GetValue(engineOrganism) as string) == bp.ORGANISM_CODE
+        (drugCodes.Contains(bp.CALNEVIO_TEST) || bp.TEST_METHOD == "MIC" && drugCodes.Contains(bp.CALNEVIO_TEST.Substring(0, bp.CALNEVIO_TEST.Length - 1) + "E"))
+        && (typeof(AMR_Engine.Organism).GetProperty(bp.ORGANISM_CODE_TYPE)?.GetValue(engineOrganism) as string) == bp.ORGANISM_CODE
         && !(interpretationConfig.DisabledSitesOfInfection?.Contains(bp.SITE_OF_INFECTION) ?? false);
 
       relevantBreakpoints.AddRange(Breakpoint.Breakpoints.Where(bp => bp.YEAR == interpretationConfig.GuidelineYear && appliesToOrganism(bp)));

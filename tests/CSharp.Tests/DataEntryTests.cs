@@ -1,4 +1,10 @@
+using System;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
 using CALNEVIO;
+using TorroTec;
 using Xunit;
 
 namespace CSharp.Tests
@@ -6,6 +12,107 @@ namespace CSharp.Tests
     // Data entry screens, through the routines behind them (forms are built under Xvfb).
     public class DataEntryTests
     {
+        static bool s_codesRead;
+
+        // A laboratory as the program has it after "Open laboratory": the code tables read once, the
+        // language globals set, and a configuration (core fields, two antibiotics) saved and read back.
+        static string OpenLaboratory()
+        {
+            string bin = Path.GetDirectoryName(typeof(DataEntryTests).Assembly.Location) + Path.DirectorySeparatorChar;
+            string dir = Path.Combine(Path.GetTempPath(), "de-" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(dir);
+            Globals.s_batchMode = false;
+            Globals.s_applicationCodePath = bin + "Codes" + Path.DirectorySeparatorChar;
+            Globals.s_applicationLanguagePath = bin + "Language" + Path.DirectorySeparatorChar;
+            Globals.s_applicationConfigPath = dir;
+            Globals.s_applicationDataPathCurrent = dir;
+            Globals.Laboratory = new LaboratoryInfo { CountryCode = "USA" };
+            if (!s_codesRead)
+            {
+                Assert.True((bool)typeof(CALNEVIO_Main).GetMethod("ReadCodeFiles", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null));
+                s_codesRead = true;
+            }
+            typeof(CALNEVIO_Main).GetMethod("SetGlobalVariables", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null);
+            modConfigurationRoutines.SetGlobalVariablesWithLanguage();
+            modConfigurationRoutines.CreateNewLabDefault();
+            Globals.Laboratory.LaboratoryCode = "TST";
+            Globals.Laboratory.CountryCode = "USA";
+            Globals.Laboratory.LaboratoryName = "Test lab";
+            modConfigurationRoutines.SaveConfigurationFile();
+            string config = dir + Globals.Laboratory.ConfigurationFile;
+            File.WriteAllText(config, File.ReadAllText(config).Replace("Default Test Method = Disk diffusion", "Default Test Method = Disk diffusion\r\nAMP_ND10,Ampicillin_CLSI_Disk_10,,,\r\nCIP_NM,Ciprofloxacin_CLSI_MIC,,"));
+            Assert.True(modConfigurationRoutines.ReadConfigurationFile());
+            return dir;
+        }
+
+        // Data entry > New data file (an empty dBASE file with the laboratory's fields, as the menu
+        // writes it), updated to SQLite, then opened in the data entry form.
+        static DataEntryForm NewDataFile(string file)
+        {
+            string dbf = Path.ChangeExtension(file, ".TST");
+            using (new dBASE_Library.Writer(dbf, TorroTec.DataManipulation.ManipulationLibrary.ConvertDataFieldRepresentation(Globals.s_labDataFields),
+                CALNEVIO_Main.WindowsSystemDefaultOemEncoding(Globals.Laboratory.CountryCode))) { }
+            dBASE_Library.ConvertToSQLite(dbf, file, true, CALNEVIO_Main.WindowsSystemDefaultOemEncoding(Globals.Laboratory.CountryCode));
+            Globals.s_dataEntryFileInfo = new FileNameInfo(file);
+            var form = new DataEntryForm(false, false, true);
+            form.Show();
+            Application.DoEvents();
+            return form;
+        }
+
+        static string[] ReadIsolates(string file, params string[] fields)
+        {
+            using (var connection = new System.Data.SQLite.SQLiteConnection("Data Source=" + file))
+            using (var command = new System.Data.SQLite.SQLiteCommand("SELECT * FROM " + DatabaseHelper.IsolatesTableName, connection))
+            {
+                connection.Open();
+                var table = new System.Data.DataTable();
+                using (var reader = command.ExecuteReader()) table.Load(reader);
+                return table.Rows.Cast<System.Data.DataRow>().Select(r => string.Join(" ", fields.Select(f => r[f]))).ToArray();
+            }
+        }
+
+        static object Call(object target, string method, params object[] args)
+        {
+            return target.GetType().GetMethod(method, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(target, args);
+        }
+
+        static T Get<T>(object target, string name)
+        {
+            var type = target.GetType();
+            var field = type.GetField(name, BindingFlags.NonPublic | BindingFlags.Instance);
+            return (T)(field != null ? field.GetValue(target) : type.GetProperty(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(target));
+        }
+
+        // Types into the text box of a field and leaves it, as the user does.
+        static void Enter(DataEntryForm form, string field, string text)
+        {
+            var fields = Get<DataField[]>(form, "DataEntryFields");
+            var box = Get<System.Collections.Generic.List<TextBox>>(form, "DataEntryFieldList").First(b => fields[Convert.ToInt32(b.Tag)].dbName == field);
+            box.Text = text;
+            Call(form, "DataEntryTextBox_Leave", box, EventArgs.Empty);
+        }
+
+        // Data entry: two isolates saved into a new data file are in the file when it is read back.
+        [Fact]
+        public void NewDataFileKeepsTheIsolatesSaved()
+        {
+            string dir = OpenLaboratory();
+            string file = dir + "W2026USA.sqlite";
+            using (var form = NewDataFile(file))
+            {
+                Enter(form, "PATIENT_ID", "P1");
+                Enter(form, "SPEC_NUM", "S1");
+                Enter(form, "ORGANISM", "eco");
+                Assert.True((bool)Call(form, "SaveData", DataEntryInitMode.ClearAll));
+                Enter(form, "PATIENT_ID", "P2");
+                Enter(form, "SPEC_NUM", "S2");
+                Enter(form, "ORGANISM", "sau");
+                Assert.True((bool)Call(form, "SaveData", DataEntryInitMode.ClearAll));
+            }
+            Assert.Equal(new[] { "P1 S1 eco", "P2 S2 sau" }, ReadIsolates(file, "PATIENT_ID", "SPEC_NUM", "ORGANISM"));
+        }
+
         [Fact]
         public void SaveIsolateQuestionListsOnlyRulesAboveLowPriorityAndNoLocationChoiceForHumans()
         {
