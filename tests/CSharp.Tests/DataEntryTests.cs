@@ -113,6 +113,29 @@ namespace CSharp.Tests
             Assert.Equal(new[] { "P1 S1 eco", "P2 S2 sau" }, ReadIsolates(file, "PATIENT_ID", "SPEC_NUM", "ORGANISM"));
         }
 
+        // An antibiotic result entered for an isolate is interpreted as the user leaves its box:
+        // ampicillin 10 mm for E. coli is resistant under CLSI (R <= 13), 20 mm susceptible (the
+        // engine's breakpoints come as additional ones, shown after the primary interpretation).
+        [Fact]
+        public void AntibioticResultIsInterpretedOnEntry()
+        {
+            string dir = OpenLaboratory();
+            using (var form = NewDataFile(dir + "W2026USA.sqlite"))
+            {
+                Enter(form, "ORGANISM", "eco");
+                var boxes = Get<System.Collections.Generic.List<TextBox>>(form, "_antibioticTextBoxes");
+                var labels = Get<System.Collections.Generic.List<Label>>(form, "_antibioticInterpretationLabels");
+                boxes[0].Text = "10";
+                Call(form, "AntibioticsTextBox_Leave", boxes[0], EventArgs.Empty);
+                Assert.Contains("R", labels[0].Text.Split(','));
+                Assert.DoesNotContain("S", labels[0].Text.Split(','));
+                boxes[0].Text = "20";
+                Call(form, "AntibioticsTextBox_Leave", boxes[0], EventArgs.Empty);
+                Assert.Contains("S", labels[0].Text.Split(','));
+                Assert.DoesNotContain("R", labels[0].Text.Split(','));
+            }
+        }
+
         [Fact]
         public void SaveIsolateQuestionListsOnlyRulesAboveLowPriorityAndNoLocationChoiceForHumans()
         {
