@@ -12,8 +12,6 @@ namespace CSharp.Tests
     // Data entry screens, through the routines behind them (forms are built under Xvfb).
     public class DataEntryTests
     {
-        static bool s_codesRead;
-
         // A laboratory as the program has it after "Open laboratory": the code tables read once, the
         // language globals set, and a configuration (core fields, two antibiotics) saved and read back.
         static string OpenLaboratory()
@@ -22,16 +20,11 @@ namespace CSharp.Tests
             string dir = Path.Combine(Path.GetTempPath(), "de-" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
             Directory.CreateDirectory(dir);
             Globals.s_batchMode = false;
-            Globals.s_applicationCodePath = bin + "Codes" + Path.DirectorySeparatorChar;
             Globals.s_applicationLanguagePath = bin + "Language" + Path.DirectorySeparatorChar;
             Globals.s_applicationConfigPath = dir;
             Globals.s_applicationDataPathCurrent = dir;
             Globals.Laboratory = new LaboratoryInfo { CountryCode = "USA" };
-            if (!s_codesRead)
-            {
-                Assert.True((bool)typeof(CALNEVIO_Main).GetMethod("ReadCodeFiles", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null));
-                s_codesRead = true;
-            }
+            CalnevioCodeTables.Read();
             typeof(CALNEVIO_Main).GetMethod("SetGlobalVariables", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null);
             modConfigurationRoutines.SetGlobalVariablesWithLanguage();
             modConfigurationRoutines.CreateNewLabDefault();
@@ -229,6 +222,21 @@ namespace CSharp.Tests
             {
                 Globals.s_locations = saved;
             }
+        }
+    }
+
+    // The code tables, read as the program reads them on start (CALNEVIO_Main.ReadCodeFiles), once a
+    // run: several tables share their column objects, so each can be made only once in a process.
+    internal static class CalnevioCodeTables
+    {
+        static bool s_read;
+
+        internal static void Read()
+        {
+            if (s_read) return;
+            s_read = true;
+            Globals.s_applicationCodePath = Path.Combine(Path.GetDirectoryName(typeof(CalnevioCodeTables).Assembly.Location), "Codes") + Path.DirectorySeparatorChar;
+            Assert.True((bool)typeof(CALNEVIO_Main).GetMethod("ReadCodeFiles", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null));
         }
     }
 }
