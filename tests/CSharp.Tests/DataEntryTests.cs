@@ -129,6 +129,47 @@ namespace CSharp.Tests
             }
         }
 
+        static string DataFileWithOneIsolate(string file, string patient, string organism)
+        {
+            using (var form = NewDataFile(file))
+            {
+                Enter(form, "PATIENT_ID", patient);
+                Enter(form, "ORGANISM", organism);
+                Assert.True((bool)Call(form, "SaveData", DataEntryInitMode.ClearAll));
+            }
+            return file;
+        }
+
+        // Combines the files as "Combine or export data files" does in the CALNEVIO format, with or
+        // without the laboratory's protection of patient information.
+        static int Combine(string output, bool protect, params string[] files)
+        {
+            var settings = Globals.Laboratory.EncryptionSettings;
+            return CALNEVIO.DataManipulationExtension.ManipulationLibraryExtension.MergeMultiple(files.Select(f => new FileNameInfo(f)).ToList(), new FileNameInfo(output), hashPatientInfo: protect,
+                saltString: settings.SecretWord, encryptedTextFields: settings.EncryptedFields, deletedTextFields: settings.DeletedFields, hashOutputLength: settings.EncryptedFieldLength,
+                includeUnderscores: settings.IncludeUnderscoresInProtectedValue, hexOutput: settings.HexadecimalProtectedValue, ageOption: settings.AgeProtection, dobOption: settings.DateOfBirthProtection,
+                otherDateOption: settings.OtherDateProtection, addOrSubtractDays: settings.AddOrSubtractDays, addDays: settings.AddDays, shiftByDays: settings.ShiftDays, useCapturaRules: false);
+        }
+
+        // Two data files combine into one holding both isolates; protected, the patient number is
+        // replaced (it is one of the laboratory's encrypted fields) and the organism kept.
+        [Fact]
+        public void CombineAndProtectDataFiles()
+        {
+            string dir = OpenLaboratory();
+            string first = DataFileWithOneIsolate(dir + "A.sqlite", "P1", "eco");
+            string second = DataFileWithOneIsolate(dir + "B.sqlite", "P2", "sau");
+
+            Assert.Equal(2, Combine(dir + "AB.sqlite", false, first, second));
+            Assert.Equal(new[] { "P1 eco", "P2 sau" }, ReadIsolates(dir + "AB.sqlite", "PATIENT_ID", "ORGANISM"));
+
+            Assert.Equal(1, Combine(dir + "A_ENC.sqlite", true, first));
+            string[] row = ReadIsolates(dir + "A_ENC.sqlite", "PATIENT_ID", "ORGANISM")[0].Split(' ');
+            Assert.NotEqual("P1", row[0]);
+            Assert.NotEqual("", row[0]);
+            Assert.Equal("eco", row[1]);
+        }
+
         [Fact]
         public void SaveIsolateQuestionListsOnlyRulesAboveLowPriorityAndNoLocationChoiceForHumans()
         {

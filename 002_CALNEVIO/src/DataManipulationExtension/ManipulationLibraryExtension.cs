@@ -1413,7 +1413,7 @@ namespace CALNEVIO.DataManipulationExtension
 
             public int GetHashCode(KeyValuePair<string, dBASE_Field> obj)
             {
-                return obj.GetHashCode();
+                return obj.Key.ToUpperInvariant().GetHashCode();
             }
         }
         #endregion Private Classes
