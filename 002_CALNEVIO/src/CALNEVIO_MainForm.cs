@@ -421,10 +421,7 @@ namespace CALNEVIO
                     if (File.Exists(fileName)) File.Delete(fileName);
                     Globals.s_dataEntryFileInfo = new FileNameInfo(fileName);
 
-                    using (new dBASE_Library.Writer(fileName, TorroTec.DataManipulation.ManipulationLibrary.ConvertDataFieldRepresentation(Globals.s_labDataFields),
-                        CALNEVIO_Main.WindowsSystemDefaultOemEncoding(Globals.Laboratory.CountryCode)))
-                    {
-                    }
+                    CreateDataEntryFile(fileName);
 
                     SetMenuVisibility(false);
                     // Shows the empty form, ready for data entry
@@ -445,6 +442,19 @@ namespace CALNEVIO
                 // Menus are restored on every path, including cancel and error.
                 SetMenuVisibility();
                 _gettingNewDataFile = false;
+            }
+        }
+
+        /// <summary>
+        /// Writes an empty dBASE data file with the laboratory's fields (old CreateDatabaseFile), led
+        /// by the row index column that data entry keys its isolates by, as in the SQLite data files.
+        /// </summary>
+        internal static void CreateDataEntryFile(string fileName)
+        {
+            var fields = TorroTec.DataManipulation.ManipulationLibrary.ConvertDataFieldRepresentation(Globals.s_labDataFields);
+            fields.Insert(0, new System.Collections.Generic.KeyValuePair<string, TorroTec.DataManipulation.dBASE_Field>(DatabaseHelper.RowIndexColumnName, new TorroTec.DataManipulation.dBASE_Field(typeof(int), 0, 20, 5)));
+            using (new dBASE_Library.Writer(fileName, fields, CALNEVIO_Main.WindowsSystemDefaultOemEncoding(Globals.Laboratory.CountryCode)))
+            {
             }
         }
 

@@ -38,14 +38,13 @@ namespace CSharp.Tests
             return dir;
         }
 
-        // Data entry > New data file (an empty dBASE file with the laboratory's fields, as the menu
-        // writes it), updated to SQLite, then opened in the data entry form.
+        // Data entry > New data file (the empty dBASE file the menu writes; for a SQLite name, that
+        // file updated to SQLite), then opened in the data entry form.
         static DataEntryForm NewDataFile(string file)
         {
             string dbf = Path.ChangeExtension(file, ".TST");
-            using (new dBASE_Library.Writer(dbf, TorroTec.DataManipulation.ManipulationLibrary.ConvertDataFieldRepresentation(Globals.s_labDataFields),
-                CALNEVIO_Main.WindowsSystemDefaultOemEncoding(Globals.Laboratory.CountryCode))) { }
-            dBASE_Library.ConvertToSQLite(dbf, file, true, CALNEVIO_Main.WindowsSystemDefaultOemEncoding(Globals.Laboratory.CountryCode));
+            CALNEVIO_MainForm.CreateDataEntryFile(dbf);
+            if (file != dbf) dBASE_Library.ConvertToSQLite(dbf, file, true, CALNEVIO_Main.WindowsSystemDefaultOemEncoding(Globals.Laboratory.CountryCode));
             Globals.s_dataEntryFileInfo = new FileNameInfo(file);
             var form = new DataEntryForm(false, false, true);
             form.Show();
@@ -86,12 +85,12 @@ namespace CSharp.Tests
             Call(form, "DataEntryTextBox_Leave", box, EventArgs.Empty);
         }
 
-        // Data entry: two isolates saved into a new data file are in the file when it is read back.
+        // Data entry: two isolates saved into a new (dBASE) data file are in the file when it is read back.
         [Fact]
         public void NewDataFileKeepsTheIsolatesSaved()
         {
             string dir = OpenLaboratory();
-            string file = dir + "W2026USA.sqlite";
+            string file = dir + "W2026USA.TST";
             using (var form = NewDataFile(file))
             {
                 Enter(form, "PATIENT_ID", "P1");
@@ -103,7 +102,12 @@ namespace CSharp.Tests
                 Enter(form, "ORGANISM", "sau");
                 Assert.True((bool)Call(form, "SaveData", DataEntryInitMode.ClearAll));
             }
-            Assert.Equal(new[] { "P1 S1 eco", "P2 S2 sau" }, ReadIsolates(file, "PATIENT_ID", "SPEC_NUM", "ORGANISM"));
+            using (var reader = new dBASE_Library.Reader(file, CALNEVIO_Main.WindowsSystemDefaultOemEncoding("USA")))
+            {
+                var rows = new System.Collections.Generic.List<string>();
+                for (var r = reader.GetNextRecord(); r != null; r = reader.GetNextRecord()) rows.Add(r["PATIENT_ID"] + " " + r["SPEC_NUM"] + " " + r["ORGANISM"]);
+                Assert.Equal(new[] { "P1 S1 eco", "P2 S2 sau" }, rows);
+            }
         }
 
         // An antibiotic result entered for an isolate is interpreted as the user leaves its box:
