@@ -110,6 +110,37 @@ namespace CSharp.Tests
             }
         }
 
+        // Edit isolate: the isolate selected in the list comes back into the form, and saving it
+        // rewrites that record of the file, not a new one.
+        [Fact]
+        public void EditedIsolateReplacesItsRecord()
+        {
+            string dir = OpenLaboratory();
+            string file = dir + "W2026USA.TST";
+            using (var form = NewDataFile(file))
+            {
+                Enter(form, "PATIENT_ID", "P1");
+                Enter(form, "ORGANISM", "eco");
+                Assert.True((bool)Call(form, "SaveData", DataEntryInitMode.ClearAll));
+                Enter(form, "PATIENT_ID", "P2");
+                Enter(form, "ORGANISM", "sau");
+                Assert.True((bool)Call(form, "SaveData", DataEntryInitMode.ClearAll));
+
+                var grid = Get<DataGridView>(form, "IsolateDisplayGrid");
+                grid.ClearSelection();
+                grid.Rows[0].Selected = true;
+                Call(form, "EditIsolateButton_Click", form, EventArgs.Empty);
+                Enter(form, "PATIENT_ID", "P9");
+                Assert.True((bool)Call(form, "SaveData", DataEntryInitMode.Editing));
+            }
+            using (var reader = new dBASE_Library.Reader(file, CALNEVIO_Main.WindowsSystemDefaultOemEncoding("USA")))
+            {
+                var rows = new System.Collections.Generic.List<string>();
+                for (var r = reader.GetNextRecord(); r != null; r = reader.GetNextRecord()) rows.Add(r["PATIENT_ID"] + " " + r["ORGANISM"]);
+                Assert.Equal(new[] { "P9 eco", "P2 sau" }, rows);
+            }
+        }
+
         // An antibiotic result entered for an isolate is interpreted as the user leaves its box:
         // ampicillin 10 mm for E. coli is resistant under CLSI (R <= 13), 20 mm susceptible (the
         // engine's breakpoints come as additional ones, shown after the primary interpretation).
