@@ -141,6 +141,30 @@ namespace CSharp.Tests
             }
         }
 
+        // Data entry > Modify clinical report: a heading line and the reports per page set in the
+        // dialogs are saved in the laboratory's configuration and read back with it.
+        [Fact]
+        public void ClinicalReportLayoutIsSavedInTheConfiguration()
+        {
+            OpenLaboratory();
+            using (var layout = new ModifyClinicalReport())
+            {
+                layout.Show();
+                using (var header = new ReportHeaderConfiguration())
+                {
+                    header.Show();
+                    Get<TextBox[]>(header, "txtReportHeading")[1].Text = "Microbiology department";
+                    Call(header, "cmdOK_Click", header, EventArgs.Empty);
+                }
+                Get<ComboBox>(layout, "cmbNumReportsPerPage").Text = "3";
+                Call(layout, "cmdOK_Click", layout, EventArgs.Empty);
+            }
+            Globals.s_clinicalReportFormat = default;
+            Assert.True(modConfigurationRoutines.ReadConfigurationFile());
+            Assert.Equal(3, Globals.s_clinicalReportFormat.NumberOfReportsPerPage);
+            Assert.Equal("Microbiology department", Globals.s_clinicalReportFormat.ReportHeading[2]);
+        }
+
         // An antibiotic result entered for an isolate is interpreted as the user leaves its box:
         // ampicillin 10 mm for E. coli is resistant under CLSI (R <= 13), 20 mm susceptible (the
         // engine's breakpoints come as additional ones, shown after the primary interpretation).
