@@ -165,6 +165,34 @@ namespace CSharp.Tests
             Assert.Equal("Microbiology department", Globals.s_clinicalReportFormat.ReportHeading[2]);
         }
 
+        // Data entry > Open data file: a data file made by New data file matches its laboratory and
+        // opens without the file-structure notice; a file that is no data file is refused.
+        [Fact]
+        public void OpenDataFileChecksTheFileAgainstTheLaboratory()
+        {
+            string dir = OpenLaboratory();
+            CALNEVIO_MainForm.CreateDataEntryFile(dir + "W2026USA.TST");
+            File.WriteAllText(dir + "NOTES.TST", "not a data file");
+            bool saved = Globals.s_batchMode;
+            try
+            {
+                Globals.s_batchMode = true; // no message box for the refused file
+                using (var main = new CALNEVIO_MainForm())
+                {
+                    var args = new object[] { false, true };
+                    Globals.s_dataEntryFileInfo = new FileNameInfo("W2026USA.TST", dir);
+                    Assert.True((bool)Call(main, "CheckDataFileForDataEntry", args));
+                    Assert.False((bool)args[1]);
+                    Globals.s_dataEntryFileInfo = new FileNameInfo("NOTES.TST", dir);
+                    Assert.False((bool)Call(main, "CheckDataFileForDataEntry", args));
+                }
+            }
+            finally
+            {
+                Globals.s_batchMode = saved;
+            }
+        }
+
         // An antibiotic result entered for an isolate is interpreted as the user leaves its box:
         // ampicillin 10 mm for E. coli is resistant under CLSI (R <= 13), 20 mm susceptible (the
         // engine's breakpoints come as additional ones, shown after the primary interpretation).
