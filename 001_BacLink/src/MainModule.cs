@@ -47,12 +47,7 @@ namespace BacLink
         /// </summary>
         internal static void LoadCalnevioCodes()
         {
-            // Specimen names in the language of the messages (BacLink has no setting of its own for them)
-            SpecimenTranslator.SetSpecimenLanguage(Properties.Settings.Default.MessagesCultureCode);
-            Globals.CalnevioSpecimens = SpecimenTranslator.GenerateExternalSpecimenList(Globals.BaclinkConfig.CountryCode ?? string.Empty, Globals.ApplicationPath + "Language" + Path.DirectorySeparatorChar);
-            Globals.SpecimenTypeNumberListPositions = Enumerable.Range(1, Globals.CalnevioSpecimens.Length - 1)
-                .GroupBy(i => int.Parse(Globals.CalnevioSpecimens[i].SpecimenTypeNumber, CultureInfo.InvariantCulture))
-                .ToDictionary(g => g.Key, g => g.ToList());
+            LoadCalnevioSpecimens();
 
             Organism[] commonOrganisms = null;
             DataTable allOrganisms = null;
@@ -68,6 +63,17 @@ namespace BacLink
                 })).ToArray();
             }
             CodeLookup.LoadAntibiotics(Globals.ApplicationCodePath, ref Globals.AntibioticsTable);
+        }
+
+        // The specimen list and the positions of each specimen type number in it.
+        internal static void LoadCalnevioSpecimens()
+        {
+            // Specimen names in the language of the messages (BacLink has no setting of its own for them)
+            SpecimenTranslator.SetSpecimenLanguage(Properties.Settings.Default.MessagesCultureCode);
+            Globals.CalnevioSpecimens = SpecimenTranslator.GenerateExternalSpecimenList(Globals.BaclinkConfig.CountryCode ?? string.Empty, Globals.ApplicationPath + "Language" + Path.DirectorySeparatorChar);
+            Globals.SpecimenTypeNumberListPositions = Enumerable.Range(1, Globals.CalnevioSpecimens.Length - 1)
+                .GroupBy(i => int.Parse(Globals.CalnevioSpecimens[i].SpecimenTypeNumber, CultureInfo.InvariantCulture))
+                .ToDictionary(g => g.Key, g => g.ToList());
         }
 
         /// <summary>

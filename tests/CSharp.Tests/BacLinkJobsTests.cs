@@ -410,7 +410,7 @@ namespace CSharp.Tests
             SaveFormat(dir, "lab.cfg", "Hospital");
             Globals.ApplicationPath = Path.GetDirectoryName(typeof(CodeLookup).Assembly.Location) + Path.DirectorySeparatorChar;
             Globals.ApplicationCodePath = Globals.ApplicationPath + "Codes" + Path.DirectorySeparatorChar;
-            MainModule.LoadCalnevioCodes();
+            MainModule.LoadCalnevioSpecimens(); // the organism table can be built once per process, and other tests build it
             Globals.ApplicationPath = Globals.ApplicationCodePath = dir;
             using (var screen = new ConfigurationMainScreen())
             {

@@ -1,4 +1,10 @@
+using System;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
 using CALNEVIO;
+using TorroTec;
 using Xunit;
 
 namespace CSharp.Tests
@@ -6,6 +12,251 @@ namespace CSharp.Tests
     // Data entry screens, through the routines behind them (forms are built under Xvfb).
     public class DataEntryTests
     {
+        // A laboratory as the program has it after "Open laboratory": the code tables read once, the
+        // language globals set, and a configuration (core fields, two antibiotics) saved and read back.
+        static string OpenLaboratory()
+        {
+            string bin = Path.GetDirectoryName(typeof(DataEntryTests).Assembly.Location) + Path.DirectorySeparatorChar;
+            string dir = Path.Combine(Path.GetTempPath(), "de-" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(dir);
+            Globals.s_batchMode = false;
+            Globals.s_applicationLanguagePath = bin + "Language" + Path.DirectorySeparatorChar;
+            Globals.s_applicationConfigPath = dir;
+            Globals.s_applicationDataPathCurrent = dir;
+            Globals.Laboratory = new LaboratoryInfo { CountryCode = "USA" };
+            CalnevioCodeTables.Read();
+            typeof(CALNEVIO_Main).GetMethod("SetGlobalVariables", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null);
+            modConfigurationRoutines.SetGlobalVariablesWithLanguage();
+            modConfigurationRoutines.CreateNewLabDefault();
+            Globals.Laboratory.LaboratoryCode = "TST";
+            Globals.Laboratory.CountryCode = "USA";
+            Globals.Laboratory.LaboratoryName = "Test lab";
+            modConfigurationRoutines.SaveConfigurationFile();
+            string config = dir + Globals.Laboratory.ConfigurationFile;
+            File.WriteAllText(config, File.ReadAllText(config).Replace("Default Test Method = Disk diffusion", "Default Test Method = Disk diffusion\r\nAMP_ND10,Ampicillin_CLSI_Disk_10,,,\r\nCIP_NM,Ciprofloxacin_CLSI_MIC,,"));
+            Assert.True(modConfigurationRoutines.ReadConfigurationFile());
+            return dir;
+        }
+
+        // Data entry > New data file (the empty dBASE file the menu writes; for a SQLite name, that
+        // file updated to SQLite), then opened in the data entry form.
+        static DataEntryForm NewDataFile(string file)
+        {
+            string dbf = Path.ChangeExtension(file, ".TST");
+            CALNEVIO_MainForm.CreateDataEntryFile(dbf);
+            if (file != dbf) dBASE_Library.ConvertToSQLite(dbf, file, true, CALNEVIO_Main.WindowsSystemDefaultOemEncoding(Globals.Laboratory.CountryCode));
+            Globals.s_dataEntryFileInfo = new FileNameInfo(file);
+            var form = new DataEntryForm(false, false, true);
+            form.Show();
+            Application.DoEvents();
+            return form;
+        }
+
+        static string[] ReadIsolates(string file, params string[] fields)
+        {
+            using (var connection = new System.Data.SQLite.SQLiteConnection("Data Source=" + file))
+            using (var command = new System.Data.SQLite.SQLiteCommand("SELECT * FROM " + DatabaseHelper.IsolatesTableName, connection))
+            {
+                connection.Open();
+                var table = new System.Data.DataTable();
+                using (var reader = command.ExecuteReader()) table.Load(reader);
+                return table.Rows.Cast<System.Data.DataRow>().Select(r => string.Join(" ", fields.Select(f => r[f]))).ToArray();
+            }
+        }
+
+        static object Call(object target, string method, params object[] args)
+        {
+            return target.GetType().GetMethod(method, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(target, args);
+        }
+
+        static T Get<T>(object target, string name)
+        {
+            var type = target.GetType();
+            var field = type.GetField(name, BindingFlags.NonPublic | BindingFlags.Instance);
+            return (T)(field != null ? field.GetValue(target) : type.GetProperty(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(target));
+        }
+
+        // Types into the text box of a field and leaves it, as the user does.
+        static void Enter(DataEntryForm form, string field, string text)
+        {
+            var fields = Get<DataField[]>(form, "DataEntryFields");
+            var box = Get<System.Collections.Generic.List<TextBox>>(form, "DataEntryFieldList").First(b => fields[Convert.ToInt32(b.Tag)].dbName == field);
+            box.Text = text;
+            Call(form, "DataEntryTextBox_Leave", box, EventArgs.Empty);
+        }
+
+        // Data entry: two isolates saved into a new (dBASE) data file are in the file when it is read back.
+        [Fact]
+        public void NewDataFileKeepsTheIsolatesSaved()
+        {
+            string dir = OpenLaboratory();
+            string file = dir + "W2026USA.TST";
+            using (var form = NewDataFile(file))
+            {
+                Enter(form, "PATIENT_ID", "P1");
+                Enter(form, "SPEC_NUM", "S1");
+                Enter(form, "ORGANISM", "eco");
+                Assert.True((bool)Call(form, "SaveData", DataEntryInitMode.ClearAll));
+                Enter(form, "PATIENT_ID", "P2");
+                Enter(form, "SPEC_NUM", "S2");
+                Enter(form, "ORGANISM", "sau");
+                Assert.True((bool)Call(form, "SaveData", DataEntryInitMode.ClearAll));
+            }
+            using (var reader = new dBASE_Library.Reader(file, CALNEVIO_Main.WindowsSystemDefaultOemEncoding("USA")))
+            {
+                var rows = new System.Collections.Generic.List<string>();
+                for (var r = reader.GetNextRecord(); r != null; r = reader.GetNextRecord()) rows.Add(r["PATIENT_ID"] + " " + r["SPEC_NUM"] + " " + r["ORGANISM"]);
+                Assert.Equal(new[] { "P1 S1 eco", "P2 S2 sau" }, rows);
+            }
+        }
+
+        // Edit isolate: the isolate selected in the list comes back into the form, and saving it
+        // rewrites that record of the file, not a new one.
+        [Fact]
+        public void EditedIsolateReplacesItsRecord()
+        {
+            string dir = OpenLaboratory();
+            string file = dir + "W2026USA.TST";
+            using (var form = NewDataFile(file))
+            {
+                Enter(form, "PATIENT_ID", "P1");
+                Enter(form, "ORGANISM", "eco");
+                Assert.True((bool)Call(form, "SaveData", DataEntryInitMode.ClearAll));
+                Enter(form, "PATIENT_ID", "P2");
+                Enter(form, "ORGANISM", "sau");
+                Assert.True((bool)Call(form, "SaveData", DataEntryInitMode.ClearAll));
+
+                var grid = Get<DataGridView>(form, "IsolateDisplayGrid");
+                grid.ClearSelection();
+                grid.Rows[0].Selected = true;
+                Call(form, "EditIsolateButton_Click", form, EventArgs.Empty);
+                Enter(form, "PATIENT_ID", "P9");
+                Assert.True((bool)Call(form, "SaveData", DataEntryInitMode.Editing));
+            }
+            using (var reader = new dBASE_Library.Reader(file, CALNEVIO_Main.WindowsSystemDefaultOemEncoding("USA")))
+            {
+                var rows = new System.Collections.Generic.List<string>();
+                for (var r = reader.GetNextRecord(); r != null; r = reader.GetNextRecord()) rows.Add(r["PATIENT_ID"] + " " + r["ORGANISM"]);
+                Assert.Equal(new[] { "P9 eco", "P2 sau" }, rows);
+            }
+        }
+
+        // Data entry > Modify clinical report: a heading line and the reports per page set in the
+        // dialogs are saved in the laboratory's configuration and read back with it.
+        [Fact]
+        public void ClinicalReportLayoutIsSavedInTheConfiguration()
+        {
+            OpenLaboratory();
+            using (var layout = new ModifyClinicalReport())
+            {
+                layout.Show();
+                using (var header = new ReportHeaderConfiguration())
+                {
+                    header.Show();
+                    Get<TextBox[]>(header, "txtReportHeading")[1].Text = "Microbiology department";
+                    Call(header, "cmdOK_Click", header, EventArgs.Empty);
+                }
+                Get<ComboBox>(layout, "cmbNumReportsPerPage").Text = "3";
+                Call(layout, "cmdOK_Click", layout, EventArgs.Empty);
+            }
+            Globals.s_clinicalReportFormat = default;
+            Assert.True(modConfigurationRoutines.ReadConfigurationFile());
+            Assert.Equal(3, Globals.s_clinicalReportFormat.NumberOfReportsPerPage);
+            Assert.Equal("Microbiology department", Globals.s_clinicalReportFormat.ReportHeading[2]);
+        }
+
+        // Data entry > Open data file: a data file made by New data file matches its laboratory and
+        // opens without the file-structure notice; a file that is no data file is refused.
+        [Fact]
+        public void OpenDataFileChecksTheFileAgainstTheLaboratory()
+        {
+            string dir = OpenLaboratory();
+            CALNEVIO_MainForm.CreateDataEntryFile(dir + "W2026USA.TST");
+            File.WriteAllText(dir + "NOTES.TST", "not a data file");
+            bool saved = Globals.s_batchMode;
+            try
+            {
+                Globals.s_batchMode = true; // no message box for the refused file
+                using (var main = new CALNEVIO_MainForm())
+                {
+                    var args = new object[] { false, true };
+                    Globals.s_dataEntryFileInfo = new FileNameInfo("W2026USA.TST", dir);
+                    Assert.True((bool)Call(main, "CheckDataFileForDataEntry", args));
+                    Assert.False((bool)args[1]);
+                    Globals.s_dataEntryFileInfo = new FileNameInfo("NOTES.TST", dir);
+                    Assert.False((bool)Call(main, "CheckDataFileForDataEntry", args));
+                }
+            }
+            finally
+            {
+                Globals.s_batchMode = saved;
+            }
+        }
+
+        // An antibiotic result entered for an isolate is interpreted as the user leaves its box:
+        // ampicillin 10 mm for E. coli is resistant under CLSI (R <= 13), 20 mm susceptible (the
+        // engine's breakpoints come as additional ones, shown after the primary interpretation).
+        [Fact]
+        public void AntibioticResultIsInterpretedOnEntry()
+        {
+            string dir = OpenLaboratory();
+            using (var form = NewDataFile(dir + "W2026USA.sqlite"))
+            {
+                Enter(form, "ORGANISM", "eco");
+                var boxes = Get<System.Collections.Generic.List<TextBox>>(form, "_antibioticTextBoxes");
+                var labels = Get<System.Collections.Generic.List<Label>>(form, "_antibioticInterpretationLabels");
+                boxes[0].Text = "10";
+                Call(form, "AntibioticsTextBox_Leave", boxes[0], EventArgs.Empty);
+                Assert.Contains("R", labels[0].Text.Split(','));
+                Assert.DoesNotContain("S", labels[0].Text.Split(','));
+                boxes[0].Text = "20";
+                Call(form, "AntibioticsTextBox_Leave", boxes[0], EventArgs.Empty);
+                Assert.Contains("S", labels[0].Text.Split(','));
+                Assert.DoesNotContain("R", labels[0].Text.Split(','));
+            }
+        }
+
+        static string DataFileWithOneIsolate(string file, string patient, string organism)
+        {
+            using (var form = NewDataFile(file))
+            {
+                Enter(form, "PATIENT_ID", patient);
+                Enter(form, "ORGANISM", organism);
+                Assert.True((bool)Call(form, "SaveData", DataEntryInitMode.ClearAll));
+            }
+            return file;
+        }
+
+        // Combines the files as "Combine or export data files" does in the CALNEVIO format, with or
+        // without the laboratory's protection of patient information.
+        static int Combine(string output, bool protect, params string[] files)
+        {
+            var settings = Globals.Laboratory.EncryptionSettings;
+            return CALNEVIO.DataManipulationExtension.ManipulationLibraryExtension.MergeMultiple(files.Select(f => new FileNameInfo(f)).ToList(), new FileNameInfo(output), hashPatientInfo: protect,
+                saltString: settings.SecretWord, encryptedTextFields: settings.EncryptedFields, deletedTextFields: settings.DeletedFields, hashOutputLength: settings.EncryptedFieldLength,
+                includeUnderscores: settings.IncludeUnderscoresInProtectedValue, hexOutput: settings.HexadecimalProtectedValue, ageOption: settings.AgeProtection, dobOption: settings.DateOfBirthProtection,
+                otherDateOption: settings.OtherDateProtection, addOrSubtractDays: settings.AddOrSubtractDays, addDays: settings.AddDays, shiftByDays: settings.ShiftDays, useCapturaRules: false);
+        }
+
+        // Two data files combine into one holding both isolates; protected, the patient number is
+        // replaced (it is one of the laboratory's encrypted fields) and the organism kept.
+        [Fact]
+        public void CombineAndProtectDataFiles()
+        {
+            string dir = OpenLaboratory();
+            string first = DataFileWithOneIsolate(dir + "A.sqlite", "P1", "eco");
+            string second = DataFileWithOneIsolate(dir + "B.sqlite", "P2", "sau");
+
+            Assert.Equal(2, Combine(dir + "AB.sqlite", false, first, second));
+            Assert.Equal(new[] { "P1 eco", "P2 sau" }, ReadIsolates(dir + "AB.sqlite", "PATIENT_ID", "ORGANISM"));
+
+            Assert.Equal(1, Combine(dir + "A_ENC.sqlite", true, first));
+            string[] row = ReadIsolates(dir + "A_ENC.sqlite", "PATIENT_ID", "ORGANISM")[0].Split(' ');
+            Assert.NotEqual("P1", row[0]);
+            Assert.NotEqual("", row[0]);
+            Assert.Equal("eco", row[1]);
+        }
+
         [Fact]
         public void SaveIsolateQuestionListsOnlyRulesAboveLowPriorityAndNoLocationChoiceForHumans()
         {
@@ -99,6 +350,21 @@ namespace CSharp.Tests
             {
                 Globals.s_locations = saved;
             }
+        }
+    }
+
+    // The code tables, read as the program reads them on start (CALNEVIO_Main.ReadCodeFiles), once a
+    // run: several tables share their column objects, so each can be made only once in a process.
+    internal static class CalnevioCodeTables
+    {
+        static bool s_read;
+
+        internal static void Read()
+        {
+            if (s_read) return;
+            s_read = true;
+            Globals.s_applicationCodePath = Path.Combine(Path.GetDirectoryName(typeof(CalnevioCodeTables).Assembly.Location), "Codes") + Path.DirectorySeparatorChar;
+            Assert.True((bool)typeof(CALNEVIO_Main).GetMethod("ReadCodeFiles", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null));
         }
     }
 }
