@@ -1028,7 +1028,7 @@ namespace CALNEVIO
             // The grid starts in cell selection and switches to whole rows here.
             AlertDataGrid.SelectionMode = DataGridViewSelectionMode.FullRowSelect;
 
-            if (AlertDataGrid.Rows.Count > 0)
+            if (AlertDataGrid.CurrentRow != null)
             {
                 AlertDataGrid.Rows[AlertDataGrid.CurrentRow.Index].Selected = true;
             }

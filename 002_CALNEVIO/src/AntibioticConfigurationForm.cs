@@ -2885,7 +2885,6 @@ namespace CALNEVIO
 					dgv.DataSource = _abxDataTable;
 					dgv.RowTemplate.Height = 20;
 					dgv.Visible = true;
-					dgv.Columns[0].Width = 0;
 					dgv.Columns[0].Visible = false;
 					dgv.Columns[1].Width = SearchableDataGridView.Width - SearchableDataGridView.Columns[0].HeaderText.Length * 10;
 					dgv.ScrollBars = ScrollBars.Vertical;

@@ -21,8 +21,10 @@ namespace CSharp.Tests
             Globals.s_applicationCodePath = bin + "Codes" + Path.DirectorySeparatorChar;
             Globals.s_applicationLanguagePath = bin + "Language" + Path.DirectorySeparatorChar;
             Globals.s_applicationConfigPath = _dir;
+            // the program's start: code tables (read once per process), then the globals
             var main = typeof(CALNEVIO_Main);
-            Assert.True((bool)main.GetMethod("ReadCodeFiles", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null));
+            if (Globals.s_antibioticsTable == null)
+                Assert.True((bool)main.GetMethod("ReadCodeFiles", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null));
             main.GetMethod("SetGlobalVariables", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null);
             modConfigurationRoutines.SetGlobalVariablesWithLanguage();
         }
@@ -33,20 +35,142 @@ namespace CSharp.Tests
             Directory.Delete(_dir, true);
         }
 
-        [Fact]
-        public void Scratch()
+        private static void Handler(object form, string name) =>
+            form.GetType().GetMethod(name, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, new object[] { null, EventArgs.Empty });
+
+        private static T Find<T>(System.Windows.Forms.Control form, string name) where T : System.Windows.Forms.Control =>
+            (T)form.Controls.Find(name, true)[0];
+
+        private void NewLaboratory()
         {
             modConfigurationRoutines.CreateNewLabDefault();
             Globals.Laboratory.CountryCode = "ESP";
             Globals.Laboratory.LaboratoryCode = "H1";
             Globals.Laboratory.LaboratoryName = "Hospital Uno";
+        }
+
+        private void SaveAndReopen()
+        {
             modConfigurationRoutines.SaveConfigurationFile();
-            Console.WriteLine(File.ReadAllText(_dir + "LABESP.H1"));
-            Globals.Laboratory = new LaboratoryInfo();
+            modConfigurationRoutines.CreateNewLabDefault();
             Globals.Laboratory.ConfigurationFile = "LABESP.H1";
             Assert.True(modConfigurationRoutines.ReadConfigurationFile());
-            Assert.Equal("Hospital Uno", Globals.Laboratory.LaboratoryName);
             Assert.False(Globals.s_errorEncounteredDuringAnalysis);
+        }
+
+        private static void AddAntibiotics(params string[] names)
+        {
+            using (var form = new AntibioticConfigurationForm())
+            {
+                form.Show();
+                var grid = Find<System.Windows.Forms.DataGridView>(form, "SearchableDataGridView");
+                foreach (string name in names)
+                {
+                    grid.CurrentCell = grid.Rows.Cast<System.Windows.Forms.DataGridViewRow>().First(r => (string)r.Cells[1].Value == name).Cells[1];
+                    Handler(form, "MoveRightButton_Click");
+                }
+                Handler(form, "OkButton_Click");
+            }
+            // ModifyLaboratory.AntibioticsButton_Click, once the editor is closed
+            modConfigurationRoutines.DefineAntibioticFields();
+        }
+
+        [Fact]
+        public void Antibiotics()
+        {
+            NewLaboratory();
+            AddAntibiotics("Ciprofloxacin (5)", "Ampicillin (10)");
+            SaveAndReopen();
+            Assert.Equal(new[] { "CIP_ND5", "AMP_ND10" }, Globals.s_labDrugs.Skip(1).Select(d => d.DrugCodeComplete));
+            Assert.Equal("Ampicillin", Globals.s_labDrugs[2].DrugName);
+            Assert.Equal("CLSI", Globals.Laboratory.BreakpointReference);
+        }
+
+        [Fact]
+        public void Panels()
+        {
+            NewLaboratory();
+            AddAntibiotics("Ciprofloxacin (5)", "Ampicillin (10)", "Oxacillin (1)");
+            using (var form = new AntibioticPanels(Globals.s_drugPanels, Globals.s_drugPanelsSelective, Globals.s_expertRulesAbxPanels, Globals.s_expertRulesAbxReporting))
+            {
+                form.Show();
+                var table = (System.Data.DataTable)Find<System.Windows.Forms.DataGridView>(form, "PanelGrid").DataSource;
+                table.Rows[2]["IN_PANEL"] = true;
+                table.Rows[0]["IN_PANEL"] = true;
+                form.RetrieveFormOptions(ref Globals.s_drugPanels, ref Globals.s_drugPanelsSelective, ref Globals.s_expertRulesAbxPanels, ref Globals.s_expertRulesAbxReporting);
+            }
+            SaveAndReopen();
+            Assert.Equal(new[] { 1, 0, 2 }, Enumerable.Range(1, 3).Select(k => Globals.s_drugPanels[1, k]));
+            // an empty Streptococcus panel takes the Staphylococcus one; Gram negative stays empty
+            Assert.Equal(new[] { 1, 0, 2 }, Enumerable.Range(1, 3).Select(k => Globals.s_drugPanels[2, k]));
+            Assert.Equal(new[] { 0, 0, 0 }, Enumerable.Range(1, 3).Select(k => Globals.s_drugPanels[7, k]));
+        }
+
+        [Fact]
+        public void DataFields()
+        {
+            NewLaboratory();
+            string first = Globals.s_labDataFields[1].dbName, second = Globals.s_labDataFields[2].dbName;
+            using (var form = new DataFieldConfiguration())
+            {
+                form.Show();
+                var list = Find<System.Windows.Forms.ListBox>(form, "lstLocalDataFields");
+                list.SelectedIndex = 1;
+                Handler(form, "cmdMoveUp_Click");
+                list.SelectedIndex = Array.FindIndex(Globals.s_labDataFields, f => f.dbName == "PATIENT_ID") - 1;
+                Find<System.Windows.Forms.TextBox>(form, "txtFieldLength").Text = "17";
+                Handler(form, "txtFieldLength_Leave");
+                Handler(form, "cmdClose_Click");
+            }
+            SaveAndReopen();
+            Assert.Equal(second, Globals.s_labDataFields[1].dbName);
+            Assert.Equal(first, Globals.s_labDataFields[2].dbName);
+            Assert.Equal(17, Globals.s_labDataFields.First(f => f.dbName == "PATIENT_ID").dbLength);
+        }
+
+        [Fact]
+        public void Locations()
+        {
+            NewLaboratory();
+            using (var form = new LocationEditor())
+            {
+                form.Show();
+                var table = (System.Data.DataTable)Find<System.Windows.Forms.DataGridView>(form, "LocationDataGrid").DataSource;
+                table.Rows.Add("Ward 7", "w7", "", "med", "");
+                table.Rows.Add(" ", "", "", "", "");
+                Handler(form, "OkButton_Click");
+            }
+            SaveAndReopen();
+            Assert.Equal(2, Globals.s_locations.Length);
+            Assert.Equal("w7", Globals.s_locations[1].LocationCode);
+            Assert.Equal("med", Globals.s_locations[1].PatientDepartment);
+        }
+
+        [Fact]
+        public void AlertRules()
+        {
+            NewLaboratory();
+            // ModifyLaboratory.cmdExpertRules_Click
+            modConfigurationRoutines.ReadPredefinedExpertRules();
+            string ruleSource, ruleDescription;
+            using (var form = new AlertEditor())
+            {
+                form.LoadForm();
+                form.Show();
+                ruleSource = Globals.s_expertRulesAlertCombined[1].RuleSource;
+                ruleDescription = Globals.s_expertRulesAlertCombined[1].RuleDescriptionShort;
+                var grid = Find<System.Windows.Forms.DataGridView>(form, "AlertDataGrid");
+                grid.CurrentCell = grid.Rows[0].Cells[1];
+                form.GetType().GetMethod("DataGridView1_CellClick", BindingFlags.NonPublic | BindingFlags.Instance)
+                    .Invoke(form, new object[] { grid, new System.Windows.Forms.DataGridViewCellEventArgs(1, 0) });
+                // a click on the box sets its CheckState
+                Find<System.Windows.Forms.CheckBox>(form, "ChkActiveRule").CheckState = System.Windows.Forms.CheckState.Unchecked;
+                Handler(form, "OkButton_Click");
+            }
+            SaveAndReopen();
+            modConfigurationRoutines.ReadPredefinedExpertRules();
+            Assert.Contains(ruleDescription, Globals.s_disabledPredefinedExpertRulesDescriptionShort);
+            Assert.False(Globals.s_expertRulesAlertCombined.Skip(1).First(r => r.RuleDescriptionShort == ruleDescription).RuleEnabled);
         }
     }
 }
