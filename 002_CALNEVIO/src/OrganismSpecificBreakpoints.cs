@@ -112,6 +112,9 @@ namespace CALNEVIO
             {
                 SetupMicETestTable();
             }
+            // Under Mono the grid is already editing its first cell here; its editor must show the description
+            // written above, or ending the edit writes the code back.
+            DisplayGrid.RefreshEdit();
 
             // This must run after table setup, because the dictionaries it lists are only filled
             // while the cells are translated.

@@ -172,5 +172,61 @@ namespace CSharp.Tests
             Assert.Contains(ruleDescription, Globals.s_disabledPredefinedExpertRulesDescriptionShort);
             Assert.False(Globals.s_expertRulesAlertCombined.Skip(1).First(r => r.RuleDescriptionShort == ruleDescription).RuleEnabled);
         }
+
+        [Fact]
+        public void SaveFromTheConfigurationWindowAndReadBack()
+        {
+            modConfigurationRoutines.CreateNewLabDefault();
+            using (var form = new ModifyLaboratory())
+            {
+                form.Show();
+                form.CountryCodeTextbox.Text = "ARG";
+                form.LaboratoryNameTextbox.Text = " Centro Norte ";
+                form.LaboratoryCodeTextbox.Text = "CN2";
+                Find<System.Windows.Forms.CheckBox>(form, "AnimalCheckbox").Checked = true;
+                Handler(form, "cmdSave_Click");
+                Assert.True(form.IsDisposed);
+            }
+            Assert.True(File.Exists(_dir + "LABARG.CN2"));
+            modConfigurationRoutines.CreateNewLabDefault();
+            Globals.Laboratory.ConfigurationFile = "LABARG.CN2";
+            Assert.True(modConfigurationRoutines.ReadConfigurationFile());
+            Assert.Equal("Centro Norte", Globals.Laboratory.LaboratoryName);
+            Assert.Equal("ARG", Globals.Laboratory.CountryCode);
+            Assert.Equal("CN2", Globals.Laboratory.LaboratoryCode);
+            Assert.True(Globals.Laboratory.HumanLab && Globals.Laboratory.AnimalLab && !Globals.Laboratory.FoodLab);
+            Assert.False(Globals.s_errorEncounteredDuringAnalysis);
+        }
+
+        [Fact]
+        public void SpeciesSpecificBreakpoints()
+        {
+            NewLaboratory();
+            AddAntibiotics("Ciprofloxacin (5)", "Ampicillin (10)");
+            // one disk breakpoint of the laboratory (R <= 14, S >= 21) for E. coli and ampicillin
+            Globals.s_configFileSpeciesSpecificBreakpoints = new SpecialBreakpoint[2];
+            Globals.s_configFileSpeciesSpecificBreakpoints[1] = new SpecialBreakpoint
+            {
+                OrganismCode = "eco", DrugNumber = 2, DrugCodeComplete = Globals.s_labDrugs[2].DrugCodeComplete,
+                LowSpecial = 15, HighSpecial = 20, BreakpointType = "Human"
+            };
+            SaveAndReopen();
+            Assert.Equal(2, Globals.s_configFileSpeciesSpecificBreakpoints.Length);
+            using (var form = new OrganismSpecificBreakpoints(TorroTec.Drug.TestCodes.Disk))
+            {
+                form.Show();
+                var table = (System.Data.DataTable)typeof(OrganismSpecificBreakpoints).GetProperty("SpeciesSpecificData", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form);
+                Assert.Equal("14", table.Rows[0]["R"]);
+                Assert.Equal("21", table.Rows[0]["S"]);
+                table.Rows[0]["R"] = "12";
+                Handler(form, "OkButton_Click");
+            }
+            SaveAndReopen();
+            var breakpoint = Globals.s_configFileSpeciesSpecificBreakpoints[1];
+            Assert.Equal("eco", breakpoint.OrganismCode);
+            Assert.Equal(2, breakpoint.DrugNumber);
+            Assert.Equal(13f, breakpoint.LowSpecial);
+            Assert.Equal(20f, breakpoint.HighSpecial);
+        }
     }
 }
