@@ -2974,7 +2974,7 @@ namespace CALNEVIO
 			{
 				if (TorroTec.FormHelper.ShowModalChild(this, form) == DialogResult.OK)
 				{
-					Globals.Laboratory.AMR_EngineConfig = form.RetrieveFormOptions();
+					ExpertRulesConfiguration.SetLaboratoryConfiguration(form.RetrieveFormOptions());
 				}
 			}
 		}

@@ -56,6 +56,17 @@ namespace CALNEVIO
             return result;
         }
 
+        /// <summary>
+        /// A laboratory takes the engine configuration chosen here; its configuration file keeps the expert rules as the
+        /// laboratory's interpretation rules 1 to 5 (in the order of EngineExpertRules), from which they are read back.
+        /// </summary>
+        internal static void SetLaboratoryConfiguration(AMR_Engine.InterpretationConfiguration configuration)
+        {
+            Globals.Laboratory.AMR_EngineConfig = configuration;
+            for (int i = 1; i <= Math.Min(EngineExpertRules.GetLength(0), Microsoft.VisualBasic.Information.UBound(Globals.s_expertRulesAbxInterpretation, 1)); i++)
+                Globals.s_expertRulesAbxInterpretation[i].RuleEnabled = configuration.EnabledExpertInterpretationRules?.Contains(EngineExpertRules[i - 1, 0]) == true;
+        }
+
         #region Designer
 
         private GroupBox ExpertRulesGroupBox;

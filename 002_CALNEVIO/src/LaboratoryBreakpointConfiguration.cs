@@ -53,7 +53,7 @@ namespace CALNEVIO
             using (var form = new ExpertRulesConfiguration(Globals.Laboratory.AMR_EngineConfig, Globals.Laboratory.UseDynamicBreakpoints))
             {
                 if (FormHelper.ShowModalChild(this, form) == DialogResult.OK)
-                    Globals.Laboratory.AMR_EngineConfig = form.RetrieveFormOptions();
+                    ExpertRulesConfiguration.SetLaboratoryConfiguration(form.RetrieveFormOptions());
             }
         }
 

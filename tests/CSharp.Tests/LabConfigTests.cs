@@ -228,5 +228,25 @@ namespace CSharp.Tests
             Assert.Equal(13f, breakpoint.LowSpecial);
             Assert.Equal(20f, breakpoint.HighSpecial);
         }
+
+        [Fact]
+        public void EngineExpertRules()
+        {
+            NewLaboratory();
+            SaveAndReopen();
+            Assert.Equal(new[] { "MRS", "BLNAR-HFLU", "ICR" }, Globals.Laboratory.AMR_EngineConfig.EnabledExpertInterpretationRules);
+            // AntibioticConfigurationForm.ExpertRulesButton_Click, answered with OK
+            using (var form = new ExpertRulesConfiguration(Globals.Laboratory.AMR_EngineConfig, Globals.Laboratory.UseDynamicBreakpoints))
+            {
+                var rules = Find<System.Windows.Forms.CheckedListBox>(form, "ExpertRulesList");
+                rules.SetItemChecked(0, false);
+                rules.SetItemChecked(1, true);
+                Find<System.Windows.Forms.CheckBox>(form, "IntrinsicResistanceCheckBox").Checked = false;
+                ExpertRulesConfiguration.SetLaboratoryConfiguration(form.RetrieveFormOptions());
+            }
+            SaveAndReopen();
+            Assert.Equal(new[] { "ESBL-CONFIRMED", "BLNAR-HFLU", "ICR" }, Globals.Laboratory.AMR_EngineConfig.EnabledExpertInterpretationRules);
+            Assert.False(Globals.Laboratory.AMR_EngineConfig.UseIntrinsicResistanceRules);
+        }
     }
 }
