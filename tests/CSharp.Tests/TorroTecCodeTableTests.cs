@@ -16,12 +16,15 @@ namespace CSharp.Tests
         [Fact]
         public void ShippedCodeTablesLoad()
         {
-            DataTable countries = null, dataFields = null, antibiotics = null, expertRules = null, micPanels = null;
-            Assert.True(CodeLookup.LoadCountryTable(s_codePath, ref countries));
+            // a table the program's start has already made in this process (LabConfigTests) is taken as it is
+            DataTable countries = CodeLookup.CountryColumns.ISO3_97.Table, dataFields = null, antibiotics = null,
+                expertRules = CodeLookup.ExpertRuleColumns.RuleSet.Table, micPanels = CodeLookup.MIC_PanelsColumns.Panel.Table;
+            Assert.True(countries != null || CodeLookup.LoadCountryTable(s_codePath, ref countries));
             Assert.True(CodeLookup.LoadDataFields(s_codePath, CodeLookup.CodeFiles.DataFieldTable, ref dataFields));
             Assert.True(CodeLookup.LoadAntibiotics(s_codePath, ref antibiotics));
-            Assert.True(CodeLookup.LoadExpertRules(s_codePath, ref expertRules));
-            Assert.True(CodeLookup.LoadMIC_Panels(s_codePath, ref micPanels));
+            Assert.True(expertRules != null || CodeLookup.LoadExpertRules(s_codePath, ref expertRules));
+            Assert.True(micPanels != null || CodeLookup.LoadMIC_Panels(s_codePath, ref micPanels));
+            Assert.True(expertRules.Rows.Count > 0 && micPanels.Rows.Count > 0);
 
             Assert.True(antibiotics.Rows.Count > 0);
             Assert.NotEqual(0, CodeLookup.LookupDefaultANSICodePage(countries, (string)countries.Rows[0][CodeLookup.CountryColumns.ISO3_97]));
