@@ -17,16 +17,24 @@ namespace CSharp.Tests
             Globals.s_batchMode = true;
             Globals.s_errorEncounteredDuringAnalysis = false;
             Globals.Laboratory = new LaboratoryInfo();
+            Globals.s_applicationConfigPath = _dir;
+            // the program's start: code tables, then the globals
+            LoadCodeTables();
+            typeof(CALNEVIO_Main).GetMethod("SetGlobalVariables", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null);
+            modConfigurationRoutines.SetGlobalVariablesWithLanguage();
+        }
+
+        private static bool s_codeTablesRead;
+
+        // CALNEVIO_Main.ReadCodeFiles, which can run once per process (the code tables share their columns)
+        internal static void LoadCodeTables()
+        {
             string bin = Path.GetDirectoryName(typeof(LabConfigTests).Assembly.Location) + Path.DirectorySeparatorChar;
             Globals.s_applicationCodePath = bin + "Codes" + Path.DirectorySeparatorChar;
             Globals.s_applicationLanguagePath = bin + "Language" + Path.DirectorySeparatorChar;
-            Globals.s_applicationConfigPath = _dir;
-            // the program's start: code tables (read once per process), then the globals
-            var main = typeof(CALNEVIO_Main);
-            if (Globals.s_antibioticsTable == null)
-                Assert.True((bool)main.GetMethod("ReadCodeFiles", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null));
-            main.GetMethod("SetGlobalVariables", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null);
-            modConfigurationRoutines.SetGlobalVariablesWithLanguage();
+            if (s_codeTablesRead) return;
+            s_codeTablesRead = true;
+            Assert.True((bool)typeof(CALNEVIO_Main).GetMethod("ReadCodeFiles", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null));
         }
 
         public void Dispose()

@@ -16,15 +16,12 @@ namespace CSharp.Tests
         [Fact]
         public void ShippedCodeTablesLoad()
         {
-            // a table the program's start has already made in this process (LabConfigTests) is taken as it is
-            DataTable countries = CodeLookup.CountryColumns.ISO3_97.Table, dataFields = null, antibiotics = null,
-                expertRules = CodeLookup.ExpertRuleColumns.RuleSet.Table, micPanels = CodeLookup.MIC_PanelsColumns.Panel.Table;
-            Assert.True(countries != null || CodeLookup.LoadCountryTable(s_codePath, ref countries));
+            // the tables with shared columns are those the program's start reads once per process (as LabConfigTests needs them)
+            LabConfigTests.LoadCodeTables();
+            DataTable countries = CALNEVIO.Globals.s_countryTable, dataFields = null, antibiotics = null;
             Assert.True(CodeLookup.LoadDataFields(s_codePath, CodeLookup.CodeFiles.DataFieldTable, ref dataFields));
             Assert.True(CodeLookup.LoadAntibiotics(s_codePath, ref antibiotics));
-            Assert.True(expertRules != null || CodeLookup.LoadExpertRules(s_codePath, ref expertRules));
-            Assert.True(micPanels != null || CodeLookup.LoadMIC_Panels(s_codePath, ref micPanels));
-            Assert.True(expertRules.Rows.Count > 0 && micPanels.Rows.Count > 0);
+            Assert.True(CALNEVIO.Globals.s_expertRulesTable.Rows.Count > 0 && CALNEVIO.Globals.s_micPanelsTable.Rows.Count > 0);
 
             Assert.True(antibiotics.Rows.Count > 0);
             Assert.NotEqual(0, CodeLookup.LookupDefaultANSICodePage(countries, (string)countries.Rows[0][CodeLookup.CountryColumns.ISO3_97]));
