@@ -256,5 +256,36 @@ namespace CSharp.Tests
             Assert.Equal(new[] { "ESBL-CONFIRMED", "BLNAR-HFLU", "ICR" }, Globals.Laboratory.AMR_EngineConfig.EnabledExpertInterpretationRules);
             Assert.False(Globals.Laboratory.AMR_EngineConfig.UseIntrinsicResistanceRules);
         }
+
+        private static System.Data.DataTable CodeTable(frmConfigFieldsCodes form) =>
+            (System.Data.DataTable)typeof(frmConfigFieldsCodes).GetField("_codeDataTable", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form);
+
+        [Fact]
+        public void CodeListOfADataField()
+        {
+            NewLaboratory();
+            int field = Array.FindIndex(Globals.s_labDataFields, f => f.dbName == "WARD");
+            // DataFieldConfiguration.cmdDataCodes_Click for the ward field: a table of codes, the blank row left out
+            using (var form = new frmConfigFieldsCodes())
+            {
+                form.LoadFormDataFieldCodes(ref field);
+                form.Show();
+                form.UseCodesFromTheTableOption.Checked = true;
+                CodeTable(form).Rows.Add("Ward seven", "w7");
+                CodeTable(form).Rows.Add("", "");
+                CodeTable(form).Rows.Add("Emergency room", "er");
+                Handler(form, "OkButton_Click");
+            }
+            SaveAndReopen();
+            Assert.Contains("w7,Ward seven", File.ReadAllLines(_dir + "LABESP.H1"));
+            Assert.Equal("TABLE", Globals.s_labDataFields[field].CodeList.DictListType);
+            using (var form = new frmConfigFieldsCodes())
+            {
+                form.LoadFormDataFieldCodes(ref field);
+                form.Show();
+                Assert.True(form.UseCodesFromTheTableOption.Checked);
+                Assert.Equal(new[] { "w7", "er" }, CodeTable(form).Rows.Cast<System.Data.DataRow>().Select(r => (string)r["CODE"]));
+            }
+        }
     }
 }
