@@ -287,5 +287,31 @@ namespace CSharp.Tests
                 Assert.Equal(new[] { "w7", "er" }, CodeTable(form).Rows.Cast<System.Data.DataRow>().Select(r => (string)r["CODE"]));
             }
         }
+
+        [Fact]
+        public void ResistanceProfile()
+        {
+            NewLaboratory();
+            AddAntibiotics("Ciprofloxacin (5)", "Ampicillin (10)", "Oxacillin (1)");
+            // ProfileConfiguration.cmdEdit_Click on the first profile, answered with OK
+            int profile = 1;
+            using (var form = new EditAntibioticProfile(Globals.s_profileNames[profile], Globals.s_labDrugs.ToArray(), profile, (int[,])Globals.s_profileDrugs.Clone(),
+                       Globals.s_numProfileDrugsPrimary[profile], Globals.s_numProfileDrugsTotal[profile] - Globals.s_numProfileDrugsPrimary[profile]))
+            {
+                form.Show();
+                var all = Find<System.Windows.Forms.ListBox>(form, "AllAntibioticsList");
+                all.SelectedIndex = 2;
+                Handler(form, "PrimaryProfileAdd");
+                all.SelectedIndex = 0;
+                Handler(form, "PrimaryProfileAdd");
+                all.SelectedIndex = 1;
+                Handler(form, "SupplementaryProfileAdd");
+                form.RetrieveFormOptions(ref Globals.s_profileDrugs, ref Globals.s_numProfileDrugsPrimary[profile], ref Globals.s_numProfileDrugsTotal[profile]);
+            }
+            SaveAndReopen();
+            Assert.Equal(new[] { 3, 1, 2 }, Enumerable.Range(1, 3).Select(k => Globals.s_profileDrugs[profile, k]));
+            Assert.Equal(2, Globals.s_numProfileDrugsPrimary[profile]);
+            Assert.Equal(3, Globals.s_numProfileDrugsTotal[profile]);
+        }
     }
 }
