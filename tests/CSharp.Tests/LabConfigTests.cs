@@ -313,5 +313,29 @@ namespace CSharp.Tests
             Assert.Equal(2, Globals.s_numProfileDrugsPrimary[profile]);
             Assert.Equal(3, Globals.s_numProfileDrugsTotal[profile]);
         }
+
+        [Fact]
+        public void InstitutionsAndDepartments()
+        {
+            NewLaboratory();
+            // LocationEditor.EditInstitutionsButton_Click and EditDepartments_Click, answered with OK
+            foreach (var mode in new[] { DepartmentAndInstitutionEditor.EditorModes.Institution, DepartmentAndInstitutionEditor.EditorModes.Department })
+                using (var editor = new DepartmentAndInstitutionEditor(mode))
+                {
+                    editor.Show();
+                    var table = (System.Data.DataTable)Find<System.Windows.Forms.DataGridView>(editor, "PrimaryDataGrid").DataSource;
+                    table.Rows.Add("Clinica Sur", "CS");
+                    if (mode == DepartmentAndInstitutionEditor.EditorModes.Institution)
+                        Globals.s_institutions = editor.RetrieveFormOptions();
+                    else
+                        Globals.s_departments = editor.RetrieveFormOptions();
+                }
+            int departments = Globals.s_departments.Length;
+            SaveAndReopen();
+            Assert.Equal(new[] { "CS" }, Globals.s_institutions.Skip(1).Select(i => i.Code));
+            Assert.Equal("Clinica Sur", Globals.s_institutions[1].Text);
+            Assert.Equal(departments, Globals.s_departments.Length);
+            Assert.Equal("CS", Globals.s_departments.Last().Code);
+        }
     }
 }
