@@ -88,8 +88,20 @@ namespace CSharp.Tests
         {
             NewLaboratory();
             AddAntibiotics("Ciprofloxacin (5)", "Ampicillin (10)");
+            // the same antibiotic again, as MIC (the search list then shows names without potencies)
+            using (var form = new AntibioticConfigurationForm())
+            {
+                form.Show();
+                var grid = Find<System.Windows.Forms.DataGridView>(form, "SearchableDataGridView");
+                grid.CurrentCell = grid.Rows[1].Cells[1];
+                Find<System.Windows.Forms.RadioButton>(form, "MicOptionRadioButton").Checked = true;
+                grid.CurrentCell = grid.Rows.Cast<System.Windows.Forms.DataGridViewRow>().First(r => (string)r.Cells[1].Value == "Ciprofloxacin ").Cells[1];
+                Handler(form, "MoveRightButton_Click");
+                Handler(form, "OkButton_Click");
+            }
+            modConfigurationRoutines.DefineAntibioticFields();
             SaveAndReopen();
-            Assert.Equal(new[] { "CIP_ND5", "AMP_ND10" }, Globals.s_labDrugs.Skip(1).Select(d => d.DrugCodeComplete));
+            Assert.Equal(new[] { "CIP_ND5", "AMP_ND10", "CIP_NM" }, Globals.s_labDrugs.Skip(1).Select(d => d.DrugCodeComplete));
             Assert.Equal("Ampicillin", Globals.s_labDrugs[2].DrugName);
             Assert.Equal("CLSI", Globals.Laboratory.BreakpointReference);
         }
