@@ -815,7 +815,8 @@ namespace CALNEVIO
             using (var theForm = new DefineExpertRule())
             {
                 theForm.LoadForm(ref theEditMode, ref cancelFlag);
-                FormHelper.ShowModalChild(this, theForm, false, FormStartPosition.CenterParent);
+                // LoadForm cannot report a later Cancel; the dialog's result does.
+                cancelFlag = FormHelper.ShowModalChild(this, theForm, false, FormStartPosition.CenterParent) != DialogResult.OK;
             }
 
             // The rule is appended only if cancelFlag is still false after the dialog.

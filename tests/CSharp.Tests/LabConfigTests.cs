@@ -166,6 +166,20 @@ namespace CSharp.Tests
             Assert.Equal("med", Globals.s_locations[1].PatientDepartment);
         }
 
+        // Runs the action on the first dialog of type T that opens (a modal dialog runs its own message loop).
+        private static void WhenShown<T>(Action<T> action) where T : System.Windows.Forms.Form
+        {
+            var timer = new System.Windows.Forms.Timer { Interval = 100 };
+            timer.Tick += (s, e) =>
+            {
+                var form = System.Windows.Forms.Application.OpenForms.OfType<T>().FirstOrDefault();
+                if (form == null || !form.Visible) return;
+                timer.Stop();
+                action(form);
+            };
+            timer.Start();
+        }
+
         [Fact]
         public void AlertRules()
         {
@@ -185,6 +199,10 @@ namespace CSharp.Tests
                     .Invoke(form, new object[] { grid, new System.Windows.Forms.DataGridViewCellEventArgs(1, 0) });
                 // a click on the box sets its CheckState
                 Find<System.Windows.Forms.CheckBox>(form, "ChkActiveRule").CheckState = System.Windows.Forms.CheckState.Unchecked;
+                // a new rule given up in its dialog adds nothing
+                WhenShown<DefineExpertRule>(dialog => Handler(dialog, "cmdCancel_Click"));
+                Handler(form, "NewRuleButton_Click");
+                Assert.Single(Globals.s_expertRulesUserDefined);
                 Handler(form, "OkButton_Click");
             }
             SaveAndReopen();
