@@ -140,12 +140,31 @@ namespace CSharp.Tests
                 list.SelectedIndex = Array.FindIndex(Globals.s_labDataFields, f => f.dbName == "PATIENT_ID") - 1;
                 Find<System.Windows.Forms.TextBox>(form, "txtFieldLength").Text = "17";
                 Handler(form, "txtFieldLength_Leave");
+                // Modify list: the last name field taken out, the diagnosis field of the field list added
+                WhenShown<frmConfigFieldsAdd>(dialog =>
+                {
+                    var fields = Find<System.Windows.Forms.CheckedListBox>(dialog, "lstFields");
+                    for (int i = 0; i < fields.Items.Count; i++)
+                    {
+                        if (fields.Items[i].ToString().EndsWith("(LAST_NAME)")) fields.SetItemChecked(i, false);
+                        if (fields.Items[i].ToString().EndsWith("(DIAGNOSIS)")) fields.SetItemChecked(i, true);
+                    }
+                    Handler(dialog, "cmdOK_Click");
+                });
+                Handler(form, "cmdModifyList_Click");
+                Assert.Equal(Globals.s_numLabDataFieldsWithoutAbx, list.Items.Count);
                 Handler(form, "cmdClose_Click");
             }
             SaveAndReopen();
             Assert.Equal(second, Globals.s_labDataFields[1].dbName);
             Assert.Equal(first, Globals.s_labDataFields[2].dbName);
             Assert.Equal(17, Globals.s_labDataFields.First(f => f.dbName == "PATIENT_ID").dbLength);
+            var names = Globals.s_labDataFields.Take(Globals.s_numLabDataFieldsWithoutAbx + 1).Select(f => f.dbName).ToList();
+            Assert.Equal("DIAGNOSIS", names.Last());
+            Assert.DoesNotContain("LAST_NAME", names);
+            // the clinical report no longer shows the field taken out
+            Assert.DoesNotContain(Globals.s_clinicalReportFormat.DataFieldsClinical1.Skip(1), k => Globals.s_labDataFields[k].dbName == "LAST_NAME");
+            Assert.Contains("Data Fields Top Left = FIRST_NAME", File.ReadAllLines(_dir + "LABESP.H1"));
         }
 
         [Fact]
