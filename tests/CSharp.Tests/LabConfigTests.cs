@@ -117,6 +117,15 @@ namespace CSharp.Tests
                 var table = (System.Data.DataTable)Find<System.Windows.Forms.DataGridView>(form, "PanelGrid").DataSource;
                 table.Rows[2]["IN_PANEL"] = true;
                 table.Rows[0]["IN_PANEL"] = true;
+                // Conditional reporting of the first panel: oxacillin second-line, printed when resistant
+                WhenShown<PanelConditionalAntibioticReporting>(dialog =>
+                {
+                    var grid = Find<System.Windows.Forms.DataGridView>(dialog, "ConditionalPanelReportingGrid");
+                    grid[4, 1].Value = true;
+                    Find<System.Windows.Forms.CheckBox>(dialog, "chkPrintIfResistant").CheckState = System.Windows.Forms.CheckState.Checked;
+                    Handler(dialog, "OKButton_Click");
+                });
+                Handler(form, "ConditionalReportingButton_Click");
                 form.RetrieveFormOptions(ref Globals.s_drugPanels, ref Globals.s_drugPanelsSelective, ref Globals.s_expertRulesAbxPanels, ref Globals.s_expertRulesAbxReporting);
             }
             SaveAndReopen();
@@ -124,6 +133,8 @@ namespace CSharp.Tests
             // an empty Streptococcus panel takes the Staphylococcus one; Gram negative stays empty
             Assert.Equal(new[] { 1, 0, 2 }, Enumerable.Range(1, 3).Select(k => Globals.s_drugPanels[2, k]));
             Assert.Equal(new[] { 0, 0, 0 }, Enumerable.Range(1, 3).Select(k => Globals.s_drugPanels[7, k]));
+            Assert.Equal(new[] { 0, 0, 1 }, Enumerable.Range(1, 3).Select(k => Globals.s_drugPanelsSelective[1, k]));
+            Assert.True(Globals.s_expertRulesAbxPanels[1].PrintSecondLineIfResistant);
         }
 
         [Fact]
