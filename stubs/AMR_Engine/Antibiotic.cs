@@ -16,9 +16,9 @@ namespace AMR_Engine
         public string SUBCLASS { get; private set; } = string.Empty;
         public string ATC_CODE { get; private set; } = string.Empty;
         public string WHO_CODE { get; private set; } = string.Empty;
-        public int CLSI { get; private set; }
-        public int EUCAST { get; private set; }
-        public int SFM { get; private set; }
+        public bool CLSI { get; private set; }
+        public bool EUCAST { get; private set; }
+        public bool SFM { get; private set; }
         public bool HUMAN { get; private set; }
         public bool VETERINARY { get; private set; }
         public bool ANIMAL_GP { get; private set; }

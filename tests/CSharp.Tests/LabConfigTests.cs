@@ -397,5 +397,48 @@ namespace CSharp.Tests
             Assert.Equal(departments, Globals.s_departments.Length);
             Assert.Equal("CS", Globals.s_departments.Last().Code);
         }
+
+        // Answers the message boxes that open, in turn, with the given buttons.
+        private static void AnswerMessageBoxes(params System.Windows.Forms.DialogResult[] answers)
+        {
+            int next = 0;
+            var timer = new System.Windows.Forms.Timer { Interval = 100 };
+            timer.Tick += (s, e) =>
+            {
+                var box = System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>()
+                    .FirstOrDefault(f => f.Visible && f.GetType().Name == "MessageBoxForm");
+                var button = box?.Controls.OfType<System.Windows.Forms.Button>().FirstOrDefault(b => b.Text.Replace("&", "") == answers[next].ToString());
+                if (button == null) return;
+                button.PerformClick();
+                if (++next == answers.Length) timer.Stop();
+            };
+            timer.Start();
+        }
+
+        [Fact]
+        public void UpdateToEucast()
+        {
+            NewLaboratory();
+            AddAntibiotics("Ciprofloxacin (5)", "Ampicillin (10)", "Oxacillin (1)");
+            // oxacillin is there under EUCAST already as well: the CLSI test is left as it is
+            using (var form = new AntibioticConfigurationForm())
+            {
+                form.Show();
+                var guidelines = Find<System.Windows.Forms.ComboBox>(form, "cmbAbxGuidelinesText");
+                guidelines.SelectedIndex = guidelines.Items.Cast<object>().ToList().FindIndex(i => i.ToString().StartsWith("EUCAST"));
+                var grid = Find<System.Windows.Forms.DataGridView>(form, "SearchableDataGridView");
+                grid.CurrentCell = grid.Rows.Cast<System.Windows.Forms.DataGridViewRow>().First(r => (string)r.Cells[1].Value == "Oxacillin (1)").Cells[1];
+                Handler(form, "MoveRightButton_Click");
+                Handler(form, "OkButton_Click");
+            }
+            modConfigurationRoutines.DefineAntibioticFields();
+            modConfigurationRoutines.SaveConfigurationFile();
+            // CALNEVIO_MainForm.UpdateLabEucastMenuItem_Click: update, save, no review
+            string file = Globals.Laboratory.ConfigurationFile;
+            AnswerMessageBoxes(System.Windows.Forms.DialogResult.Yes, System.Windows.Forms.DialogResult.Yes, System.Windows.Forms.DialogResult.No);
+            modConfigurationRoutines.UpdateLabEUCAST(ref Globals.s_applicationConfigPath, ref file);
+            SaveAndReopen();
+            Assert.Equal(new[] { "CIP_ED5", "AMP_ED10", "OXA_ND1", "OXA_ED1" }, Globals.s_labDrugs.Skip(1).Select(d => d.DrugCodeComplete));
+        }
     }
 }
