@@ -200,10 +200,13 @@ namespace CSharp.Tests
         private static void WhenShown<T>(Action<T> action) where T : System.Windows.Forms.Form
         {
             var timer = new System.Windows.Forms.Timer { Interval = 100 };
+            bool seen = false;
             timer.Tick += (s, e) =>
             {
                 var form = System.Windows.Forms.Application.OpenForms.OfType<T>().FirstOrDefault();
                 if (form == null || !form.Visible) return;
+                // once more through the message loop, so the dialog has finished loading
+                if (!seen) { seen = true; return; }
                 timer.Stop();
                 action(form);
             };
@@ -264,6 +267,28 @@ namespace CSharp.Tests
             Assert.Equal("CN2", Globals.Laboratory.LaboratoryCode);
             Assert.True(Globals.Laboratory.HumanLab && Globals.Laboratory.AnimalLab && !Globals.Laboratory.FoodLab);
             Assert.False(Globals.s_errorEncounteredDuringAnalysis);
+
+            // Modify laboratory: an antibiotic added through the window's button, then the window closed and saved at its question
+            using (var form = new ModifyLaboratory())
+            {
+                form.Show();
+                WhenShown<AntibioticConfigurationForm>(editor =>
+                {
+                    var grid = Find<System.Windows.Forms.DataGridView>(editor, "SearchableDataGridView");
+                    grid.CurrentCell = grid.Rows.Cast<System.Windows.Forms.DataGridViewRow>().First(r => (string)r.Cells[1].Value == "Cefoxitin (30)").Cells[1];
+                    Handler(editor, "MoveRightButton_Click");
+                    Handler(editor, "OkButton_Click");
+                });
+                Handler(form, "AntibioticsButton_Click");
+                AnswerMessageBoxes(System.Windows.Forms.DialogResult.Yes);
+                form.Close();
+                Assert.True(form.IsDisposed);
+            }
+            modConfigurationRoutines.CreateNewLabDefault();
+            Globals.Laboratory.ConfigurationFile = "LABARG.CN2";
+            Assert.True(modConfigurationRoutines.ReadConfigurationFile());
+            Assert.Equal(new[] { "FOX_ND30" }, Globals.s_labDrugs.Skip(1).Select(d => d.DrugCodeComplete));
+            Assert.Equal("Centro Norte", Globals.Laboratory.LaboratoryName);
         }
 
         [Fact]
