@@ -328,14 +328,19 @@ namespace CSharp.Tests
             NewLaboratory();
             SaveAndReopen();
             Assert.Equal(new[] { "MRS", "BLNAR-HFLU", "ICR" }, Globals.Laboratory.AMR_EngineConfig.EnabledExpertInterpretationRules);
-            // AntibioticConfigurationForm.ExpertRulesButton_Click, answered with OK
-            using (var form = new ExpertRulesConfiguration(Globals.Laboratory.AMR_EngineConfig, Globals.Laboratory.UseDynamicBreakpoints))
+            // Expert rules button of the antibiotics screen, answered with OK
+            WhenShown<ExpertRulesConfiguration>(dialog =>
             {
-                var rules = Find<System.Windows.Forms.CheckedListBox>(form, "ExpertRulesList");
+                var rules = Find<System.Windows.Forms.CheckedListBox>(dialog, "ExpertRulesList");
                 rules.SetItemChecked(0, false);
                 rules.SetItemChecked(1, true);
-                Find<System.Windows.Forms.CheckBox>(form, "IntrinsicResistanceCheckBox").Checked = false;
-                ExpertRulesConfiguration.SetLaboratoryConfiguration(form.RetrieveFormOptions());
+                Find<System.Windows.Forms.CheckBox>(dialog, "IntrinsicResistanceCheckBox").Checked = false;
+                Find<System.Windows.Forms.Button>(dialog, "OKButton").PerformClick();
+            });
+            using (var form = new AntibioticConfigurationForm())
+            {
+                form.Show();
+                Handler(form, "ExpertRulesButton_Click");
             }
             SaveAndReopen();
             Assert.Equal(new[] { "ESBL-CONFIRMED", "BLNAR-HFLU", "ICR" }, Globals.Laboratory.AMR_EngineConfig.EnabledExpertInterpretationRules);
