@@ -7,6 +7,8 @@ using Xunit;
 
 namespace CSharp.Tests
 {
+    // The laboratory configuration screens, driven through their own handlers (the dialogs they open are answered
+    // from a timer, as a user would); each job ends with the configuration file saved and read back.
     public class LabConfigTests : IDisposable
     {
         private readonly string _dir = Path.Combine(Path.GetTempPath(), "labcfg_" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
@@ -312,6 +314,19 @@ namespace CSharp.Tests
                 Assert.Equal("14", table.Rows[0]["R"]);
                 Assert.Equal("21", table.Rows[0]["S"]);
                 table.Rows[0]["R"] = "12";
+                // Add: K. pneumoniae and ciprofloxacin chosen in the dialog, then the breakpoints typed into the new row
+                WhenShown<frmAbxBreakpointsSpeciesAdd>(dialog =>
+                {
+                    var organisms = Find<System.Windows.Forms.ListBox>(dialog, "lstOrganismList");
+                    organisms.SelectedIndex = organisms.Items.Cast<object>().ToList().FindIndex(i => i.ToString().StartsWith("kpn\t"));
+                    Find<System.Windows.Forms.ListBox>(dialog, "lstLocalAntibioticList").SelectedIndex = 0;
+                    Handler(dialog, "cmdOK_Click");
+                });
+                Handler(form, "AddButton_Click");
+                var grid = Find<System.Windows.Forms.DataGridView>(form, "DisplayGrid");
+                grid.EndEdit();
+                table.Rows[1]["R"] = "18";
+                table.Rows[1]["S"] = "25";
                 Handler(form, "OkButton_Click");
             }
             SaveAndReopen();
@@ -320,6 +335,11 @@ namespace CSharp.Tests
             Assert.Equal(2, breakpoint.DrugNumber);
             Assert.Equal(13f, breakpoint.LowSpecial);
             Assert.Equal(20f, breakpoint.HighSpecial);
+            breakpoint = Globals.s_configFileSpeciesSpecificBreakpoints[2];
+            Assert.Equal("kpn", breakpoint.OrganismCode);
+            Assert.Equal(1, breakpoint.DrugNumber);
+            Assert.Equal(19f, breakpoint.LowSpecial);
+            Assert.Equal(24f, breakpoint.HighSpecial);
         }
 
         [Fact]
