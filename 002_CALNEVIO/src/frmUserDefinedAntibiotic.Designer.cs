@@ -274,7 +274,6 @@ namespace CALNEVIO
 		this.Frame1.Controls.Add(this.lblAntibioticCode);
 		this.Frame1.Controls.Add(this.lblDiskPotency);
 		this.Frame1.ResumeLayout(false);
-		this.Load += new System.EventHandler(this.frmUserDefinedAntibiotic_Load);
 		this.FormClosed += new System.Windows.Forms.FormClosedEventHandler(this.frmUserDefinedAntibiotic_FormClosed);
 		this.ResumeLayout(false);
 		this.PerformLayout();
@@ -286,7 +285,6 @@ namespace CALNEVIO
 		this.Text = TorroTec.TorroTec_Resources.Resources.UserDefinedAntibiotic;
 		cmdOK.Text = TorroTec.TorroTec_Resources.Resources.OK1;
 		cmdCancel.Text = TorroTec.TorroTec_Resources.Resources.Cancel1;
-		txtAntibioticCode.Text = TorroTec.TorroTec_Resources.Resources.txt;
 		lblAntibioticName.Text = TorroTec.TorroTec_Resources.Resources.AntibioticName;
 		lblAntibioticCode.Text = TorroTec.TorroTec_Resources.Resources.AntibioticCode;
 		lblDiskPotency.Text = TorroTec.TorroTec_Resources.Resources.DiskContent;

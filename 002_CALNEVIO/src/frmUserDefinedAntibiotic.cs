@@ -80,6 +80,8 @@ namespace CALNEVIO
 			}
         }
 
+		// Not joined to Load: it would run after EditAntibiotic (a VB6 form loaded before it) and empty what that set;
+		// for the same reason ApplyTranslations puts no placeholder into the code box.
 		private void frmUserDefinedAntibiotic_Load(System.Object eventSender, System.EventArgs eventArgs)
 		{
 			txtAntibioticCode.Text = string.Empty;

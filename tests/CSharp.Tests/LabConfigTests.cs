@@ -104,6 +104,38 @@ namespace CSharp.Tests
             modConfigurationRoutines.DefineAntibioticFields();
             SaveAndReopen();
             Assert.Equal(new[] { "CIP_ND5", "AMP_ND10", "CIP_NM" }, Globals.s_labDrugs.Skip(1).Select(d => d.DrugCodeComplete));
+            // a user-defined antibiotic, added and then edited: the edit dialog shows what the antibiotic has
+            string shownCode = null, shownName = null;
+            using (var form = new AntibioticConfigurationForm())
+            {
+                form.Show();
+                Find<System.Windows.Forms.RadioButton>(form, "DiskOptionRadioButton").Checked = true;
+                var grid = Find<System.Windows.Forms.DataGridView>(form, "SearchableDataGridView");
+                grid.CurrentCell = grid.Rows[0].Cells[1];
+                WhenShown<frmUserDefinedAntibiotic>(dialog =>
+                {
+                    Find<System.Windows.Forms.TextBox>(dialog, "txtAntibioticName").Text = "Local drug";
+                    Find<System.Windows.Forms.TextBox>(dialog, "txtDiskPotency").Text = "15";
+                    Handler(dialog, "cmdOK_Click");
+                });
+                Handler(form, "MoveRightButton_Click");
+                Find<System.Windows.Forms.ListBox>(form, "lstLocalAbxList").SelectedIndex = 3;
+                WhenShown<frmUserDefinedAntibiotic>(dialog =>
+                {
+                    shownCode = Find<System.Windows.Forms.TextBox>(dialog, "txtAntibioticCode").Text;
+                    shownName = Find<System.Windows.Forms.TextBox>(dialog, "txtAntibioticName").Text;
+                    Find<System.Windows.Forms.TextBox>(dialog, "txtDiskPotency").Text = "20";
+                    Handler(dialog, "cmdOK_Click");
+                });
+                Handler(form, "EditAntibioticButton_Click");
+                Handler(form, "OkButton_Click");
+            }
+            modConfigurationRoutines.DefineAntibioticFields();
+            SaveAndReopen();
+            Assert.Equal("X_1", shownCode);
+            Assert.Equal("Local drug", shownName);
+            Assert.Equal("Local drug", Globals.s_labDrugs[4].DrugName);
+            Assert.Equal("20", Globals.s_labDrugs[4].DiskPotency);
             Assert.Equal("Ampicillin", Globals.s_labDrugs[2].DrugName);
             Assert.Equal("CLSI", Globals.Laboratory.BreakpointReference);
         }
