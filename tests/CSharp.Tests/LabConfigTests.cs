@@ -276,6 +276,26 @@ namespace CSharp.Tests
             modConfigurationRoutines.ReadPredefinedExpertRules();
             Assert.Contains(ruleDescription, Globals.s_disabledPredefinedExpertRulesDescriptionShort);
             Assert.False(Globals.s_expertRulesAlertCombined.Skip(1).First(r => r.RuleDescriptionShort == ruleDescription).RuleEnabled);
+
+            // the CALNEVIO rule set given up (Select predefined rules): no predefined rule is left
+            using (var form = new AlertEditor())
+            {
+                form.LoadForm();
+                form.Show();
+                WhenShown<ExpertRuleSetSelectionForm>(dialog =>
+                {
+                    Find<System.Windows.Forms.ListBox>(dialog, "lstLocalAlertRules").SelectedIndex = 0;
+                    Handler(dialog, "cmdMoveLeft_Click");
+                    Find<System.Windows.Forms.Button>(dialog, "cmdOK").PerformClick();
+                });
+                Handler(form, "SelectPredefinedRulesButton_Click");
+                Assert.Single(Globals.s_expertRulesAlertCombined);
+                Handler(form, "OkButton_Click");
+            }
+            SaveAndReopen();
+            Assert.Contains("Expert rule sets = None", File.ReadAllLines(_dir + "LABESP.H1"));
+            modConfigurationRoutines.ReadPredefinedExpertRules();
+            Assert.Single(Globals.s_expertRulesPreDefined);
         }
 
         [Fact]
