@@ -361,9 +361,11 @@ namespace CSharp.Tests
 
         internal static void Read()
         {
+            string bin = Path.GetDirectoryName(typeof(CalnevioCodeTables).Assembly.Location) + Path.DirectorySeparatorChar;
+            Globals.s_applicationCodePath = bin + "Codes" + Path.DirectorySeparatorChar;
+            Globals.s_applicationLanguagePath = bin + "Language" + Path.DirectorySeparatorChar;
             if (s_read) return;
             s_read = true;
-            Globals.s_applicationCodePath = Path.Combine(Path.GetDirectoryName(typeof(CalnevioCodeTables).Assembly.Location), "Codes") + Path.DirectorySeparatorChar;
             Assert.True((bool)typeof(CALNEVIO_Main).GetMethod("ReadCodeFiles", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null));
         }
     }

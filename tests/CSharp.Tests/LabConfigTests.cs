@@ -1,0 +1,534 @@
+using System;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using CALNEVIO;
+using Xunit;
+
+namespace CSharp.Tests
+{
+    // The laboratory configuration screens, driven through their own handlers (the dialogs they open are answered
+    // from a timer, as a user would); each job ends with the configuration file saved and read back.
+    public class LabConfigTests : IDisposable
+    {
+        private readonly string _dir = Path.Combine(Path.GetTempPath(), "labcfg_" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+
+        public LabConfigTests()
+        {
+            Directory.CreateDirectory(_dir);
+            Globals.s_batchMode = true;
+            Globals.s_errorEncounteredDuringAnalysis = false;
+            Globals.Laboratory = new LaboratoryInfo();
+            Globals.s_applicationConfigPath = _dir;
+            // the program's start: code tables, then the globals
+            CalnevioCodeTables.Read();
+            typeof(CALNEVIO_Main).GetMethod("SetGlobalVariables", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null);
+            modConfigurationRoutines.SetGlobalVariablesWithLanguage();
+        }
+
+        // CALNEVIO_Main.ReadCodeFiles, which can run once per process (the code tables share their columns)
+        public void Dispose()
+        {
+            Globals.s_batchMode = false;
+            Directory.Delete(_dir, true);
+        }
+
+        private static void Handler(object form, string name) =>
+            form.GetType().GetMethod(name, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, new object[] { null, EventArgs.Empty });
+
+        private static T Find<T>(System.Windows.Forms.Control form, string name) where T : System.Windows.Forms.Control =>
+            (T)form.Controls.Find(name, true)[0];
+
+        private void NewLaboratory()
+        {
+            modConfigurationRoutines.CreateNewLabDefault();
+            Globals.Laboratory.CountryCode = "ESP";
+            Globals.Laboratory.LaboratoryCode = "H1";
+            Globals.Laboratory.LaboratoryName = "Hospital Uno";
+        }
+
+        private void SaveAndReopen()
+        {
+            modConfigurationRoutines.SaveConfigurationFile();
+            modConfigurationRoutines.CreateNewLabDefault();
+            Globals.Laboratory.ConfigurationFile = "LABESP.H1";
+            Assert.True(modConfigurationRoutines.ReadConfigurationFile());
+            Assert.False(Globals.s_errorEncounteredDuringAnalysis);
+        }
+
+        private static void AddAntibiotics(params string[] names)
+        {
+            using (var form = new AntibioticConfigurationForm())
+            {
+                form.Show();
+                var grid = Find<System.Windows.Forms.DataGridView>(form, "SearchableDataGridView");
+                foreach (string name in names)
+                {
+                    grid.CurrentCell = grid.Rows.Cast<System.Windows.Forms.DataGridViewRow>().First(r => (string)r.Cells[1].Value == name).Cells[1];
+                    Handler(form, "MoveRightButton_Click");
+                }
+                Handler(form, "OkButton_Click");
+            }
+            // ModifyLaboratory.AntibioticsButton_Click, once the editor is closed
+            modConfigurationRoutines.DefineAntibioticFields();
+        }
+
+        [Fact]
+        public void Antibiotics()
+        {
+            NewLaboratory();
+            AddAntibiotics("Ciprofloxacin (5)", "Ampicillin (10)");
+            // the same antibiotic again, as MIC (the search list then shows names without potencies)
+            using (var form = new AntibioticConfigurationForm())
+            {
+                form.Show();
+                var grid = Find<System.Windows.Forms.DataGridView>(form, "SearchableDataGridView");
+                grid.CurrentCell = grid.Rows[1].Cells[1];
+                Find<System.Windows.Forms.RadioButton>(form, "MicOptionRadioButton").Checked = true;
+                grid.CurrentCell = grid.Rows.Cast<System.Windows.Forms.DataGridViewRow>().First(r => (string)r.Cells[1].Value == "Ciprofloxacin ").Cells[1];
+                Handler(form, "MoveRightButton_Click");
+                Handler(form, "OkButton_Click");
+            }
+            modConfigurationRoutines.DefineAntibioticFields();
+            SaveAndReopen();
+            Assert.Equal(new[] { "CIP_ND5", "AMP_ND10", "CIP_NM" }, Globals.s_labDrugs.Skip(1).Select(d => d.DrugCodeComplete));
+            // a user-defined antibiotic, added and then edited: the edit dialog shows what the antibiotic has
+            string shownCode = null, shownName = null;
+            using (var form = new AntibioticConfigurationForm())
+            {
+                form.Show();
+                Find<System.Windows.Forms.RadioButton>(form, "DiskOptionRadioButton").Checked = true;
+                var grid = Find<System.Windows.Forms.DataGridView>(form, "SearchableDataGridView");
+                grid.CurrentCell = grid.Rows[0].Cells[1];
+                WhenShown<frmUserDefinedAntibiotic>(dialog =>
+                {
+                    Find<System.Windows.Forms.TextBox>(dialog, "txtAntibioticName").Text = "Local drug";
+                    Find<System.Windows.Forms.TextBox>(dialog, "txtDiskPotency").Text = "15";
+                    Handler(dialog, "cmdOK_Click");
+                });
+                Handler(form, "MoveRightButton_Click");
+                Find<System.Windows.Forms.ListBox>(form, "lstLocalAbxList").SelectedIndex = 3;
+                WhenShown<frmUserDefinedAntibiotic>(dialog =>
+                {
+                    shownCode = Find<System.Windows.Forms.TextBox>(dialog, "txtAntibioticCode").Text;
+                    shownName = Find<System.Windows.Forms.TextBox>(dialog, "txtAntibioticName").Text;
+                    Find<System.Windows.Forms.TextBox>(dialog, "txtDiskPotency").Text = "20";
+                    Handler(dialog, "cmdOK_Click");
+                });
+                Handler(form, "EditAntibioticButton_Click");
+                Handler(form, "OkButton_Click");
+            }
+            modConfigurationRoutines.DefineAntibioticFields();
+            SaveAndReopen();
+            Assert.Equal("X_1", shownCode);
+            Assert.Equal("Local drug", shownName);
+            Assert.Equal("Local drug", Globals.s_labDrugs[4].DrugName);
+            Assert.Equal("20", Globals.s_labDrugs[4].DiskPotency);
+            Assert.Equal("Ampicillin", Globals.s_labDrugs[2].DrugName);
+            Assert.Equal("CLSI", Globals.Laboratory.BreakpointReference);
+        }
+
+        [Fact]
+        public void Panels()
+        {
+            NewLaboratory();
+            AddAntibiotics("Ciprofloxacin (5)", "Ampicillin (10)", "Oxacillin (1)");
+            using (var form = new AntibioticPanels(Globals.s_drugPanels, Globals.s_drugPanelsSelective, Globals.s_expertRulesAbxPanels, Globals.s_expertRulesAbxReporting))
+            {
+                form.Show();
+                var table = (System.Data.DataTable)Find<System.Windows.Forms.DataGridView>(form, "PanelGrid").DataSource;
+                table.Rows[2]["IN_PANEL"] = true;
+                table.Rows[0]["IN_PANEL"] = true;
+                // Conditional reporting of the first panel: oxacillin second-line, printed when resistant
+                WhenShown<PanelConditionalAntibioticReporting>(dialog =>
+                {
+                    var grid = Find<System.Windows.Forms.DataGridView>(dialog, "ConditionalPanelReportingGrid");
+                    grid[4, 1].Value = true;
+                    Find<System.Windows.Forms.CheckBox>(dialog, "chkPrintIfResistant").CheckState = System.Windows.Forms.CheckState.Checked;
+                    Handler(dialog, "OKButton_Click");
+                });
+                Handler(form, "ConditionalReportingButton_Click");
+                form.RetrieveFormOptions(ref Globals.s_drugPanels, ref Globals.s_drugPanelsSelective, ref Globals.s_expertRulesAbxPanels, ref Globals.s_expertRulesAbxReporting);
+            }
+            SaveAndReopen();
+            Assert.Equal(new[] { 1, 0, 2 }, Enumerable.Range(1, 3).Select(k => Globals.s_drugPanels[1, k]));
+            // an empty Streptococcus panel takes the Staphylococcus one; Gram negative stays empty
+            Assert.Equal(new[] { 1, 0, 2 }, Enumerable.Range(1, 3).Select(k => Globals.s_drugPanels[2, k]));
+            Assert.Equal(new[] { 0, 0, 0 }, Enumerable.Range(1, 3).Select(k => Globals.s_drugPanels[7, k]));
+            Assert.Equal(new[] { 0, 0, 1 }, Enumerable.Range(1, 3).Select(k => Globals.s_drugPanelsSelective[1, k]));
+            Assert.True(Globals.s_expertRulesAbxPanels[1].PrintSecondLineIfResistant);
+        }
+
+        [Fact]
+        public void DataFields()
+        {
+            NewLaboratory();
+            string first = Globals.s_labDataFields[1].dbName, second = Globals.s_labDataFields[2].dbName;
+            using (var form = new DataFieldConfiguration())
+            {
+                form.Show();
+                var list = Find<System.Windows.Forms.ListBox>(form, "lstLocalDataFields");
+                list.SelectedIndex = 1;
+                Handler(form, "cmdMoveUp_Click");
+                list.SelectedIndex = Array.FindIndex(Globals.s_labDataFields, f => f.dbName == "PATIENT_ID") - 1;
+                Find<System.Windows.Forms.TextBox>(form, "txtFieldLength").Text = "17";
+                Handler(form, "txtFieldLength_Leave");
+                // Modify list: the last name field taken out, the diagnosis field of the field list added
+                WhenShown<frmConfigFieldsAdd>(dialog =>
+                {
+                    var fields = Find<System.Windows.Forms.CheckedListBox>(dialog, "lstFields");
+                    for (int i = 0; i < fields.Items.Count; i++)
+                    {
+                        if (fields.Items[i].ToString().EndsWith("(LAST_NAME)")) fields.SetItemChecked(i, false);
+                        if (fields.Items[i].ToString().EndsWith("(DIAGNOSIS)")) fields.SetItemChecked(i, true);
+                    }
+                    Handler(dialog, "cmdOK_Click");
+                });
+                Handler(form, "cmdModifyList_Click");
+                Assert.Equal(Globals.s_numLabDataFieldsWithoutAbx, list.Items.Count);
+                Handler(form, "cmdClose_Click");
+            }
+            SaveAndReopen();
+            Assert.Equal(second, Globals.s_labDataFields[1].dbName);
+            Assert.Equal(first, Globals.s_labDataFields[2].dbName);
+            Assert.Equal(17, Globals.s_labDataFields.First(f => f.dbName == "PATIENT_ID").dbLength);
+            var names = Globals.s_labDataFields.Take(Globals.s_numLabDataFieldsWithoutAbx + 1).Select(f => f.dbName).ToList();
+            Assert.Equal("DIAGNOSIS", names.Last());
+            Assert.DoesNotContain("LAST_NAME", names);
+            // the clinical report no longer shows the field taken out
+            Assert.DoesNotContain(Globals.s_clinicalReportFormat.DataFieldsClinical1.Skip(1), k => Globals.s_labDataFields[k].dbName == "LAST_NAME");
+            Assert.Contains("Data Fields Top Left = FIRST_NAME", File.ReadAllLines(_dir + "LABESP.H1"));
+        }
+
+        [Fact]
+        public void Locations()
+        {
+            NewLaboratory();
+            using (var form = new LocationEditor())
+            {
+                form.Show();
+                var table = (System.Data.DataTable)Find<System.Windows.Forms.DataGridView>(form, "LocationDataGrid").DataSource;
+                table.Rows.Add("Ward 7", "w7", "", "med", "");
+                table.Rows.Add(" ", "", "", "", "");
+                Handler(form, "OkButton_Click");
+            }
+            SaveAndReopen();
+            Assert.Equal(2, Globals.s_locations.Length);
+            Assert.Equal("w7", Globals.s_locations[1].LocationCode);
+            Assert.Equal("med", Globals.s_locations[1].PatientDepartment);
+        }
+
+        // Runs the action on the first dialog of type T that opens (a modal dialog runs its own message loop).
+        private static void WhenShown<T>(Action<T> action) where T : System.Windows.Forms.Form
+        {
+            var timer = new System.Windows.Forms.Timer { Interval = 100 };
+            bool seen = false;
+            timer.Tick += (s, e) =>
+            {
+                var form = System.Windows.Forms.Application.OpenForms.OfType<T>().FirstOrDefault();
+                if (form == null || !form.Visible) return;
+                // once more through the message loop, so the dialog has finished loading
+                if (!seen) { seen = true; return; }
+                timer.Stop();
+                action(form);
+            };
+            timer.Start();
+        }
+
+        [Fact]
+        public void AlertRules()
+        {
+            NewLaboratory();
+            // ModifyLaboratory.cmdExpertRules_Click
+            modConfigurationRoutines.ReadPredefinedExpertRules();
+            string ruleSource, ruleDescription;
+            using (var form = new AlertEditor())
+            {
+                form.LoadForm();
+                form.Show();
+                ruleSource = Globals.s_expertRulesAlertCombined[1].RuleSource;
+                ruleDescription = Globals.s_expertRulesAlertCombined[1].RuleDescriptionShort;
+                var grid = Find<System.Windows.Forms.DataGridView>(form, "AlertDataGrid");
+                grid.CurrentCell = grid.Rows[0].Cells[1];
+                form.GetType().GetMethod("DataGridView1_CellClick", BindingFlags.NonPublic | BindingFlags.Instance)
+                    .Invoke(form, new object[] { grid, new System.Windows.Forms.DataGridViewCellEventArgs(1, 0) });
+                // a click on the box sets its CheckState
+                Find<System.Windows.Forms.CheckBox>(form, "ChkActiveRule").CheckState = System.Windows.Forms.CheckState.Unchecked;
+                // a new rule given up in its dialog adds nothing
+                WhenShown<DefineExpertRule>(dialog => Handler(dialog, "cmdCancel_Click"));
+                Handler(form, "NewRuleButton_Click");
+                Assert.Single(Globals.s_expertRulesUserDefined);
+                Handler(form, "OkButton_Click");
+            }
+            SaveAndReopen();
+            modConfigurationRoutines.ReadPredefinedExpertRules();
+            Assert.Contains(ruleDescription, Globals.s_disabledPredefinedExpertRulesDescriptionShort);
+            Assert.False(Globals.s_expertRulesAlertCombined.Skip(1).First(r => r.RuleDescriptionShort == ruleDescription).RuleEnabled);
+
+            // the CALNEVIO rule set given up (Select predefined rules): no predefined rule is left
+            using (var form = new AlertEditor())
+            {
+                form.LoadForm();
+                form.Show();
+                WhenShown<ExpertRuleSetSelectionForm>(dialog =>
+                {
+                    Find<System.Windows.Forms.ListBox>(dialog, "lstLocalAlertRules").SelectedIndex = 0;
+                    Handler(dialog, "cmdMoveLeft_Click");
+                    Find<System.Windows.Forms.Button>(dialog, "cmdOK").PerformClick();
+                });
+                Handler(form, "SelectPredefinedRulesButton_Click");
+                Assert.Single(Globals.s_expertRulesAlertCombined);
+                Handler(form, "OkButton_Click");
+            }
+            SaveAndReopen();
+            Assert.Contains("Expert rule sets = None", File.ReadAllLines(_dir + "LABESP.H1"));
+            modConfigurationRoutines.ReadPredefinedExpertRules();
+            Assert.Single(Globals.s_expertRulesPreDefined);
+        }
+
+        [Fact]
+        public void SaveFromTheConfigurationWindowAndReadBack()
+        {
+            modConfigurationRoutines.CreateNewLabDefault();
+            using (var form = new ModifyLaboratory())
+            {
+                form.Show();
+                form.CountryCodeTextbox.Text = "ARG";
+                form.LaboratoryNameTextbox.Text = " Centro Norte ";
+                form.LaboratoryCodeTextbox.Text = "CN2";
+                Find<System.Windows.Forms.CheckBox>(form, "AnimalCheckbox").Checked = true;
+                Handler(form, "cmdSave_Click");
+                Assert.True(form.IsDisposed);
+            }
+            Assert.True(File.Exists(_dir + "LABARG.CN2"));
+            modConfigurationRoutines.CreateNewLabDefault();
+            Globals.Laboratory.ConfigurationFile = "LABARG.CN2";
+            Assert.True(modConfigurationRoutines.ReadConfigurationFile());
+            Assert.Equal("Centro Norte", Globals.Laboratory.LaboratoryName);
+            Assert.Equal("ARG", Globals.Laboratory.CountryCode);
+            Assert.Equal("CN2", Globals.Laboratory.LaboratoryCode);
+            Assert.True(Globals.Laboratory.HumanLab && Globals.Laboratory.AnimalLab && !Globals.Laboratory.FoodLab);
+            Assert.False(Globals.s_errorEncounteredDuringAnalysis);
+
+            // Modify laboratory: an antibiotic added through the window's button, then the window closed and saved at its question
+            using (var form = new ModifyLaboratory())
+            {
+                form.Show();
+                WhenShown<AntibioticConfigurationForm>(editor =>
+                {
+                    var grid = Find<System.Windows.Forms.DataGridView>(editor, "SearchableDataGridView");
+                    grid.CurrentCell = grid.Rows.Cast<System.Windows.Forms.DataGridViewRow>().First(r => (string)r.Cells[1].Value == "Cefoxitin (30)").Cells[1];
+                    Handler(editor, "MoveRightButton_Click");
+                    Handler(editor, "OkButton_Click");
+                });
+                Handler(form, "AntibioticsButton_Click");
+                AnswerMessageBoxes(System.Windows.Forms.DialogResult.Yes);
+                form.Close();
+                Assert.True(form.IsDisposed);
+            }
+            modConfigurationRoutines.CreateNewLabDefault();
+            Globals.Laboratory.ConfigurationFile = "LABARG.CN2";
+            Assert.True(modConfigurationRoutines.ReadConfigurationFile());
+            Assert.Equal(new[] { "FOX_ND30" }, Globals.s_labDrugs.Skip(1).Select(d => d.DrugCodeComplete));
+            Assert.Equal("Centro Norte", Globals.Laboratory.LaboratoryName);
+        }
+
+        [Fact]
+        public void SpeciesSpecificBreakpoints()
+        {
+            NewLaboratory();
+            AddAntibiotics("Ciprofloxacin (5)", "Ampicillin (10)");
+            // one disk breakpoint of the laboratory (R <= 14, S >= 21) for E. coli and ampicillin
+            Globals.s_configFileSpeciesSpecificBreakpoints = new SpecialBreakpoint[2];
+            Globals.s_configFileSpeciesSpecificBreakpoints[1] = new SpecialBreakpoint
+            {
+                OrganismCode = "eco", DrugNumber = 2, DrugCodeComplete = Globals.s_labDrugs[2].DrugCodeComplete,
+                LowSpecial = 15, HighSpecial = 20, BreakpointType = "Human"
+            };
+            SaveAndReopen();
+            Assert.Equal(2, Globals.s_configFileSpeciesSpecificBreakpoints.Length);
+            using (var form = new OrganismSpecificBreakpoints(TorroTec.Drug.TestCodes.Disk))
+            {
+                form.Show();
+                var table = (System.Data.DataTable)typeof(OrganismSpecificBreakpoints).GetProperty("SpeciesSpecificData", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form);
+                Assert.Equal("14", table.Rows[0]["R"]);
+                Assert.Equal("21", table.Rows[0]["S"]);
+                table.Rows[0]["R"] = "12";
+                // Add: K. pneumoniae and ciprofloxacin chosen in the dialog, then the breakpoints typed into the new row
+                WhenShown<frmAbxBreakpointsSpeciesAdd>(dialog =>
+                {
+                    var organisms = Find<System.Windows.Forms.ListBox>(dialog, "lstOrganismList");
+                    organisms.SelectedIndex = organisms.Items.Cast<object>().ToList().FindIndex(i => i.ToString().StartsWith("kpn\t"));
+                    Find<System.Windows.Forms.ListBox>(dialog, "lstLocalAntibioticList").SelectedIndex = 0;
+                    Handler(dialog, "cmdOK_Click");
+                });
+                Handler(form, "AddButton_Click");
+                var grid = Find<System.Windows.Forms.DataGridView>(form, "DisplayGrid");
+                grid.EndEdit();
+                table.Rows[1]["R"] = "18";
+                table.Rows[1]["S"] = "25";
+                Handler(form, "OkButton_Click");
+            }
+            SaveAndReopen();
+            var breakpoint = Globals.s_configFileSpeciesSpecificBreakpoints[1];
+            Assert.Equal("eco", breakpoint.OrganismCode);
+            Assert.Equal(2, breakpoint.DrugNumber);
+            Assert.Equal(13f, breakpoint.LowSpecial);
+            Assert.Equal(20f, breakpoint.HighSpecial);
+            breakpoint = Globals.s_configFileSpeciesSpecificBreakpoints[2];
+            Assert.Equal("kpn", breakpoint.OrganismCode);
+            Assert.Equal(1, breakpoint.DrugNumber);
+            Assert.Equal(19f, breakpoint.LowSpecial);
+            Assert.Equal(24f, breakpoint.HighSpecial);
+        }
+
+        [Fact]
+        public void EngineExpertRules()
+        {
+            NewLaboratory();
+            SaveAndReopen();
+            Assert.Equal(new[] { "MRS", "BLNAR-HFLU", "ICR" }, Globals.Laboratory.AMR_EngineConfig.EnabledExpertInterpretationRules);
+            // Expert rules button of the antibiotics screen, answered with OK
+            WhenShown<ExpertRulesConfiguration>(dialog =>
+            {
+                var rules = Find<System.Windows.Forms.CheckedListBox>(dialog, "ExpertRulesList");
+                rules.SetItemChecked(0, false);
+                rules.SetItemChecked(1, true);
+                Find<System.Windows.Forms.CheckBox>(dialog, "IntrinsicResistanceCheckBox").Checked = false;
+                Find<System.Windows.Forms.Button>(dialog, "OKButton").PerformClick();
+            });
+            using (var form = new AntibioticConfigurationForm())
+            {
+                form.Show();
+                Handler(form, "ExpertRulesButton_Click");
+            }
+            SaveAndReopen();
+            Assert.Equal(new[] { "ESBL-CONFIRMED", "BLNAR-HFLU", "ICR" }, Globals.Laboratory.AMR_EngineConfig.EnabledExpertInterpretationRules);
+            Assert.False(Globals.Laboratory.AMR_EngineConfig.UseIntrinsicResistanceRules);
+        }
+
+        private static System.Data.DataTable CodeTable(frmConfigFieldsCodes form) =>
+            (System.Data.DataTable)typeof(frmConfigFieldsCodes).GetField("_codeDataTable", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form);
+
+        [Fact]
+        public void CodeListOfADataField()
+        {
+            NewLaboratory();
+            int field = Array.FindIndex(Globals.s_labDataFields, f => f.dbName == "WARD");
+            // DataFieldConfiguration.cmdDataCodes_Click for the ward field: a table of codes, the blank row left out
+            using (var form = new frmConfigFieldsCodes())
+            {
+                form.LoadFormDataFieldCodes(ref field);
+                form.Show();
+                form.UseCodesFromTheTableOption.Checked = true;
+                CodeTable(form).Rows.Add("Ward seven", "w7");
+                CodeTable(form).Rows.Add("", "");
+                CodeTable(form).Rows.Add("Emergency room", "er");
+                Handler(form, "OkButton_Click");
+            }
+            SaveAndReopen();
+            Assert.Contains("w7,Ward seven", File.ReadAllLines(_dir + "LABESP.H1"));
+            Assert.Equal("TABLE", Globals.s_labDataFields[field].CodeList.DictListType);
+            using (var form = new frmConfigFieldsCodes())
+            {
+                form.LoadFormDataFieldCodes(ref field);
+                form.Show();
+                Assert.True(form.UseCodesFromTheTableOption.Checked);
+                Assert.Equal(new[] { "w7", "er" }, CodeTable(form).Rows.Cast<System.Data.DataRow>().Select(r => (string)r["CODE"]));
+            }
+        }
+
+        [Fact]
+        public void ResistanceProfile()
+        {
+            NewLaboratory();
+            AddAntibiotics("Ciprofloxacin (5)", "Ampicillin (10)", "Oxacillin (1)");
+            // ProfileConfiguration.cmdEdit_Click on the first profile, answered with OK
+            int profile = 1;
+            using (var form = new EditAntibioticProfile(Globals.s_profileNames[profile], Globals.s_labDrugs.ToArray(), profile, (int[,])Globals.s_profileDrugs.Clone(),
+                       Globals.s_numProfileDrugsPrimary[profile], Globals.s_numProfileDrugsTotal[profile] - Globals.s_numProfileDrugsPrimary[profile]))
+            {
+                form.Show();
+                var all = Find<System.Windows.Forms.ListBox>(form, "AllAntibioticsList");
+                all.SelectedIndex = 2;
+                Handler(form, "PrimaryProfileAdd");
+                all.SelectedIndex = 0;
+                Handler(form, "PrimaryProfileAdd");
+                all.SelectedIndex = 1;
+                Handler(form, "SupplementaryProfileAdd");
+                form.RetrieveFormOptions(ref Globals.s_profileDrugs, ref Globals.s_numProfileDrugsPrimary[profile], ref Globals.s_numProfileDrugsTotal[profile]);
+            }
+            SaveAndReopen();
+            Assert.Equal(new[] { 3, 1, 2 }, Enumerable.Range(1, 3).Select(k => Globals.s_profileDrugs[profile, k]));
+            Assert.Equal(2, Globals.s_numProfileDrugsPrimary[profile]);
+            Assert.Equal(3, Globals.s_numProfileDrugsTotal[profile]);
+        }
+
+        [Fact]
+        public void InstitutionsAndDepartments()
+        {
+            NewLaboratory();
+            // LocationEditor.EditInstitutionsButton_Click and EditDepartments_Click, answered with OK
+            foreach (var mode in new[] { DepartmentAndInstitutionEditor.EditorModes.Institution, DepartmentAndInstitutionEditor.EditorModes.Department })
+                using (var editor = new DepartmentAndInstitutionEditor(mode))
+                {
+                    editor.Show();
+                    var table = (System.Data.DataTable)Find<System.Windows.Forms.DataGridView>(editor, "PrimaryDataGrid").DataSource;
+                    table.Rows.Add("Clinica Sur", "CS");
+                    if (mode == DepartmentAndInstitutionEditor.EditorModes.Institution)
+                        Globals.s_institutions = editor.RetrieveFormOptions();
+                    else
+                        Globals.s_departments = editor.RetrieveFormOptions();
+                }
+            int departments = Globals.s_departments.Length;
+            SaveAndReopen();
+            Assert.Equal(new[] { "CS" }, Globals.s_institutions.Skip(1).Select(i => i.Code));
+            Assert.Equal("Clinica Sur", Globals.s_institutions[1].Text);
+            Assert.Equal(departments, Globals.s_departments.Length);
+            Assert.Equal("CS", Globals.s_departments.Last().Code);
+        }
+
+        // Answers the message boxes that open, in turn, with the given buttons.
+        private static void AnswerMessageBoxes(params System.Windows.Forms.DialogResult[] answers)
+        {
+            int next = 0;
+            var timer = new System.Windows.Forms.Timer { Interval = 100 };
+            timer.Tick += (s, e) =>
+            {
+                var box = System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>()
+                    .FirstOrDefault(f => f.Visible && f.GetType().Name == "MessageBoxForm");
+                var button = box?.Controls.OfType<System.Windows.Forms.Button>().FirstOrDefault(b => b.Text.Replace("&", "") == answers[next].ToString());
+                if (button == null) return;
+                button.PerformClick();
+                if (++next == answers.Length) timer.Stop();
+            };
+            timer.Start();
+        }
+
+        [Fact]
+        public void UpdateToEucast()
+        {
+            NewLaboratory();
+            AddAntibiotics("Ciprofloxacin (5)", "Ampicillin (10)", "Oxacillin (1)");
+            // oxacillin is there under EUCAST already as well: the CLSI test is left as it is
+            using (var form = new AntibioticConfigurationForm())
+            {
+                form.Show();
+                var guidelines = Find<System.Windows.Forms.ComboBox>(form, "cmbAbxGuidelinesText");
+                guidelines.SelectedIndex = guidelines.Items.Cast<object>().ToList().FindIndex(i => i.ToString().StartsWith("EUCAST"));
+                var grid = Find<System.Windows.Forms.DataGridView>(form, "SearchableDataGridView");
+                grid.CurrentCell = grid.Rows.Cast<System.Windows.Forms.DataGridViewRow>().First(r => (string)r.Cells[1].Value == "Oxacillin (1)").Cells[1];
+                Handler(form, "MoveRightButton_Click");
+                Handler(form, "OkButton_Click");
+            }
+            modConfigurationRoutines.DefineAntibioticFields();
+            modConfigurationRoutines.SaveConfigurationFile();
+            // CALNEVIO_MainForm.UpdateLabEucastMenuItem_Click: update, save, no review
+            string file = Globals.Laboratory.ConfigurationFile;
+            AnswerMessageBoxes(System.Windows.Forms.DialogResult.Yes, System.Windows.Forms.DialogResult.Yes, System.Windows.Forms.DialogResult.No);
+            modConfigurationRoutines.UpdateLabEUCAST(ref Globals.s_applicationConfigPath, ref file);
+            SaveAndReopen();
+            Assert.Equal(new[] { "CIP_ED5", "AMP_ED10", "OXA_ND1", "OXA_ED1" }, Globals.s_labDrugs.Skip(1).Select(d => d.DrugCodeComplete));
+        }
+    }
+}
