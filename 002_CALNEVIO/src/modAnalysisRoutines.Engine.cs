@@ -32,12 +32,12 @@ namespace CALNEVIO
         internal static DataField[] ClusterAlertsSummaryFields;
 
         /// <summary>
-        /// The name of an output table of the run: the study's base name, the file iteration and the
-        /// organism iteration, so that each file and organism analysed separately has its own table.
+        /// The name of an output table of the run: the study's base name, "_File_", the file iteration,
+        /// "_Org_" and the organism iteration (as the DalmeRix and profile lookups read them), so that each file and organism analysed separately has its own table.
         /// </summary>
         internal static string AdjustOutputRecordsetName(ref string theRecordsetName, ref int theFileIterationNumber, ref int theOrganismIterationNumber)
         {
-            return string.Format(CultureInfo.InvariantCulture, "{0}_{1}_{2}", theRecordsetName, theFileIterationNumber, theOrganismIterationNumber);
+            return string.Format(CultureInfo.InvariantCulture, "{0}_File_{1}_Org_{2}", theRecordsetName, theFileIterationNumber, theOrganismIterationNumber);
         }
 
 

@@ -63,30 +63,92 @@ namespace CSharp.Tests
             Assert.Contains(R.DataYear + " " + R.InvalidEntry, error);
         }
 
-        // EARS-NET with a data year in range runs the isolate listing through the analysis output
-        // (its window, with the charts stand-in under Mono) and writes the EARS-Net/CAESAR file.
-        [Fact]
-        public void EarsNetWritesItsFile()
+        // Writes a laboratory of the given country (its drug line as the program saves it: code, then
+        // name_guideline_method_potency, then the disk breakpoints) and a data file holding a blood
+        // and a urine E. coli isolate (hidden numeric specimen codes 1 and 2), both with ampicillin
+        // zone 20 (S). Returns the laboratory file.
+        private string WriteLabAndIsolates(string country)
         {
-            File.WriteAllLines(_lab, new[]
+            string lab = _dir + "LAB" + country + ".TST";
+            File.WriteAllLines(lab, new[]
             {
                 "[CALNEVIO Configuration File]", "Laboratory Name = Test lab", "Laboratory Types = Human", "", "[Data Fields]",
                 "Laboratory,LABORATORY,10,Text,Hidden", "Country,COUNTRY_A,3,Text,Hidden", "Identification number,PATIENT_ID,12,Text,Origin",
                 "Specimen number,SPEC_NUM,12,Text,Specimen", "Specimen date,SPEC_DATE,8,Date,Specimen", "Specimen type,SPEC_TYPE,15,Text,Specimen",
-                "Organism,ORGANISM,3,Text,Microbiology", "", "[Antibiotics]", "AMP_ND10,Ampicillin,,,",
+                "Specimen type (numeric),SPEC_CODE,3,Text,Hidden", "Organism,ORGANISM,3,Text,Microbiology", "", "[Antibiotics]",
+                "AMP_ND10,Ampicillin_CLSI_Disk_10,13,14-16,17",
             });
             using (var connection = new SQLiteConnection($"Data Source={_data}"))
             {
                 connection.Open();
-                new SQLiteCommand("CREATE TABLE Isolates (LABORATORY TEXT, COUNTRY_A TEXT, PATIENT_ID TEXT, SPEC_NUM TEXT, SPEC_DATE DATE, SPEC_TYPE TEXT, ORGANISM TEXT, AMP_ND10 TEXT);" +
-                    "INSERT INTO Isolates VALUES ('TST', 'GBR', 'P1', 'S1', '2025-02-05', 'bl', 'eco', '20');", connection).ExecuteNonQuery();
+                new SQLiteCommand("CREATE TABLE Isolates (LABORATORY TEXT, COUNTRY_A TEXT, PATIENT_ID TEXT, SPEC_NUM TEXT, SPEC_DATE DATE, SPEC_TYPE TEXT, SPEC_CODE TEXT, ORGANISM TEXT, AMP_ND10 TEXT);" +
+                    $"INSERT INTO Isolates VALUES ('TST', '{country}', 'P1', 'S1', '2025-02-05', 'bl', '1', 'eco', '20');" +
+                    $"INSERT INTO Isolates VALUES ('TST', '{country}', 'P2', 'S2', '2025-02-06', 'ur', '2', 'eco', '20');", connection).ExecuteNonQuery();
             }
             SQLiteConnection.ClearAllPools();
+            return lab;
+        }
 
-            var (exitCode, error) = Run("EARS-NET", _lab, "X1", "2025", "true", _data, _dir + "out.txt");
+        // The value of one column of a written CSV line, found by its header.
+        private static string Column(string[] lines, int line, string header) =>
+            lines[line].Split(',')[Array.IndexOf(lines[0].Split(','), header)];
+
+        // EARS-NET for an EARS-Net country runs the isolate listing through the analysis output
+        // and writes one line per isolate and antibiotic of the protocol: the blood isolate's
+        // ampicillin result is written, the urine isolate (outside the protocol) is not.
+        [Fact]
+        public void EarsNetWritesTheBloodIsolatesResult()
+        {
+            string lab = WriteLabAndIsolates("DEU");
+
+            var (exitCode, error) = Run("EARS-NET", lab, "X1", "2025", "true", _data, _dir + "out.txt");
 
             Assert.True(exitCode == 0, error);
-            Assert.StartsWith("RecordID,RecordType,", File.ReadAllLines(_dir + "out.txt")[0]);
+            string[] lines = File.ReadAllLines(_dir + "out.txt");
+            Assert.Equal(2, lines.Length);
+            Assert.Equal("ESCCOL", Column(lines, 1, "Pathogen"));
+            Assert.Equal("BLOOD", Column(lines, 1, "Specimen"));
+            Assert.Equal("AMP", Column(lines, 1, "AntimicrobialAgent"));
+            Assert.Equal("20", Column(lines, 1, "ZoneValue"));
+            Assert.Equal("S", Column(lines, 1, "SIR"));
+        }
+
+        // PAHO (ReLAVRA) takes every bacterial isolate, whatever the specimen, with the
+        // laboratory's own organism and specimen codes.
+        [Fact]
+        public void PahoWritesEveryBacterialIsolate()
+        {
+            string lab = WriteLabAndIsolates("ARG");
+
+            var (exitCode, error) = Run("PAHO", lab, "false", _data, _dir + "out.txt");
+
+            Assert.True(exitCode == 0, error);
+            string[] lines = File.ReadAllLines(_dir + "out.txt");
+            Assert.Equal(3, lines.Length);
+            Assert.Equal("S1", Column(lines, 1, "SpecimenNumber"));
+            Assert.Equal("bl", Column(lines, 1, "Specimen"));
+            Assert.Equal("eco", Column(lines, 1, "Organism"));
+            Assert.Equal("20", Column(lines, 1, "ZoneValue"));
+            Assert.Equal("S", Column(lines, 1, "SIR"));
+            Assert.Equal("ur", Column(lines, 2, "Specimen"));
+        }
+
+        // DALMERIX reads the isolate listing table of the run itself and writes one fixed-width
+        // record per sample, with its patient, specimen date and specimen number.
+        [Fact]
+        public void DalmeRixWritesOneRecordPerSample()
+        {
+            string lab = WriteLabAndIsolates("GBR");
+
+            var (exitCode, error) = Run("DALMERIX", lab, "false", "false", _data, _dir + "out.txt");
+
+            Assert.True(exitCode == 0, error);
+            string[] lines = File.ReadAllLines(_dir + "out.txt");
+            Assert.Equal(2, lines.Length);
+            Assert.StartsWith("6", lines[0]);
+            Assert.Contains("P1", lines[0]);
+            Assert.Contains("20250205", lines[0]);
+            Assert.Contains("S1 GBR", lines[0]);
         }
 
         // A known mode with too few arguments is a configuration problem (INFECT-AMR needs 5).
