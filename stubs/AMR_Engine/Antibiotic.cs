@@ -19,8 +19,9 @@ namespace AMR_Engine
         public int CLSI { get; private set; }
         public int EUCAST { get; private set; }
         public int SFM { get; private set; }
-        public string HUMAN { get; private set; } = string.Empty;
-        public string VETERINARY { get; private set; } = string.Empty;
+        public bool HUMAN { get; private set; }
+        public bool VETERINARY { get; private set; }
+        public bool ANIMAL_GP { get; private set; }
 
         protected Antibiotic()
         {

@@ -20,7 +20,7 @@ namespace CALNEVIO.Properties
         /// </summary>
         public override void Save()
         {
-            SettingsTransaction.SaveLocked(this, base.Save);
+            SettingsTransaction.SaveLocked(this, () => { KeepDefaultValues(); base.Save(); });
         }
 
         /// <summary>
@@ -29,7 +29,19 @@ namespace CALNEVIO.Properties
         /// </summary>
         public void UpdateLocked(Action<Settings> change)
         {
-            SettingsTransaction.UpdateLocked(this, change, base.Save);
+            SettingsTransaction.UpdateLocked(this, change, () => { KeepDefaultValues(); base.Save(); });
+        }
+
+        /// <summary>
+        /// Mono's settings provider writes a value still at its default (or not yet read) as empty,
+        /// so a later start reads "" instead of the default: each value is set to itself first.
+        /// </summary>
+        private void KeepDefaultValues()
+        {
+            foreach (SettingsPropertyValue value in PropertyValues)
+            {
+                value.PropertyValue = value.PropertyValue;
+            }
         }
 
         /// <summary>
@@ -72,27 +84,27 @@ namespace CALNEVIO.Properties
         public string DataFileFavorites { get => (string)this[nameof(DataFileFavorites)]; set => this[nameof(DataFileFavorites)] = value; }
 
         // Languages and dates
-        [UserScopedSetting, DefaultSettingValue("")]
+        [UserScopedSetting, DefaultSettingValue("en")]
         public string MessagesCultureCode { get => (string)this[nameof(MessagesCultureCode)]; set => this[nameof(MessagesCultureCode)] = value; }
-        [UserScopedSetting, DefaultSettingValue("")]
+        [UserScopedSetting, DefaultSettingValue("dd/MM/yy")]
         public string DefaultDateFormat { get => (string)this[nameof(DefaultDateFormat)]; set => this[nameof(DefaultDateFormat)] = value; }
         [UserScopedSetting, DefaultSettingValue("True")]
         public bool DateFormatFourDigitYear { get => (bool)this[nameof(DateFormatFourDigitYear)]; set => this[nameof(DateFormatFourDigitYear)] = value; }
-        [UserScopedSetting, DefaultSettingValue("")]
+        [UserScopedSetting, DefaultSettingValue("en")]
         public string AntibioticsCultureCode { get => (string)this[nameof(AntibioticsCultureCode)]; set => this[nameof(AntibioticsCultureCode)] = value; }
-        [UserScopedSetting, DefaultSettingValue("")]
+        [UserScopedSetting, DefaultSettingValue("en")]
         public string OrganismsCultureCode { get => (string)this[nameof(OrganismsCultureCode)]; set => this[nameof(OrganismsCultureCode)] = value; }
-        [UserScopedSetting, DefaultSettingValue("")]
+        [UserScopedSetting, DefaultSettingValue("en")]
         public string SpecimensCultureCode { get => (string)this[nameof(SpecimensCultureCode)]; set => this[nameof(SpecimensCultureCode)] = value; }
-        [UserScopedSetting, DefaultSettingValue("")]
+        [UserScopedSetting, DefaultSettingValue("en")]
         public string CountriesCultureCode { get => (string)this[nameof(CountriesCultureCode)]; set => this[nameof(CountriesCultureCode)] = value; }
-        [UserScopedSetting, DefaultSettingValue("")]
+        [UserScopedSetting, DefaultSettingValue("en")]
         public string DataFieldsCultureCode { get => (string)this[nameof(DataFieldsCultureCode)]; set => this[nameof(DataFieldsCultureCode)] = value; }
-        [UserScopedSetting, DefaultSettingValue("")]
+        [UserScopedSetting, DefaultSettingValue("en")]
         public string CodeListsCultureCode { get => (string)this[nameof(CodeListsCultureCode)]; set => this[nameof(CodeListsCultureCode)] = value; }
-        [UserScopedSetting, DefaultSettingValue("")]
+        [UserScopedSetting, DefaultSettingValue("en")]
         public string ExpertRulesCultureCode { get => (string)this[nameof(ExpertRulesCultureCode)]; set => this[nameof(ExpertRulesCultureCode)] = value; }
-        [UserScopedSetting, DefaultSettingValue("")]
+        [UserScopedSetting, DefaultSettingValue("en")]
         public string ReportsCultureCode { get => (string)this[nameof(ReportsCultureCode)]; set => this[nameof(ReportsCultureCode)] = value; }
         [UserScopedSetting, DefaultSettingValue("")]
         public string AntibioticCodes { get => (string)this[nameof(AntibioticCodes)]; set => this[nameof(AntibioticCodes)] = value; }
