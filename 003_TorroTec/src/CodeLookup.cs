@@ -746,6 +746,22 @@ namespace TorroTec
             return distinctModulesTable.Rows.Count > 0;
         }
 
+        /// <summary>
+        /// Replaces each static column of the class that already belongs to a table by a new one of
+        /// the same name and type, so NewTable can be called again.
+        /// </summary>
+        private static void RenewColumns(Type columnsClass)
+        {
+            foreach (var property in columnsClass.GetProperties(BindingFlags.Public | BindingFlags.Static).Where(p => p.PropertyType == typeof(DataColumn)))
+            {
+                var column = (DataColumn)property.GetValue(null);
+                if (column.Table != null)
+                {
+                    property.SetValue(null, new DataColumn(column.ColumnName, column.DataType) { AutoIncrement = column.AutoIncrement });
+                }
+            }
+        }
+
         public class OrganismColumns
         {
             /// <summary>
@@ -767,10 +783,12 @@ namespace TorroTec
 
             /// <summary>
             /// Adds the shared static DataColumn objects themselves. A DataColumn can belong to
-            /// only one DataTable, so this works for the first table only.
+            /// only one DataTable, so a later call first renews them (RenewColumns).
             /// </summary>
             public static DataTable NewTable()
             {
+                // A column belongs to one table: a later table (the code files read again) gets new ones.
+                RenewColumns(typeof(OrganismColumns));
                 DataTable newTable = new DataTable();
                 newTable.Columns.AddRange(new DataColumn[] { OrgCode, ReplacedBy, Gram, Organism, OrganismClean, Status, Common, CommonCommensal, OrganismGroup, SubGroup, GenusCode, SnomedCode, SnomedDisplayText });
                 return newTable;
@@ -791,6 +809,8 @@ namespace TorroTec
 
             public static DataTable NewTable()
             {
+                // A column belongs to one table: a later table (the code files read again) gets new ones.
+                RenewColumns(typeof(CountryColumns));
                 DataTable newTable = new DataTable();
                 newTable.Columns.AddRange(new DataColumn[] { ISO3_97, ISO2_97, WHO_REGION, COUNTRY, DEFAULT_ANSI_CODE_PAGE, DEFAULT_OEM_CODE_PAGE });
                 // ISO3_97 is the key that Rows.Find in the code-page lookups relies on.
@@ -864,6 +884,8 @@ namespace TorroTec
 
             public static DataTable NewTable()
             {
+                // A column belongs to one table: a later table (the code files read again) gets new ones.
+                RenewColumns(typeof(BreakpointColumns));
                 DataTable newTable = new DataTable();
                 newTable.Columns.AddRange(new DataColumn[] { PrimaryKey, Guidelines, TestMethod, Potency, OrganismCode, BreakpointType, Host, SiteOfInfection, ReferenceTable, ReferenceSequenceNumber, CALNEVIO_Code, CALNEVIO_Test, Disk_Resistant, Disk_Susceptible, MIC_Susceptible, MIC_Resistant, IntermediateRange, SDD_Range });
                 return newTable;
@@ -900,6 +922,8 @@ namespace TorroTec
 
             public static DataTable NewTable()
             {
+                // A column belongs to one table: a later table (the code files read again) gets new ones.
+                RenewColumns(typeof(ExpertRuleColumns));
                 DataTable newTable = new DataTable();
                 newTable.Columns.AddRange(new DataColumn[] { RuleSet, RuleType, Category, Active, Priority, OrganismGroup, Organisms, OrganismCodes, Description, AntibioticResults, OtherResults, Interpretation, MicrobiologyMessage, ClinicalMessage, QualityControl, QualityType, ImportantSpecies, ImportantResistance, SaveIsolate, SendToReferenceLab, InfectionControl, RxComment });
                 return newTable;
@@ -1030,6 +1054,8 @@ namespace TorroTec
 
             public static DataTable NewTable()
             {
+                // A column belongs to one table: a later table (the code files read again) gets new ones.
+                RenewColumns(typeof(MIC_PanelsColumns));
                 DataTable newTable = new DataTable();
                 newTable.Columns.AddRange(new DataColumn[] { Panel, Antibiotic, AntibioticCode, Minimum, Maximum });
                 // This two-part key is what GetTestedDilutions searches.

@@ -1,0 +1,217 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using CALNEVIO;
+using Xunit;
+
+namespace CSharp.Tests
+{
+    // The program's start: code tables, the laboratory selection, the main window and its menus.
+    // Modal windows are answered by a timer that runs inside their message loop (under Xvfb).
+    public class StartTests : IDisposable
+    {
+        private static readonly string s_programFolder = Path.GetDirectoryName(typeof(StartTests).Assembly.Location) + Path.DirectorySeparatorChar;
+        private readonly string _configFolder = Path.Combine(Path.GetTempPath(), "start_" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+
+        public StartTests()
+        {
+            Directory.CreateDirectory(_configFolder);
+            // as Main starts: the user settings, then the code tables and globals
+            Globals.Laboratory = new LaboratoryInfo();
+            modMiscellaneous.LoadApplicationSettings();
+            // the folders the program finds beside itself (the test runner is elsewhere)
+            Globals.s_applicationCodePath = s_programFolder + "Codes" + Path.DirectorySeparatorChar;
+            Globals.s_applicationLanguagePath = s_programFolder + "Language" + Path.DirectorySeparatorChar;
+            Globals.s_applicationConfigPath = _configFolder;
+            Assert.True(CallStatic<bool>("ReadCodeFiles"));
+            CallStatic<object>("SetGlobalVariables");
+            modConfigurationRoutines.SetGlobalVariablesWithLanguage();
+        }
+
+        public void Dispose()
+        {
+            foreach (var form in Application.OpenForms.Cast<Form>().ToArray()) form.Dispose();
+            Globals.Laboratory = new LaboratoryInfo();
+            Directory.Delete(_configFolder, true);
+        }
+
+        private static T CallStatic<T>(string name) =>
+            (T)typeof(CALNEVIO_Main).GetMethod(name, BindingFlags.Static | BindingFlags.NonPublic | BindingFlags.Public).Invoke(null, null);
+
+        private static void Click(object form, string handler) => Call(form, handler, form, EventArgs.Empty);
+
+        private static void Call(object form, string method, params object[] args) =>
+            form.GetType().GetMethod(method, BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form, args);
+
+        private static T Field<T>(object form, string name) =>
+            (T)form.GetType().GetField(name, BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public).GetValue(form);
+
+        /// <summary>
+        /// Runs the action; each window it opens is passed once to answer (the newest first), and
+        /// closed when answer returns false. Gives the type names of the windows seen, in order.
+        /// </summary>
+        private static List<string> Drive(Action action, Func<Form, bool> answer = null)
+        {
+            var before = new HashSet<Form>(Application.OpenForms.Cast<Form>());
+            var handled = new HashSet<Form>();
+            var seen = new List<string>();
+            using (var timer = new Timer { Interval = 150 })
+            {
+                timer.Tick += (s, e) =>
+                {
+                    var form = Application.OpenForms.Cast<Form>().LastOrDefault(f => f.Visible && !before.Contains(f) && !handled.Contains(f));
+                    if (form == null) return;
+                    handled.Add(form);
+                    seen.Add(form.GetType().Name); if (form.GetType().Name == "ErrorDialog") Console.Error.WriteLine("TMPDBG " + string.Join("|", AllControls(form).Select(c => c.Text)));
+                    if (answer == null || !answer(form)) form.Close();
+                };
+                timer.Start();
+                action();
+            }
+            return seen;
+        }
+
+        private static bool PressButton(Form form, string text)
+        {
+            var button = AllControls(form).OfType<Button>().FirstOrDefault(b => b.Text.Replace("&", "") == text);
+            if (button == null) return false;
+            button.PerformClick();
+            return true;
+        }
+
+        private static IEnumerable<Control> AllControls(Control parent) =>
+            parent.Controls.Cast<Control>().SelectMany(c => new[] { c }.Concat(AllControls(c)));
+
+        /// <summary>
+        /// A laboratory made as New laboratory makes it: the default laboratory, then the
+        /// configuration window's fields and Save.
+        /// </summary>
+        private static List<string> CreateLaboratoryThroughTheSelection(string countryName, string name, string code)
+        {
+            // the selection closes itself after New
+            var selection = new SelectLaboratory();
+            selection.Show();
+            return Drive(() => Click(selection, "NewLaboratoryButton_Click"), form =>
+            {
+                if (!(form is ModifyLaboratory modify)) return false;
+                modify.CountryNameComboBox.SelectedIndex = modify.CountryNameComboBox.FindStringExact(countryName);
+                modify.LaboratoryNameTextbox.Text = name;
+                modify.LaboratoryCodeTextbox.Text = code;
+                Click(modify, "cmdSave_Click");
+                return true;
+            });
+        }
+
+        [Fact]
+        public void StartupLoadsTheShippedCodeTablesAndAFolderWithoutThemFails()
+        {
+            // done by the constructor through the start's own routines
+            Assert.Contains(Globals.s_countryTable.Rows.Cast<System.Data.DataRow>(), r => (string)r["ISO3_97"] == "FRA");
+            Assert.True(Globals.s_dataFieldsTable.Rows.Count > 0);
+            Assert.True(Globals.s_antibioticsTable.Rows.Count > 0);
+            // the specimen list starts with a blank entry; the shipped specimens follow it
+            Assert.Contains(Globals.s_specimens.Skip(1), s => s.SpecimenCodeEnglish == "bl");
+
+            // missing code files lead to the File-locations prompt (ReadCodeFiles false)
+            Globals.s_applicationCodePath = _configFolder;
+            Assert.False(CallStatic<bool>("ReadCodeFiles"));
+        }
+
+        [Fact]
+        public void TheMainWindowOpensTheLaboratorySelectionAndWithoutALaboratoryShowsOnlyFileAndHelp()
+        {
+            using (var main = new CALNEVIO_MainForm())
+            {
+                var seen = Drive(() => main.Show());
+                Assert.Equal(new[] { "SelectLaboratory" }, seen);
+                Assert.True(main.FileMenu.Available && main.HelpMenu.Available);
+                Assert.False(main.DataEntryMenu.Available || main.DataAnalysisMenu.Available || main.ModifyLaboratoryMenuItem.Available);
+                Assert.Equal(CALNEVIO_Main.GetSoftwareTitle(), main.Text);
+            }
+        }
+
+        [Fact]
+        public void NewLaboratoryIsSavedUnderItsCountryAndCodeAndListed()
+        {
+            Assert.Equal(new[] { "ModifyLaboratory" }, CreateLaboratoryThroughTheSelection("France", "Hopital Test", "HT1"));
+            var entry = Assert.Single(SelectLaboratory.ReadLaboratoryList(_configFolder));
+            Assert.Equal("LABFRA.HT1", entry.FileName);
+            Assert.Equal("Hopital Test", entry.LaboratoryName);
+        }
+
+        [Fact]
+        public void OpenLaboratoryReadsItAndTheMainWindowShowsItsMenusAndName()
+        {
+            CreateLaboratoryThroughTheSelection("France", "Hopital Test", "HT1");
+            Globals.Laboratory = new LaboratoryInfo();
+
+            using (var main = new CALNEVIO_MainForm())
+            {
+                // the selection opened on start: the laboratory listed first is opened
+                var seen = Drive(() => main.Show(), form =>
+                {
+                    if (!(form is SelectLaboratory)) return false;
+                    Click(form, "OpenLaboratoryButton_Click");
+                    return true;
+                });
+                Assert.Equal(new[] { "SelectLaboratory" }, seen);
+                Assert.Equal("LABFRA.HT1", Globals.Laboratory.ConfigurationFile);
+                Assert.Equal("Hopital Test", Globals.Laboratory.LaboratoryName);
+                Assert.True(main.DataEntryMenu.Available && main.DataAnalysisMenu.Available && main.ModifyLaboratoryMenuItem.Available && main.UpdateLabEucastMenuItem.Available);
+                Assert.Equal(CALNEVIO_Main.GetSoftwareTitle() + " - Hopital Test", main.Text);
+            }
+        }
+
+        [Fact]
+        public void CopyLaboratorySavesTheCopyUnderTheNewCodesAndKeepsTheOriginal()
+        {
+            CreateLaboratoryThroughTheSelection("France", "Hopital Test", "HT1");
+            using (var selection = new SelectLaboratory())
+            {
+                selection.Show();
+                var seen = Drive(() => Click(selection, "CopyLaboratoryButton_Click"), form =>
+                {
+                    if (!(form is CreateOrCopyExistingLaboratory copy)) return false;
+                    Field<TextBox>(copy, "LaboratoryNameTextBox").Text = "Copie Labo";
+                    Field<TextBox>(copy, "LaboratoryCodeTextBox").Text = "cl2";
+                    Click(copy, "OkButton_Click");
+                    return true;
+                });
+                Assert.Equal(new[] { "CreateOrCopyExistingLaboratory" }, seen);
+            }
+            var list = SelectLaboratory.ReadLaboratoryList(_configFolder);
+            Assert.Equal(new[] { "LABFRA.CL2", "LABFRA.HT1" }, list.Select(e => e.FileName.ToUpperInvariant()));
+            Assert.Equal(new[] { "Copie Labo", "Hopital Test" }, list.Select(e => e.LaboratoryName));
+            // the laboratory's own institution follows the new code
+            Assert.Contains("\"cl2\",\"Copie Labo\"", File.ReadAllText(_configFolder + list[0].FileName));
+        }
+
+        [Fact]
+        public void DeleteLaboratoryRemovesTheFileOnlyWhenConfirmedAndForgetsTheOpenLaboratory()
+        {
+            CreateLaboratoryThroughTheSelection("France", "Hopital Test", "HT1");
+            using (var main = new CALNEVIO_MainForm())
+            using (var selection = new SelectLaboratory())
+            {
+                Drive(() => main.Show(), form =>
+                {
+                    if (!(form is SelectLaboratory)) return false;
+                    Click(form, "OpenLaboratoryButton_Click");
+                    return true;
+                });
+                selection.Show();
+
+                // No keeps the file
+                Drive(() => Click(selection, "DeleteLaboratoryButton_Click"), form => PressButton(form, "No"));
+                Assert.True(File.Exists(_configFolder + "LABFRA.HT1"));
+
+                Drive(() => Click(selection, "DeleteLaboratoryButton_Click"), form => PressButton(form, "Yes"));
+                Assert.False(File.Exists(_configFolder + "LABFRA.HT1"));
+                Assert.True(string.IsNullOrEmpty(Globals.Laboratory.ConfigurationFile));
+            }
+        }
+    }
+}
