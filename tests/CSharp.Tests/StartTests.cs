@@ -65,7 +65,7 @@ namespace CSharp.Tests
                     var form = Application.OpenForms.Cast<Form>().LastOrDefault(f => f.Visible && !before.Contains(f) && !handled.Contains(f));
                     if (form == null) return;
                     handled.Add(form);
-                    seen.Add(form.GetType().Name); if (form.GetType().Name == "ErrorDialog") Console.Error.WriteLine("TMPDBG " + string.Join("|", AllControls(form).Select(c => c.Text)));
+                    seen.Add(form.GetType().Name);
                     if (answer == null || !answer(form)) form.Close();
                 };
                 timer.Start();
@@ -211,6 +211,148 @@ namespace CSharp.Tests
                 Drive(() => Click(selection, "DeleteLaboratoryButton_Click"), form => PressButton(form, "Yes"));
                 Assert.False(File.Exists(_configFolder + "LABFRA.HT1"));
                 Assert.True(string.IsNullOrEmpty(Globals.Laboratory.ConfigurationFile));
+            }
+        }
+            [Fact]
+        public void UpdateToEucastSwitchesADiskTestThatEucastCoversAndSavesWhenConfirmed()
+        {
+            CreateLaboratoryThroughTheSelection("France", "Hopital Test", "HT1");
+            string clsiCode = modConfigurationRoutines.MakeDrugCodeComplete("CIP", "CLSI", TorroTec.Drug.TestCodes.DiskDiffusion, "5", true);
+            string eucastCode = modConfigurationRoutines.MakeDrugCodeComplete("CIP", "EUCAST", TorroTec.Drug.TestCodes.DiskDiffusion, "5", true);
+            string file = _configFolder + "LABFRA.HT1";
+            var lines = File.ReadAllLines(file).ToList();
+            lines.Insert(lines.FindIndex(l => l.StartsWith("Default Test Method")) + 1, clsiCode + ",Ciprofloxacin_CLSI_Disk_5,,,");
+            File.WriteAllLines(file, lines);
+
+            using (var selection = new SelectLaboratory())
+            {
+                selection.Show();
+                // update? yes; save the changes? yes; review the configuration now? no
+                var answers = new Queue<string>(new[] { "Yes", "Yes", "No" });
+                var seen = Drive(() => Click(selection, "UpdateLaboratoryToEucastButton_Click"), form => answers.Count > 0 && PressButton(form, answers.Dequeue()));
+                Assert.Equal(0, answers.Count);
+                Assert.DoesNotContain("ErrorDialog", seen);
+            }
+            string saved = File.ReadAllText(file);
+            Assert.Contains(eucastCode + ",", saved);
+            Assert.DoesNotContain(clsiCode + ",", saved);
+        }
+
+        [Fact]
+        public void SelectLanguageStoresTheChosenLanguageOfEachArea()
+        {
+            var settings = CALNEVIO.Properties.Settings.Default;
+            try
+            {
+                using (var selection = new SelectLaboratory())
+                {
+                    selection.Show();
+                    var seen = Drive(() => Click(selection, "SelectLanguageButton_Click"), form =>
+                    {
+                        if (!(form is LanguageAndDates language)) return false;
+                        // the saved (default) languages are shown selected
+                        Assert.Equal("en", language.SpecimensDropDown.SelectedValue);
+                        language.SpecimensDropDown.SelectedValue = "fr";
+                        Click(language, "SaveChanges");
+                        return true;
+                    });
+                    Assert.Equal("LanguageAndDates", seen[0]);
+                }
+                settings.Reload();
+                Assert.Equal("fr", settings.SpecimensCultureCode);
+                Assert.Equal("en", settings.OrganismsCultureCode);
+            }
+            finally
+            {
+                settings.SpecimensCultureCode = "en";
+                settings.Save();
+            }
+        }
+
+        [Fact]
+        public void SelectFontsOpensTheFontsTabOfTheSystemConfiguration()
+        {
+            using (var selection = new SelectLaboratory())
+            {
+                selection.Show();
+                int tab = -1;
+                var seen = Drive(() => Click(selection, "SelectFontsButton_Click"), form =>
+                {
+                    if (form is SystemConfiguration configuration) tab = configuration.MainTabContainer.SelectedIndex;
+                    return false;
+                });
+                Assert.Equal(new[] { "SystemConfiguration" }, seen);
+                Assert.Equal((int)SystemConfiguration.TabIndexes.Fonts, tab);
+            }
+        }
+
+        [Fact]
+        public void ResetPreferencesRestoresTheDefaultFoldersAndLanguages()
+        {
+            var settings = CALNEVIO.Properties.Settings.Default;
+            settings.DataPath = _configFolder;
+            settings.MessagesCultureCode = "fr";
+            settings.Save();
+
+            // what Main does for RESET_PREFERENCES
+            CALNEVIO_Main.ResetSystemSettings();
+            modMiscellaneous.LoadApplicationSettings();
+
+            settings.Reload();
+            Assert.NotEqual(_configFolder, settings.DataPath);
+            Assert.Equal("en", settings.MessagesCultureCode);
+            Assert.Equal("dd/MM/yy", settings.DefaultDateFormat);
+            Assert.NotEqual(_configFolder, Globals.s_applicationDataPathCurrent);
+        }
+
+        [Fact]
+        public void EveryMenuItemOfTheMainWindowOpensItsScreen()
+        {
+            CreateLaboratoryThroughTheSelection("France", "Hopital Test", "HT1");
+            string file = _configFolder + "LABFRA.HT1";
+            string laboratory = File.ReadAllText(file);
+            using (var main = new CALNEVIO_MainForm())
+            {
+                Drive(() => main.Show());
+                // the first window each item opens (the update items ask first, or open their programme's dialog)
+                var expected = new Dictionary<ToolStripMenuItem, string>
+                {
+                    [main.NewLaboratoryMenuItem] = "ModifyLaboratory",
+                    [main.OpenLaboratoryMenuItem] = "SelectLaboratory",
+                    [main.ModifyLaboratoryMenuItem] = "ModifyLaboratory",
+                    [main.LabFromDataMenuItem] = "CreateOrCopyExistingLaboratory",
+                    [main.UpdateLabEucastMenuItem] = "MessageBoxForm",
+                    [main.FileLocationsMenuItem] = "SystemConfiguration",
+                    [main.SelectLanguageMenuItem] = "LanguageAndDates",
+                    [main.FontsMenuItem] = "SystemConfiguration",
+                    [main.SelectAntibioticCodesMenuItem] = "GuidelineSelection",
+                    [main.NewDataFileMenuItem] = "DialogForm",
+                    [main.OpenDataFileMenuItem] = "DialogForm",
+                    [main.ModifyClinicalReportMenuItem] = "ModifyClinicalReport",
+                    [main.ModifyDataFileStructureMenuItem] = "DialogForm",
+                    [main.DataAnalysisMenuItem] = "AnalysisConfigurationMainForm",
+                    [main.DocumentationMenuItem] = "MessageBoxForm",
+                    [main.AboutMenuItem] = "SoftwareInformation",
+                };
+                var programmeItems = new[] { main.EarsNetMenuItem, main.ElretiaMenuItem, main.GlassMenuItem, main.EgaspMenuItem, main.CaldaTixMenuItem, main.QuarivanMenuItem, main.CyretixMenuItem, main.TriCycleMenuItem, main.EarsVetMenuItem, main.AmrisMenuItem }
+                    .SelectMany(m => m.DropDownItems.OfType<ToolStripMenuItem>()).ToArray();
+                // Left out: Exit (ends the process); Combine or export and Encrypt (ExportCALNEVIO_Data
+                // reads Codes/EARS-Vet.sqlite, not shipped yet); Quick analysis (needs the standard
+                // reports in MacroTemplates/StandardReports beside the program); recent files (none).
+                foreach (var item in expected.Keys.Concat(programmeItems))
+                {
+                    // each item starts from the open laboratory, as a user finds it
+                    File.WriteAllText(file, laboratory);
+                    Globals.Laboratory = new LaboratoryInfo { CountryCode = "FRA", LaboratoryCode = "HT1", ConfigurationFile = "LABFRA.HT1" };
+                    modConfigurationRoutines.ReadConfigurationFile();
+                    main.SetMenuVisibility();
+                    Assert.True(item.Available, item.Name);
+
+                    var seen = Drive(() => item.PerformClick());
+                    Assert.True(seen.Count > 0, item.Name);
+                    Assert.DoesNotContain("ErrorDialog", seen);
+                    if (expected.TryGetValue(item, out string first)) Assert.Equal(first, seen[0]);
+                }
             }
         }
     }

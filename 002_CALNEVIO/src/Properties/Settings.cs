@@ -33,6 +33,17 @@ namespace CALNEVIO.Properties
         }
 
         /// <summary>
+        /// Sets every value back to its default (Mono's Reset keeps the stored values).
+        /// </summary>
+        public new void Reset()
+        {
+            foreach (SettingsProperty property in Properties)
+            {
+                this[property.Name] = new SettingsPropertyValue(property).PropertyValue;
+            }
+        }
+
+        /// <summary>
         /// Mono's settings provider writes a value still at its default (or not yet read) as empty,
         /// so a later start reads "" instead of the default: each value is set to itself first.
         /// </summary>
