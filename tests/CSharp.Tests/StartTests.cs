@@ -15,11 +15,14 @@ namespace CSharp.Tests
     {
         private static readonly string s_programFolder = Path.GetDirectoryName(typeof(StartTests).Assembly.Location) + Path.DirectorySeparatorChar;
         private readonly string _configFolder = Path.Combine(Path.GetTempPath(), "start_" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+        private readonly System.Globalization.CultureInfo _culture = System.Threading.Thread.CurrentThread.CurrentCulture;
+        private readonly System.Globalization.CultureInfo _uiCulture = System.Threading.Thread.CurrentThread.CurrentUICulture;
 
         public StartTests()
         {
             Directory.CreateDirectory(_configFolder);
-            // as Main starts: the user settings, then the code tables and globals
+            // as Main starts on a fresh install: the user settings, then the code tables and globals
+            CALNEVIO.Properties.Settings.Default.Reset();
             Globals.Laboratory = new LaboratoryInfo();
             modMiscellaneous.LoadApplicationSettings();
             // the folders the program finds beside itself (the test runner is elsewhere)
@@ -35,6 +38,10 @@ namespace CSharp.Tests
         {
             foreach (var form in Application.OpenForms.Cast<Form>().ToArray()) form.Dispose();
             Globals.Laboratory = new LaboratoryInfo();
+            // the settings set the program's language and date format
+            System.Threading.Thread.CurrentThread.CurrentCulture = _culture;
+            System.Threading.Thread.CurrentThread.CurrentUICulture = _uiCulture;
+            Application.CurrentCulture = _culture;
             Directory.Delete(_configFolder, true);
         }
 
