@@ -73,7 +73,8 @@ namespace CSharp.Tests
                     if (form == null) return;
                     handled.Add(form);
                     seen.Add(form.GetType().Name);
-                    if (answer == null || !answer(form)) form.Close();
+                    // answered after the tick, so a window the answer opens gets its own ticks
+                    form.BeginInvoke(new Action(() => { if (answer == null || !answer(form)) form.Close(); }));
                 };
                 timer.Start();
                 action();
@@ -170,6 +171,35 @@ namespace CSharp.Tests
                 Assert.True(main.DataEntryMenu.Available && main.DataAnalysisMenu.Available && main.ModifyLaboratoryMenuItem.Available && main.UpdateLabEucastMenuItem.Available);
                 Assert.Equal(CALNEVIO_Main.GetSoftwareTitle() + " - Hopital Test", main.Text);
             }
+        }
+
+        [Fact]
+        public void ModifyLaboratoryOpensTheSelectedLaboratoryAndSavesTheChanges()
+        {
+            CreateLaboratoryThroughTheSelection("France", "Hopital Test", "HT1");
+            Globals.Laboratory = new LaboratoryInfo();
+            string shownName = null;
+            using (var selection = new SelectLaboratory())
+            {
+                // the selection is a dialog: Modify closes it and opens the configuration over it
+                var seen = Drive(() => selection.ShowDialog(), form =>
+                {
+                    if (form is SelectLaboratory)
+                    {
+                        Click(form, "ModifyLaboratoryButton_Click");
+                        return true;
+                    }
+                    if (!(form is ModifyLaboratory modify)) return false;
+                    shownName = modify.LaboratoryNameTextbox.Text;
+                    modify.LaboratoryNameTextbox.Text = "Hopital Central";
+                    Click(modify, "cmdSave_Click");
+                    return true;
+                });
+                Assert.Equal(new[] { "SelectLaboratory", "ModifyLaboratory" }, seen);
+            }
+            Assert.Equal("Hopital Test", shownName);
+            var entry = Assert.Single(SelectLaboratory.ReadLaboratoryList(_configFolder));
+            Assert.Equal("Hopital Central", entry.LaboratoryName);
         }
 
         [Fact]
