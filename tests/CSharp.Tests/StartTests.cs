@@ -368,14 +368,15 @@ namespace CSharp.Tests
                     [main.ModifyClinicalReportMenuItem] = "ModifyClinicalReport",
                     [main.ModifyDataFileStructureMenuItem] = "DialogForm",
                     [main.DataAnalysisMenuItem] = "AnalysisConfigurationMainForm",
+                    [main.ExportDataFilesMenuItem] = "ExportCALNEVIO_Data",
+                    [main.EncryptDataFilesMenuItem] = "ExportCALNEVIO_Data",
                     [main.DocumentationMenuItem] = "MessageBoxForm",
                     [main.AboutMenuItem] = "SoftwareInformation",
                 };
                 var programmeItems = new[] { main.EarsNetMenuItem, main.ElretiaMenuItem, main.GlassMenuItem, main.EgaspMenuItem, main.CaldaTixMenuItem, main.QuarivanMenuItem, main.CyretixMenuItem, main.TriCycleMenuItem, main.EarsVetMenuItem, main.AmrisMenuItem }
                     .SelectMany(m => m.DropDownItems.OfType<ToolStripMenuItem>()).ToArray();
-                // Left out: Exit (ends the process); Combine or export and Encrypt (ExportCALNEVIO_Data
-                // reads Codes/EARS-Vet.sqlite, not shipped yet); Quick analysis (needs the standard
-                // reports in MacroTemplates/StandardReports beside the program); recent files (none).
+                // Left out: Exit (ends the process); Quick analysis (it lists the reports beside the
+                // program, and in a test the program folder is the test runner's); recent files (none).
                 foreach (var item in expected.Keys.Concat(programmeItems))
                 {
                     // each item starts from the open laboratory, as a user finds it
@@ -387,7 +388,7 @@ namespace CSharp.Tests
 
                     var seen = Drive(() => item.PerformClick());
                     Assert.True(seen.Count > 0, item.Name);
-                    Assert.DoesNotContain("ErrorDialog", seen);
+                    Assert.False(seen.Contains("ErrorDialog"), item.Name);
                     if (expected.TryGetValue(item, out string first)) Assert.Equal(first, seen[0]);
                 }
             }
