@@ -1011,7 +1011,7 @@ namespace CALNEVIO
             using (var outputConnection = new SQLiteConnection(GetSQLiteConnectionString(TheOutputFilePath + TheOutputFileName, false)))
             {
                 outputConnection.Open();
-                using (var schemaTable = outputConnection.GetSchema(OleDbMetaDataCollectionNames.Tables))
+                using (var schemaTable = outputConnection.GetSchema(SQLiteMetaDataCollectionNames.Tables))
                 {
                     var view = new DataView(schemaTable);
                     view.RowFilter = "[TABLE_TYPE] = 'TABLE'";

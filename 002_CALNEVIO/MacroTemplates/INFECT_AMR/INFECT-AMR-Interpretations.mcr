@@ -1,0 +1,4 @@
+Macro name = INFECT-AMR interpretations
+Study = Isolate listing
+Organisms = ALL
+Options, Isolate listing: Test interpretations = True

@@ -1,0 +1,3 @@
+Macro name = INFECT-AMR measurements
+Study = Isolate listing
+Organisms = ALL
