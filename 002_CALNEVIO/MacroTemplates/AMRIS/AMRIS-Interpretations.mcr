@@ -1,0 +1,5 @@
+Macro name = AMRIS interpretations
+Study = Isolate listing
+Organisms = ALL
+//AMRIS origin filter
+Options, Isolate listing: Test interpretations = True

@@ -1,0 +1,4 @@
+Macro name = AMRIS measurements
+Study = Isolate listing
+Organisms = ALL
+//AMRIS origin filter
