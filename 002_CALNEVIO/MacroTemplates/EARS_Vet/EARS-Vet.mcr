@@ -1,0 +1,4 @@
+Macro name = EARS-Vet
+Study = Isolate listing
+Organisms = ALL
+//EARS-Vet DataYearFilter
