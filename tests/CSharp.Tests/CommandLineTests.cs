@@ -89,6 +89,84 @@ namespace CSharp.Tests
             Assert.StartsWith("RecordID,RecordType,", File.ReadAllLines(_dir + "out.txt")[0]);
         }
 
+        // A laboratory with one MIC antibiotic and a data file holding one E. coli isolate
+        // (ampicillin MIC 16) for the exports that run the shipped macro templates.
+        private void WriteIsolate(string origin, string laboratoryType)
+        {
+            File.WriteAllLines(_lab, new[]
+            {
+                "[CALNEVIO Configuration File]", "Laboratory Name = Test lab", "Laboratory Types = " + laboratoryType, "", "[Data Fields]",
+                "Laboratory,LABORATORY,10,Text,Hidden", "Country,COUNTRY_A,3,Text,Hidden", "Identification number,PATIENT_ID,12,Text,Origin",
+                "Sex,SEX,1,Text,Origin", "Patient origin,ORIGIN,1,Text,Origin", "Age,AGE,3,Text,Origin", "Specimen number,SPEC_NUM,12,Text,Specimen",
+                "Specimen date,SPEC_DATE,8,Date,Specimen", "Specimen type,SPEC_TYPE,15,Text,Specimen", "Organism,ORGANISM,3,Text,Microbiology",
+                "Data year,DATA_YEAR,4,Text,Hidden", "", "[Antibiotics]", "AMP_NM,Ampicillin,,,",
+            });
+            using (var connection = new SQLiteConnection($"Data Source={_data}"))
+            {
+                connection.Open();
+                new SQLiteCommand("CREATE TABLE Isolates (LABORATORY TEXT, COUNTRY_A TEXT, PATIENT_ID TEXT, SEX TEXT, ORIGIN TEXT, AGE TEXT, SPEC_NUM TEXT, SPEC_DATE DATE, SPEC_TYPE TEXT, ORGANISM TEXT, DATA_YEAR TEXT, AMP_NM TEXT);" +
+                    $"INSERT INTO Isolates VALUES ('TST', 'GBR', 'P1', 'm', '{origin}', '45', 'S1', '2025-02-05', 'bl', 'eco', '2025', '16');", connection).ExecuteNonQuery();
+            }
+            SQLiteConnection.ClearAllPools();
+        }
+
+        // INFECT-AMR runs its two macro templates (measurements, interpretations) into one SQLite
+        // file and writes one row per antibiotic result of the isolate.
+        [Fact]
+        public void InfectAmrWritesTheIsolatesResult()
+        {
+            WriteIsolate("h", "Human");
+
+            var (exitCode, error) = Run("INFECT-AMR", _lab, "none", _dir + "out.csv", _data);
+
+            Assert.True(exitCode == 0, error);
+            Assert.Contains(",Escherichia coli,Ampicillin,,16,,2025-02-05,45y,", File.ReadAllLines(_dir + "out.csv")[1]);
+        }
+
+        // GARRARIX fills its two templates' origin and specimen-date markers and writes the
+        // delivery files: the isolate's MIC is in the resistance file.
+        [Fact]
+        public void GarrarixWritesTheIsolatesResistance()
+        {
+            WriteIsolate("h", "Human");
+            Directory.CreateDirectory(_dir + "garrarix");
+
+            var (exitCode, error) = Run("GARRARIX", _lab, "2025/03/31", "LAB1", "X", "true", "false", "1", "2025/01/01", "2025/12/31", _dir + "garrarix", _data);
+
+            Assert.True(exitCode == 0, error);
+            Assert.StartsWith("S1;eco;1;AMP;", File.ReadAllLines(_dir + "garrarix" + Path.DirectorySeparatorChar + "Resistance-2025-03-31.dat")[1]);
+        }
+
+        // AMRIS (human records) fills the templates' origin marker and writes the isolate's
+        // antibiotic result; its field maps read Codes/AMRIS.sqlite.
+        [Fact]
+        public void AmrisWritesTheIsolatesResult()
+        {
+            WriteIsolate("h", "Human");
+
+            var (exitCode, error) = Run("AMRIS", _lab, "HUMAN", "false", "LAB1", _dir + "out.txt", _data);
+
+            Assert.True(exitCode == 0, error);
+            string row = File.ReadAllLines(_dir + "out.txt")[1];
+            Assert.StartsWith("LAB1\t", row);
+            Assert.Contains("\tEscherichia coli\t", row);
+            Assert.Contains("\tAmpicillin\t16\t", row);
+        }
+
+        // EARS-VET fills the template's data-year marker and writes the isolate's measurement.
+        [Fact]
+        public void EarsVetWritesTheIsolatesMeasurement()
+        {
+            WriteIsolate("a", "Animal");
+
+            var (exitCode, error) = Run("EARS-VET", _lab, "2025", "X", _dir + "out.csv", _data);
+
+            Assert.True(exitCode == 0, error);
+            string row = File.ReadAllLines(_dir + "out.csv")[1];
+            Assert.StartsWith("S1,,X,2025,", row);
+            Assert.Contains(",Ampicillin,16,", row);
+        }
+
         // A known mode with too few arguments is a configuration problem (INFECT-AMR needs 5).
         [Fact]
         public void TooFewArgumentsIsAConfigurationProblem()
