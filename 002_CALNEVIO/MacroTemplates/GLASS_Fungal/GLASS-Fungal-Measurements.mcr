@@ -1,0 +1,3 @@
+Macro name = GLASS-Fungi measurements
+Study = Isolate listing
+Organisms = ALL

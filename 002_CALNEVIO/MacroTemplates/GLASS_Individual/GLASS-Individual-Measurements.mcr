@@ -1,0 +1,3 @@
+Macro name = GLASS individual measurements
+Study = Isolate listing
+Organisms = ALL
