@@ -2,6 +2,9 @@ using System;
 using System.Data.SQLite;
 using System.Diagnostics;
 using System.IO;
+using System.Linq;
+using DocumentFormat.OpenXml.Packaging;
+using DocumentFormat.OpenXml.Spreadsheet;
 using Xunit;
 using R = TorroTec.TorroTec_Resources.Resources;
 
@@ -165,6 +168,76 @@ namespace CSharp.Tests
             string row = File.ReadAllLines(_dir + "out.csv")[1];
             Assert.StartsWith("S1,,X,2025,", row);
             Assert.Contains(",Ampicillin,16,", row);
+        }
+
+        // The value a delimited row holds under a header name.
+        private static string Column(string[] lines, int row, string name) => lines[row].Split(',')[Array.IndexOf(lines[0].Split(','), name)];
+
+        // PrilaLia model A (TELVIREN_A) runs its two templates with no filter and writes the
+        // isolate's ampicillin value in its column.
+        [Fact]
+        public void PrilaLiaModelAWritesTheIsolatesValue()
+        {
+            WriteIsolate("a", "Animal");
+
+            var (exitCode, error) = Run("TELVIREN_A", _lab, "2025", "false", "X", "false", "ANIMAH", "false", "false", "false", _dir + "out.csv", _data);
+
+            Assert.True(exitCode == 0, error);
+            Assert.Equal("\"16\"", Column(File.ReadAllLines(_dir + "out.csv"), 1, "\"VALUE_AMP\""));
+        }
+
+        // PrilaLia model B (TELVIREN_B) counts the isolate tested with ampicillin.
+        [Fact]
+        public void PrilaLiaModelBCountsTheIsolate()
+        {
+            WriteIsolate("a", "Animal");
+
+            var (exitCode, error) = Run("TELVIREN_B", _lab, "2025", "false", "X", "false", "ANIMAH", "false", "false", "false", _dir + "out.csv", _data);
+
+            Assert.True(exitCode == 0, error);
+            string[] lines = File.ReadAllLines(_dir + "out.csv");
+            Assert.Equal("\"AMP\"", Column(lines, 1, "\"ANTIBIOTIC\""));
+            Assert.Equal("\"1\"", Column(lines, 1, "\"N_AST\""));
+        }
+
+        // CALTELIO (EGASP) runs the WHO-EGASP template and appends the isolate to the "Data Entry"
+        // sheet of the user's Excel template.
+        [Fact]
+        public void CaltelioAppendsTheIsolateToTheTemplate()
+        {
+            WriteIsolate("h", "Human");
+            string template = _dir + "template.xlsx";
+            using (var document = SpreadsheetDocument.Create(template, DocumentFormat.OpenXml.SpreadsheetDocumentType.Workbook))
+            {
+                var workbookPart = document.AddWorkbookPart();
+                workbookPart.Workbook = new Workbook();
+                var worksheetPart = workbookPart.AddNewPart<WorksheetPart>();
+                worksheetPart.Worksheet = new Worksheet(new SheetData(new Row { RowIndex = 1 }));
+                workbookPart.Workbook.AppendChild(new Sheets(new Sheet { Id = workbookPart.GetIdOfPart(worksheetPart), SheetId = 1, Name = "Data Entry" }));
+            }
+
+            var (exitCode, error) = Run("CALTELIO_NO_REPORT", _lab, template, _dir + "report.xlsx", "20250101", "20251231", _data);
+
+            Assert.True(exitCode == 0, error);
+            using (var document = SpreadsheetDocument.Open(template, false))
+            {
+                var row = document.WorkbookPart.WorksheetParts.Single().Worksheet.Descendants<Row>().Single(r => r.RowIndex == 2);
+                Assert.Contains(row.Descendants<Cell>(), c => c.InnerText == "P1");
+            }
+        }
+
+        // GLASS-Fungi (WHO_FUNGAL) runs Fungal.rpt and writes a row for the isolate.
+        [Fact]
+        public void WhoFungalWritesTheIsolate()
+        {
+            WriteIsolate("h", "Human");
+
+            var (exitCode, error) = Run("WHO_FUNGAL", _lab, "false", "2025", "20250101", "20251231", _data, _dir + "out.csv");
+
+            Assert.True(exitCode == 0, error);
+            string[] lines = File.ReadAllLines(_dir + "out.csv");
+            Assert.Equal("2025-02-05", Column(lines, 1, "SAMPLE_DATE"));
+            Assert.Equal("S1", Column(lines, 1, "ISOLATEID"));
         }
 
         // A known mode with too few arguments is a configuration problem (INFECT-AMR needs 5).
