@@ -200,10 +200,11 @@ namespace CSharp.Tests
             Assert.Equal("\"1\"", Column(lines, 1, "\"N_AST\""));
         }
 
-        // CALTELIO (EGASP) runs the WHO-EGASP template and appends the isolate to the "Data Entry"
-        // sheet of the user's Excel template.
+        // CALTELIO (EGASP) runs the WHO-EGASP template, appends the isolate to the "Data Entry"
+        // sheet of the user's Excel template and writes the data check report (which reads the
+        // numeric columns of the EGASP table, e.g. the age, as text).
         [Fact]
-        public void CaltelioAppendsTheIsolateToTheTemplate()
+        public void CaltelioAppendsTheIsolateToTheTemplateAndWritesTheReport()
         {
             WriteIsolate("h", "Human");
             string template = _dir + "template.xlsx";
@@ -216,9 +217,10 @@ namespace CSharp.Tests
                 workbookPart.Workbook.AppendChild(new Sheets(new Sheet { Id = workbookPart.GetIdOfPart(worksheetPart), SheetId = 1, Name = "Data Entry" }));
             }
 
-            var (exitCode, error) = Run("CALTELIO_NO_REPORT", _lab, template, _dir + "report.xlsx", "20250101", "20251231", _data);
+            var (exitCode, error) = Run("CALTELIO", _lab, template, _dir + "report.xlsx", "20250101", "20251231", _data);
 
             Assert.True(exitCode == 0, error);
+            Assert.True(File.Exists(_dir + "report.xlsx"));
             using (var document = SpreadsheetDocument.Open(template, false))
             {
                 var row = document.WorkbookPart.WorksheetParts.Single().Worksheet.Descendants<Row>().Single(r => r.RowIndex == 2);

@@ -117,7 +117,7 @@ namespace CALNEVIO.CALTELIO
             issues.Columns.Add("value");
             foreach (DataRow record in records.Rows)
             {
-                string value = record[columnName].NullSafeString();
+                string value = System.Convert.ToString(record[columnName], System.Globalization.CultureInfo.InvariantCulture);
                 if (fails(value))
                 {
                     issues.Rows.Add(record[DataFields.PatientID.Export_Name].NullSafeString(),
