@@ -2,6 +2,9 @@ using System;
 using System.Data.SQLite;
 using System.Diagnostics;
 using System.IO;
+using System.Linq;
+using DocumentFormat.OpenXml.Packaging;
+using DocumentFormat.OpenXml.Spreadsheet;
 using Xunit;
 using R = TorroTec.TorroTec_Resources.Resources;
 
@@ -149,6 +152,156 @@ namespace CSharp.Tests
             Assert.Contains("P1", lines[0]);
             Assert.Contains("20250205", lines[0]);
             Assert.Contains("S1 GBR", lines[0]);
+        }
+
+        // A laboratory with one MIC antibiotic and a data file holding one E. coli isolate
+        // (ampicillin MIC 16) for the exports that run the shipped macro templates.
+        private void WriteIsolate(string origin, string laboratoryType)
+        {
+            File.WriteAllLines(_lab, new[]
+            {
+                "[CALNEVIO Configuration File]", "Laboratory Name = Test lab", "Laboratory Types = " + laboratoryType, "", "[Data Fields]",
+                "Laboratory,LABORATORY,10,Text,Hidden", "Country,COUNTRY_A,3,Text,Hidden", "Identification number,PATIENT_ID,12,Text,Origin",
+                "Sex,SEX,1,Text,Origin", "Patient origin,ORIGIN,1,Text,Origin", "Age,AGE,3,Text,Origin", "Specimen number,SPEC_NUM,12,Text,Specimen",
+                "Specimen date,SPEC_DATE,8,Date,Specimen", "Specimen type,SPEC_TYPE,15,Text,Specimen", "Organism,ORGANISM,3,Text,Microbiology",
+                "Data year,DATA_YEAR,4,Text,Hidden", "", "[Antibiotics]", "AMP_NM,Ampicillin,,,",
+            });
+            using (var connection = new SQLiteConnection($"Data Source={_data}"))
+            {
+                connection.Open();
+                new SQLiteCommand("CREATE TABLE Isolates (LABORATORY TEXT, COUNTRY_A TEXT, PATIENT_ID TEXT, SEX TEXT, ORIGIN TEXT, AGE TEXT, SPEC_NUM TEXT, SPEC_DATE DATE, SPEC_TYPE TEXT, ORGANISM TEXT, DATA_YEAR TEXT, AMP_NM TEXT);" +
+                    $"INSERT INTO Isolates VALUES ('TST', 'GBR', 'P1', 'm', '{origin}', '45', 'S1', '2025-02-05', 'bl', 'eco', '2025', '16');", connection).ExecuteNonQuery();
+            }
+            SQLiteConnection.ClearAllPools();
+        }
+
+        // INFECT-AMR runs its two macro templates (measurements, interpretations) into one SQLite
+        // file and writes one row per antibiotic result of the isolate.
+        [Fact]
+        public void InfectAmrWritesTheIsolatesResult()
+        {
+            WriteIsolate("h", "Human");
+
+            var (exitCode, error) = Run("INFECT-AMR", _lab, "none", _dir + "out.csv", _data);
+
+            Assert.True(exitCode == 0, error);
+            Assert.Contains(",Escherichia coli,Ampicillin,,16,,2025-02-05,45y,", File.ReadAllLines(_dir + "out.csv")[1]);
+        }
+
+        // GARRARIX fills its two templates' origin and specimen-date markers and writes the
+        // delivery files: the isolate's MIC is in the resistance file.
+        [Fact]
+        public void GarrarixWritesTheIsolatesResistance()
+        {
+            WriteIsolate("h", "Human");
+            Directory.CreateDirectory(_dir + "garrarix");
+
+            var (exitCode, error) = Run("GARRARIX", _lab, "2025/03/31", "LAB1", "X", "true", "false", "1", "2025/01/01", "2025/12/31", _dir + "garrarix", _data);
+
+            Assert.True(exitCode == 0, error);
+            Assert.StartsWith("S1;eco;1;AMP;", File.ReadAllLines(_dir + "garrarix" + Path.DirectorySeparatorChar + "Resistance-2025-03-31.dat")[1]);
+        }
+
+        // AMRIS (human records) fills the templates' origin marker and writes the isolate's
+        // antibiotic result; its field maps read Codes/AMRIS.sqlite.
+        [Fact]
+        public void AmrisWritesTheIsolatesResult()
+        {
+            WriteIsolate("h", "Human");
+
+            var (exitCode, error) = Run("AMRIS", _lab, "HUMAN", "false", "LAB1", _dir + "out.txt", _data);
+
+            Assert.True(exitCode == 0, error);
+            string row = File.ReadAllLines(_dir + "out.txt")[1];
+            Assert.StartsWith("LAB1\t", row);
+            Assert.Contains("\tEscherichia coli\t", row);
+            Assert.Contains("\tAmpicillin\t16\t", row);
+        }
+
+        // EARS-VET fills the template's data-year marker and writes the isolate's measurement.
+        [Fact]
+        public void EarsVetWritesTheIsolatesMeasurement()
+        {
+            WriteIsolate("a", "Animal");
+
+            var (exitCode, error) = Run("EARS-VET", _lab, "2025", "X", _dir + "out.csv", _data);
+
+            Assert.True(exitCode == 0, error);
+            string row = File.ReadAllLines(_dir + "out.csv")[1];
+            Assert.StartsWith("S1,,X,2025,", row);
+            Assert.Contains(",Ampicillin,16,", row);
+        }
+
+        // The value a delimited row holds under a header name.
+        private static string Column(string[] lines, int row, string name) => lines[row].Split(',')[Array.IndexOf(lines[0].Split(','), name)];
+
+        // PrilaLia model A (TELVIREN_A) runs its two templates with no filter and writes the
+        // isolate's ampicillin value in its column.
+        [Fact]
+        public void PrilaLiaModelAWritesTheIsolatesValue()
+        {
+            WriteIsolate("a", "Animal");
+
+            var (exitCode, error) = Run("TELVIREN_A", _lab, "2025", "false", "X", "false", "ANIMAH", "false", "false", "false", _dir + "out.csv", _data);
+
+            Assert.True(exitCode == 0, error);
+            Assert.Equal("\"16\"", Column(File.ReadAllLines(_dir + "out.csv"), 1, "\"VALUE_AMP\""));
+        }
+
+        // PrilaLia model B (TELVIREN_B) counts the isolate tested with ampicillin.
+        [Fact]
+        public void PrilaLiaModelBCountsTheIsolate()
+        {
+            WriteIsolate("a", "Animal");
+
+            var (exitCode, error) = Run("TELVIREN_B", _lab, "2025", "false", "X", "false", "ANIMAH", "false", "false", "false", _dir + "out.csv", _data);
+
+            Assert.True(exitCode == 0, error);
+            string[] lines = File.ReadAllLines(_dir + "out.csv");
+            Assert.Equal("\"AMP\"", Column(lines, 1, "\"ANTIBIOTIC\""));
+            Assert.Equal("\"1\"", Column(lines, 1, "\"N_AST\""));
+        }
+
+        // CALTELIO (EGASP) runs the WHO-EGASP template, appends the isolate to the "Data Entry"
+        // sheet of the user's Excel template and writes the data check report (which reads the
+        // numeric columns of the EGASP table, e.g. the age, as text).
+        [Fact]
+        public void CaltelioAppendsTheIsolateToTheTemplateAndWritesTheReport()
+        {
+            WriteIsolate("h", "Human");
+            string template = _dir + "template.xlsx";
+            using (var document = SpreadsheetDocument.Create(template, DocumentFormat.OpenXml.SpreadsheetDocumentType.Workbook))
+            {
+                var workbookPart = document.AddWorkbookPart();
+                workbookPart.Workbook = new Workbook();
+                var worksheetPart = workbookPart.AddNewPart<WorksheetPart>();
+                worksheetPart.Worksheet = new Worksheet(new SheetData(new Row { RowIndex = 1 }));
+                workbookPart.Workbook.AppendChild(new Sheets(new Sheet { Id = workbookPart.GetIdOfPart(worksheetPart), SheetId = 1, Name = "Data Entry" }));
+            }
+
+            var (exitCode, error) = Run("CALTELIO", _lab, template, _dir + "report.xlsx", "20250101", "20251231", _data);
+
+            Assert.True(exitCode == 0, error);
+            Assert.True(File.Exists(_dir + "report.xlsx"));
+            using (var document = SpreadsheetDocument.Open(template, false))
+            {
+                var row = document.WorkbookPart.WorksheetParts.Single().Worksheet.Descendants<Row>().Single(r => r.RowIndex == 2);
+                Assert.Contains(row.Descendants<Cell>(), c => c.InnerText == "P1");
+            }
+        }
+
+        // GLASS-Fungi (WHO_FUNGAL) runs Fungal.rpt and writes a row for the isolate.
+        [Fact]
+        public void WhoFungalWritesTheIsolate()
+        {
+            WriteIsolate("h", "Human");
+
+            var (exitCode, error) = Run("WHO_FUNGAL", _lab, "false", "2025", "20250101", "20251231", _data, _dir + "out.csv");
+
+            Assert.True(exitCode == 0, error);
+            string[] lines = File.ReadAllLines(_dir + "out.csv");
+            Assert.Equal("2025-02-05", Column(lines, 1, "SAMPLE_DATE"));
+            Assert.Equal("S1", Column(lines, 1, "ISOLATEID"));
         }
 
         // A known mode with too few arguments is a configuration problem (INFECT-AMR needs 5).
