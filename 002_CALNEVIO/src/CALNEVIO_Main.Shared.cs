@@ -401,6 +401,8 @@ namespace CALNEVIO
                 },
                 () =>
                 {
+                    // A new reading renews the breakpoint table's columns, so the rows of an earlier one go.
+                    Globals.s_speciesSpecificBreakpointLookup = new Dictionary<string, Dictionary<string, List<DataRow>>>();
                     if (!LegacyBreakpoints.TransformBreakpoints(ref Globals.s_speciesSpecificBreakpointLookup))
                         resourceFailedToLoad = true;
                 },

@@ -233,8 +233,6 @@ namespace CSharp.Tests
         }
 
         // The value a delimited row holds under a header name.
-        private static string Column(string[] lines, int row, string name) => lines[row].Split(',')[Array.IndexOf(lines[0].Split(','), name)];
-
         // PrilaLia model A (TELVIREN_A) runs its two templates with no filter and writes the
         // isolate's ampicillin value in its column.
         [Fact]
