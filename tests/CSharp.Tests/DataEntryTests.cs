@@ -141,6 +141,77 @@ namespace CSharp.Tests
             }
         }
 
+        // Answers the message boxes that open, in turn, with the given buttons; returns how many were answered.
+        static Func<int> AnswerMessageBoxes(params DialogResult[] answers)
+        {
+            int next = 0;
+            var timer = new Timer { Interval = 100 };
+            timer.Tick += (s, e) =>
+            {
+                var box = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Visible && f.GetType().Name == "MessageBoxForm");
+                var button = box?.Controls.OfType<Button>().FirstOrDefault(b => b.Text.Replace("&", "") == answers[next].ToString());
+                if (button == null) return;
+                button.PerformClick();
+                if (++next == answers.Length) timer.Stop();
+            };
+            timer.Start();
+            return () => next;
+        }
+
+        static string[] ReadDbase(string file)
+        {
+            using (var reader = new dBASE_Library.Reader(file, CALNEVIO_Main.WindowsSystemDefaultOemEncoding("USA")))
+            {
+                var rows = new System.Collections.Generic.List<string>();
+                for (var r = reader.GetNextRecord(); r != null; r = reader.GetNextRecord()) rows.Add(r["PATIENT_ID"] + " " + r["ORGANISM"]);
+                return rows.ToArray();
+            }
+        }
+
+        // Save isolate with nothing entered in any field: the form refuses ("No data have been
+        // entered") and writes no record.
+        [Fact]
+        public void SaveIsolateRefusesAnEmptyForm()
+        {
+            string dir = OpenLaboratory();
+            string file = dir + "W2026USA.TST";
+            using (var form = NewDataFile(file))
+            {
+                var answered = AnswerMessageBoxes(DialogResult.OK);
+                Call(form, "SaveIsolateButton_Click", form, EventArgs.Empty);
+                Assert.Equal(1, answered());
+                Assert.Equal(0, Get<DataGridView>(form, "IsolateDisplayGrid").Rows.Count);
+            }
+            Assert.Empty(ReadDbase(file));
+        }
+
+        // Delete isolate: the isolate selected in the list, once confirmed, is marked deleted in the
+        // dBASE file; the other stays. (The list is not checked: under Mono, DataGridView's
+        // Rows.Remove does not reach the bound table, so the row stays on screen there.)
+        [Fact]
+        public void DeleteIsolateMarksItDeletedInTheFile()
+        {
+            string dir = OpenLaboratory();
+            string file = dir + "W2026USA.TST";
+            using (var form = NewDataFile(file))
+            {
+                Enter(form, "PATIENT_ID", "P1");
+                Enter(form, "ORGANISM", "eco");
+                Assert.True((bool)Call(form, "SaveData", DataEntryInitMode.ClearAll));
+                Enter(form, "PATIENT_ID", "P2");
+                Enter(form, "ORGANISM", "sau");
+                Assert.True((bool)Call(form, "SaveData", DataEntryInitMode.ClearAll));
+
+                var grid = Get<DataGridView>(form, "IsolateDisplayGrid");
+                grid.ClearSelection();
+                grid.Rows[0].Selected = true;
+                var answered = AnswerMessageBoxes(DialogResult.Yes);
+                Call(form, "DeleteIsolateButton_Click", form, EventArgs.Empty);
+                Assert.Equal(1, answered());
+            }
+            Assert.Equal(new[] { "P2 sau" }, ReadDbase(file));
+        }
+
         // Data entry > Modify clinical report: a heading line and the reports per page set in the
         // dialogs are saved in the laboratory's configuration and read back with it.
         [Fact]
