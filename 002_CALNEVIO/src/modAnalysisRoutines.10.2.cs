@@ -54,6 +54,12 @@ namespace CALNEVIO
 
             string newDisk = string.Empty;
             string methodString = string.Empty;
+            // The analysis works on the laboratory's data fields and antibiotics
+            m1_AnalysisLabDataFields = Globals.s_labDataFields;
+            s_analysisLabDrugs = Globals.s_labDrugs;
+            m1_AnalysisLabDataFieldsOtherInfo = new DataFieldOtherInfo[Information.UBound(m1_AnalysisLabDataFields) + 1];
+            s_numAnalysisAntibiotics = Information.UBound(s_analysisLabDrugs, 1);
+            s_numAnalysisAntibioticsTruncated = s_numAnalysisAntibiotics;
             s_labFieldsFieldNumber.FindStandardFields(m1_AnalysisLabDataFields, 1);
 
             // The arrays are sized UBound + 1 so drugs can be indexed from 1, matching

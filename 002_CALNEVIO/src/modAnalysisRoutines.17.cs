@@ -164,14 +164,15 @@ namespace CALNEVIO
                         }
                         else
                         {
-                            // The three clone options add to the per-position rate arrays
-                            // directly, once per isolate. Every other option sets a per-drug flag
-                            // and count in separate arrays instead.
+                            // The isolate options add to the per-position rate arrays directly, once
+                            // per isolate. The four per-patient options set a per-drug flag and count
+                            // in separate arrays instead.
                             switch (Globals.s_analysisOptions.OnePerPatientOption)
                             {
-                                case AnalysisOptions.OnePerPatientOptions.AlwaysCloneByPatientID:
-                                case AnalysisOptions.OnePerPatientOptions.CloneIfDifferentDrugResults:
-                                case AnalysisOptions.OnePerPatientOptions.CloneIfDifferentOrganism:
+                                // Every option but the four that sum up each patient's results by antibiotic
+                                // (SummaryEpisodePhenotype) counts the isolates selected one by one
+                                case var isolateOption when isolateOption != AnalysisOptions.OnePerPatientOptions.AverageResultByAbx && isolateOption != AnalysisOptions.OnePerPatientOptions.MostResistantResultByAbx
+                                    && isolateOption != AnalysisOptions.OnePerPatientOptions.MostSusceptibleResultByAbx && isolateOption != AnalysisOptions.OnePerPatientOptions.OneResultForEachInterpretationByAbx:
                                     {
                                         // Counted only for the clone options, so the default
                                         // branch leaves s_numTestedByDrug unchanged.
@@ -544,15 +545,16 @@ namespace CALNEVIO
                         }
                     }
                     // Only exactly "+" or "-" is counted. Any other beta-lactamase or ESBL value
-                    // is ignored. The clone options add to the totals directly, as in the drug
+                    // is ignored. The isolate options add to the totals directly, as in the drug
                     // loop, and other options set flags and counts.
                     if (Globals.Analysis.Study == AnalysisStudyTypes.RIS || Globals.Analysis.Study == AnalysisStudyTypes.BacTrack)
                     {
                         switch (Globals.s_analysisOptions.OnePerPatientOption)
                         {
-                            case AnalysisOptions.OnePerPatientOptions.AlwaysCloneByPatientID:
-                            case AnalysisOptions.OnePerPatientOptions.CloneIfDifferentDrugResults:
-                            case AnalysisOptions.OnePerPatientOptions.CloneIfDifferentOrganism:
+                            // Every option but the four that sum up each patient's results by antibiotic
+                            // (SummaryEpisodePhenotype) counts the isolates selected one by one
+                            case var isolateOption when isolateOption != AnalysisOptions.OnePerPatientOptions.AverageResultByAbx && isolateOption != AnalysisOptions.OnePerPatientOptions.MostResistantResultByAbx
+                                && isolateOption != AnalysisOptions.OnePerPatientOptions.MostSusceptibleResultByAbx && isolateOption != AnalysisOptions.OnePerPatientOptions.OneResultForEachInterpretationByAbx:
                                 {
                                     string text2 = betaData ?? "";
                                     switch (text2)

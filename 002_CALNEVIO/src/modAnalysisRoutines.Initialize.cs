@@ -23,7 +23,7 @@ namespace CALNEVIO
             };
 
             // Disk zones from 6 to 40 mm; the MIC range is set by DefineAcceptableMicValues when
-            // the histograms are prepared.
+            // the histograms are prepared. The interpretation engine starts from its default settings.
             analysisOptions = new AnalysisOptions
             {
                 OnePerPatientOption = AnalysisOptions.OnePerPatientOptions.NotSet,
@@ -31,6 +31,7 @@ namespace CALNEVIO
                 NumBarsHistogram = new short[3],
                 LowDiskValue = 6,
                 HighDiskValue = 40,
+                AMR_EngineConfig = AMR_Engine.InterpretationConfiguration.DefaultConfiguration(),
             };
 
             analysisAlerts = new AnalysisAlerts { BacTrackUncommonPerct = new int[4] };

@@ -40,7 +40,7 @@ namespace CALNEVIO
                             var values = new Dictionary<string, object>
                             {
                                 ["@" + CommonFields.AnalysisOutput.MacroName] = Globals.Analysis.MacroName,
-                                ["@Organisms"] = string.IsNullOrEmpty(theOrganism) ? m1_CurrentAnalysisOrg.Name : theOrganism,
+                                ["@ORGANISMS"] = string.IsNullOrEmpty(theOrganism) ? m1_CurrentAnalysisOrg.Name : theOrganism,
                                 ["@DRUG_CODE"] = drug.DrugCodeDisplay,
                                 ["@DRUG_NAME"] = drug.DrugName,
                                 ["@CLASS"] = drug.DrugClass,

@@ -337,6 +337,8 @@ namespace CALNEVIO
                                 {
                                     case AnalysisOptions.OnePerPatientOptions.FirstIsolateDuringEpisode:
                                     case AnalysisOptions.OnePerPatientOptions.MoreSevereOrganismDuringEpisode:
+                                    case AnalysisOptions.OnePerPatientOptions.FirstIsolate:
+                                    case AnalysisOptions.OnePerPatientOptions.FirstIsolateWithAbxResults:
                                         string outputRecordsetNameB4 = "STUDYDATNoDupes";
                                         outputRecordsetNameNoDupes = AdjustOutputRecordsetName(ref outputRecordsetNameB4, ref m1_AnalysisFileIterationNumber, ref m1_OrganismIterationNumber);
                                         SQLite_Database.CreateSQLiteTableDef(string.Concat(Globals.TemporaryFilesPath, Globals.TempFileCalnevioSessionSQLite), outputRecordsetNameNoDupes, m_MainTempFileFields);
@@ -911,6 +913,8 @@ namespace CALNEVIO
                                                     case AnalysisOptions.OnePerPatientOptions.AllIsolates:
                                                     case AnalysisOptions.OnePerPatientOptions.FirstIsolateDuringEpisode:
                                                     case AnalysisOptions.OnePerPatientOptions.MoreSevereOrganismDuringEpisode:
+                                                    case AnalysisOptions.OnePerPatientOptions.FirstIsolate:
+                                                    case AnalysisOptions.OnePerPatientOptions.FirstIsolateWithAbxResults:
                                                         break;
                                                     default:
                                                         modAnalysisRoutines.RisAnalysisRoutines.InitializeRisOnePerPatientFlags(true, Microsoft.VisualBasic.Information.UBound((System.Array)Globals.s_analysisCurrentLabDrugs, 1) + Microsoft.VisualBasic.Information.UBound((System.Array)Globals.s_analysisCurrentDrugAdditionalBreakpoints, 1));
@@ -1301,6 +1305,8 @@ namespace CALNEVIO
                                                 {
                                                     case AnalysisOptions.OnePerPatientOptions.FirstIsolateDuringEpisode:
                                                     case AnalysisOptions.OnePerPatientOptions.MoreSevereOrganismDuringEpisode:
+                                                    case AnalysisOptions.OnePerPatientOptions.FirstIsolate:
+                                                    case AnalysisOptions.OnePerPatientOptions.FirstIsolateWithAbxResults:
                                                     case AnalysisOptions.OnePerPatientOptions.EARSNetRules:
                                                         break;
                                                     default:
@@ -1402,6 +1408,8 @@ namespace CALNEVIO
                                             case AnalysisOptions.OnePerPatientOptions.AllIsolates:
                                             case AnalysisOptions.OnePerPatientOptions.FirstIsolateDuringEpisode:
                                             case AnalysisOptions.OnePerPatientOptions.MoreSevereOrganismDuringEpisode:
+                                            case AnalysisOptions.OnePerPatientOptions.FirstIsolate:
+                                            case AnalysisOptions.OnePerPatientOptions.FirstIsolateWithAbxResults:
                                             case AnalysisOptions.OnePerPatientOptions.EARSNetRules:
                                                 break;
                                             default:

@@ -19,14 +19,17 @@ namespace CALNEVIO
     /// Replaces CurrentDrugLocal with one entry per drug of DrugLocal (index 0 unused), holding the drug's
     /// default breakpoints for TheOrganism. With the interpretation engine, returns the engine's breakpoints
     /// (of the configured guideline year) and the laboratory's user-defined ones whose organism code, at the
-    /// level its ORGANISM_CODE_TYPE names, is the organism's; without it, an empty list.
+    /// level its ORGANISM_CODE_TYPE names, is the organism's, for the drugs of DrugLocal; without it, an empty list.
     /// </summary>
     public static List<Breakpoint> ResetCurrentDrugs(Organism TheOrganism, Drug[] DrugLocal, ref CurrentDrug[] CurrentDrugLocal,
       bool useInterpretationEngine, InterpretationConfiguration interpretationConfig)
     {
+      // Whether a drug is in the data file belongs to the file, not to the organism: it is kept
+      CurrentDrug[] previousDrugs = CurrentDrugLocal;
       CurrentDrugLocal = new CurrentDrug[Information.UBound(DrugLocal, 1) + 1];
       for (int i = 1; i <= Information.UBound(DrugLocal, 1); i++)
       {
+        CurrentDrugLocal[i].DrugFoundInFile = previousDrugs != null && i < previousDrugs.Length && previousDrugs[i].DrugFoundInFile;
         CurrentDrugLocal[i].DrugNumber = i;
         CurrentDrugLocal[i].CurrentOrganism = TheOrganism.Code;
         CurrentDrugLocal[i].LowBreakPoint = DrugLocal[i].LowBreakpointDefault;
@@ -44,9 +47,12 @@ namespace CALNEVIO
       if (engineOrganism == null)
         return relevantBreakpoints;
 
+      // Only breakpoints of the drugs analysed: an MIC breakpoint also serves the Etest code of the drug
+      var drugCodes = new HashSet<string>(DrugLocal.Skip(1).Select(d => d.DrugCodeComplete));
       bool appliesToOrganism(Breakpoint bp) =>
         (typeof(AMR_Engine.Organism).GetProperty(bp.ORGANISM_CODE_TYPE)?.GetValue(engineOrganism) as string) == bp.ORGANISM_CODE
-        && !(interpretationConfig.DisabledSitesOfInfection?.Contains(bp.SITE_OF_INFECTION) ?? false);
+        && !(interpretationConfig.DisabledSitesOfInfection?.Contains(bp.SITE_OF_INFECTION) ?? false)
+        && (drugCodes.Contains(bp.CALNEVIO_TEST) || (bp.TEST_METHOD == "MIC" && drugCodes.Contains(bp.CALNEVIO_TEST.Substring(0, bp.CALNEVIO_TEST.Length - 1) + "E")));
 
       relevantBreakpoints.AddRange(Breakpoint.Breakpoints.Where(bp => bp.YEAR == interpretationConfig.GuidelineYear && appliesToOrganism(bp)));
       relevantBreakpoints.AddRange((interpretationConfig.UserDefinedBreakpoints ?? new List<Breakpoint>()).Where(appliesToOrganism));

@@ -5,7 +5,8 @@ namespace AMR_Engine
 {
     /// <summary>
     /// One antibiotic and potency of AMR_Engine/Antibiotics.txt. The guideline columns (CLSI, EUCAST,
-    /// SFM) hold 1 where that guideline has breakpoints for it.
+    /// SFM) hold 1 where that guideline has breakpoints for it; HUMAN, VETERINARY and ANIMAL_GP (animal growth promoter)
+    /// are marked X.
     /// </summary>
     public class Antibiotic
     {
@@ -19,8 +20,9 @@ namespace AMR_Engine
         public int CLSI { get; private set; }
         public int EUCAST { get; private set; }
         public int SFM { get; private set; }
-        public string HUMAN { get; private set; } = string.Empty;
-        public string VETERINARY { get; private set; } = string.Empty;
+        public bool HUMAN { get; private set; }
+        public bool VETERINARY { get; private set; }
+        public bool ANIMAL_GP { get; private set; }
 
         protected Antibiotic()
         {

@@ -1,0 +1,132 @@
+using System;
+using System.Data.SQLite;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using CALNEVIO;
+using TorroTec;
+using Xunit;
+
+namespace CSharp.Tests
+{
+    // The analysis jobs (issue 9): a laboratory and a data file of twelve isolates made here, analysed
+    // the way the program runs its macros, reports and analyses.
+    public class AnalysisTests
+    {
+        static readonly string Folder = Path.Combine(Path.GetTempPath(), "analysis-" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+        static bool s_started;
+
+        // What CALNEVIO_Main.Main does before a batch job: settings, code tables, globals, translations;
+        // the code tables and translation tables are the ones the program ships.
+        static void StartProgram()
+        {
+            if (s_started) return;
+            string root = Path.GetDirectoryName(typeof(AnalysisTests).Assembly.Location);
+            while (!File.Exists(Path.Combine(root, "CALNEVIO.sln"))) root = Path.GetDirectoryName(root);
+            string language = Folder + "Language" + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(language);
+            foreach (string file in Directory.GetFiles(Path.Combine(root, "002_CALNEVIO", "Language"))) File.Copy(file, language + Path.GetFileName(file));
+            File.Copy(Path.Combine(root, "001_BacLink", "Language", "Specimens.txt"), language + "Specimens.txt");
+
+            Globals.Laboratory = new LaboratoryInfo();
+            modMiscellaneous.LoadApplicationSettings();
+            Globals.s_applicationCodePath = Path.Combine(root, "002_CALNEVIO", "Codes") + Path.DirectorySeparatorChar;
+            Globals.s_applicationLanguagePath = language;
+            Globals.SetTemporaryFilesPath(Folder);
+            Assert.True((bool)Main("ReadCodeFiles"));
+            Main("SetGlobalVariables");
+            modConfigurationRoutines.SetGlobalVariablesWithLanguage();
+            DynamicTranslator.LoadAllDynamicTranslations(Globals.s_applicationLanguagePath);
+            Globals.s_batchMode = true;
+
+            File.WriteAllLines(Folder + "labTST.T1", new[]
+            {
+                "[CALNEVIO Configuration File]", "Laboratory Name = Test laboratory", "",
+                "[Antibiotics]", "AMP_ND10,Ampicillin_CLSI_Disk_10,13,14-16,17", "CIP_NM,Ciprofloxacin_CLSI_MIC,0.25,1", "",
+                "[Data Fields]", "Country,COUNTRY_A,3,TEXT,HIDDEN", "Laboratory,LABORATORY,10,TEXT,HIDDEN", "Identification number,PATIENT_ID,12,TEXT,ORIGIN", "Location,WARD,20,TEXT,LOCATION",
+                "Specimen number,SPEC_NUM,12,TEXT,SPECIMEN", "Specimen date,SPEC_DATE,8,DATE,SPECIMEN",
+                "Specimen type,SPEC_TYPE,15,TEXT,SPECIMEN", "Organism,ORGANISM,3,TEXT,MICROBIOLOGY", "Organism type,ORG_TYPE,1,TEXT,HIDDEN",
+            });
+            // Twelve isolates: E. coli (eco) of six patients, one of them twice, S. aureus (sau) and K. pneumoniae (kpn).
+            // Ampicillin disk zones: S >= 17, R <= 13.
+            var isolates = new[]
+            {
+                ("P1", "eco", "6", "0.12"), ("P2", "eco", "20", "0.12"), ("P3", "eco", "15", "2"), ("P4", "eco", "10", "4"),
+                ("P5", "eco", "18", "0.5"), ("P6", "eco", "25", "0.06"), ("P1", "eco", "22", "0.12"), ("P7", "sau", "12", "1"),
+                ("P8", "sau", "22", "0.25"), ("P9", "sau", "17", "8"), ("P10", "kpn", "6", "0.12"), ("P11", "kpn", "6", "2"),
+            };
+            using (var connection = new SQLiteConnection("Data Source=" + Folder + "data.sqlite"))
+            {
+                connection.Open();
+                new SQLiteCommand("CREATE TABLE Isolates (COUNTRY_A TEXT, LABORATORY TEXT, PATIENT_ID TEXT, WARD TEXT, SPEC_NUM TEXT, SPEC_DATE DATE, SPEC_TYPE TEXT, ORGANISM TEXT, ORG_TYPE TEXT, AMP_ND10 TEXT, CIP_NM TEXT)", connection).ExecuteNonQuery();
+                for (int i = 0; i < isolates.Length; i++)
+                {
+                    var command = new SQLiteCommand("INSERT INTO Isolates VALUES ('TST', 'T1', @p, 'W1', @n, @d, 'bl', @o, @t, @amp, @cip)", connection);
+                    command.Parameters.AddWithValue("@p", isolates[i].Item1);
+                    command.Parameters.AddWithValue("@n", "S" + i);
+                    command.Parameters.AddWithValue("@d", new DateTime(2024, 1, 1).AddDays(i * 3));
+                    command.Parameters.AddWithValue("@o", isolates[i].Item2);
+                    command.Parameters.AddWithValue("@t", isolates[i].Item2 == "sau" ? "+" : "-");
+                    command.Parameters.AddWithValue("@amp", isolates[i].Item3);
+                    command.Parameters.AddWithValue("@cip", isolates[i].Item4);
+                    command.ExecuteNonQuery();
+                }
+            }
+            s_started = true;
+        }
+
+        static object Main(string method) => typeof(Globals).Assembly.GetType("CALNEVIO.CALNEVIO_Main").GetMethod(method, BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null);
+
+        // The analysis screen loads a macro ("DATA_ANALYSIS": its settings, no run) and begins the
+        // analysis; the study's tables are read from the session database. (The output step, the
+        // AnalysisOutput form, holds a chart, which Mono cannot build.)
+        static System.Data.DataTable Analyse(string table, params string[] macroLines)
+        {
+            StartProgram();
+            Globals.s_applicationConfigPath = Folder;
+            Globals.Laboratory.ConfigurationFile = "labTST.T1";
+            Assert.True(modConfigurationRoutines.ReadConfigurationFile());
+            File.WriteAllLines(Folder + "analysis.mcr", new[] { "Data file = " + Folder + "data.sqlite" }.Concat(macroLines));
+            string path = Folder, file = "analysis.mcr", caller = "DATA_ANALYSIS", macroName = "";
+            bool nameOnly = false, keep = false, first = true;
+            FileNameInfo[] files = Array.Empty<FileNameInfo>();
+            Criteria[] criteria = Array.Empty<Criteria>();
+            OutputModes outputMode = OutputModes.NotSet;
+            AnalysisExportFiles exportFiles = default;
+            Assert.True(modAnalysisRoutines.MacroAnalyses.ReadRunMacro(ref caller, ref path, ref file, ref nameOnly, ref macroName, ref keep, ref first, ref files, ref criteria, ref outputMode, ref exportFiles));
+            int count = 0;
+            bool messages = false, error = false, close = false, generated = false;
+            first = true;
+            modAnalysisRoutines.BeginAnalysis(ref count, ref messages, ref error, ref keep, ref close, ref first, ref generated);
+            Assert.False(error);
+            using (var connection = new SQLiteConnection("Data Source=" + Globals.TemporaryFilesPath + Globals.TempFileCalnevioSessionSQLite))
+            {
+                var result = new System.Data.DataTable();
+                new SQLiteDataAdapter("SELECT * FROM [" + table + "]", connection).Fill(result);
+                return result;
+            }
+        }
+
+        static void Show(System.Data.DataTable t)
+        {
+            Console.WriteLine("DBG " + string.Join("|", t.Columns.Cast<System.Data.DataColumn>().Select(c => c.ColumnName)));
+            foreach (System.Data.DataRow r in t.Rows) Console.WriteLine("DBG " + string.Join("|", r.ItemArray));
+        }
+
+        static System.Data.DataRow Row(System.Data.DataTable table, string column, string value) => table.Rows.Cast<System.Data.DataRow>().Single(r => r[column].ToString() == value);
+
+        // %RIS of the E. coli, first isolate per patient: ampicillin (disk, the laboratory's breakpoints
+        // S >= 17, R <= 13) R 2, I 1, S 3 of 6 patients; P1's second isolate (S) is not counted.
+        [Fact]
+        public void RisAnalysisCountsTheFirstIsolateOfEachPatient()
+        {
+            var ris = Analyse("RIS_1_1", "Study = %RIS", "Organisms = eco", "One per patient, unit = By patient, First isolate");
+            Show(ris);
+            var ampicillin = Row(ris, "DRUG_CODE", "AMP");
+            Assert.Equal(6, Convert.ToInt32(ampicillin["NUM_TESTED"]));
+            Assert.Equal(33.3, Convert.ToDouble(ampicillin["PERC_RES"]), 1);
+            Assert.Equal(16.7, Convert.ToDouble(ampicillin["PERC_INT"]), 1);
+            Assert.Equal(50.0, Convert.ToDouble(ampicillin["PERC_SUSC"]), 1);
+        }
+    }
+}
