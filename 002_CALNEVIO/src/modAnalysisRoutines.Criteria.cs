@@ -13,7 +13,8 @@ namespace CALNEVIO
     {
         /// <summary>
         /// Whether drug criterion j holds for the antibiotic theAntibioticNumber of the current
-        /// isolate: its (expert) interpretation for R, I, S, NS and NR, its result value for the
+        /// isolate: its (expert) interpretation for R, I, S, NS and NR (in an analysis, the record's
+        /// result interpreted with the current breakpoints), its result value for the
         /// comparisons, or whether it has a result at all. An antibiotic the isolate was not
         /// tested for meets only "not tested"; theCriteriaError is set when the criterion's
         /// comparison is not known.
@@ -32,6 +33,21 @@ namespace CALNEVIO
                 interpretation = (theCurrentDrugs[m].TestInterpretationExpert ?? string.Empty).TrimEnd('?');
                 resultString = (theCurrentDrugs[m].TestResultString ?? string.Empty).Trim();
                 resultValue = theCurrentDrugs[m].TestResultValue;
+                // An analysis checks its criteria before it interprets the record (while the file is
+                // read, from its field values, and on the work table, from its reader): the result
+                // is then taken from the record and interpreted with the antibiotic's current breakpoints.
+                if (recordValues != null || inputReader != null)
+                {
+                    object rawResult = null;
+                    string drugCode = theDrugs[theAntibioticNumber].DrugCodeComplete;
+                    if (recordValues != null) recordValues.TryGetValue(drugCode, out rawResult);
+                    else rawResult = inputReader[drugCode];
+                    resultString = DatabaseHelper.NullSafeString(rawResult).Trim();
+                    resultValue = string.IsNullOrEmpty(resultString) ? 0f : GetDrugResultValue(ref resultString, theDrugs[theAntibioticNumber].TestMethod);
+                    float lowBreakpoint = theCurrentDrugs[m].LowBreakPoint, highBreakpoint = theCurrentDrugs[m].HighBreakPoint;
+                    interpretation = string.IsNullOrEmpty(resultString) ? string.Empty : (GetRawInterpretation(ref resultValue, ref resultString, theDrugs[theAntibioticNumber].TestMethod, ref lowBreakpoint, ref highBreakpoint,
+                        theCurrentDrugs[m].BreakpointType, !string.IsNullOrEmpty(theCurrentDrugs[m].SDD_Range)) ?? string.Empty).TrimEnd('?');
+                }
                 break;
             }
 

@@ -100,8 +100,8 @@ namespace CALNEVIO
                 var values = new Dictionary<string, object>
                 {
                     ["@" + CommonFields.AnalysisOutput.MacroName] = Globals.Analysis.MacroName,
-                    ["@Organisms"] = SummarizedAnalysisOrganismsName(m1_CurrentAnalysisOrg.Name),
-                    ["@Isolates"] = SummarizedAnalysisCriteria(),
+                    ["@ORGANISMS"] = SummarizedAnalysisOrganismsName(m1_CurrentAnalysisOrg.Name),
+                    ["@ISOLATES"] = SummarizedAnalysisCriteria(),
                     ["@CODE1"] = theSummaryValue1,
                     ["@CODE2"] = theSummaryValue2,
                     ["@CODE3"] = theSummaryValue3,

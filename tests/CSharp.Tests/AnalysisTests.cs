@@ -86,6 +86,7 @@ namespace CSharp.Tests
             Globals.s_applicationConfigPath = Folder;
             Globals.Laboratory.ConfigurationFile = "labTST.T1";
             Assert.True(modConfigurationRoutines.ReadConfigurationFile());
+            Globals.s_analysisFiles = new FileNameInfo[1];
             File.WriteAllLines(Folder + "analysis.mcr", new[] { "Data file = " + Folder + "data.sqlite" }.Concat(macroLines));
             string path = Folder, file = "analysis.mcr", caller = "DATA_ANALYSIS", macroName = "";
             bool nameOnly = false, keep = false, first = true;
@@ -94,6 +95,7 @@ namespace CSharp.Tests
             OutputModes outputMode = OutputModes.NotSet;
             AnalysisExportFiles exportFiles = default;
             Assert.True(modAnalysisRoutines.MacroAnalyses.ReadRunMacro(ref caller, ref path, ref file, ref nameOnly, ref macroName, ref keep, ref first, ref files, ref criteria, ref outputMode, ref exportFiles));
+            modAnalysisRoutines.ParseDrugCriteriaAbridged(ref Globals.s_drugCriteria, ref Globals.s_drugCriteriaAbridged);
             int count = 0;
             bool messages = false, error = false, close = false, generated = false;
             first = true;
@@ -127,6 +129,30 @@ namespace CSharp.Tests
             Assert.Equal(33.3, Convert.ToDouble(ampicillin["PERC_RES"]), 1);
             Assert.Equal(16.7, Convert.ToDouble(ampicillin["PERC_INT"]), 1);
             Assert.Equal(50.0, Convert.ToDouble(ampicillin["PERC_SUSC"]), 1);
+        }
+
+        // Isolate listing of the E. coli resistant to ampicillin: the patients P1 (first isolate, 6 mm)
+        // and P4 (10 mm), one row each.
+        [Fact]
+        public void IsolateListingListsTheIsolatesMatchingTheAntibioticCriterion()
+        {
+            var listing = Analyse("IsolateListing_1_1", "Study = Isolate listing", "Organisms = eco", "Antibiotics: AMP_ND10 =R");
+            Show(listing);
+            Assert.Equal(new[] { "P1/S0", "P4/S3" }, listing.Rows.Cast<System.Data.DataRow>().Select(r => r["PATIENT_ID"] + "/" + r["SPEC_NUM"]).OrderBy(x => x));
+        }
+
+        // Resistance profiles of the E. coli (first isolate per patient): each isolate's profile names the
+        // antibiotics it is resistant to, with their classes and counts.
+        [Fact]
+        public void ResistanceProfileListingGivesEachIsolateItsResistantAntibiotics()
+        {
+            var profiles = Analyse("ProfileListing_1_1", "Study = Resistance profiles listing", "Organisms = eco", "One per patient, unit = By patient, First isolate");
+            Show(profiles);
+            Assert.Equal(6, profiles.Rows.Count);
+            Assert.Equal("AMP CIP", Row(profiles, "PATIENT_ID", "P4")["PROFLONG"].ToString().Trim());
+            Assert.Equal("CIP", Row(profiles, "PATIENT_ID", "P5")["PROFLONG"].ToString().Trim());
+            Assert.Equal("AMP", Row(profiles, "PATIENT_ID", "P1")["PROFLONG"].ToString().Trim());
+            Assert.Equal("", Row(profiles, "PATIENT_ID", "P6")["PROFLONG"].ToString().Trim());
         }
     }
 }
