@@ -42,13 +42,14 @@ namespace CSharp.Tests
             File.WriteAllLines(Folder + "labTST.T1", new[]
             {
                 "[CALNEVIO Configuration File]", "Laboratory Name = Test laboratory", "",
-                "[Antibiotics]", "AMP_ND10,Ampicillin_CLSI_Disk_10,13,14-16,17", "CIP_NM,Ciprofloxacin_CLSI_MIC,0.25,1", "",
+                "[Antibiotics]", "AMP_ND10,Ampicillin_CLSI_Disk_10,13,14-16,17", "CIP_NM,Ciprofloxacin_CLSI_MIC,0.25,1", "FOX_ND30,Cefoxitin_CLSI_Disk_30,,,", "",
                 "[Data Fields]", "Country,COUNTRY_A,3,TEXT,HIDDEN", "Laboratory,LABORATORY,10,TEXT,HIDDEN", "Identification number,PATIENT_ID,12,TEXT,ORIGIN", "Location,WARD,20,TEXT,LOCATION",
                 "Specimen number,SPEC_NUM,12,TEXT,SPECIMEN", "Specimen date,SPEC_DATE,8,DATE,SPECIMEN",
                 "Specimen type,SPEC_TYPE,15,TEXT,SPECIMEN", "Organism,ORGANISM,3,TEXT,MICROBIOLOGY", "Organism type,ORG_TYPE,1,TEXT,HIDDEN",
             });
             // Twelve isolates: E. coli (eco) of six patients, one of them twice, S. aureus (sau) and K. pneumoniae (kpn).
-            // Ampicillin disk zones: S >= 17, R <= 13.
+            // Ampicillin disk zones: S >= 17, R <= 13; the S. aureus zones serve for cefoxitin too (which
+            // the laboratory gave no breakpoints).
             var isolates = new[]
             {
                 ("P1", "eco", "6", "0.12"), ("P2", "eco", "20", "0.12"), ("P3", "eco", "15", "2"), ("P4", "eco", "10", "4"),
@@ -58,10 +59,10 @@ namespace CSharp.Tests
             using (var connection = new SQLiteConnection("Data Source=" + Folder + "data.sqlite"))
             {
                 connection.Open();
-                new SQLiteCommand("CREATE TABLE Isolates (COUNTRY_A TEXT, LABORATORY TEXT, PATIENT_ID TEXT, WARD TEXT, SPEC_NUM TEXT, SPEC_DATE DATE, SPEC_TYPE TEXT, ORGANISM TEXT, ORG_TYPE TEXT, AMP_ND10 TEXT, CIP_NM TEXT)", connection).ExecuteNonQuery();
+                new SQLiteCommand("CREATE TABLE Isolates (COUNTRY_A TEXT, LABORATORY TEXT, PATIENT_ID TEXT, WARD TEXT, SPEC_NUM TEXT, SPEC_DATE DATE, SPEC_TYPE TEXT, ORGANISM TEXT, ORG_TYPE TEXT, AMP_ND10 TEXT, CIP_NM TEXT, FOX_ND30 TEXT)", connection).ExecuteNonQuery();
                 for (int i = 0; i < isolates.Length; i++)
                 {
-                    var command = new SQLiteCommand("INSERT INTO Isolates VALUES ('TST', 'T1', @p, 'W1', @n, @d, 'bl', @o, @t, @amp, @cip)", connection);
+                    var command = new SQLiteCommand("INSERT INTO Isolates VALUES ('TST', 'T1', @p, 'W1', @n, @d, 'bl', @o, @t, @amp, @cip, @fox)", connection);
                     command.Parameters.AddWithValue("@p", isolates[i].Item1);
                     command.Parameters.AddWithValue("@n", "S" + i);
                     command.Parameters.AddWithValue("@d", new DateTime(2024, 1, 1).AddDays(i * 3));
@@ -69,6 +70,7 @@ namespace CSharp.Tests
                     command.Parameters.AddWithValue("@t", isolates[i].Item2 == "sau" ? "+" : "-");
                     command.Parameters.AddWithValue("@amp", isolates[i].Item3);
                     command.Parameters.AddWithValue("@cip", isolates[i].Item4);
+                    command.Parameters.AddWithValue("@fox", isolates[i].Item2 == "sau" ? isolates[i].Item3 : null);
                     command.ExecuteNonQuery();
                 }
             }
@@ -141,18 +143,28 @@ namespace CSharp.Tests
             Assert.Equal(new[] { "P1/S0", "P4/S3" }, listing.Rows.Cast<System.Data.DataRow>().Select(r => r["PATIENT_ID"] + "/" + r["SPEC_NUM"]).OrderBy(x => x));
         }
 
-        // Resistance profiles of the E. coli (first isolate per patient): each isolate's profile names the
-        // antibiotics it is resistant to, with their classes and counts.
+        // Resistance profiles of the E. coli (first isolate per patient): one letter per antibiotic the
+        // isolate is resistant to (A ampicillin, C ciprofloxacin), blank when susceptible or intermediate,
+        // "-" when not tested (cefoxitin), and the number of resistant antibiotics.
         [Fact]
         public void ResistanceProfileListingGivesEachIsolateItsResistantAntibiotics()
         {
             var profiles = Analyse("ProfileListing_1_1", "Study = Resistance profiles listing", "Organisms = eco", "One per patient, unit = By patient, First isolate");
-            Show(profiles);
-            Assert.Equal(6, profiles.Rows.Count);
-            Assert.Equal("AMP CIP", Row(profiles, "PATIENT_ID", "P4")["PROFLONG"].ToString().Trim());
-            Assert.Equal("CIP", Row(profiles, "PATIENT_ID", "P5")["PROFLONG"].ToString().Trim());
-            Assert.Equal("AMP", Row(profiles, "PATIENT_ID", "P1")["PROFLONG"].ToString().Trim());
-            Assert.Equal("", Row(profiles, "PATIENT_ID", "P6")["PROFLONG"].ToString().Trim());
+            Assert.Equal(new[] { "P1:A -:1", "P2:  -:0", "P3:AC-:2", "P4:AC-:2", "P5: C-:1", "P6:  -:0" },
+                profiles.Rows.Cast<System.Data.DataRow>().Select(r => r["PATIENT_ID"] + ":" + r["PROFILE"] + ":" + r["NUM_RES"]).OrderBy(x => x));
+        }
+
+        // Cefoxitin has no breakpoints in the laboratory: with dynamic breakpoints the engine's CLSI
+        // S. aureus breakpoints (R <= 21, S >= 22) interpret the zones 12, 22 and 17 mm: 2 of 3 resistant.
+        [Fact]
+        public void DynamicBreakpointsInterpretThroughTheEngine()
+        {
+            var ris = Analyse("RIS_1_1", "Study = %RIS", "Organisms = sau", "Options, Overall: Use dynamic breakpoints = True");
+            Show(ris);
+            var cefoxitin = Row(ris, "BP_TYPE", "Human");
+            Assert.Equal("FOX", cefoxitin["DRUG_CODE"]);
+            Assert.Equal(3, Convert.ToInt32(cefoxitin["NUM_TESTED"]));
+            Assert.Equal(66.7, Convert.ToDouble(cefoxitin["PERC_RES"]), 1);
         }
     }
 }
