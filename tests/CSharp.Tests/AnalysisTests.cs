@@ -85,22 +85,10 @@ namespace CSharp.Tests
         static System.Data.DataTable Analyse(string table, params string[] macroLines)
         {
             StartProgram();
-            Globals.s_applicationConfigPath = Folder;
-            Globals.Laboratory.ConfigurationFile = "labTST.T1";
-            Assert.True(modConfigurationRoutines.ReadConfigurationFile());
-            Globals.s_analysisFiles = new FileNameInfo[1];
             File.WriteAllLines(Folder + "analysis.mcr", new[] { "Data file = " + Folder + "data.sqlite" }.Concat(macroLines));
-            string path = Folder, file = "analysis.mcr", caller = "DATA_ANALYSIS", macroName = "";
-            bool nameOnly = false, keep = false, first = true;
-            FileNameInfo[] files = Array.Empty<FileNameInfo>();
-            Criteria[] criteria = Array.Empty<Criteria>();
-            OutputModes outputMode = OutputModes.NotSet;
-            AnalysisExportFiles exportFiles = default;
-            Assert.True(modAnalysisRoutines.MacroAnalyses.ReadRunMacro(ref caller, ref path, ref file, ref nameOnly, ref macroName, ref keep, ref first, ref files, ref criteria, ref outputMode, ref exportFiles));
-            modAnalysisRoutines.ParseDrugCriteriaAbridged(ref Globals.s_drugCriteria, ref Globals.s_drugCriteriaAbridged);
+            LoadMacro("analysis.mcr");
             int count = 0;
-            bool messages = false, error = false, close = false, generated = false;
-            first = true;
+            bool messages = false, error = false, keep = false, close = false, first = true, generated = false;
             modAnalysisRoutines.BeginAnalysis(ref count, ref messages, ref error, ref keep, ref close, ref first, ref generated);
             Assert.False(error);
             using (var connection = new SQLiteConnection("Data Source=" + Globals.TemporaryFilesPath + Globals.TempFileCalnevioSessionSQLite))
@@ -109,6 +97,25 @@ namespace CSharp.Tests
                 new SQLiteDataAdapter("SELECT * FROM [" + table + "]", connection).Fill(result);
                 return result;
             }
+        }
+
+        // The analysis screen's Macros button: the laboratory is the one selected, the macro's
+        // settings are loaded and its antibiotic criteria expanded.
+        static void LoadMacro(string macroFile)
+        {
+            StartProgram();
+            Globals.s_applicationConfigPath = Folder;
+            Globals.Laboratory.ConfigurationFile = "labTST.T1";
+            Assert.True(modConfigurationRoutines.ReadConfigurationFile());
+            Globals.s_analysisFiles = new FileNameInfo[1];
+            string path = Folder, file = macroFile, caller = "DATA_ANALYSIS", macroName = "";
+            bool nameOnly = false, keep = false, first = true;
+            FileNameInfo[] files = Array.Empty<FileNameInfo>();
+            Criteria[] criteria = Array.Empty<Criteria>();
+            OutputModes outputMode = OutputModes.NotSet;
+            AnalysisExportFiles exportFiles = default;
+            Assert.True(modAnalysisRoutines.MacroAnalyses.ReadRunMacro(ref caller, ref path, ref file, ref nameOnly, ref macroName, ref keep, ref first, ref files, ref criteria, ref outputMode, ref exportFiles));
+            modAnalysisRoutines.ParseDrugCriteriaAbridged(ref Globals.s_drugCriteria, ref Globals.s_drugCriteriaAbridged);
         }
 
         static void Show(System.Data.DataTable t)
@@ -165,6 +172,30 @@ namespace CSharp.Tests
             Assert.Equal("FOX", cefoxitin["DRUG_CODE"]);
             Assert.Equal(3, Convert.ToInt32(cefoxitin["NUM_TESTED"]));
             Assert.Equal(66.7, Convert.ToDouble(cefoxitin["PERC_RES"]), 1);
+        }
+
+        // Save macro (NewMacroCreationForm's Save writes the current settings with all sections
+        // chosen): loaded again, the macro gives the same analysis.
+        [Fact]
+        public void SavedMacroLoadsTheSameAnalysis()
+        {
+            StartProgram();
+            File.WriteAllLines(Folder + "first.mcr", new[] { "Data file = " + Folder + "data.sqlite", "Study = Isolate listing", "Organisms = eco",
+                "Antibiotics: AMP_ND10 =R", "One per patient, unit = By patient, First isolate" });
+            LoadMacro("first.mcr");
+            string saveType = "MACROS", name = "Resistant E. coli";
+            var selections = new MacroSaveSelections { Laboratory = true, AnalysisType = true, Organisms = true, Isolates = true, DataFiles = true, Output = true, IsolateAlerts = true };
+            var rules = new ExpertRule[1];
+            using (var macro = new StreamWriter(Folder + "saved.mcr"))
+                modAnalysisRoutines.ExpertRules.SaveMacroExpertRulesParameters(ref saveType, macro, ref name, ref selections, ref rules);
+
+            modAnalysisRoutines.InitializeAnalysis(ref Globals.Analysis, ref Globals.s_analysisOptions, ref Globals.s_analysisAlerts, ref Globals.s_analysisExportFiles, ref Globals.s_analysisClusterDetectionOptions);
+            LoadMacro("saved.mcr");
+            Assert.Equal(AnalysisStudyTypes.IsolateListing, Globals.Analysis.Study);
+            Assert.Equal("eco", Globals.s_analysisOrganisms[1].Code);
+            Assert.Equal(AnalysisOptions.OnePerPatientOptions.FirstIsolate, Globals.s_analysisOptions.OnePerPatientOption);
+            Assert.Equal("data.sqlite", Globals.s_analysisFiles[1].FileName);
+            Assert.Equal((int)AntibioticComparisonType.Resistant, Globals.s_drugCriteria[1].AntibioticComparisonType);
         }
     }
 }
