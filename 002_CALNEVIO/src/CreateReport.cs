@@ -855,7 +855,7 @@ namespace CALNEVIO
 									OutputModes theOutputMode = OutputModes.NotSet;
 									if (MacroAnalyses.ReadRunMacro(ref theMode, ref rc.ComponentFilePath, ref rc.ComponentFileName, ref ForReportGeneration, ref comment, ref labReportingMode, ref labReportingChanged, ref space, ref theCriteriaValues, ref theOutputMode, ref skippedFiles))
 									{
-										lstReportComponentsSelected.Items.Add(Resources.Macro + @": " + loadMessage);
+										lstReportComponentsSelected.Items.Add(Resources.Macro + @": " + comment);
 									}
 									else
 									{

@@ -197,5 +197,23 @@ namespace CSharp.Tests
             Assert.Equal("data.sqlite", Globals.s_analysisFiles[1].FileName);
             Assert.Equal((int)AntibioticComparisonType.Resistant, Globals.s_drugCriteria[1].AntibioticComparisonType);
         }
+
+        // Edit report (CreateReport): the report's components are listed with the names read from
+        // them: its macro's name, its sub-report's name, and a macro that is not there.
+        [Fact]
+        public void ReportEditorListsTheComponentsByTheirNames()
+        {
+            StartProgram();
+            File.WriteAllLines(Folder + "resistant.mcr", new[] { "Macro name = Resistant E. coli", "Study = Isolate listing" });
+            File.WriteAllLines(Folder + "monthly.rpt", new[] { "Report name=Monthly" });
+            File.WriteAllLines(Folder + "weekly.rpt", new[] { "Report name=Weekly", "resistant.mcr", "monthly.rpt", "missing.mcr" });
+            using (var editor = new CreateReport())
+            {
+                editor.LoadForm("EDIT", Folder, "weekly.rpt");
+                editor.Show();
+                Assert.Equal(new[] { "Macro: Resistant E. coli", "Report: Monthly", "(missing.mcr) - " + TorroTec.TorroTec_Resources.Resources.ThisIsNotAValidMacroFile },
+                    editor.lstReportComponentsSelected.Items.Cast<object>().Select(item => item.ToString()));
+            }
+        }
     }
 }
