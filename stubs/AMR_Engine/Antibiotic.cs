@@ -5,8 +5,7 @@ namespace AMR_Engine
 {
     /// <summary>
     /// One antibiotic and potency of AMR_Engine/Antibiotics.txt. The guideline columns (CLSI, EUCAST,
-    /// SFM) hold 1 where that guideline has breakpoints for it; HUMAN, VETERINARY and ANIMAL_GP (animal growth promoter)
-    /// are marked X.
+    /// SFM) hold 1 where that guideline has breakpoints for it.
     /// </summary>
     public class Antibiotic
     {

@@ -15,14 +15,22 @@ namespace CSharp.Tests
     {
         static readonly string Folder = Path.Combine(Path.GetTempPath(), "analysis-" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
         static bool s_started;
+        static string Root
+        {
+            get
+            {
+                string root = Path.GetDirectoryName(typeof(AnalysisTests).Assembly.Location);
+                while (!File.Exists(Path.Combine(root, "CALNEVIO.sln"))) root = Path.GetDirectoryName(root);
+                return root;
+            }
+        }
 
         // What CALNEVIO_Main.Main does before a batch job: settings, code tables, globals, translations;
         // the code tables and translation tables are the ones the program ships.
         static void StartProgram()
         {
             if (s_started) return;
-            string root = Path.GetDirectoryName(typeof(AnalysisTests).Assembly.Location);
-            while (!File.Exists(Path.Combine(root, "CALNEVIO.sln"))) root = Path.GetDirectoryName(root);
+            string root = Root;
             string language = Folder + "Language" + Path.DirectorySeparatorChar;
             Directory.CreateDirectory(language);
             foreach (string file in Directory.GetFiles(Path.Combine(root, "002_CALNEVIO", "Language"))) File.Copy(file, language + Path.GetFileName(file));
@@ -118,12 +126,6 @@ namespace CSharp.Tests
             modAnalysisRoutines.ParseDrugCriteriaAbridged(ref Globals.s_drugCriteria, ref Globals.s_drugCriteriaAbridged);
         }
 
-        static void Show(System.Data.DataTable t)
-        {
-            Console.WriteLine("DBG " + string.Join("|", t.Columns.Cast<System.Data.DataColumn>().Select(c => c.ColumnName)));
-            foreach (System.Data.DataRow r in t.Rows) Console.WriteLine("DBG " + string.Join("|", r.ItemArray));
-        }
-
         static System.Data.DataRow Row(System.Data.DataTable table, string column, string value) => table.Rows.Cast<System.Data.DataRow>().Single(r => r[column].ToString() == value);
 
         // %RIS of the E. coli, first isolate per patient: ampicillin (disk, the laboratory's breakpoints
@@ -132,7 +134,6 @@ namespace CSharp.Tests
         public void RisAnalysisCountsTheFirstIsolateOfEachPatient()
         {
             var ris = Analyse("RIS_1_1", "Study = %RIS", "Organisms = eco", "One per patient, unit = By patient, First isolate");
-            Show(ris);
             var ampicillin = Row(ris, "DRUG_CODE", "AMP");
             Assert.Equal(6, Convert.ToInt32(ampicillin["NUM_TESTED"]));
             Assert.Equal(33.3, Convert.ToDouble(ampicillin["PERC_RES"]), 1);
@@ -146,7 +147,6 @@ namespace CSharp.Tests
         public void IsolateListingListsTheIsolatesMatchingTheAntibioticCriterion()
         {
             var listing = Analyse("IsolateListing_1_1", "Study = Isolate listing", "Organisms = eco", "Antibiotics: AMP_ND10 =R");
-            Show(listing);
             Assert.Equal(new[] { "P1/S0", "P4/S3" }, listing.Rows.Cast<System.Data.DataRow>().Select(r => r["PATIENT_ID"] + "/" + r["SPEC_NUM"]).OrderBy(x => x));
         }
 
@@ -167,7 +167,6 @@ namespace CSharp.Tests
         public void DynamicBreakpointsInterpretThroughTheEngine()
         {
             var ris = Analyse("RIS_1_1", "Study = %RIS", "Organisms = sau", "Options, Overall: Use dynamic breakpoints = True");
-            Show(ris);
             var cefoxitin = Row(ris, "BP_TYPE", "Human");
             Assert.Equal("FOX", cefoxitin["DRUG_CODE"]);
             Assert.Equal(3, Convert.ToInt32(cefoxitin["NUM_TESTED"]));
@@ -213,6 +212,36 @@ namespace CSharp.Tests
                 editor.Show();
                 Assert.Equal(new[] { "Macro: Resistant E. coli", "Report: Monthly", "(missing.mcr) - " + TorroTec.TorroTec_Resources.Resources.ThisIsNotAValidMacroFile },
                     editor.lstReportComponentsSelected.Items.Cast<object>().Select(item => item.ToString()));
+            }
+        }
+
+        // Quick analysis, standard report "Organism and antibiotic statistics" (as shipped beside the
+        // program) over the data file chosen on the screen: the %RIS of all organisms together, first
+        // isolate of each of the 11 patients: ampicillin R 5 of 11. (Its output, the AnalysisOutput
+        // form, holds a chart, which Mono cannot build: the report logs that error.)
+        [Fact]
+        public void QuickAnalysisRunsTheStandardReportOverTheChosenFile()
+        {
+            StartProgram();
+            Globals.s_applicationConfigPath = Folder;
+            Globals.Laboratory.ConfigurationFile = "labTST.T1";
+            Assert.True(modConfigurationRoutines.ReadConfigurationFile());
+            string reports = Path.Combine(Root, "002_CALNEVIO", "MacroTemplates", "StandardReports") + Path.DirectorySeparatorChar, report = "2. Organism and antibiotic statistics (Excel).rpt";
+            var output = OutputModes.Screen;
+            var outputFiles = new AnalysisExportFiles();
+            int rowHeight = 10;
+            FileNameInfo[] files = { null, new FileNameInfo(Folder + "data.sqlite") };
+            Criteria[] criteria = new Criteria[1];
+            modAnalysisRoutines.QuickAnalysis.QuickAnalysisReport(ref output, ref outputFiles, ref rowHeight, ref files, ref criteria, ref reports, ref report, 20, 20, false);
+            using (var connection = new SQLiteConnection("Data Source=" + Globals.TemporaryFilesPath + Globals.TempFileCalnevioSessionSQLite))
+            {
+                var result = new System.Data.DataTable();
+                new SQLiteDataAdapter("SELECT * FROM [RIS_1_1]", connection).Fill(result);
+                var ampicillin = Row(result, "DRUG_CODE", "AMP");
+                Assert.Equal("Organism and antibiotic statistics", ampicillin["MACRO"]);
+                Assert.Equal("data.sqlite", ampicillin["FILENAME"]);
+                Assert.Equal(11, Convert.ToInt32(ampicillin["NUM_TESTED"]));
+                Assert.Equal(45.5, Convert.ToDouble(ampicillin["PERC_RES"]), 1);
             }
         }
     }

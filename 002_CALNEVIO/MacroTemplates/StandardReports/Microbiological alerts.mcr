@@ -1,0 +1,3 @@
+Macro name = Microbiological alerts
+Study = Isolate alerts
+Organisms = ALL
