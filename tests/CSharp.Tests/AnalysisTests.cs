@@ -244,5 +244,26 @@ namespace CSharp.Tests
                 Assert.Equal(45.5, Convert.ToDouble(ampicillin["PERC_RES"]), 1);
             }
         }
+
+        // The interpretation the counts rest on (breakpoints as the laboratory stores them: zone 14-16
+        // intermediate, MIC S <= 0.25, R >= 1): a zone on the S or R breakpoint takes that category;
+        // an MIC between two dilutions is read as the next dilution up (0.3 as 0.5: I); a "<=" result
+        // on the S breakpoint is S.
+        [Fact]
+        public void InterpretationTakesTheBreakpointEdgesAndTheNextDilution()
+        {
+            StartProgram();
+            string Interpret(string result, TorroTec.Drug.TestCodes method, float low, float high)
+            {
+                float value = modAnalysisRoutines.GetDrugResultValue(ref result, method);
+                return modAnalysisRoutines.GetRawInterpretation(ref value, ref result, method, ref low, ref high, "", false);
+            }
+            Assert.Equal("S", Interpret("17", TorroTec.Drug.TestCodes.Zone, 14, 16));
+            Assert.Equal("I", Interpret("16", TorroTec.Drug.TestCodes.Zone, 14, 16));
+            Assert.Equal("R", Interpret("13", TorroTec.Drug.TestCodes.Zone, 14, 16));
+            Assert.Equal("I", Interpret("0.3", TorroTec.Drug.TestCodes.MIC, 0.25f, 1));
+            Assert.Equal("S", Interpret("<=0.25", TorroTec.Drug.TestCodes.MIC, 0.25f, 1));
+            Assert.Equal("R", Interpret("1", TorroTec.Drug.TestCodes.MIC, 0.25f, 1));
+        }
     }
 }
