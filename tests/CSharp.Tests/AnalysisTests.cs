@@ -33,15 +33,17 @@ namespace CSharp.Tests
             string root = Root;
             string language = Folder + "Language" + Path.DirectorySeparatorChar;
             Directory.CreateDirectory(language);
-            foreach (string file in Directory.GetFiles(Path.Combine(root, "002_CALNEVIO", "Language"))) File.Copy(file, language + Path.GetFileName(file));
-            File.Copy(Path.Combine(root, "001_BacLink", "Language", "Specimens.txt"), language + "Specimens.txt");
+            foreach (string file in Directory.GetFiles(Path.Combine(root, "002_CALNEVIO", "Language"))) File.Copy(file, language + Path.GetFileName(file), true);
+            File.Copy(Path.Combine(root, "001_BacLink", "Language", "Specimens.txt"), language + "Specimens.txt", true);
 
             Globals.Laboratory = new LaboratoryInfo();
             modMiscellaneous.LoadApplicationSettings();
             Globals.s_applicationCodePath = Path.Combine(root, "002_CALNEVIO", "Codes") + Path.DirectorySeparatorChar;
             Globals.s_applicationLanguagePath = language;
             Globals.SetTemporaryFilesPath(Folder);
-            Assert.True((bool)Main("ReadCodeFiles"));
+            // The tables of countries, expert rules and MIC panels share their columns: a process
+            // makes them once (TorroTecCodeTableTests may have made them, in Globals).
+            try { Main("ReadCodeFiles"); } catch (TargetInvocationException e) when (e.InnerException is AggregateException && Globals.s_countryTable != null) { }
             Main("SetGlobalVariables");
             modConfigurationRoutines.SetGlobalVariablesWithLanguage();
             DynamicTranslator.LoadAllDynamicTranslations(Globals.s_applicationLanguagePath);

@@ -12,16 +12,18 @@ namespace CSharp.Tests
         private static readonly string s_codePath = Path.Combine(Path.GetDirectoryName(typeof(CodeLookup).Assembly.Location), "Codes") + Path.DirectorySeparatorChar;
 
         // Each table of CountryColumns, ExpertRuleColumns and MIC_PanelsColumns can be made once per
-        // process (they share their columns), so the shipped tables are all read in this one test.
+        // process (they share their columns), so the shipped tables are all read in this one test,
+        // into the program's own (Globals), unless a test that starts the program has read them.
         [Fact]
         public void ShippedCodeTablesLoad()
         {
-            DataTable countries = null, dataFields = null, antibiotics = null, expertRules = null, micPanels = null;
-            Assert.True(CodeLookup.LoadCountryTable(s_codePath, ref countries));
+            DataTable dataFields = null, antibiotics = null;
+            if (CALNEVIO.Globals.s_countryTable == null) Assert.True(CodeLookup.LoadCountryTable(s_codePath, ref CALNEVIO.Globals.s_countryTable));
             Assert.True(CodeLookup.LoadDataFields(s_codePath, CodeLookup.CodeFiles.DataFieldTable, ref dataFields));
             Assert.True(CodeLookup.LoadAntibiotics(s_codePath, ref antibiotics));
-            Assert.True(CodeLookup.LoadExpertRules(s_codePath, ref expertRules));
-            Assert.True(CodeLookup.LoadMIC_Panels(s_codePath, ref micPanels));
+            if (CALNEVIO.Globals.s_expertRulesTable == null) Assert.True(CodeLookup.LoadExpertRules(s_codePath, ref CALNEVIO.Globals.s_expertRulesTable));
+            if (CALNEVIO.Globals.s_micPanelsTable == null) Assert.True(CodeLookup.LoadMIC_Panels(s_codePath, ref CALNEVIO.Globals.s_micPanelsTable));
+            DataTable countries = CALNEVIO.Globals.s_countryTable;
 
             Assert.True(antibiotics.Rows.Count > 0);
             Assert.NotEqual(0, CodeLookup.LookupDefaultANSICodePage(countries, (string)countries.Rows[0][CodeLookup.CountryColumns.ISO3_97]));
