@@ -22,7 +22,7 @@ namespace CALNEVIO
         internal static DataFieldOtherInfo[] m1_OutputFileFieldsOtherInfo;
         internal static int[] m1_ProfileDrugsPrimaryCurrent;
         internal static int[] m1_ProfileDrugsTotalCurrent;
-        internal static string[] m1_SummaryColumnHeadings;
+        internal static string[] m1_SummaryColumnHeadings = new string[201];
         internal static NHSN_MDRO m_MDROOrganisms;
 
         internal static long s_iterationCountTotal;
