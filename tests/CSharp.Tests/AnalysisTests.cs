@@ -267,5 +267,21 @@ namespace CSharp.Tests
             Assert.Equal("S", Interpret("<=0.25", TorroTec.Drug.TestCodes.MIC, 0.25f, 1));
             Assert.Equal("R", Interpret("1", TorroTec.Drug.TestCodes.MIC, 0.25f, 1));
         }
+
+        // Two organisms analysed one after the other: each has its own %RIS table (RIS_1_1, RIS_1_2),
+        // from its own isolates: E. coli 6 patients, S. aureus 3.
+        [Fact]
+        public void EachOrganismIsAnalysedIntoItsOwnTable()
+        {
+            var aureus = Analyse("RIS_1_2", "Study = %RIS", "Organisms = eco, sau", "One per patient, unit = By patient, First isolate");
+            Assert.Equal(3, Convert.ToInt32(Row(aureus, "DRUG_CODE", "AMP")["NUM_TESTED"]));
+            Assert.Equal("sau", Row(aureus, "DRUG_CODE", "AMP")["ORGANISMS"]);
+            using (var connection = new SQLiteConnection("Data Source=" + Globals.TemporaryFilesPath + Globals.TempFileCalnevioSessionSQLite))
+            {
+                var coli = new System.Data.DataTable();
+                new SQLiteDataAdapter("SELECT * FROM [RIS_1_1]", connection).Fill(coli);
+                Assert.Equal(6, Convert.ToInt32(Row(coli, "DRUG_CODE", "AMP")["NUM_TESTED"]));
+            }
+        }
     }
 }
