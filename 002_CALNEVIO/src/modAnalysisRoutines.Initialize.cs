@@ -22,8 +22,8 @@ namespace CALNEVIO
                 ExportedGraphs = new List<GraphExportInfo>(),
             };
 
-            // Disk zones from 6 to 40 mm; the MIC range is set by DefineAcceptableMicValues when
-            // the histograms are prepared. The interpretation engine starts from its default settings.
+            // Disk zones from 6 to 40 mm; MICs over the whole range the option screens offer (0.002
+            // to 2048, as DefineAcceptableMicValues lays it out). The interpretation engine starts from its default settings.
             analysisOptions = new AnalysisOptions
             {
                 OnePerPatientOption = AnalysisOptions.OnePerPatientOptions.NotSet,
@@ -31,6 +31,8 @@ namespace CALNEVIO
                 NumBarsHistogram = new short[3],
                 LowDiskValue = 6,
                 HighDiskValue = 40,
+                LowMicValue = 0.002f,
+                HighMicValue = 2048f,
                 AMR_EngineConfig = AMR_Engine.InterpretationConfiguration.DefaultConfiguration(),
             };
 

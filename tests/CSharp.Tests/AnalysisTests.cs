@@ -283,5 +283,20 @@ namespace CSharp.Tests
                 Assert.Equal(6, Convert.ToInt32(Row(coli, "DRUG_CODE", "AMP")["NUM_TESTED"]));
             }
         }
+
+        // Scatterplot of ampicillin zones (x) against ciprofloxacin MICs (y), E. coli, first isolate per
+        // patient: 6 points; P1's first isolate (6 mm, 0.12 read as the dilution 0.125) is in its cell,
+        // its second (22 mm) is not counted.
+        [Fact]
+        public void ScatterplotCountsEachFirstIsolateInItsCell()
+        {
+            Analyse("STUDYDAT_1_1", "Study = Scatterplot (X = AMP_ND10, Y = CIP_NM)", "Organisms = eco");
+            var analysis = typeof(Globals).Assembly.GetType("CALNEVIO.modAnalysisRoutines");
+            var cells = (int[,])analysis.GetField("s_nxy", BindingFlags.NonPublic | BindingFlags.Static).GetValue(null);
+            int dilution = Array.FindIndex(Globals.s_micUsualValues, value => value != null && value.Trim() == ".125");
+            Assert.Equal(6, analysis.GetField("s_graphTot", BindingFlags.NonPublic | BindingFlags.Static).GetValue(null));
+            Assert.Equal(1, cells[6 - 5, dilution]);
+            Assert.Equal(0, cells[22 - 5, dilution]);
+        }
     }
 }
