@@ -63,6 +63,9 @@ namespace CALNEVIO
 
                 if (s_analyzeFilesSeparately)
                 {
+                    // With one output for all the files, they all write into the multi-file
+                    // tables numbered 1, made here once (per file when each has its own output)
+                    if (!Globals.Analysis.SeparateFileUser) CreateMSuscMRisTempFiles();
                     ReadDataFilesSeparately(analysisAsciiDataFileHandle, organismCodeString, ref rawDataFileFields, ifSameAnalysisDataSet);
                 }
                 else

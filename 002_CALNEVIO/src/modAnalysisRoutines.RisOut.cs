@@ -19,7 +19,9 @@ namespace CALNEVIO
             internal static void RisOut(SQLiteConnection connection, string theOrganism, ref string theSummaryValue1, ref string theSummaryValue2, ref string theSummaryValue3)
             {
                 int numDrugs = Information.UBound(Globals.s_analysisCurrentLabDrugs, 1) + Information.UBound(Globals.s_analysisCurrentDrugAdditionalBreakpoints, 1);
-                if (Globals.Analysis.Study == AnalysisStudyTypes.RIS && !string.IsNullOrEmpty(s_multiRisTableName))
+                // The %RIS table of the study, or of the multi-file study (MRIS: one row group per file)
+                bool multiFileRis = Globals.Analysis.Study == AnalysisStudyTypes.MultiFileRisAndDistributions || (Globals.Analysis.Study == AnalysisStudyTypes.MultiFileSusceptibilitySummary && Globals.Analysis.MultiSuscAndRis);
+                if ((Globals.Analysis.Study == AnalysisStudyTypes.RIS || multiFileRis) && !string.IsNullOrEmpty(s_multiRisTableName))
                 {
                     var parameters = new Dictionary<string, int>();
                     using (SQLiteCommand insert = SQLite_Database.CreateInsertCommand(connection, s_multiRisTableName, m1_OutputFileFields, ref parameters))

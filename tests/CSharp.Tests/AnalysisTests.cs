@@ -298,5 +298,18 @@ namespace CSharp.Tests
             Assert.Equal(1, cells[6 - 5, dilution]);
             Assert.Equal(0, cells[22 - 5, dilution]);
         }
+
+        // Multi-file %RIS of two data files (the second a copy of the first): one group of rows per
+        // file, each counting its own 6 E. coli patients.
+        [Fact]
+        public void MultiFileRisGivesEachFileItsRows()
+        {
+            StartProgram();
+            File.Copy(Folder + "data.sqlite", Folder + "copy.sqlite", true);
+            var ris = Analyse("MRIS_1_1", "Data file = " + Folder + "copy.sqlite", "Study = Multi-file %RIS and distributions", "Organisms = eco", "One per patient, unit = By patient, First isolate");
+            var ampicillin = ris.Rows.Cast<System.Data.DataRow>().Where(r => r["DRUG_CODE"].ToString() == "AMP").ToList();
+            Assert.Equal(new[] { "copy.sqlite", "data.sqlite" }, ampicillin.Select(r => r["FILENAME"].ToString()).OrderBy(x => x));
+            Assert.All(ampicillin, r => Assert.Equal(6, Convert.ToInt32(r["NUM_TESTED"])));
+        }
     }
 }
