@@ -54,18 +54,19 @@ namespace CALNEVIO
 
             string newDisk = string.Empty;
             string methodString = string.Empty;
-            // The analysis works on the laboratory's data fields and antibiotics
+            // the analysis runs on the fields and drugs of the laboratory loaded
             m1_AnalysisLabDataFields = Globals.s_labDataFields;
             s_analysisLabDrugs = Globals.s_labDrugs;
             m1_AnalysisLabDataFieldsOtherInfo = new DataFieldOtherInfo[Information.UBound(m1_AnalysisLabDataFields) + 1];
-            s_numAnalysisAntibiotics = Information.UBound(s_analysisLabDrugs, 1);
-            s_numAnalysisAntibioticsTruncated = s_numAnalysisAntibiotics;
             s_labFieldsFieldNumber.FindStandardFields(m1_AnalysisLabDataFields, 1);
 
             // The arrays are sized UBound + 1 so drugs can be indexed from 1, matching
             // s_analysisLabDrugs.
             Globals.s_analysisCurrentLabDrugs = new CurrentDrug[Information.UBound(s_analysisLabDrugs, 1) + 1];
             Globals.s_analysisCurrentDrugAdditionalBreakpoints = new CurrentDrug[1];
+            // All the laboratory's drugs are in the analysis work table
+            s_numAnalysisAntibiotics = Information.UBound(s_analysisLabDrugs, 1);
+            s_numAnalysisAntibioticsTruncated = s_numAnalysisAntibiotics;
 
             // In batch or quick-analysis mode the cluster count is not reset, so it keeps adding
             // up across runs.

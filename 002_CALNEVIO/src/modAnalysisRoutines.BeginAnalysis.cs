@@ -4,8 +4,8 @@
  * drives the existing routines in their order: SetupOverall once, then for each organism iteration
  * SetupOrg, the reading of the data files into the session database (ReadDataRecords, which applies
  * IncludeRecordInAnalysis), SetupStudy, AnalyzeTempFile and the RIS output (for cluster alerts then
- * FinishClusterAlerts, which runs the cluster detection), and then the
- * output of the iteration (PrintStudy: screen, Excel, text, SQLite or DHIS2 as the settings ask).
+ * FinishClusterAlerts, which runs the cluster detection), and at the end the
+ * output of the study (PrintStudy: screen, Excel, text, SQLite or DHIS2 as the settings ask).
  * Files are read one by one (ReadDataFilesSeparately) when the study or the user asks for it, or
  * together into one table otherwise.
  */
@@ -85,9 +85,9 @@ namespace CALNEVIO
                     }
                 }
 
-                // The output of this organism iteration, while the iteration number names its tables
-                // (per-file output was made inside ReadDataFilesSeparately)
-                if (ifCloseAfterAnalysis && !Globals.CancelAnalysis && !(s_analyzeFilesSeparately && Globals.Analysis.SeparateFileUser))
+                // Each organism iteration but the last is output here, while its number names its
+                // tables (the last one is output below)
+                if (m1_OrganismIterationNumber < organismIterations && !Globals.CancelAnalysis && !(s_analyzeFilesSeparately && Globals.Analysis.SeparateFileUser))
                 {
                     AnalysisOutputRoutines.CloseStudy();
                     AnalysisOutputRoutines.PrintStudy(DalmeRix_Month, EARSNetCAESAR_DataSource, EARSNetEncryptSpecimenNumber, whoCandidaReportingPeriodStartDate, whoCandidaReportingPeriodEndDate, enforceCodeLists);
@@ -95,8 +95,18 @@ namespace CALNEVIO
 
                 if (Globals.CancelAnalysis) break;
             }
+            // The loop leaves the number one past the last iteration, whose tables are output below
+            m1_OrganismIterationNumber = Math.Min(m1_OrganismIterationNumber, organismIterations);
 
             theIsolateCount = (int)isolateCount;
+
+            // Per-file output was made inside ReadDataFilesSeparately. The export routines (DalmeRix,
+            // EARS-Net, text, DHIS2) pass false here and still need their file written.
+            if (!Globals.CancelAnalysis && !(s_analyzeFilesSeparately && Globals.Analysis.SeparateFileUser))
+            {
+                AnalysisOutputRoutines.CloseStudy();
+                AnalysisOutputRoutines.PrintStudy(DalmeRix_Month, EARSNetCAESAR_DataSource, EARSNetEncryptSpecimenNumber, whoCandidaReportingPeriodStartDate, whoCandidaReportingPeriodEndDate, enforceCodeLists);
+            }
 
             ifErrorFound = Globals.s_errorEncounteredDuringAnalysis;
         }
