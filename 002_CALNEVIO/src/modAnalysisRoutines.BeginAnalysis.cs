@@ -85,28 +85,19 @@ namespace CALNEVIO
                     }
                 }
 
-                // Each organism iteration but the last is output here, while its number names its
-                // tables (the last one is output below)
-                if (m1_OrganismIterationNumber < organismIterations && !Globals.CancelAnalysis && !(s_analyzeFilesSeparately && Globals.Analysis.SeparateFileUser))
+                if (Globals.CancelAnalysis) break;
+
+                // Per-file output was made inside ReadDataFilesSeparately. The export routines (DalmeRix,
+                // EARS-Net, text, DHIS2) pass false here and still need their file written.
+                // Each organism iteration's tables are named with its number, so they are printed in the loop.
+                if (!(s_analyzeFilesSeparately && Globals.Analysis.SeparateFileUser))
                 {
                     AnalysisOutputRoutines.CloseStudy();
                     AnalysisOutputRoutines.PrintStudy(DalmeRix_Month, EARSNetCAESAR_DataSource, EARSNetEncryptSpecimenNumber, whoCandidaReportingPeriodStartDate, whoCandidaReportingPeriodEndDate, enforceCodeLists);
                 }
-
-                if (Globals.CancelAnalysis) break;
             }
-            // The loop leaves the number one past the last iteration, whose tables are output below
-            m1_OrganismIterationNumber = Math.Min(m1_OrganismIterationNumber, organismIterations);
 
             theIsolateCount = (int)isolateCount;
-
-            // Per-file output was made inside ReadDataFilesSeparately. The export routines (DalmeRix,
-            // EARS-Net, text, DHIS2) pass false here and still need their file written.
-            if (!Globals.CancelAnalysis && !(s_analyzeFilesSeparately && Globals.Analysis.SeparateFileUser))
-            {
-                AnalysisOutputRoutines.CloseStudy();
-                AnalysisOutputRoutines.PrintStudy(DalmeRix_Month, EARSNetCAESAR_DataSource, EARSNetEncryptSpecimenNumber, whoCandidaReportingPeriodStartDate, whoCandidaReportingPeriodEndDate, enforceCodeLists);
-            }
 
             ifErrorFound = Globals.s_errorEncounteredDuringAnalysis;
         }
