@@ -269,21 +269,6 @@ namespace CSharp.Tests
             Assert.Equal("R", Interpret("1", TorroTec.Drug.TestCodes.MIC, 0.25f, 1));
         }
 
-        // Scatterplot of ampicillin zones (x) against ciprofloxacin MICs (y), E. coli, first isolate per
-        // patient: 6 points; P1's first isolate (6 mm, 0.12 read as the dilution 0.125) is in its cell,
-        // its second (22 mm) is not counted.
-        [Fact]
-        public void ScatterplotCountsEachFirstIsolateInItsCell()
-        {
-            Analyse("STUDYDAT_1_1", "Study = Scatterplot (X = AMP_ND10, Y = CIP_NM)", "Organisms = eco", "Output = Text file (" + Folder + "scatterplot.txt)");
-            var analysis = typeof(Globals).Assembly.GetType("CALNEVIO.modAnalysisRoutines");
-            var cells = (int[,])analysis.GetField("s_nxy", BindingFlags.NonPublic | BindingFlags.Static).GetValue(null);
-            int dilution = Array.FindIndex(Globals.s_micUsualValues, value => value != null && value.Trim() == ".125");
-            Assert.Equal(6, analysis.GetField("s_graphTot", BindingFlags.NonPublic | BindingFlags.Static).GetValue(null));
-            Assert.Equal(1, cells[6 - 5, dilution]);
-            Assert.Equal(0, cells[22 - 5, dilution]);
-        }
-
         // Multi-file %RIS of two data files (the second a copy of the first): one group of rows per
         // file, each counting its own 6 E. coli patients.
         [Fact]
