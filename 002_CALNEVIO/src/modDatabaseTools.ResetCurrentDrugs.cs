@@ -47,12 +47,12 @@ namespace CALNEVIO
       if (engineOrganism == null)
         return relevantBreakpoints;
 
-      // Only breakpoints of the drugs analysed: an MIC breakpoint also serves the Etest code of the drug
-      var drugCodes = new HashSet<string>(DrugLocal.Skip(1).Select(d => d.DrugCodeComplete));
+      // Only breakpoints of the drugs given (an MIC row also for the drug's Etest code): ExceptionLoop looks each up by its code.
+      var drugCodes = new HashSet<string>(DrugLocal.Skip(1).Select(drug => drug.DrugCodeComplete));
       bool appliesToOrganism(Breakpoint bp) =>
-        (typeof(AMR_Engine.Organism).GetProperty(bp.ORGANISM_CODE_TYPE)?.GetValue(engineOrganism) as string) == bp.ORGANISM_CODE
-        && !(interpretationConfig.DisabledSitesOfInfection?.Contains(bp.SITE_OF_INFECTION) ?? false)
-        && (drugCodes.Contains(bp.CALNEVIO_TEST) || (bp.TEST_METHOD == "MIC" && drugCodes.Contains(bp.CALNEVIO_TEST.Substring(0, bp.CALNEVIO_TEST.Length - 1) + "E")));
+        (drugCodes.Contains(bp.CALNEVIO_TEST) || bp.TEST_METHOD == "MIC" && drugCodes.Contains(bp.CALNEVIO_TEST.Substring(0, bp.CALNEVIO_TEST.Length - 1) + "E"))
+        && (typeof(AMR_Engine.Organism).GetProperty(bp.ORGANISM_CODE_TYPE)?.GetValue(engineOrganism) as string) == bp.ORGANISM_CODE
+        && !(interpretationConfig.DisabledSitesOfInfection?.Contains(bp.SITE_OF_INFECTION) ?? false);
 
       relevantBreakpoints.AddRange(Breakpoint.Breakpoints.Where(bp => bp.YEAR == interpretationConfig.GuidelineYear && appliesToOrganism(bp)));
       relevantBreakpoints.AddRange((interpretationConfig.UserDefinedBreakpoints ?? new List<Breakpoint>()).Where(appliesToOrganism));

@@ -5,7 +5,7 @@ namespace AMR_Engine
 {
     /// <summary>
     /// One antibiotic and potency of AMR_Engine/Antibiotics.txt. The guideline columns (CLSI, EUCAST,
-    /// SFM) hold 1 where that guideline has breakpoints for it.
+    /// SFM) are true (1 in the file) where that guideline has breakpoints for it.
     /// </summary>
     public class Antibiotic
     {
@@ -16,9 +16,9 @@ namespace AMR_Engine
         public string SUBCLASS { get; private set; } = string.Empty;
         public string ATC_CODE { get; private set; } = string.Empty;
         public string WHO_CODE { get; private set; } = string.Empty;
-        public int CLSI { get; private set; }
-        public int EUCAST { get; private set; }
-        public int SFM { get; private set; }
+        public bool CLSI { get; private set; }
+        public bool EUCAST { get; private set; }
+        public bool SFM { get; private set; }
         public bool HUMAN { get; private set; }
         public bool VETERINARY { get; private set; }
         public bool ANIMAL_GP { get; private set; }

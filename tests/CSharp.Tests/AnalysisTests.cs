@@ -91,7 +91,7 @@ namespace CSharp.Tests
 
         // The analysis screen loads a macro ("DATA_ANALYSIS": its settings, no run) and begins the
         // analysis; the study's tables are read from the session database.
-        static System.Data.DataTable Analyse(string table, params string[] macroLines)
+        static System.Data.DataTable Analyse(string study, params string[] macroLines)
         {
             StartProgram();
             File.WriteAllLines(Folder + "analysis.mcr", new[] { "Data file = " + Folder + "data.sqlite" }.Concat(macroLines));
@@ -105,7 +105,7 @@ namespace CSharp.Tests
             using (var connection = new SQLiteConnection("Data Source=" + Globals.TemporaryFilesPath + Globals.TempFileCalnevioSessionSQLite))
             {
                 var result = new System.Data.DataTable();
-                new SQLiteDataAdapter("SELECT * FROM [" + table + "]", connection).Fill(result);
+                new SQLiteDataAdapter("SELECT * FROM [" + Table(study) + "]", connection).Fill(result);
                 return result;
             }
         }
@@ -129,6 +129,13 @@ namespace CSharp.Tests
             modAnalysisRoutines.ParseDrugCriteriaAbridged(ref Globals.s_drugCriteria, ref Globals.s_drugCriteriaAbridged);
         }
 
+        // The study's table of the first file and organism iteration, named as the analysis names it
+        static string Table(string study)
+        {
+            int file = 1, organism = 1;
+            return modAnalysisRoutines.AdjustOutputRecordsetName(ref study, ref file, ref organism);
+        }
+
         static System.Data.DataRow Row(System.Data.DataTable table, string column, string value) => table.Rows.Cast<System.Data.DataRow>().Single(r => r[column].ToString() == value);
 
         // %RIS of the E. coli, first isolate per patient: ampicillin (disk, the laboratory's breakpoints
@@ -136,7 +143,7 @@ namespace CSharp.Tests
         [Fact]
         public void RisAnalysisCountsTheFirstIsolateOfEachPatient()
         {
-            var ris = Analyse("RIS_1_1", "Study = %RIS", "Organisms = eco", "One per patient, unit = By patient, First isolate");
+            var ris = Analyse("RIS", "Study = %RIS", "Organisms = eco", "One per patient, unit = By patient, First isolate");
             var ampicillin = Row(ris, "DRUG_CODE", "AMP");
             Assert.Equal(6, Convert.ToInt32(ampicillin["NUM_TESTED"]));
             Assert.Equal(33.3, Convert.ToDouble(ampicillin["PERC_RES"]), 1);
@@ -149,7 +156,7 @@ namespace CSharp.Tests
         [Fact]
         public void IsolateListingListsTheIsolatesMatchingTheAntibioticCriterion()
         {
-            var listing = Analyse("IsolateListing_1_1", "Study = Isolate listing", "Organisms = eco", "Antibiotics: AMP_ND10 =R");
+            var listing = Analyse("IsolateListing", "Study = Isolate listing", "Organisms = eco", "Antibiotics: AMP_ND10 =R");
             Assert.Equal(new[] { "P1/S0", "P4/S3" }, listing.Rows.Cast<System.Data.DataRow>().Select(r => r["PATIENT_ID"] + "/" + r["SPEC_NUM"]).OrderBy(x => x));
         }
 
@@ -159,7 +166,7 @@ namespace CSharp.Tests
         [Fact]
         public void ResistanceProfileListingGivesEachIsolateItsResistantAntibiotics()
         {
-            var profiles = Analyse("ProfileListing_1_1", "Study = Resistance profiles listing", "Organisms = eco", "One per patient, unit = By patient, First isolate");
+            var profiles = Analyse("ProfileListing", "Study = Resistance profiles listing", "Organisms = eco", "One per patient, unit = By patient, First isolate");
             Assert.Equal(new[] { "P1:A -:1", "P2:  -:0", "P3:AC-:2", "P4:AC-:2", "P5: C-:1", "P6:  -:0" },
                 profiles.Rows.Cast<System.Data.DataRow>().Select(r => r["PATIENT_ID"] + ":" + r["PROFILE"] + ":" + r["NUM_RES"]).OrderBy(x => x));
         }
@@ -169,7 +176,7 @@ namespace CSharp.Tests
         [Fact]
         public void DynamicBreakpointsInterpretThroughTheEngine()
         {
-            var ris = Analyse("RIS_1_1", "Study = %RIS", "Organisms = sau", "Options, Overall: Use dynamic breakpoints = True");
+            var ris = Analyse("RIS", "Study = %RIS", "Organisms = sau", "Options, Overall: Use dynamic breakpoints = True");
             var cefoxitin = Row(ris, "BP_TYPE", "Human");
             Assert.Equal("FOX", cefoxitin["DRUG_CODE"]);
             Assert.Equal(3, Convert.ToInt32(cefoxitin["NUM_TESTED"]));
@@ -239,7 +246,7 @@ namespace CSharp.Tests
             using (var connection = new SQLiteConnection("Data Source=" + Globals.TemporaryFilesPath + Globals.TempFileCalnevioSessionSQLite))
             {
                 var result = new System.Data.DataTable();
-                new SQLiteDataAdapter("SELECT * FROM [RIS_1_1]", connection).Fill(result);
+                new SQLiteDataAdapter("SELECT * FROM [" + Table("RIS") + "]", connection).Fill(result);
                 var ampicillin = Row(result, "DRUG_CODE", "AMP");
                 Assert.Equal("Organism and antibiotic statistics", ampicillin["MACRO"]);
                 Assert.Equal("data.sqlite", ampicillin["FILENAME"]);
@@ -276,7 +283,7 @@ namespace CSharp.Tests
         {
             StartProgram();
             File.Copy(Folder + "data.sqlite", Folder + "copy.sqlite", true);
-            var ris = Analyse("MRIS_1_1", "Data file = " + Folder + "copy.sqlite", "Study = Multi-file %RIS and distributions", "Organisms = eco", "One per patient, unit = By patient, First isolate");
+            var ris = Analyse("MRIS", "Data file = " + Folder + "copy.sqlite", "Study = Multi-file %RIS and distributions", "Organisms = eco", "One per patient, unit = By patient, First isolate");
             var ampicillin = ris.Rows.Cast<System.Data.DataRow>().Where(r => r["DRUG_CODE"].ToString() == "AMP").ToList();
             Assert.Equal(new[] { "copy.sqlite", "data.sqlite" }, ampicillin.Select(r => r["FILENAME"].ToString()).OrderBy(x => x));
             Assert.All(ampicillin, r => Assert.Equal(6, Convert.ToInt32(r["NUM_TESTED"])));
