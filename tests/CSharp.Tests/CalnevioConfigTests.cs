@@ -14,14 +14,16 @@ namespace CSharp.Tests
     public class CalnevioConfigTests
     {
         // With the engine, an organism gets the breakpoints named for it at any level (species, family)
-        // and the laboratory's user-defined ones for it, not those of other organisms, and only for the
-        // drugs given; the drugs start from their defaults.
+        // and the laboratory's user-defined ones for it, not those of other organisms nor of drugs the laboratory
+        // does not test (ExceptionLoop looks each up by its drug code); the drugs start from their defaults.
         [Fact]
         public void ResetCurrentDrugsGathersTheOrganismsEngineAndUserBreakpoints()
         {
             var organism = new Organism { Code = "eco" };
-            var drugs = new Drug[2];
-            drugs[1].DrugCodeComplete = "AMP_EM";
+            var drugs = new Drug[4];
+            drugs[2].DrugCodeComplete = "AMP_EM";
+            drugs[3].DrugCodeComplete = "CIP_EM";
+            drugs[1].DrugCodeComplete = "AMP_NM";
             drugs[1].LowBreakpointDefault = 8f;
             drugs[1].HighBreakpointDefault = 32f;
             var config = InterpretationConfiguration.DefaultConfiguration();
@@ -31,10 +33,10 @@ namespace CSharp.Tests
             List<Breakpoint> found = modDatabaseTools.ResetCurrentDrugs(organism, drugs, ref current, true, config);
 
             Assert.Contains(found, bp => bp.ORGANISM_CODE == "EBC" && bp.ORGANISM_CODE_TYPE == "FAMILY_CODE");
-            Assert.Equal(2 * Breakpoint.Breakpoints.Count(bp => bp.ORGANISM_CODE == "eco" && bp.CALNEVIO_TEST == "AMP_EM"), found.Count(bp => bp.ORGANISM_CODE == "eco"));
+            Assert.Equal(2 * Breakpoint.Breakpoints.Count(bp => bp.ORGANISM_CODE == "eco"), found.Count(bp => bp.ORGANISM_CODE == "eco"));
             Assert.DoesNotContain(found, bp => bp.ORGANISM_CODE == "sau");
-            Assert.DoesNotContain(found, bp => bp.CALNEVIO_TEST != "AMP_EM");
-            Assert.Equal(2, current.Length);
+            Assert.DoesNotContain(found, bp => bp.CALNEVIO_TEST == "FEP_NM");
+            Assert.Equal(4, current.Length);
             Assert.Equal(1, current[1].DrugNumber);
             Assert.Equal(32f, current[1].HighBreakPoint);
         }
