@@ -237,8 +237,8 @@ namespace CSharp.Tests
             Globals.Laboratory.ConfigurationFile = "labTST.T1";
             Assert.True(modConfigurationRoutines.ReadConfigurationFile());
             string reports = Path.Combine(Root, "002_CALNEVIO", "MacroTemplates", "StandardReports") + Path.DirectorySeparatorChar, report = "2. Organism and antibiotic statistics (Excel).rpt";
-            var output = OutputModes.Screen;
-            var outputFiles = new AnalysisExportFiles();
+            var output = OutputModes.File;
+            var outputFiles = new AnalysisExportFiles { OutputFileFormat = DataFileFormats.Text, NumExportFiles = 1, FirstExportFilePath = Folder, FirstExportFileName = "quick.txt" };
             int rowHeight = 10;
             FileNameInfo[] files = { null, new FileNameInfo(Folder + "data.sqlite") };
             Criteria[] criteria = new Criteria[1];
