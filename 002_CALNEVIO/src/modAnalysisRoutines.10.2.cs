@@ -64,6 +64,9 @@ namespace CALNEVIO
             // s_analysisLabDrugs.
             Globals.s_analysisCurrentLabDrugs = new CurrentDrug[Information.UBound(s_analysisLabDrugs, 1) + 1];
             Globals.s_analysisCurrentDrugAdditionalBreakpoints = new CurrentDrug[1];
+            // All the laboratory's drugs are in the analysis work table
+            s_numAnalysisAntibiotics = Information.UBound(s_analysisLabDrugs, 1);
+            s_numAnalysisAntibioticsTruncated = s_numAnalysisAntibiotics;
 
             // In batch or quick-analysis mode the cluster count is not reset, so it keeps adding
             // up across runs.

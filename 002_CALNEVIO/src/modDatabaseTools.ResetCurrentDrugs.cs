@@ -24,9 +24,12 @@ namespace CALNEVIO
     public static List<Breakpoint> ResetCurrentDrugs(Organism TheOrganism, Drug[] DrugLocal, ref CurrentDrug[] CurrentDrugLocal,
       bool useInterpretationEngine, InterpretationConfiguration interpretationConfig)
     {
+      // Whether a drug is in the data file belongs to the file, not to the organism: it is kept
+      CurrentDrug[] previousDrugs = CurrentDrugLocal;
       CurrentDrugLocal = new CurrentDrug[Information.UBound(DrugLocal, 1) + 1];
       for (int i = 1; i <= Information.UBound(DrugLocal, 1); i++)
       {
+        CurrentDrugLocal[i].DrugFoundInFile = previousDrugs != null && i < previousDrugs.Length && previousDrugs[i].DrugFoundInFile;
         CurrentDrugLocal[i].DrugNumber = i;
         CurrentDrugLocal[i].CurrentOrganism = TheOrganism.Code;
         CurrentDrugLocal[i].LowBreakPoint = DrugLocal[i].LowBreakpointDefault;

@@ -1,0 +1,292 @@
+using System;
+using System.Data.SQLite;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using CALNEVIO;
+using TorroTec;
+using Xunit;
+
+namespace CSharp.Tests
+{
+    // The analysis jobs (issue 9): a laboratory and a data file of twelve isolates made here, analysed
+    // the way the program runs its macros, reports and analyses.
+    public class AnalysisTests
+    {
+        static readonly string Folder = Path.Combine(Path.GetTempPath(), "analysis-" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+        static bool s_started;
+        static string Root
+        {
+            get
+            {
+                string root = Path.GetDirectoryName(typeof(AnalysisTests).Assembly.Location);
+                while (!File.Exists(Path.Combine(root, "CALNEVIO.sln"))) root = Path.GetDirectoryName(root);
+                return root;
+            }
+        }
+
+        // What CALNEVIO_Main.Main does before a batch job: settings, code tables, globals, translations;
+        // the code tables and translation tables are the ones the program ships.
+        static void StartProgram()
+        {
+            if (s_started) return;
+            string root = Root;
+            string language = Folder + "Language" + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(language);
+            foreach (string file in Directory.GetFiles(Path.Combine(root, "002_CALNEVIO", "Language"))) File.Copy(file, language + Path.GetFileName(file), true);
+            File.Copy(Path.Combine(root, "001_BacLink", "Language", "Specimens.txt"), language + "Specimens.txt", true);
+
+            Globals.Laboratory = new LaboratoryInfo();
+            modMiscellaneous.LoadApplicationSettings();
+            Globals.s_applicationCodePath = Path.Combine(root, "002_CALNEVIO", "Codes") + Path.DirectorySeparatorChar;
+            Globals.s_applicationLanguagePath = language;
+            Globals.SetTemporaryFilesPath(Folder);
+            // The tables of countries, expert rules and MIC panels share their columns: a process
+            // makes them once (TorroTecCodeTableTests may have made them, in Globals).
+            try { Main("ReadCodeFiles"); } catch (TargetInvocationException e) when (e.InnerException is AggregateException && Globals.s_countryTable != null) { }
+            Main("SetGlobalVariables");
+            modConfigurationRoutines.SetGlobalVariablesWithLanguage();
+            DynamicTranslator.LoadAllDynamicTranslations(Globals.s_applicationLanguagePath);
+            Globals.s_batchMode = true;
+
+            File.WriteAllLines(Folder + "labTST.T1", new[]
+            {
+                "[CALNEVIO Configuration File]", "Laboratory Name = Test laboratory", "",
+                "[Antibiotics]", "AMP_ND10,Ampicillin_CLSI_Disk_10,13,14-16,17", "CIP_NM,Ciprofloxacin_CLSI_MIC,0.25,1", "FOX_ND30,Cefoxitin_CLSI_Disk_30,,,", "",
+                "[Data Fields]", "Country,COUNTRY_A,3,TEXT,HIDDEN", "Laboratory,LABORATORY,10,TEXT,HIDDEN", "Identification number,PATIENT_ID,12,TEXT,ORIGIN", "Location,WARD,20,TEXT,LOCATION",
+                "Specimen number,SPEC_NUM,12,TEXT,SPECIMEN", "Specimen date,SPEC_DATE,8,DATE,SPECIMEN",
+                "Specimen type,SPEC_TYPE,15,TEXT,SPECIMEN", "Organism,ORGANISM,3,TEXT,MICROBIOLOGY", "Organism type,ORG_TYPE,1,TEXT,HIDDEN",
+            });
+            // Twelve isolates: E. coli (eco) of six patients, one of them twice, S. aureus (sau) and K. pneumoniae (kpn).
+            // Ampicillin disk zones: S >= 17, R <= 13; the S. aureus zones serve for cefoxitin too (which
+            // the laboratory gave no breakpoints).
+            var isolates = new[]
+            {
+                ("P1", "eco", "6", "0.12"), ("P2", "eco", "20", "0.12"), ("P3", "eco", "15", "2"), ("P4", "eco", "10", "4"),
+                ("P5", "eco", "18", "0.5"), ("P6", "eco", "25", "0.06"), ("P1", "eco", "22", "0.12"), ("P7", "sau", "12", "1"),
+                ("P8", "sau", "22", "0.25"), ("P9", "sau", "17", "8"), ("P10", "kpn", "6", "0.12"), ("P11", "kpn", "6", "2"),
+            };
+            using (var connection = new SQLiteConnection("Data Source=" + Folder + "data.sqlite"))
+            {
+                connection.Open();
+                new SQLiteCommand("CREATE TABLE Isolates (COUNTRY_A TEXT, LABORATORY TEXT, PATIENT_ID TEXT, WARD TEXT, SPEC_NUM TEXT, SPEC_DATE DATE, SPEC_TYPE TEXT, ORGANISM TEXT, ORG_TYPE TEXT, AMP_ND10 TEXT, CIP_NM TEXT, FOX_ND30 TEXT)", connection).ExecuteNonQuery();
+                for (int i = 0; i < isolates.Length; i++)
+                {
+                    var command = new SQLiteCommand("INSERT INTO Isolates VALUES ('TST', 'T1', @p, 'W1', @n, @d, 'bl', @o, @t, @amp, @cip, @fox)", connection);
+                    command.Parameters.AddWithValue("@p", isolates[i].Item1);
+                    command.Parameters.AddWithValue("@n", "S" + i);
+                    command.Parameters.AddWithValue("@d", new DateTime(2024, 1, 1).AddDays(i * 3));
+                    command.Parameters.AddWithValue("@o", isolates[i].Item2);
+                    command.Parameters.AddWithValue("@t", isolates[i].Item2 == "sau" ? "+" : "-");
+                    command.Parameters.AddWithValue("@amp", isolates[i].Item3);
+                    command.Parameters.AddWithValue("@cip", isolates[i].Item4);
+                    command.Parameters.AddWithValue("@fox", isolates[i].Item2 == "sau" ? isolates[i].Item3 : null);
+                    command.ExecuteNonQuery();
+                }
+            }
+            s_started = true;
+        }
+
+        static object Main(string method) => typeof(Globals).Assembly.GetType("CALNEVIO.CALNEVIO_Main").GetMethod(method, BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null);
+
+        // The analysis screen loads a macro ("DATA_ANALYSIS": its settings, no run) and begins the
+        // analysis; the study's tables are read from the session database.
+        static System.Data.DataTable Analyse(string study, params string[] macroLines)
+        {
+            StartProgram();
+            File.WriteAllLines(Folder + "analysis.mcr", new[] { "Data file = " + Folder + "data.sqlite" }.Concat(macroLines));
+            LoadMacro("analysis.mcr");
+            int count = 0;
+            bool messages = false, error = false, keep = false, close = true, first = true, generated = false;
+            // Its output, the AnalysisOutput window, holds a chart, which Mono does not implement
+            try { modAnalysisRoutines.BeginAnalysis(ref count, ref messages, ref error, ref keep, ref close, ref first, ref generated); }
+            catch (NotImplementedException) { }
+            Assert.False(Globals.s_errorEncounteredDuringAnalysis);
+            using (var connection = new SQLiteConnection("Data Source=" + Globals.TemporaryFilesPath + Globals.TempFileCalnevioSessionSQLite))
+            {
+                var result = new System.Data.DataTable();
+                new SQLiteDataAdapter("SELECT * FROM [" + Table(study) + "]", connection).Fill(result);
+                return result;
+            }
+        }
+
+        // The analysis screen's Macros button: the laboratory is the one selected, the macro's
+        // settings are loaded and its antibiotic criteria expanded.
+        static void LoadMacro(string macroFile)
+        {
+            StartProgram();
+            Globals.s_applicationConfigPath = Folder;
+            Globals.Laboratory.ConfigurationFile = "labTST.T1";
+            Assert.True(modConfigurationRoutines.ReadConfigurationFile());
+            Globals.s_analysisFiles = new FileNameInfo[1];
+            string path = Folder, file = macroFile, caller = "DATA_ANALYSIS", macroName = "";
+            bool nameOnly = false, keep = false, first = true;
+            FileNameInfo[] files = Array.Empty<FileNameInfo>();
+            Criteria[] criteria = Array.Empty<Criteria>();
+            OutputModes outputMode = OutputModes.NotSet;
+            AnalysisExportFiles exportFiles = default;
+            Assert.True(modAnalysisRoutines.MacroAnalyses.ReadRunMacro(ref caller, ref path, ref file, ref nameOnly, ref macroName, ref keep, ref first, ref files, ref criteria, ref outputMode, ref exportFiles));
+            modAnalysisRoutines.ParseDrugCriteriaAbridged(ref Globals.s_drugCriteria, ref Globals.s_drugCriteriaAbridged);
+        }
+
+        // The study's table of the first file and organism iteration, named as the analysis names it
+        static string Table(string study)
+        {
+            int file = 1, organism = 1;
+            return modAnalysisRoutines.AdjustOutputRecordsetName(ref study, ref file, ref organism);
+        }
+
+        static System.Data.DataRow Row(System.Data.DataTable table, string column, string value) => table.Rows.Cast<System.Data.DataRow>().Single(r => r[column].ToString() == value);
+
+        // %RIS of the E. coli, first isolate per patient: ampicillin (disk, the laboratory's breakpoints
+        // S >= 17, R <= 13) R 2, I 1, S 3 of 6 patients; P1's second isolate (S) is not counted.
+        [Fact]
+        public void RisAnalysisCountsTheFirstIsolateOfEachPatient()
+        {
+            var ris = Analyse("RIS", "Study = %RIS", "Organisms = eco", "One per patient, unit = By patient, First isolate");
+            var ampicillin = Row(ris, "DRUG_CODE", "AMP");
+            Assert.Equal(6, Convert.ToInt32(ampicillin["NUM_TESTED"]));
+            Assert.Equal(33.3, Convert.ToDouble(ampicillin["PERC_RES"]), 1);
+            Assert.Equal(16.7, Convert.ToDouble(ampicillin["PERC_INT"]), 1);
+            Assert.Equal(50.0, Convert.ToDouble(ampicillin["PERC_SUSC"]), 1);
+        }
+
+        // Isolate listing of the E. coli resistant to ampicillin: the patients P1 (first isolate, 6 mm)
+        // and P4 (10 mm), one row each.
+        [Fact]
+        public void IsolateListingListsTheIsolatesMatchingTheAntibioticCriterion()
+        {
+            var listing = Analyse("IsolateListing", "Study = Isolate listing", "Organisms = eco", "Antibiotics: AMP_ND10 =R");
+            Assert.Equal(new[] { "P1/S0", "P4/S3" }, listing.Rows.Cast<System.Data.DataRow>().Select(r => r["PATIENT_ID"] + "/" + r["SPEC_NUM"]).OrderBy(x => x));
+        }
+
+        // Resistance profiles of the E. coli (first isolate per patient): one letter per antibiotic the
+        // isolate is resistant to (A ampicillin, C ciprofloxacin), blank when susceptible or intermediate,
+        // "-" when not tested (cefoxitin), and the number of resistant antibiotics.
+        [Fact]
+        public void ResistanceProfileListingGivesEachIsolateItsResistantAntibiotics()
+        {
+            var profiles = Analyse("ProfileListing", "Study = Resistance profiles listing", "Organisms = eco", "One per patient, unit = By patient, First isolate");
+            Assert.Equal(new[] { "P1:A -:1", "P2:  -:0", "P3:AC-:2", "P4:AC-:2", "P5: C-:1", "P6:  -:0" },
+                profiles.Rows.Cast<System.Data.DataRow>().Select(r => r["PATIENT_ID"] + ":" + r["PROFILE"] + ":" + r["NUM_RES"]).OrderBy(x => x));
+        }
+
+        // Cefoxitin has no breakpoints in the laboratory: with dynamic breakpoints the engine's CLSI
+        // S. aureus breakpoints (R <= 21, S >= 22) interpret the zones 12, 22 and 17 mm: 2 of 3 resistant.
+        [Fact]
+        public void DynamicBreakpointsInterpretThroughTheEngine()
+        {
+            var ris = Analyse("RIS", "Study = %RIS", "Organisms = sau", "Options, Overall: Use dynamic breakpoints = True");
+            var cefoxitin = Row(ris, "BP_TYPE", "Human");
+            Assert.Equal("FOX", cefoxitin["DRUG_CODE"]);
+            Assert.Equal(3, Convert.ToInt32(cefoxitin["NUM_TESTED"]));
+            Assert.Equal(66.7, Convert.ToDouble(cefoxitin["PERC_RES"]), 1);
+        }
+
+        // Save macro (NewMacroCreationForm's Save writes the current settings with all sections
+        // chosen): loaded again, the macro gives the same analysis.
+        [Fact]
+        public void SavedMacroLoadsTheSameAnalysis()
+        {
+            StartProgram();
+            File.WriteAllLines(Folder + "first.mcr", new[] { "Data file = " + Folder + "data.sqlite", "Study = Isolate listing", "Organisms = eco",
+                "Antibiotics: AMP_ND10 =R", "One per patient, unit = By patient, First isolate" });
+            LoadMacro("first.mcr");
+            string saveType = "MACROS", name = "Resistant E. coli";
+            var selections = new MacroSaveSelections { Laboratory = true, AnalysisType = true, Organisms = true, Isolates = true, DataFiles = true, Output = true, IsolateAlerts = true };
+            var rules = new ExpertRule[1];
+            using (var macro = new StreamWriter(Folder + "saved.mcr"))
+                modAnalysisRoutines.ExpertRules.SaveMacroExpertRulesParameters(ref saveType, macro, ref name, ref selections, ref rules);
+
+            modAnalysisRoutines.InitializeAnalysis(ref Globals.Analysis, ref Globals.s_analysisOptions, ref Globals.s_analysisAlerts, ref Globals.s_analysisExportFiles, ref Globals.s_analysisClusterDetectionOptions);
+            LoadMacro("saved.mcr");
+            Assert.Equal(AnalysisStudyTypes.IsolateListing, Globals.Analysis.Study);
+            Assert.Equal("eco", Globals.s_analysisOrganisms[1].Code);
+            Assert.Equal(AnalysisOptions.OnePerPatientOptions.FirstIsolate, Globals.s_analysisOptions.OnePerPatientOption);
+            Assert.Equal("data.sqlite", Globals.s_analysisFiles[1].FileName);
+            Assert.Equal((int)AntibioticComparisonType.Resistant, Globals.s_drugCriteria[1].AntibioticComparisonType);
+        }
+
+        // Edit report (CreateReport): the report's components are listed with the names read from
+        // them: its macro's name, its sub-report's name, and a macro that is not there.
+        [Fact]
+        public void ReportEditorListsTheComponentsByTheirNames()
+        {
+            StartProgram();
+            File.WriteAllLines(Folder + "resistant.mcr", new[] { "Macro name = Resistant E. coli", "Study = Isolate listing" });
+            File.WriteAllLines(Folder + "monthly.rpt", new[] { "Report name=Monthly" });
+            File.WriteAllLines(Folder + "weekly.rpt", new[] { "Report name=Weekly", "resistant.mcr", "monthly.rpt", "missing.mcr" });
+            using (var editor = new CreateReport())
+            {
+                editor.LoadForm("EDIT", Folder, "weekly.rpt");
+                editor.Show();
+                Assert.Equal(new[] { "Macro: Resistant E. coli", "Report: Monthly", "(missing.mcr) - " + TorroTec.TorroTec_Resources.Resources.ThisIsNotAValidMacroFile },
+                    editor.lstReportComponentsSelected.Items.Cast<object>().Select(item => item.ToString()));
+            }
+        }
+
+        // Quick analysis, standard report "Organism and antibiotic statistics" (as shipped beside the
+        // program) over the data file chosen on the screen: the %RIS of all organisms together, first
+        // isolate of each of the 11 patients: ampicillin R 5 of 11. (Its output, the AnalysisOutput
+        // form, holds a chart, which Mono cannot build: the report logs that error.)
+        [Fact]
+        public void QuickAnalysisRunsTheStandardReportOverTheChosenFile()
+        {
+            StartProgram();
+            Globals.s_applicationConfigPath = Folder;
+            Globals.Laboratory.ConfigurationFile = "labTST.T1";
+            Assert.True(modConfigurationRoutines.ReadConfigurationFile());
+            string reports = Path.Combine(Root, "002_CALNEVIO", "MacroTemplates", "StandardReports") + Path.DirectorySeparatorChar, report = "2. Organism and antibiotic statistics (Excel).rpt";
+            var output = OutputModes.File;
+            var outputFiles = new AnalysisExportFiles { OutputFileFormat = DataFileFormats.Text, NumExportFiles = 1, FirstExportFilePath = Folder, FirstExportFileName = "quick.txt" };
+            int rowHeight = 10;
+            FileNameInfo[] files = { null, new FileNameInfo(Folder + "data.sqlite") };
+            Criteria[] criteria = new Criteria[1];
+            modAnalysisRoutines.QuickAnalysis.QuickAnalysisReport(ref output, ref outputFiles, ref rowHeight, ref files, ref criteria, ref reports, ref report, 20, 20, false);
+            using (var connection = new SQLiteConnection("Data Source=" + Globals.TemporaryFilesPath + Globals.TempFileCalnevioSessionSQLite))
+            {
+                var result = new System.Data.DataTable();
+                new SQLiteDataAdapter("SELECT * FROM [" + Table("RIS") + "]", connection).Fill(result);
+                var ampicillin = Row(result, "DRUG_CODE", "AMP");
+                Assert.Equal("Organism and antibiotic statistics", ampicillin["MACRO"]);
+                Assert.Equal("data.sqlite", ampicillin["FILENAME"]);
+                Assert.Equal(11, Convert.ToInt32(ampicillin["NUM_TESTED"]));
+                Assert.Equal(45.5, Convert.ToDouble(ampicillin["PERC_RES"]), 1);
+            }
+        }
+
+        // The interpretation the counts rest on (breakpoints as the laboratory stores them: zone 14-16
+        // intermediate, MIC S <= 0.25, R >= 1): a zone on the S or R breakpoint takes that category;
+        // an MIC between two dilutions is read as the next dilution up (0.3 as 0.5: I); a "<=" result
+        // on the S breakpoint is S.
+        [Fact]
+        public void InterpretationTakesTheBreakpointEdgesAndTheNextDilution()
+        {
+            StartProgram();
+            string Interpret(string result, TorroTec.Drug.TestCodes method, float low, float high)
+            {
+                float value = modAnalysisRoutines.GetDrugResultValue(ref result, method);
+                return modAnalysisRoutines.GetRawInterpretation(ref value, ref result, method, ref low, ref high, "", false);
+            }
+            Assert.Equal("S", Interpret("17", TorroTec.Drug.TestCodes.Zone, 14, 16));
+            Assert.Equal("I", Interpret("16", TorroTec.Drug.TestCodes.Zone, 14, 16));
+            Assert.Equal("R", Interpret("13", TorroTec.Drug.TestCodes.Zone, 14, 16));
+            Assert.Equal("I", Interpret("0.3", TorroTec.Drug.TestCodes.MIC, 0.25f, 1));
+            Assert.Equal("S", Interpret("<=0.25", TorroTec.Drug.TestCodes.MIC, 0.25f, 1));
+            Assert.Equal("R", Interpret("1", TorroTec.Drug.TestCodes.MIC, 0.25f, 1));
+        }
+
+        // Multi-file %RIS of two data files (the second a copy of the first): one group of rows per
+        // file, each counting its own 6 E. coli patients.
+        [Fact]
+        public void MultiFileRisGivesEachFileItsRows()
+        {
+            StartProgram();
+            File.Copy(Folder + "data.sqlite", Folder + "copy.sqlite", true);
+            var ris = Analyse("MRIS", "Data file = " + Folder + "copy.sqlite", "Study = Multi-file %RIS and distributions", "Organisms = eco", "One per patient, unit = By patient, First isolate");
+            var ampicillin = ris.Rows.Cast<System.Data.DataRow>().Where(r => r["DRUG_CODE"].ToString() == "AMP").ToList();
+            Assert.Equal(new[] { "copy.sqlite", "data.sqlite" }, ampicillin.Select(r => r["FILENAME"].ToString()).OrderBy(x => x));
+            Assert.All(ampicillin, r => Assert.Equal(6, Convert.ToInt32(r["NUM_TESTED"])));
+        }
+    }
+}
