@@ -530,5 +530,66 @@ namespace CSharp.Tests
             SaveAndReopen();
             Assert.Equal(new[] { "CIP_ED5", "AMP_ED10", "OXA_ND1", "OXA_ED1" }, Globals.s_labDrugs.Skip(1).Select(d => d.DrugCodeComplete));
         }
+    
+        // CALNEVIO_MainForm.CreateNewLabSpecial as a programme item of the File menu runs it: the new laboratory's
+        // description is answered, every other window and message box with its first button of OK/Yes or by closing;
+        // returns the windows seen and the routine's result.
+        private static System.Collections.Generic.List<string> ProgrammeLaboratory(string labType, bool update = false)
+        {
+            var seen = new System.Collections.Generic.List<string>();
+            var handled = new System.Collections.Generic.HashSet<System.Windows.Forms.Form>();
+            using (var main = new CALNEVIO_MainForm())
+            using (var timer = new System.Windows.Forms.Timer { Interval = 150 })
+            {
+                timer.Tick += (s, e) =>
+                {
+                    var form = System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().LastOrDefault(f => f.Visible && f != main && !handled.Contains(f));
+                    if (form == null) return;
+                    if (seen.LastOrDefault() != form.GetType().Name) seen.Add(form.GetType().Name);
+                    if (form is CreateOrCopyExistingLaboratory create)
+                    {
+                        handled.Add(form);
+                        var country = Find<System.Windows.Forms.ComboBox>(create, "CountryNameDropDownBox");
+                        country.SelectedIndex = country.FindStringExact("Spain");
+                        Find<System.Windows.Forms.TextBox>(create, "LaboratoryNameTextBox").Text = "Hospital Uno";
+                        Find<System.Windows.Forms.TextBox>(create, "LaboratoryCodeTextBox").Text = "H1";
+                        Find<System.Windows.Forms.CheckBox>(create, "HumanCheckbox").Checked = true;
+                        Handler(create, "OkButton_Click");
+                        return;
+                    }
+                    // the review question after the save is answered No; elsewhere OK or Yes
+                    var button = AllButtons(form).FirstOrDefault(b => new[] { "OK", form.GetType().Name == "MessageBoxForm" && seen.Count > 2 ? "No" : "Yes" }.Contains(b.Text.Replace("&", "").Trim()));
+                    if (button != null) button.PerformClick(); else form.Close();
+                };
+                timer.Start();
+                object rc = typeof(CALNEVIO_MainForm).GetMethod("CreateNewLabSpecial", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(main, new object[] { labType, update, false });
+                seen.Add("rc=" + rc);
+            }
+            return seen;
+        }
+
+        private static System.Collections.Generic.IEnumerable<System.Windows.Forms.Button> AllButtons(System.Windows.Forms.Control parent) =>
+            parent.Controls.Cast<System.Windows.Forms.Control>().SelectMany(c => (c is System.Windows.Forms.Button b ? new[] { b } : new System.Windows.Forms.Button[0]).Concat(AllButtons(c)));
+
+        // the programme routine's antibiotics, as saved by CreateNewLabSpecial, come back from the configuration file
+        private static void ProgrammeLaboratoryReadBack(string labType)
+        {
+            var seen = ProgrammeLaboratory(labType);
+            Assert.Equal("rc=True", seen.Last());
+            var set = Globals.s_labDrugs.Skip(1).Select(d => d.DrugCodeComplete).ToArray();
+            string file = Globals.Laboratory.ConfigurationFile;
+            modConfigurationRoutines.CreateNewLabDefault();
+            Globals.Laboratory.ConfigurationFile = file;
+            Assert.True(modConfigurationRoutines.ReadConfigurationFile());
+            Assert.False(Globals.s_errorEncounteredDuringAnalysis);
+            Assert.NotEmpty(set);
+            Assert.Equal(set, Globals.s_labDrugs.Skip(1).Select(d => d.DrugCodeComplete));
+        }
+
+        [Fact]
+        public void CaldaTixLaboratory() => ProgrammeLaboratoryReadBack(SpecialLabTypes.CaldaTixLab);
+
+        [Fact]
+        public void CyretixLaboratory() => ProgrammeLaboratoryReadBack(SpecialLabTypes.CYRETIX);
     }
 }
