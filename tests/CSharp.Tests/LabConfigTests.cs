@@ -591,5 +591,16 @@ namespace CSharp.Tests
 
         [Fact]
         public void CyretixLaboratory() => ProgrammeLaboratoryReadBack(SpecialLabTypes.CYRETIX);
+        [Fact]
+        public void EarsVetLaboratory() => ProgrammeLaboratoryReadBack(SpecialLabTypes.EARSVet);
+
+        [Fact]
+        public void TriCycleLaboratory() => ProgrammeLaboratoryReadBack(SpecialLabTypes.WHO_GLASS_ESBL_TriCycle);
+
+        [Fact]
+        public void EgaspLaboratory() => ProgrammeLaboratoryReadBack(SpecialLabTypes.GLASS_EGASP);
+
+        [Fact]
+        public void ElretiaLaboratory() => ProgrammeLaboratoryReadBack(SpecialLabTypes.ElretiaLab);
     }
 }
