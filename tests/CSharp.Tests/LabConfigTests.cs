@@ -602,5 +602,19 @@ namespace CSharp.Tests
 
         [Fact]
         public void ElretiaLaboratory() => ProgrammeLaboratoryReadBack(SpecialLabTypes.ElretiaLab);
+
+        // AMRIS adds no antibiotics: its module's data fields and all four laboratory kinds (the description asked human only)
+        [Fact]
+        public void AmrisLaboratory()
+        {
+            Assert.Equal("rc=True", ProgrammeLaboratory(SpecialLabTypes.AMRIS).Last());
+            var fields = Globals.s_labDataFields.Skip(1).Select(f => f.dbName).ToArray();
+            string file = Globals.Laboratory.ConfigurationFile;
+            modConfigurationRoutines.CreateNewLabDefault();
+            Globals.Laboratory.ConfigurationFile = file;
+            Assert.True(modConfigurationRoutines.ReadConfigurationFile());
+            Assert.True(Globals.Laboratory.FoodLab && Globals.Laboratory.EnvironmentalLab);
+            Assert.Equal(fields, Globals.s_labDataFields.Skip(1).Select(f => f.dbName));
+        }
     }
 }
