@@ -603,6 +603,12 @@ namespace CSharp.Tests
         [Fact]
         public void ElretiaLaboratory() => ProgrammeLaboratoryReadBack(SpecialLabTypes.ElretiaLab);
 
+        [Fact]
+        public void EarsNetLaboratory() => ProgrammeLaboratoryReadBack(SpecialLabTypes.EARS_Net_CAESAR_Lab);
+
+        [Fact]
+        public void GlassLaboratory() => ProgrammeLaboratoryReadBack(SpecialLabTypes.GLASS_AMR);
+
         // AMRIS adds no antibiotics: its module's data fields and all four laboratory kinds (the description asked human only)
         [Fact]
         public void AmrisLaboratory()
