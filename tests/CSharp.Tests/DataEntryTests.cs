@@ -77,6 +77,20 @@ namespace CSharp.Tests
         }
 
         // Types into the text box of a field and leaves it, as the user does.
+        // Saves P1 (eco) and P2 (sau) and selects the first in the list.
+        static void SaveTwoIsolatesAndSelectTheFirst(DataEntryForm form)
+        {
+            Enter(form, "PATIENT_ID", "P1");
+            Enter(form, "ORGANISM", "eco");
+            Assert.True((bool)Call(form, "SaveData", DataEntryInitMode.ClearAll));
+            Enter(form, "PATIENT_ID", "P2");
+            Enter(form, "ORGANISM", "sau");
+            Assert.True((bool)Call(form, "SaveData", DataEntryInitMode.ClearAll));
+            var grid = Get<DataGridView>(form, "IsolateDisplayGrid");
+            grid.ClearSelection();
+            grid.Rows[0].Selected = true;
+        }
+
         static void Enter(DataEntryForm form, string field, string text)
         {
             var fields = Get<DataField[]>(form, "DataEntryFields");
@@ -119,16 +133,7 @@ namespace CSharp.Tests
             string file = dir + "W2026USA.TST";
             using (var form = NewDataFile(file))
             {
-                Enter(form, "PATIENT_ID", "P1");
-                Enter(form, "ORGANISM", "eco");
-                Assert.True((bool)Call(form, "SaveData", DataEntryInitMode.ClearAll));
-                Enter(form, "PATIENT_ID", "P2");
-                Enter(form, "ORGANISM", "sau");
-                Assert.True((bool)Call(form, "SaveData", DataEntryInitMode.ClearAll));
-
-                var grid = Get<DataGridView>(form, "IsolateDisplayGrid");
-                grid.ClearSelection();
-                grid.Rows[0].Selected = true;
+                SaveTwoIsolatesAndSelectTheFirst(form);
                 Call(form, "EditIsolateButton_Click", form, EventArgs.Empty);
                 Enter(form, "PATIENT_ID", "P9");
                 Assert.True((bool)Call(form, "SaveData", DataEntryInitMode.Editing));
@@ -195,16 +200,7 @@ namespace CSharp.Tests
             string file = dir + "W2026USA.TST";
             using (var form = NewDataFile(file))
             {
-                Enter(form, "PATIENT_ID", "P1");
-                Enter(form, "ORGANISM", "eco");
-                Assert.True((bool)Call(form, "SaveData", DataEntryInitMode.ClearAll));
-                Enter(form, "PATIENT_ID", "P2");
-                Enter(form, "ORGANISM", "sau");
-                Assert.True((bool)Call(form, "SaveData", DataEntryInitMode.ClearAll));
-
-                var grid = Get<DataGridView>(form, "IsolateDisplayGrid");
-                grid.ClearSelection();
-                grid.Rows[0].Selected = true;
+                SaveTwoIsolatesAndSelectTheFirst(form);
                 var answered = AnswerMessageBoxes(DialogResult.Yes);
                 Call(form, "DeleteIsolateButton_Click", form, EventArgs.Empty);
                 Assert.Equal(1, answered());
