@@ -78,7 +78,7 @@ namespace CALNEVIO
             this.FormClosing += new System.Windows.Forms.FormClosingEventHandler(this.PostponeOnCancel);
             this.ResumeLayout(false);
         }
-        private bool ModifyLabMode { get; set; }
+        protected bool ModifyLabMode { get; set; }
         public DynamicBreakpointsNotification(bool modifyLab)
         {
             InitializeComponent();
@@ -92,7 +92,7 @@ namespace CALNEVIO
             AskMeLaterButton.Text = TorroTec.TorroTec_Resources.Resources.AskMeInOneMonth;
             NoButton.Text = TorroTec.TorroTec_Resources.Resources.No1;
         }
-        private void YesButton_Click(object sender, EventArgs e)
+        protected virtual void YesButton_Click(object sender, EventArgs e)
         {
             this.Cursor = Cursors.WaitCursor;
             modConfigurationRoutines.ReadConfigurationFile(true, _LoadBreakpointsFromFile: true);
@@ -104,7 +104,7 @@ namespace CALNEVIO
             this.Close();
         }
 
-        private void PostponeOnCancel(object s, EventArgs e)
+        protected virtual void PostponeOnCancel(object s, EventArgs e)
         {
             if (DialogResult == System.Windows.Forms.DialogResult.Cancel)
             {
@@ -116,7 +116,7 @@ namespace CALNEVIO
             }
         }
 
-        private void NoButton_Click(object sender, EventArgs e)
+        protected virtual void NoButton_Click(object sender, EventArgs e)
         {
             this.Cursor = Cursors.WaitCursor;
             modConfigurationRoutines.ReadConfigurationFile(true, _LoadBreakpointsFromFile: true);

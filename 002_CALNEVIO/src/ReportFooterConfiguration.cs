@@ -1,7 +1,6 @@
 using System;
 using System.Drawing;
 using System.Windows.Forms;
-using TorroTec;
 using TorroTec_Resources = TorroTec.TorroTec_Resources;
 
 namespace CALNEVIO
@@ -11,13 +10,9 @@ namespace CALNEVIO
     /// printed, and two footer lines with their alignment (0 left, 1 right, 2 centre). Edits
     /// Globals.s_clinicalReportFormatTemporary (arrays 1-based) when closed with OK; the footer fonts are kept as they are.
     /// </summary>
-    internal class ReportFooterConfiguration : FormTemplate
+    internal class ReportFooterConfiguration : ReportLinesConfiguration
     {
-        private const int NumberOfLines = 2;
-        private readonly TextBox[] txtReportFooter = new TextBox[NumberOfLines];
-        private readonly ComboBox[] cmbAlignment = new ComboBox[NumberOfLines];
-
-        public ReportFooterConfiguration()
+        public ReportFooterConfiguration() : base(2, 40, 520)
         {
             InitializeComponent();
         }
@@ -29,49 +24,15 @@ namespace CALNEVIO
         private void ReportFooterConfiguration_Load(object sender, EventArgs e)
         {
             ref var format = ref Globals.s_clinicalReportFormatTemporary;
-            Array.Resize(ref format.ReportFooter, NumberOfLines + 1);
-            Array.Resize(ref format.ReportFooterFont, NumberOfLines + 1);
-            Array.Resize(ref format.ReportFooterAlignment, NumberOfLines + 1);
             chkIncludeReportFooter.Checked = format.ReportFooterInclude;
-            bool haveFooter = false;
-            for (int i = 1; i <= NumberOfLines; i++)
-            {
-                if (!string.IsNullOrWhiteSpace(format.ReportFooter[i]))
-                    haveFooter = true;
-                else
-                    format.ReportFooterAlignment[i] = 0;
-            }
-            if (!haveFooter)
-            {
-                format.ReportFooter[1] = DefaultFooter();
-                format.ReportFooter[2] = string.Empty;
-            }
-            for (int i = 1; i <= NumberOfLines; i++)
-            {
-                txtReportFooter[i - 1].Text = format.ReportFooter[i];
-                cmbAlignment[i - 1].SelectedIndex = Math.Max(0, Math.Min(2, format.ReportFooterAlignment[i]));
-            }
-        }
-
-        private void cmbAlignment_SelectedIndexChanged(object sender, EventArgs e)
-        {
-            int line = Array.IndexOf(cmbAlignment, sender);
-            if (line >= 0 && cmbAlignment[line].SelectedIndex >= 0)
-                txtReportFooter[line].TextAlign = (HorizontalAlignment)cmbAlignment[line].SelectedIndex;
+            ShowLines(ref format.ReportFooter, ref format.ReportFooterFont, ref format.ReportFooterAlignment, 0, DefaultFooter(), string.Empty);
         }
 
         private void cmdOK_Click(object sender, EventArgs e)
         {
             ref var format = ref Globals.s_clinicalReportFormatTemporary;
             format.ReportFooterInclude = chkIncludeReportFooter.Checked;
-            format.ReportFooter = new string[NumberOfLines + 1];
-            for (int i = 1; i <= NumberOfLines; i++)
-            {
-                format.ReportFooter[i] = txtReportFooter[i - 1].Text;
-                format.ReportFooterAlignment[i] = Math.Max(0, cmbAlignment[i - 1].SelectedIndex);
-            }
-            DialogResult = DialogResult.OK;
-            Close();
+            SaveLines(out format.ReportFooter, format.ReportFooterAlignment);
         }
 
         #region Designer
@@ -84,15 +45,6 @@ namespace CALNEVIO
         {
             SuspendLayout();
             chkIncludeReportFooter = new CheckBox { Name = "chkIncludeReportFooter", Text = "Print the footer", Location = new Point(12, 10), Size = new Size(300, 22) };
-            for (int i = 0; i < NumberOfLines; i++)
-            {
-                txtReportFooter[i] = new TextBox { Name = "txtReportFooter_" + i, Location = new Point(12, 40 + 30 * i), Size = new Size(520, 20) };
-                cmbAlignment[i] = new ComboBox { Name = "cmbAlignment_" + i, DropDownStyle = ComboBoxStyle.DropDownList, Location = new Point(540, 40 + 30 * i), Size = new Size(100, 21) };
-                cmbAlignment[i].Items.AddRange(new object[] { "Left", "Right", "Center" });
-                cmbAlignment[i].SelectedIndexChanged += cmbAlignment_SelectedIndexChanged;
-                Controls.Add(txtReportFooter[i]);
-                Controls.Add(cmbAlignment[i]);
-            }
             cmdOK = new Button { Name = "cmdOK", Text = TorroTec_Resources.Resources.OK, Location = new Point(464, 110), Size = new Size(84, 25) };
             cmdCancel = new Button { Name = "cmdCancel", Text = TorroTec_Resources.Resources.Cancel, Location = new Point(556, 110), Size = new Size(84, 25), DialogResult = DialogResult.Cancel };
             cmdOK.Click += cmdOK_Click;

@@ -220,7 +220,7 @@ namespace CSharp.Tests
                 using (var header = new ReportHeaderConfiguration())
                 {
                     header.Show();
-                    Get<TextBox[]>(header, "txtReportHeading")[1].Text = "Microbiology department";
+                    Get<TextBox[]>(header, "txtReportLine")[1].Text = "Microbiology department";
                     Call(header, "cmdOK_Click", header, EventArgs.Empty);
                 }
                 Get<ComboBox>(layout, "cmbNumReportsPerPage").Text = "3";

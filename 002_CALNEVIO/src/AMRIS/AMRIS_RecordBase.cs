@@ -453,7 +453,7 @@ namespace CALNEVIO.AMRIS
             }
         }
 
-        protected string GenerateAntibioticRows(IEnumerable<string> fixedFields)
+        protected virtual string GenerateAntibioticRows(IEnumerable<string> fixedFields)
         {
             var exportRows = new List<string>();
             if (this.AntibioticResults.Count == 0)

@@ -1,37 +1,20 @@
 /*
- * Formats one animal isolate for AMRIS, tagged with origin type "a". The base class fills the
- * shared fields; this class adds the suspected disease after them.
+ * Formats one animal isolate for AMRIS, tagged with origin type "a": the columns of an
+ * environmental record, then the suspected disease.
  */
 namespace CALNEVIO.AMRIS
 {
     using System.Collections.Generic;
     using System.Data;
+    using System.Linq;
     using TorroTec;
 
-    internal class AnimalRecord : AMRIS_RecordBase
+    internal class AnimalRecord : EnvironmentalRecord
     {
-        #region Constructors
-
-        /// <summary>
-        /// Constructor override, calls base constructor.
-        /// </summary>
-        public AnimalRecord() : base()
-        {
-        }
-
-        #endregion Constructors
-
-        #region Properties - Protected Override
-
         /// <summary>
         /// Origin type code this subclass hands to the base class.
         /// </summary>
         protected override string OriginType { get; } = "a";
-
-
-        #endregion Properties - Protected Override
-
-        #region Methods - Protected Override
 
         private string _disease;
         public string disease
@@ -40,14 +23,8 @@ namespace CALNEVIO.AMRIS
             set { _disease = value; }
         }
 
-        private static string ReadSpecificField(ExportDataFieldMap field, IDataReader reader, Dictionary<string, int> readerDataFields)
-        {
-            return readerDataFields.ContainsKey(field.CALNEVIO_Name) ? reader[readerDataFields[field.CALNEVIO_Name]].NullSafeString() : null;
-        }
-
         /// <summary>
-        /// Reads the columns that only this record type exports; a column missing from the listing
-        /// leaves its value blank (or the unknown code, for coded fields).
+        /// Reads the column that only this record type exports.
         /// </summary>
         protected override void PopulateExportSpecificIsolateFields(
                 IDataReader measurementReader,
@@ -56,68 +33,20 @@ namespace CALNEVIO.AMRIS
                 Dictionary<string, Dictionary<Drug.TestCodes, Dictionary<string, List<string>>>> antibioticLookup,
                 string calnevioOrganismCode)
         {
-            disease = ReadSpecificField(AMRIS_DataFields.disease, measurementReader, readerDataFields);
+            disease = HumanRecord.ReadSpecificField(AMRIS_DataFields.disease, measurementReader, readerDataFields);
         }
 
-        public override string ToString()
-        {
-            // The order must match the isolate names in GetHeader, because the values and
-            // the header columns are paired by position.
-            IEnumerable<string> valueElements
-                    = new string[]
-                    {
-                        laboratory_name,
-                        submitter_name,
-                        submission_date,
-                        survey_type,
-                        organisation_name,
-                        specimen_id,
-                        specimen_type,
-                        date_of_collection,
-                        reason,
-                        isolate_id,
-                        culture_result,
-                        organism,
-                        resphenotype,
-                        disease
-                    };
-
-            return GenerateAntibioticRows(valueElements);
-        }
-
+        /// <summary>
+        /// The isolate values of an environmental record, then this record's, as in GetHeader.
+        /// </summary>
+        protected override string GenerateAntibioticRows(IEnumerable<string> fixedFields) =>
+            base.GenerateAntibioticRows(fixedFields.Concat(new[] { disease }));
 
         protected override List<string> GetHeader()
         {
-            // laboratory_name and culture_result are written as literals because AMRIS_DataFields
-            // declares no map for them; the seven descriptor names after the blank line close the
-            // header.
-            return new List<string>()
-            {
-                "laboratory_name",
-                AMRIS_DataFields.submitter_name.Export_Name,
-                AMRIS_DataFields.submission_date.Export_Name,
-                AMRIS_DataFields.survey_type.Export_Name,
-                AMRIS_DataFields.organisation_name.Export_Name,
-                AMRIS_DataFields.specimen_id.Export_Name,
-                AMRIS_DataFields.specimen_type.Export_Name,
-                AMRIS_DataFields.date_of_collection.Export_Name,
-                AMRIS_DataFields.reason.Export_Name,
-                AMRIS_DataFields.isolate_id.Export_Name,
-                "culture_result",
-                AMRIS_DataFields.organism.Export_Name,
-                AMRIS_DataFields.resphenotype.Export_Name,
-                AMRIS_DataFields.disease.Export_Name,
-
-                AMRIS_DataFields.AntibioticDescriptorFields.test_method,
-                AMRIS_DataFields.AntibioticDescriptorFields.guideline,
-                AMRIS_DataFields.AntibioticDescriptorFields.guideline_year,
-                AMRIS_DataFields.AntibioticDescriptorFields.interpretation_criteria,
-                AMRIS_DataFields.AntibioticDescriptorFields.antibiotic,
-                AMRIS_DataFields.AntibioticDescriptorFields.result,
-                AMRIS_DataFields.AntibioticDescriptorFields.interpretation
-            };
+            List<string> header = base.GetHeader();
+            header.InsertRange(header.IndexOf(AMRIS_DataFields.AntibioticDescriptorFields.test_method), new[] { AMRIS_DataFields.disease.Export_Name });
+            return header;
         }
-
-        #endregion Methods - Protected Override
     }
 }
