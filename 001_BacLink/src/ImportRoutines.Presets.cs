@@ -389,22 +389,13 @@ namespace BacLink
                 Globals.BacLinkFields[a.IsolateNumber].ImportField.LocalFieldName = "ID_ISOLATE";
 
                 Globals.BacLinkFields[a.LocationType].ImportField.LocalFieldName = "ORIGIN";
-                Globals.BacLinkFields[a.LocationType].ExportField.CodeList = CreateCodeListDictInfo(TorroTec.CommonFields.Location.WardType, a.LocationType, CodeListDictionaryConfiguration.FormModes.CodeList, PrilaLia_CodeListsAndDictionaries.Lists.LocationType, true);
-                CodeFileLibrary.SaveUserCodesToTempFile(CodeListDictionaryConfiguration.FormModes.CodeList, Globals.BacLinkFields, Globals.BacLinkFields[a.LocationType].ExportField.dbName, Globals.BacLinkFields[a.LocationType].ExportField.CodeList, new DictionaryInfoEntry[1]);
-                Globals.BacLinkFields[a.LocationType].ExportField.CodeDictionary = CreateCodeListDictInfo(TorroTec.CommonFields.Location.WardType, a.LocationType, CodeListDictionaryConfiguration.FormModes.CodeDictionary, PrilaLia_CodeListsAndDictionaries.Dictionaries.LocationType, true);
-                CodeFileLibrary.SaveUserCodesToTempFile(CodeListDictionaryConfiguration.FormModes.CodeDictionary, Globals.BacLinkFields, Globals.BacLinkFields[a.LocationType].ExportField.dbName, Globals.BacLinkFields[a.LocationType].ExportField.CodeDictionary, new DictionaryInfoEntry[1]);
+                SetCodeListAndDictionary(a.LocationType, TorroTec.CommonFields.Location.WardType, PrilaLia_CodeListsAndDictionaries.Lists.LocationType, PrilaLia_CodeListsAndDictionaries.Dictionaries.LocationType);
 
                 Globals.BacLinkFields[a.SpecimenReason].ImportField.LocalFieldName = "REASON";
-                Globals.BacLinkFields[a.SpecimenReason].ExportField.CodeList = CreateCodeListDictInfo(TorroTec.CommonFields.Specimen.Reason, a.SpecimenReason, CodeListDictionaryConfiguration.FormModes.CodeList, PrilaLia_CodeListsAndDictionaries.Lists.SpecimenReason, true);
-                CodeFileLibrary.SaveUserCodesToTempFile(CodeListDictionaryConfiguration.FormModes.CodeList, Globals.BacLinkFields, Globals.BacLinkFields[a.SpecimenReason].ExportField.dbName, Globals.BacLinkFields[a.SpecimenReason].ExportField.CodeList, new DictionaryInfoEntry[1]);
-                Globals.BacLinkFields[a.SpecimenReason].ExportField.CodeDictionary = CreateCodeListDictInfo(TorroTec.CommonFields.Specimen.Reason, a.SpecimenReason, CodeListDictionaryConfiguration.FormModes.CodeDictionary, PrilaLia_CodeListsAndDictionaries.Dictionaries.SpecimenReason, true);
-                CodeFileLibrary.SaveUserCodesToTempFile(CodeListDictionaryConfiguration.FormModes.CodeDictionary, Globals.BacLinkFields, Globals.BacLinkFields[a.SpecimenReason].ExportField.dbName, Globals.BacLinkFields[a.SpecimenReason].ExportField.CodeDictionary, new DictionaryInfoEntry[1]);
+                SetCodeListAndDictionary(a.SpecimenReason, TorroTec.CommonFields.Specimen.Reason, PrilaLia_CodeListsAndDictionaries.Lists.SpecimenReason, PrilaLia_CodeListsAndDictionaries.Dictionaries.SpecimenReason);
 
                 Globals.BacLinkFields[a.Serotype].ImportField.LocalFieldName = "MICROORG_SEROTYPE";
-                Globals.BacLinkFields[a.Serotype].ExportField.CodeList = CreateCodeListDictInfo(CommonFields.Microbiology.Serotype, a.Serotype, CodeListDictionaryConfiguration.FormModes.CodeList, PrilaLia_CodeListsAndDictionaries.Lists.Serotype, true);
-                CodeFileLibrary.SaveUserCodesToTempFile(CodeListDictionaryConfiguration.FormModes.CodeList, Globals.BacLinkFields, Globals.BacLinkFields[a.Serotype].ExportField.dbName, Globals.BacLinkFields[a.Serotype].ExportField.CodeList, new DictionaryInfoEntry[1]);
-                Globals.BacLinkFields[a.Serotype].ExportField.CodeDictionary = CreateCodeListDictInfo(CommonFields.Microbiology.Serotype, a.Serotype, CodeListDictionaryConfiguration.FormModes.CodeDictionary, PrilaLia_CodeListsAndDictionaries.Dictionaries.Serotype, true);
-                CodeFileLibrary.SaveUserCodesToTempFile(CodeListDictionaryConfiguration.FormModes.CodeDictionary, Globals.BacLinkFields, Globals.BacLinkFields[a.Serotype].ExportField.dbName, Globals.BacLinkFields[a.Serotype].ExportField.CodeDictionary, new DictionaryInfoEntry[1]);
+                SetCodeListAndDictionary(a.Serotype, CommonFields.Microbiology.Serotype, PrilaLia_CodeListsAndDictionaries.Lists.Serotype, PrilaLia_CodeListsAndDictionaries.Dictionaries.Serotype);
 
                 // Data should only be imported from coded files, not from the free text of the surveillance file,
                 // so the patient demographic fields are neither shown nor exported.
@@ -420,30 +411,14 @@ namespace BacLink
                 int intEndFieldValue = Globals.BacLinkFields.Length - 1;
                 Array.Resize(ref Globals.BacLinkFields, intEndFieldValue + 22 + 1);
                 modDatabaseRoutines.DefineBacLinkField(intEndFieldValue + 1, ref Globals.BacLinkFields, "", "Surveillance program", TorroTec.VetFields.SurveillanceProgram, "TEXT", 100, "", ref blankDictInfo1, ref blankDictInfo2, true, true);
-                int intAnimalSpecies = intEndFieldValue + 2;
-                DictionaryInfo intAnimalSpeciesCodeList = CreateCodeListDictInfo(TorroTec.VetFields.AnimalSpecies, intAnimalSpecies, CodeListDictionaryConfiguration.FormModes.CodeList, PrilaLia_CodeListsAndDictionaries.Lists.AnimalSpecies, true);
-                DictionaryInfo intAnimalSpeciesDictionary = CreateCodeListDictInfo(TorroTec.VetFields.AnimalSpecies, intAnimalSpecies, CodeListDictionaryConfiguration.FormModes.CodeDictionary, PrilaLia_CodeListsAndDictionaries.Dictionaries.AnimalSpecies, true);
-                modDatabaseRoutines.DefineBacLinkField(intAnimalSpecies, ref Globals.BacLinkFields, "SPECIES", "Animal species", TorroTec.VetFields.AnimalSpecies, "TEXT", 100, "", ref intAnimalSpeciesCodeList, ref intAnimalSpeciesDictionary, true, true);
-                CodeFileLibrary.SaveUserCodesToTempFile(CodeListDictionaryConfiguration.FormModes.CodeList, Globals.BacLinkFields, Globals.BacLinkFields[intAnimalSpecies].ExportField.dbName, Globals.BacLinkFields[intAnimalSpecies].ExportField.CodeList, new DictionaryInfoEntry[1]);
-                CodeFileLibrary.SaveUserCodesToTempFile(CodeListDictionaryConfiguration.FormModes.CodeDictionary, Globals.BacLinkFields, Globals.BacLinkFields[intAnimalSpecies].ExportField.dbName, Globals.BacLinkFields[intAnimalSpecies].ExportField.CodeDictionary, new DictionaryInfoEntry[1]);
-                int intSpeciesProduct = intEndFieldValue + 3;
-                DictionaryInfo intSpeciesProductCodeList = CreateCodeListDictInfo(TorroTec.VetFields.AnimalType, intSpeciesProduct, CodeListDictionaryConfiguration.FormModes.CodeList, PrilaLia_CodeListsAndDictionaries.Lists.AnimalType, true);
-                DictionaryInfo intSpeciesProductDictionary = CreateCodeListDictInfo(TorroTec.VetFields.AnimalType, intSpeciesProduct, CodeListDictionaryConfiguration.FormModes.CodeDictionary, PrilaLia_CodeListsAndDictionaries.Dictionaries.AnimalType, true);
-                modDatabaseRoutines.DefineBacLinkField(intSpeciesProduct, ref Globals.BacLinkFields, "SPECIES_PROD", "Animal use", TorroTec.VetFields.AnimalType, "TEXT", 100, "", ref intSpeciesProductCodeList, ref intSpeciesProductDictionary, true, true);
-                CodeFileLibrary.SaveUserCodesToTempFile(CodeListDictionaryConfiguration.FormModes.CodeList, Globals.BacLinkFields, Globals.BacLinkFields[intSpeciesProduct].ExportField.dbName, Globals.BacLinkFields[intSpeciesProduct].ExportField.CodeList, new DictionaryInfoEntry[1]);
-                CodeFileLibrary.SaveUserCodesToTempFile(CodeListDictionaryConfiguration.FormModes.CodeDictionary, Globals.BacLinkFields, Globals.BacLinkFields[intSpeciesProduct].ExportField.dbName, Globals.BacLinkFields[intSpeciesProduct].ExportField.CodeDictionary, new DictionaryInfoEntry[1]);
-                int intMarketCategory = intEndFieldValue + 4;
-                DictionaryInfo intMarketCategoryCodeList = CreateCodeListDictInfo(TorroTec.VetFields.MarketCategory, intMarketCategory, CodeListDictionaryConfiguration.FormModes.CodeList, PrilaLia_CodeListsAndDictionaries.Lists.MarketCategory, true);
-                DictionaryInfo intMarketCategoryDictionary = CreateCodeListDictInfo(TorroTec.VetFields.MarketCategory, intMarketCategory, CodeListDictionaryConfiguration.FormModes.CodeDictionary, PrilaLia_CodeListsAndDictionaries.Dictionaries.MarketCategory, true);
-                modDatabaseRoutines.DefineBacLinkField(intMarketCategory, ref Globals.BacLinkFields, "MARKET_CAT", "Market category", TorroTec.VetFields.MarketCategory, "TEXT", 100, "", ref intMarketCategoryCodeList, ref intMarketCategoryDictionary, true, true);
-                CodeFileLibrary.SaveUserCodesToTempFile(CodeListDictionaryConfiguration.FormModes.CodeList, Globals.BacLinkFields, Globals.BacLinkFields[intMarketCategory].ExportField.dbName, Globals.BacLinkFields[intMarketCategory].ExportField.CodeList, new DictionaryInfoEntry[1]);
-                CodeFileLibrary.SaveUserCodesToTempFile(CodeListDictionaryConfiguration.FormModes.CodeDictionary, Globals.BacLinkFields, Globals.BacLinkFields[intMarketCategory].ExportField.dbName, Globals.BacLinkFields[intMarketCategory].ExportField.CodeDictionary, new DictionaryInfoEntry[1]);
-                int intFarmType = intEndFieldValue + 5;
-                DictionaryInfo intFarmTypeCodeList = CreateCodeListDictInfo(TorroTec.CommonFields.Location.FarmType, intFarmType, CodeListDictionaryConfiguration.FormModes.CodeList, PrilaLia_CodeListsAndDictionaries.Lists.FarmType, true);
-                DictionaryInfo intFarmTypeDictionary = CreateCodeListDictInfo(TorroTec.CommonFields.Location.FarmType, intFarmType, CodeListDictionaryConfiguration.FormModes.CodeDictionary, PrilaLia_CodeListsAndDictionaries.Dictionaries.FarmType, true);
-                modDatabaseRoutines.DefineBacLinkField(intFarmType, ref Globals.BacLinkFields, "SPECIES_SCALE", "Farm type", TorroTec.CommonFields.Location.FarmType, "TEXT", 50, "", ref intFarmTypeCodeList, ref intFarmTypeDictionary, true, true);
-                CodeFileLibrary.SaveUserCodesToTempFile(CodeListDictionaryConfiguration.FormModes.CodeList, Globals.BacLinkFields, Globals.BacLinkFields[intFarmType].ExportField.dbName, Globals.BacLinkFields[intFarmType].ExportField.CodeList, new DictionaryInfoEntry[1]);
-                CodeFileLibrary.SaveUserCodesToTempFile(CodeListDictionaryConfiguration.FormModes.CodeDictionary, Globals.BacLinkFields, Globals.BacLinkFields[intFarmType].ExportField.dbName, Globals.BacLinkFields[intFarmType].ExportField.CodeDictionary, new DictionaryInfoEntry[1]);
+                modDatabaseRoutines.DefineBacLinkField(intEndFieldValue + 2, ref Globals.BacLinkFields, "SPECIES", "Animal species", TorroTec.VetFields.AnimalSpecies, "TEXT", 100, "", ref blankDictInfo1, ref blankDictInfo2, true, true);
+                SetCodeListAndDictionary(intEndFieldValue + 2, TorroTec.VetFields.AnimalSpecies, PrilaLia_CodeListsAndDictionaries.Lists.AnimalSpecies, PrilaLia_CodeListsAndDictionaries.Dictionaries.AnimalSpecies);
+                modDatabaseRoutines.DefineBacLinkField(intEndFieldValue + 3, ref Globals.BacLinkFields, "SPECIES_PROD", "Animal use", TorroTec.VetFields.AnimalType, "TEXT", 100, "", ref blankDictInfo1, ref blankDictInfo2, true, true);
+                SetCodeListAndDictionary(intEndFieldValue + 3, TorroTec.VetFields.AnimalType, PrilaLia_CodeListsAndDictionaries.Lists.AnimalType, PrilaLia_CodeListsAndDictionaries.Dictionaries.AnimalType);
+                modDatabaseRoutines.DefineBacLinkField(intEndFieldValue + 4, ref Globals.BacLinkFields, "MARKET_CAT", "Market category", TorroTec.VetFields.MarketCategory, "TEXT", 100, "", ref blankDictInfo1, ref blankDictInfo2, true, true);
+                SetCodeListAndDictionary(intEndFieldValue + 4, TorroTec.VetFields.MarketCategory, PrilaLia_CodeListsAndDictionaries.Lists.MarketCategory, PrilaLia_CodeListsAndDictionaries.Dictionaries.MarketCategory);
+                modDatabaseRoutines.DefineBacLinkField(intEndFieldValue + 5, ref Globals.BacLinkFields, "SPECIES_SCALE", "Farm type", TorroTec.CommonFields.Location.FarmType, "TEXT", 50, "", ref blankDictInfo1, ref blankDictInfo2, true, true);
+                SetCodeListAndDictionary(intEndFieldValue + 5, TorroTec.CommonFields.Location.FarmType, PrilaLia_CodeListsAndDictionaries.Lists.FarmType, PrilaLia_CodeListsAndDictionaries.Dictionaries.FarmType);
                 modDatabaseRoutines.DefineBacLinkField(intEndFieldValue + 6, ref Globals.BacLinkFields, "POOLED_SAMPLE", "Pooled sampling", TorroTec.CommonFields.Specimen.PooledSampling, "TEXT", 100, "", ref blankDictInfo1, ref blankDictInfo2, true, true);
                 modDatabaseRoutines.DefineBacLinkField(intEndFieldValue + 7, ref Globals.BacLinkFields, "YCOORD", "Latitude", TorroTec.CommonFields.Location.Latitude, "TEXT", 30, "", ref blankDictInfo1, ref blankDictInfo2, true, true);
                 modDatabaseRoutines.DefineBacLinkField(intEndFieldValue + 8, ref Globals.BacLinkFields, "XCOORD", "Longitude", TorroTec.CommonFields.Location.Longitude, "TEXT", 30, "", ref blankDictInfo1, ref blankDictInfo2, true, true);
@@ -465,6 +440,19 @@ namespace BacLink
 
                 // No drug columns: the results come one per row
                 Globals.ImportFileDrugs = new Type_ImportAntibioticFields[1];
+            }
+
+            /// <summary>
+            /// Gives a field its code list and code dictionary, copied from the preset's template files, each saved to the
+            /// temporary code file at once.
+            /// </summary>
+            private static void SetCodeListAndDictionary(int field, string fieldName, string listFile, string dictionaryFile)
+            {
+                ref Type_ImportExportFields f = ref Globals.BacLinkFields[field];
+                f.ExportField.CodeList = CreateCodeListDictInfo(fieldName, field, CodeListDictionaryConfiguration.FormModes.CodeList, listFile, true);
+                CodeFileLibrary.SaveUserCodesToTempFile(CodeListDictionaryConfiguration.FormModes.CodeList, Globals.BacLinkFields, f.ExportField.dbName, f.ExportField.CodeList, new DictionaryInfoEntry[1]);
+                f.ExportField.CodeDictionary = CreateCodeListDictInfo(fieldName, field, CodeListDictionaryConfiguration.FormModes.CodeDictionary, dictionaryFile, true);
+                CodeFileLibrary.SaveUserCodesToTempFile(CodeListDictionaryConfiguration.FormModes.CodeDictionary, Globals.BacLinkFields, f.ExportField.dbName, f.ExportField.CodeDictionary, new DictionaryInfoEntry[1]);
             }
 
             /// <summary>

@@ -10,9 +10,6 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
         Private ReadOnly m_Controls As New SortedList(Of Short, Object)
         Private ReadOnly m_Indices As New Dictionary(Of Object, Short)
 
-        Public Sub New()
-        End Sub
-
         Public Sub New(ByVal Container As IContainer)
             Container.Add(Me)
         End Sub
@@ -49,21 +46,27 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
         End Sub
     End Class
 
-    Public Class ButtonArray
+    ''' <summary>A control array of one control type: its controls by index.</summary>
+    Public MustInherit Class ControlArray(Of T)
         Inherits BaseControlArray
-        Public Event Click As EventHandler
 
-        Public Sub New()
-        End Sub
         Public Sub New(ByVal Container As IContainer)
             MyBase.New(Container)
         End Sub
 
-        Default Public ReadOnly Property Item(ByVal Index As Short) As Button
+        Default Public ReadOnly Property Item(ByVal Index As Short) As T
             Get
-                Return CType(BaseGetItem(Index), Button)
+                Return CType(BaseGetItem(Index), T)
             End Get
         End Property
+    End Class
+
+    Public Class ButtonArray
+        Inherits ControlArray(Of Button)
+        Public Event Click As EventHandler
+        Public Sub New(ByVal Container As IContainer)
+            MyBase.New(Container)
+        End Sub
 
         Protected Overrides Sub HookUpControlEvents(ByVal o As Object)
             AddHandler CType(o, Button).Click, Sub(sender, e) RaiseEvent Click(sender, e)
@@ -71,36 +74,18 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
     End Class
 
     Public Class LabelArray
-        Inherits BaseControlArray
-
-        Public Sub New()
-        End Sub
+        Inherits ControlArray(Of Label)
         Public Sub New(ByVal Container As IContainer)
             MyBase.New(Container)
         End Sub
-
-        Default Public ReadOnly Property Item(ByVal Index As Short) As Label
-            Get
-                Return CType(BaseGetItem(Index), Label)
-            End Get
-        End Property
     End Class
 
     Public Class RadioButtonArray
-        Inherits BaseControlArray
+        Inherits ControlArray(Of RadioButton)
         Public Event CheckedChanged As EventHandler
-
-        Public Sub New()
-        End Sub
         Public Sub New(ByVal Container As IContainer)
             MyBase.New(Container)
         End Sub
-
-        Default Public ReadOnly Property Item(ByVal Index As Short) As RadioButton
-            Get
-                Return CType(BaseGetItem(Index), RadioButton)
-            End Get
-        End Property
 
         Protected Overrides Sub HookUpControlEvents(ByVal o As Object)
             AddHandler CType(o, RadioButton).CheckedChanged, Sub(sender, e) RaiseEvent CheckedChanged(sender, e)
@@ -108,22 +93,13 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
     End Class
 
     Public Class TextBoxArray
-        Inherits BaseControlArray
+        Inherits ControlArray(Of TextBox)
         Public Event Enter As EventHandler
         Public Event Leave As EventHandler
         Public Event TextChanged As EventHandler
-
-        Public Sub New()
-        End Sub
         Public Sub New(ByVal Container As IContainer)
             MyBase.New(Container)
         End Sub
-
-        Default Public ReadOnly Property Item(ByVal Index As Short) As TextBox
-            Get
-                Return CType(BaseGetItem(Index), TextBox)
-            End Get
-        End Property
 
         Protected Overrides Sub HookUpControlEvents(ByVal o As Object)
             Dim box As TextBox = CType(o, TextBox)
@@ -134,21 +110,11 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
     End Class
 
     Public Class CheckBoxArray
-        Inherits BaseControlArray
-
+        Inherits ControlArray(Of CheckBox)
         Public Event CheckStateChanged As EventHandler
-
-        Public Sub New()
-        End Sub
         Public Sub New(ByVal Container As IContainer)
             MyBase.New(Container)
         End Sub
-
-        Default Public ReadOnly Property Item(ByVal Index As Short) As CheckBox
-            Get
-                Return CType(BaseGetItem(Index), CheckBox)
-            End Get
-        End Property
 
         Protected Overrides Sub HookUpControlEvents(ByVal o As Object)
             AddHandler CType(o, CheckBox).CheckStateChanged, Sub(sender, e) RaiseEvent CheckStateChanged(sender, e)
@@ -156,20 +122,11 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
     End Class
 
     Public Class ComboBoxArray
-        Inherits BaseControlArray
+        Inherits ControlArray(Of ComboBox)
         Public Event SelectedIndexChanged As EventHandler
-
-        Public Sub New()
-        End Sub
         Public Sub New(ByVal Container As IContainer)
             MyBase.New(Container)
         End Sub
-
-        Default Public ReadOnly Property Item(ByVal Index As Short) As ComboBox
-            Get
-                Return CType(BaseGetItem(Index), ComboBox)
-            End Get
-        End Property
 
         Protected Overrides Sub HookUpControlEvents(ByVal o As Object)
             AddHandler CType(o, ComboBox).SelectedIndexChanged, Sub(sender, e) RaiseEvent SelectedIndexChanged(sender, e)
@@ -177,52 +134,25 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
     End Class
 
     Public Class GroupBoxArray
-        Inherits BaseControlArray
-
-        Public Sub New()
-        End Sub
+        Inherits ControlArray(Of GroupBox)
         Public Sub New(ByVal Container As IContainer)
             MyBase.New(Container)
         End Sub
-
-        Default Public ReadOnly Property Item(ByVal Index As Short) As GroupBox
-            Get
-                Return CType(BaseGetItem(Index), GroupBox)
-            End Get
-        End Property
     End Class
 
     Public Class PanelArray
-        Inherits BaseControlArray
-
-        Public Sub New()
-        End Sub
+        Inherits ControlArray(Of Panel)
         Public Sub New(ByVal Container As IContainer)
             MyBase.New(Container)
         End Sub
-
-        Default Public ReadOnly Property Item(ByVal Index As Short) As Panel
-            Get
-                Return CType(BaseGetItem(Index), Panel)
-            End Get
-        End Property
     End Class
 
     Public Class ToolStripMenuItemArray
-        Inherits BaseControlArray
+        Inherits ControlArray(Of ToolStripMenuItem)
         Public Event Click As EventHandler
-
-        Public Sub New()
-        End Sub
         Public Sub New(ByVal Container As IContainer)
             MyBase.New(Container)
         End Sub
-
-        Default Public ReadOnly Property Item(ByVal Index As Short) As ToolStripMenuItem
-            Get
-                Return CType(BaseGetItem(Index), ToolStripMenuItem)
-            End Get
-        End Property
 
         Protected Overrides Sub HookUpControlEvents(ByVal o As Object)
             AddHandler CType(o, ToolStripItem).Click, Sub(sender, e) RaiseEvent Click(sender, e)
