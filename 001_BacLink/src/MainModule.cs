@@ -157,30 +157,15 @@ namespace BacLink
         /// The OEM encoding of the country (country table), else of the system, else code page
         /// 437. A code page of 0 or 1 counts as none.
         /// </summary>
-        internal static Encoding WindowsSystemDefaultOemEncoding(string countryCode)
-        {
-            int codePage = CodeLookup.LookupDefaultOEMCodePage(Globals.CountriesTable, countryCode);
-            if (codePage <= 1)
-            {
-                codePage = CultureInfo.CurrentCulture.TextInfo.OEMCodePage;
-                if (codePage <= 1)
-                    codePage = 437;
-            }
-            return Encoding.GetEncoding(codePage);
-        }
+        internal static Encoding WindowsSystemDefaultOemEncoding(string countryCode) =>
+            EncodingOrFallback(CodeLookup.LookupDefaultOEMCodePage(Globals.CountriesTable, countryCode), CultureInfo.CurrentCulture.TextInfo.OEMCodePage, 437);
 
         /// <summary>As WindowsSystemDefaultOemEncoding, for the ANSI code page (else 1252).</summary>
-        internal static Encoding WindowsSystemDefaultAnsiEncoding(string countryCode)
-        {
-            int codePage = CodeLookup.LookupDefaultANSICodePage(Globals.CountriesTable, countryCode);
-            if (codePage <= 1)
-            {
-                codePage = CultureInfo.CurrentCulture.TextInfo.ANSICodePage;
-                if (codePage <= 1)
-                    codePage = 1252;
-            }
-            return Encoding.GetEncoding(codePage);
-        }
+        internal static Encoding WindowsSystemDefaultAnsiEncoding(string countryCode) =>
+            EncodingOrFallback(CodeLookup.LookupDefaultANSICodePage(Globals.CountriesTable, countryCode), CultureInfo.CurrentCulture.TextInfo.ANSICodePage, 1252);
+
+        private static Encoding EncodingOrFallback(int codePage, int systemCodePage, int fallbackCodePage) =>
+            Encoding.GetEncoding(codePage > 1 ? codePage : systemCodePage > 1 ? systemCodePage : fallbackCodePage);
 
         /// <summary>
         /// The first characters of a text that fit in a field of the given length, counting two
@@ -210,35 +195,23 @@ namespace BacLink
         /// filter. The chosen folder and file come back in filePath/fileName, the folder also in
         /// initialDirectory; cancel is set when the user closes the dialog without a file.
         /// </summary>
-        internal static void FileOpenDialog(ref string filePath, ref string fileName, ref string initialDirectory, string filter, ref bool cancel)
-        {
-            using (var dialog = new OpenFileDialog())
-            {
-                dialog.Filter = filter;
-                dialog.InitialDirectory = UsePath(ref initialDirectory);
-                dialog.FileName = fileName ?? string.Empty;
-                dialog.CheckFileExists = true;
-                cancel = dialog.ShowDialog() != DialogResult.OK;
-                if (cancel)
-                    return;
-                filePath = FixPath(Path.GetDirectoryName(dialog.FileName));
-                fileName = Path.GetFileName(dialog.FileName);
-                initialDirectory = filePath;
-            }
-        }
+        internal static void FileOpenDialog(ref string filePath, ref string fileName, ref string initialDirectory, string filter, ref bool cancel) =>
+            ShowFileDialog(new OpenFileDialog { CheckFileExists = true }, ref filePath, ref fileName, ref initialDirectory, filter, ref cancel);
 
         /// <summary>
         /// Shows a file-save dialog; as FileOpenDialog. With confirmOverwrite the user is asked
         /// before an existing file is replaced.
         /// </summary>
-        internal static void FileSaveDialog(ref string filePath, ref string fileName, ref string initialDirectory, string filter, ref bool cancel, bool confirmOverwrite)
+        internal static void FileSaveDialog(ref string filePath, ref string fileName, ref string initialDirectory, string filter, ref bool cancel, bool confirmOverwrite) =>
+            ShowFileDialog(new SaveFileDialog { OverwritePrompt = confirmOverwrite }, ref filePath, ref fileName, ref initialDirectory, filter, ref cancel);
+
+        private static void ShowFileDialog(FileDialog dialog, ref string filePath, ref string fileName, ref string initialDirectory, string filter, ref bool cancel)
         {
-            using (var dialog = new SaveFileDialog())
+            using (dialog)
             {
                 dialog.Filter = filter;
                 dialog.InitialDirectory = UsePath(ref initialDirectory);
                 dialog.FileName = fileName ?? string.Empty;
-                dialog.OverwritePrompt = confirmOverwrite;
                 cancel = dialog.ShowDialog() != DialogResult.OK;
                 if (cancel)
                     return;

@@ -23,7 +23,6 @@ Namespace ADODB
 
     Public Class Recordset
         Private m_View As New DataView(New DataTable)
-        Private ReadOnly m_Fields As New Fields(Me)
         Private m_Position As Integer
 
         ''' <summary>Opens the table named Source of the connection (made empty if it has none).</summary>
@@ -50,11 +49,7 @@ Namespace ADODB
             End Get
         End Property
 
-        Public ReadOnly Property Fields() As Fields
-            Get
-                Return m_Fields
-            End Get
-        End Property
+        Public ReadOnly Property Fields As New Fields(Me)
 
         Friend ReadOnly Property Table() As DataTable
             Get

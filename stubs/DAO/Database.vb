@@ -63,33 +63,18 @@ Namespace DAO
     End Class
 
     Public Class Database
-        Private ReadOnly m_Name As String
         Friend ReadOnly Tables As New DataSet
-        Private ReadOnly m_TableDefs As New TableDefs(Me)
-        Private ReadOnly m_QueryDefs As New QueryDefs
 
         Friend Sub New(ByVal Name As String)
-            m_Name = Name
+            Me.Name = Name
         End Sub
 
         ''' <summary>The file path the database was opened with.</summary>
-        Public ReadOnly Property Name() As String
-            Get
-                Return m_Name
-            End Get
-        End Property
+        Public ReadOnly Property Name As String
 
-        Public ReadOnly Property TableDefs() As TableDefs
-            Get
-                Return m_TableDefs
-            End Get
-        End Property
+        Public ReadOnly Property TableDefs As New TableDefs(Me)
 
-        Public ReadOnly Property QueryDefs() As QueryDefs
-            Get
-                Return m_QueryDefs
-            End Get
-        End Property
+        Public ReadOnly Property QueryDefs As New QueryDefs
 
         Public Function CreateTableDef(ByVal Name As String) As TableDef
             Return New TableDef(Name)
@@ -97,7 +82,7 @@ Namespace DAO
 
         Public Function CreateQueryDef(ByVal Name As String, ByVal SQLText As String) As QueryDef
             Dim qdf As New QueryDef(Name, SQLText)
-            m_QueryDefs.Add(qdf)
+            QueryDefs.Add(qdf)
             Return qdf
         End Function
 
@@ -110,7 +95,7 @@ Namespace DAO
         Public Function OpenRecordset(ByVal Name As String, Optional ByVal Type As Object = Nothing) As Recordset
             If Tables.Tables.Contains(Name) Then Return New Recordset(Name, Tables.Tables(Name), String.Empty, String.Empty)
             Dim sql As String = Name
-            Dim qdf As QueryDef = m_QueryDefs.Find(Name)
+            Dim qdf As QueryDef = QueryDefs.Find(Name)
             If qdf IsNot Nothing Then sql = qdf.SQL
             Dim m As Match = Regex.Match(sql, "^\s*SELECT\s+(DISTINCT\s+)?(.+?)\s+FROM\s+\[?([^\]]+?)\]?(?:\s+WHERE\s+(.+?))?(?:\s+ORDER\s+BY\s+(.+?))?\s*;?\s*$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
             If Not m.Success Then Throw New ArgumentException("Cannot find the input table or query '" & Name & "'.")
@@ -151,24 +136,14 @@ Namespace DAO
     End Class
 
     Public Class TableDef
-        Private ReadOnly m_Name As String
-        Private ReadOnly m_Fields As New Fields
 
         Friend Sub New(ByVal Name As String)
-            m_Name = Name
+            Me.Name = Name
         End Sub
 
-        Public ReadOnly Property Name() As String
-            Get
-                Return m_Name
-            End Get
-        End Property
+        Public ReadOnly Property Name As String
 
-        Public ReadOnly Property Fields() As Fields
-            Get
-                Return m_Fields
-            End Get
-        End Property
+        Public ReadOnly Property Fields As New Fields
 
         Public Function CreateField(ByVal Name As String, ByVal Type As DataTypeEnum, ByVal Size As Integer) As Field
             Return New Field(Name, Type, Size)
@@ -194,25 +169,15 @@ Namespace DAO
     End Class
 
     Public Class QueryDef
-        Private ReadOnly m_Name As String
-        Private ReadOnly m_SQL As String
 
         Friend Sub New(ByVal Name As String, ByVal SQLText As String)
-            m_Name = Name
-            m_SQL = SQLText
+            Me.Name = Name
+            Me.SQL = SQLText
         End Sub
 
-        Public ReadOnly Property Name() As String
-            Get
-                Return m_Name
-            End Get
-        End Property
+        Public ReadOnly Property Name As String
 
-        Public ReadOnly Property SQL() As String
-            Get
-                Return m_SQL
-            End Get
-        End Property
+        Public ReadOnly Property SQL As String
     End Class
 
 End Namespace

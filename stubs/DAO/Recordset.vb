@@ -16,34 +16,24 @@ Namespace DAO
     End Enum
 
     Public Class Recordset
-        Private ReadOnly m_Name As String
         Private ReadOnly m_Table As DataTable
         Private ReadOnly m_View As DataView
-        Private ReadOnly m_Fields As New Fields
         Private m_Position As Integer
         Private m_NewRow As DataRow
 
         Friend Sub New(ByVal Name As String, ByVal Table As DataTable, ByVal Filter As String, ByVal Sort As String)
-            m_Name = Name
+            Me.Name = Name
             m_Table = Table
             m_View = New DataView(Table, Filter, Sort, DataViewRowState.CurrentRows)
             For Each column As DataColumn In Table.Columns
-                m_Fields.Append(New Field(Me, column))
+                Fields.Append(New Field(Me, column))
             Next
         End Sub
 
         ''' <summary>The table, query or SQL text the recordset was opened on.</summary>
-        Public ReadOnly Property Name() As String
-            Get
-                Return m_Name
-            End Get
-        End Property
+        Public ReadOnly Property Name As String
 
-        Public ReadOnly Property Fields() As Fields
-            Get
-                Return m_Fields
-            End Get
-        End Property
+        Public ReadOnly Property Fields As New Fields
 
         Public Property Filter() As String
         Public Property Sort() As String
@@ -90,7 +80,7 @@ Namespace DAO
         Public Function OpenRecordset() As Recordset
             Dim rowFilter As String = m_View.RowFilter
             If Not String.IsNullOrEmpty(Filter) Then rowFilter = If(rowFilter = String.Empty, Filter, "(" & rowFilter & ") AND (" & Filter & ")")
-            Return New Recordset(m_Name, m_Table, rowFilter, If(String.IsNullOrEmpty(Sort), m_View.Sort, Sort))
+            Return New Recordset(Name, m_Table, rowFilter, If(String.IsNullOrEmpty(Sort), m_View.Sort, Sort))
         End Function
 
         Public Sub Close()
@@ -135,29 +125,23 @@ Namespace DAO
     Public Class Field
         Private ReadOnly m_Recordset As Recordset
         Private ReadOnly m_Column As DataColumn
-        Private ReadOnly m_Name As String
         Private ReadOnly m_Type As DataTypeEnum
-        Private ReadOnly m_Size As Integer
 
         Friend Sub New(ByVal Name As String, ByVal Type As DataTypeEnum, ByVal Size As Integer)
-            m_Name = Name
+            Me.Name = Name
             m_Type = Type
-            m_Size = Size
+            Me.Size = Size
         End Sub
 
         Friend Sub New(ByVal Recordset As Recordset, ByVal Column As DataColumn)
             m_Recordset = Recordset
             m_Column = Column
-            m_Name = Column.ColumnName
+            Me.Name = Column.ColumnName
             m_Type = DaoType(Column.DataType)
-            m_Size = If(Column.DataType Is GetType(String), If(Column.MaxLength > 0, Column.MaxLength, 255), SizeOf(m_Type))
+            Me.Size = If(Column.DataType Is GetType(String), If(Column.MaxLength > 0, Column.MaxLength, 255), SizeOf(m_Type))
         End Sub
 
-        Public ReadOnly Property Name() As String
-            Get
-                Return m_Name
-            End Get
-        End Property
+        Public ReadOnly Property Name As String
 
         Public ReadOnly Property Type() As Short
             Get
@@ -165,11 +149,7 @@ Namespace DAO
             End Get
         End Property
 
-        Public ReadOnly Property Size() As Integer
-            Get
-                Return m_Size
-            End Get
-        End Property
+        Public ReadOnly Property Size As Integer
 
         ''' <summary>Kept as set; zero-length text is always allowed here.</summary>
         Public Property AllowZeroLength() As Boolean
