@@ -2,9 +2,11 @@ using System;
 using System.Collections.Generic;
 using System.Data;
 using System.Data.SQLite;
+using System.Globalization;
 using System.IO;
 using System.Linq;
 using TorroTec;
+using CALNEVIO.WelveTecExports;
 
 /*
  * The WHO GLASS export: runs the report and macros that GLASS.Library.MacroPreparation made (their
@@ -23,6 +25,10 @@ namespace CALNEVIO.GLASS
         private const string CountryColumn = "COUNTRY";
         private const string YearColumn = "YEAR";
         private const string BatchColumn = "BATCH_ID";
+
+        // The GLASS tables that WriteGlassTables adds to the analysis database.
+        private const string GlassRisTable = "GLASS RIS";
+        private const string GlassSamplesTable = "GLASS Samples";
 
         /// <summary>
         /// Runs the GLASS analyses on the data files and writes the RIS file and the samples file.
@@ -55,6 +61,7 @@ namespace CALNEVIO.GLASS
 
                 if (Globals.CancelAnalysis || !File.Exists(analysisFiles.SQLiteDatabase)) return;
 
+                WriteGlassTables(analysisFiles.SQLiteDatabase);
                 WriteGlassFiles(analysisFiles.SQLiteDatabase, Globals.Laboratory.CountryCode, year, dataSet, risOutputFile, samplesOutputFile);
             }
             finally
@@ -95,13 +102,94 @@ namespace CALNEVIO.GLASS
                     foreach (DataRow row in table.Rows)
                     {
                         writer.WriteLine(string.Join(",", header.Select(f =>
-                            table.Columns.Contains(f) ? Quote(DatabaseHelper.NullSafeString(row[f])) :
+                            table.Columns.Contains(f) ? Quote(Convert.ToString(row[f], CultureInfo.InvariantCulture)) :
                             f == CountryColumn ? Quote(countryCode) :
                             f == YearColumn ? year.ToString() :
                             f == BatchColumn ? Quote(dataSet) : string.Empty)));
                     }
                 }
             }
+        }
+
+        /// <summary>
+        /// Turns the tables the GLASS macros wrote (a RIS and test measurements table of the RIS
+        /// macros, an isolate listing summary table of the samples macros, each macro's rows named
+        /// by its macro, "GLASS RIS - BLOOD") into the GLASS tables of the same database: the
+        /// specimen is the GLASS code after the macro name's last " - ", the pathogen the
+        /// organism's code of the WHO line listings (other organisms are left out), the sex row
+        /// (row 1) the GLASS sex code, the third row the origin where the analysis gave one. The
+        /// RIS counts come from the percentages of the number tested; the table holds no count of
+        /// isolates without a test (UNKNOWN_NO_AST 0) and no age groups (UNK).
+        /// </summary>
+        internal static void WriteGlassTables(string sqliteDatabase)
+        {
+            var ris = new DataTable(GlassRisTable);
+            foreach (string column in new[] { Validation.CommonRoutines.SpecimenColumn, Validation.CommonRoutines.PathogenColumn, Validation.CommonRoutines.GenderColumn, Validation.CommonRoutines.OriginColumn, Validation.CommonRoutines.AgeGroupColumn, Validation.CommonRoutines.AntibioticColumn })
+                ris.Columns.Add(column);
+            foreach (string column in Validation.RIS.CountColumns) ris.Columns.Add(column, typeof(int));
+            var samples = new DataTable(GlassSamplesTable);
+            foreach (string column in new[] { Validation.CommonRoutines.SpecimenColumn, Validation.CommonRoutines.GenderColumn, Validation.CommonRoutines.OriginColumn, Validation.CommonRoutines.AgeGroupColumn })
+                samples.Columns.Add(column);
+            samples.Columns.Add(Validation.Samples.PatientsColumn, typeof(int));
+
+            using (var connection = new SQLiteConnection(string.Format(SQLite_Database.SQLiteConnectionStringTemplate_NonPooling, sqliteDatabase)))
+            {
+                connection.Open();
+                var tableNames = new List<string>();
+                using (var command = new SQLiteCommand("SELECT name FROM sqlite_master WHERE type = 'table'", connection))
+                using (var reader = command.ExecuteReader())
+                {
+                    while (reader.Read()) tableNames.Add(reader.GetString(0));
+                }
+
+                foreach (string tableName in tableNames)
+                {
+                    var table = new DataTable();
+                    using (var adapter = new SQLiteDataAdapter($"SELECT * FROM [{tableName}]", connection)) adapter.Fill(table);
+                    if (!table.Columns.Contains(CommonFields.AnalysisOutput.MacroName)) continue;
+                    foreach (DataRow row in table.Rows)
+                    {
+                        string macroName = Convert.ToString(row[CommonFields.AnalysisOutput.MacroName]);
+                        string specimen = macroName.Substring(macroName.LastIndexOf(TextConstants.HyphenSpacer, StringComparison.Ordinal) + TextConstants.HyphenSpacer.Length).Trim();
+                        string gender = LorneRia_DataFields.GENDER.MapToExportCode(Convert.ToString(row["CODE1"]));
+                        string origin = Convert.ToString(row["CODE3"]);
+                        if (string.IsNullOrWhiteSpace(origin)) origin = TorroTec.GLASS.Library.StratifierCodes.UNKNOWN;
+                        if (table.Columns.Contains(CommonFields.RIS.NumberTested))
+                        {
+                            string pathogen = LorneRia_DataFields.PATHOGEN.MapToExportCode(Convert.ToString(row["ORGANISMS"]));
+                            if (string.IsNullOrEmpty(pathogen)) continue;
+                            int tested = Convert.ToInt32(row[CommonFields.RIS.NumberTested]);
+                            int resistant = Count(row["PERC_RES"], tested), intermediate = Count(row["PERC_INT"], tested), susceptible = Count(row["PERC_SUSC"], tested), nonSusceptible = Count(row["PERC_NS"], tested);
+                            ris.Rows.Add(specimen, pathogen, gender, origin, TorroTec.GLASS.Library.StratifierCodes.UNKNOWN, Convert.ToString(row["DRUG_CODE"]),
+                                resistant, intermediate, susceptible, nonSusceptible, tested - resistant - intermediate - susceptible - nonSusceptible, 0);
+                        }
+                        else if (table.Columns.Contains("NUMPATIENT"))
+                        {
+                            samples.Rows.Add(specimen, gender, origin, TorroTec.GLASS.Library.StratifierCodes.UNKNOWN, Convert.ToInt32(row["NUMPATIENT"]));
+                        }
+                    }
+                }
+
+                foreach (DataTable glassTable in new[] { ris, samples })
+                {
+                    string[] columns = glassTable.Columns.Cast<DataColumn>().Select(c => $"[{c.ColumnName}]").ToArray();
+                    new SQLiteCommand($"CREATE TABLE [{glassTable.TableName}] ({string.Join(", ", glassTable.Columns.Cast<DataColumn>().Select(c => $"[{c.ColumnName}] {(c.DataType == typeof(int) ? "INTEGER" : "TEXT")}"))})", connection).ExecuteNonQuery();
+                    foreach (DataRow row in glassTable.Rows)
+                    {
+                        using (var insert = new SQLiteCommand($"INSERT INTO [{glassTable.TableName}] ({string.Join(", ", columns)}) VALUES ({string.Join(", ", columns.Select((c, i) => "@p" + i))})", connection))
+                        {
+                            for (int i = 0; i < columns.Length; i++) insert.Parameters.AddWithValue("@p" + i, row[i]);
+                            insert.ExecuteNonQuery();
+                        }
+                    }
+                }
+            }
+        }
+
+        // The number of isolates a percentage of the tested ones stands for.
+        private static int Count(object percentage, int tested)
+        {
+            return percentage == DBNull.Value ? 0 : (int)Math.Round(Convert.ToDouble(percentage) * tested / 100);
         }
 
         private static string Quote(string value)

@@ -47,7 +47,8 @@ namespace CALNEVIO.GLASS.Validation
         }
 
         /// <summary>
-        /// The RIS (or sample) tables of the database, one macro each.
+        /// The RIS (or sample) tables of the database: those with a specimen column (the analysis's
+        /// own tables have none).
         /// </summary>
         internal static List<DataTable> ReadTables(string databaseFile, bool ris)
         {
@@ -69,7 +70,7 @@ namespace CALNEVIO.GLASS.Validation
                     {
                         adapter.Fill(table);
                     }
-                    if (table.Columns.Contains(AntibioticColumn) == ris) tables.Add(table);
+                    if (table.Columns.Contains(SpecimenColumn) && table.Columns.Contains(AntibioticColumn) == ris) tables.Add(table);
                 }
             }
             return tables;

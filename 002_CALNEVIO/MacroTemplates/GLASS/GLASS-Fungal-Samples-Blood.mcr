@@ -1,0 +1,8 @@
+Macro name = GLASS-Fungi Samples - BLOOD
+Laboratory = {GLASS laboratory file}
+Study = Isolate listing summary (Rows = SEX)
+Organisms = ALL
+One per patient, unit = By patient, First isolate
+Isolates: SPEC_TYPE = bl
+{GLASS data files}
+Output = SQLite file ({GLASS SQLite file})

@@ -1,0 +1,8 @@
+Macro name = GLASS RIS - CSF
+Laboratory = {GLASS laboratory file}
+Study = RIS and test measurements (Rows = SEX)
+Organisms = ac-, eco, hin, kpn, nme, pae, sau, spn
+One per patient, unit = By patient, First isolate
+Isolates: SPEC_TYPE = sf
+{GLASS data files}
+Output = SQLite file ({GLASS SQLite file})

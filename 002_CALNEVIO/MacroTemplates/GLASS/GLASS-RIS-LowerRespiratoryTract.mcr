@@ -1,0 +1,8 @@
+Macro name = GLASS RIS - LOWRESP
+Laboratory = {GLASS laboratory file}
+Study = RIS and test measurements (Rows = SEX)
+Organisms = ac-, eco, hin, kpn, sau, spn
+One per patient, unit = By patient, First isolate
+Isolates: SPEC_TYPE = sp
+{GLASS data files}
+Output = SQLite file ({GLASS SQLite file})

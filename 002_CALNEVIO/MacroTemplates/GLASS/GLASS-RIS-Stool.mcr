@@ -1,0 +1,8 @@
+Macro name = GLASS RIS - STOOL
+Laboratory = {GLASS laboratory file}
+Study = RIS and test measurements (Rows = SEX)
+Organisms = sal, shi
+One per patient, unit = By patient, First isolate
+Isolates: SPEC_TYPE = st
+{GLASS data files}
+Output = SQLite file ({GLASS SQLite file})

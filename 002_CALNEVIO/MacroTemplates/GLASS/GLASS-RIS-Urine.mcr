@@ -1,0 +1,8 @@
+Macro name = GLASS RIS - URINE
+Laboratory = {GLASS laboratory file}
+Study = RIS and test measurements (Rows = SEX)
+Organisms = eco, kpn
+One per patient, unit = By patient, First isolate
+Isolates: SPEC_TYPE = ur
+{GLASS data files}
+Output = SQLite file ({GLASS SQLite file})

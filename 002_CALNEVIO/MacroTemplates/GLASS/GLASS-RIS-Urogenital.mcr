@@ -1,0 +1,8 @@
+Macro name = GLASS RIS - UROGENITAL
+Laboratory = {GLASS laboratory file}
+Study = RIS and test measurements (Rows = SEX)
+Organisms = ngo
+One per patient, unit = By patient, First isolate
+Isolates: SPEC_TYPE = ug
+{GLASS data files}
+Output = SQLite file ({GLASS SQLite file})
