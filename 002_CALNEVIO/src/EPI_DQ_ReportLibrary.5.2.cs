@@ -40,8 +40,9 @@ namespace CALNEVIO
                     // Load configuration profile
                     if (Path.IsPathRooted(curArgument))
                     {
-                        // Only the file name is stored here; the directory part of a rooted path
-                        // is discarded.
+                        // Only the file name is stored here; ReadConfigurationFile reads from the
+                        // config folder, so a rooted path names its own folder.
+                        Globals.s_applicationConfigPath = Path.GetDirectoryName(Path.GetFullPath(curArgument)) + Path.DirectorySeparatorChar;
                         Globals.Laboratory.ConfigurationFile = Path.GetFileName(Path.GetFullPath(curArgument));
                     }
                     else

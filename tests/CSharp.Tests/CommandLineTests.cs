@@ -35,7 +35,8 @@ namespace CSharp.Tests
 
         public void Dispose() => Directory.Delete(_dir, true);
 
-        private (int exitCode, string error) Run(params string[] args)
+        // (internal: GlassTests runs the GLASS jobs through it too)
+        internal (int exitCode, string error) Run(params string[] args)
         {
             string program = Path.Combine(Path.GetDirectoryName(typeof(CALNEVIO.Globals).Assembly.Location), "CALNEVIO.exe");
             var start = new ProcessStartInfo("mono", "\"" + program + "\" " + string.Join(" ", Array.ConvertAll(args, a => "\"" + a + "\"")))

@@ -5,6 +5,7 @@ using System.IO;
 using System.Linq;
 using CALNEVIO;
 using CALNEVIO.GLASS.Validation;
+using DocumentFormat.OpenXml.Packaging;
 using TorroTec.DHIS2;
 using Xunit;
 
@@ -137,6 +138,98 @@ namespace CSharp.Tests
             finally
             {
                 Directory.Delete(folder, true);
+            }
+        }
+
+        // A laboratory with sex and both specimen fields, and a data file of blood isolates (E. coli
+        // of a woman, ampicillin zone 10 = R, and of a man, zone 20 = S; a no-growth culture of a
+        // woman) and a urine E. coli of a woman, run through CommandLineTests.Run.
+        private static (int exitCode, string error, string folder) RunJob(CommandLineTests commandLine, params string[] arguments)
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "glass_" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(folder);
+            File.WriteAllLines(folder + "LABGBR.TST", new[]
+            {
+                "[CALNEVIO Configuration File]", "Laboratory Name = Test lab", "Laboratory Types = Human", "", "[Data Fields]",
+                "Laboratory,LABORATORY,10,Text,Hidden", "Country,COUNTRY_A,3,Text,Hidden", "Identification number,PATIENT_ID,12,Text,Origin",
+                "Sex,SEX,1,Text,Origin", "Specimen number,SPEC_NUM,12,Text,Specimen", "Specimen date,SPEC_DATE,8,Date,Specimen",
+                "Specimen type,SPEC_TYPE,15,Text,Specimen", "Specimen type (numeric),SPEC_CODE,3,Text,Hidden", "Organism,ORGANISM,3,Text,Microbiology",
+                "", "[Antibiotics]", "AMP_ND10,Ampicillin_CLSI_Disk_10,13,14-16,17",
+            });
+            using (var connection = new SQLiteConnection($"Data Source={folder}data.sqlite"))
+            {
+                connection.Open();
+                new SQLiteCommand("CREATE TABLE Isolates (LABORATORY TEXT, COUNTRY_A TEXT, PATIENT_ID TEXT, SEX TEXT, SPEC_NUM TEXT, SPEC_DATE DATE, SPEC_TYPE TEXT, SPEC_CODE TEXT, ORGANISM TEXT, AMP_ND10 TEXT);" +
+                    "INSERT INTO Isolates VALUES ('TST', 'GBR', 'P1', 'f', 'S1', '2025-02-05', 'bl', '1', 'eco', '10');" +
+                    "INSERT INTO Isolates VALUES ('TST', 'GBR', 'P2', 'm', 'S2', '2025-02-06', 'bl', '1', 'eco', '20');" +
+                    "INSERT INTO Isolates VALUES ('TST', 'GBR', 'P3', 'f', 'S3', '2025-02-07', 'bl', '1', 'xxx', '');" +
+                    "INSERT INTO Isolates VALUES ('TST', 'GBR', 'P4', 'f', 'S4', '2025-02-08', 'ur', '2', 'eco', '10');", connection).ExecuteNonQuery();
+            }
+            SQLiteConnection.ClearAllPools();
+            var (exitCode, error) = commandLine.Run(arguments.Select(a => a.Replace("{folder}", folder)).ToArray());
+            return (exitCode, error, folder);
+        }
+
+        // GLASS-AMR aggregated (GLASS mode): GLASS.rpt runs the RIS and samples macros of each
+        // specimen; the RIS file counts the woman's resistant E. coli from blood, the samples file
+        // both women sampled for blood (the no-growth culture too).
+        [Fact]
+        public void GlassExportWritesTheRisAndSampleCounts()
+        {
+            using (var commandLine = new CommandLineTests())
+            {
+                var (exitCode, error, folder) = RunJob(commandLine, "GLASS", "{folder}LABGBR.TST", "2025", "3", "true", "{folder}data.sqlite", "{folder}ris.csv", "{folder}samples.csv");
+                try
+                {
+                    Assert.True(exitCode == 0, error);
+                    Assert.Contains("GBR,2025,DS3,BLOOD,ESCCOL,F,UNK,UNK,AMP,1,0,0,0,0,0", File.ReadAllLines(folder + "ris.csv"));
+                    Assert.Contains("GBR,2025,DS3,BLOOD,F,UNK,UNK,2", File.ReadAllLines(folder + "samples.csv"));
+                }
+                finally { Directory.Delete(folder, true); }
+            }
+        }
+
+        // GLASS individual (WHO_INDIVIDUAL): the line listing maps the organism and the numeric
+        // specimen type to their GLASS codes (WHO-LineListings ORGANISM_Map, SPEC_CODE_Map), which
+        // pick the isolate's drug restrictions.
+        [Fact]
+        public void WhoIndividualWritesTheGlassPathogenAndSpecimen()
+        {
+            using (var commandLine = new CommandLineTests())
+            {
+                var (exitCode, error, folder) = RunJob(commandLine, "WHO_INDIVIDUAL", "{folder}LABGBR.TST", "x", "false", "2025", "{folder}data.sqlite", "{folder}out.csv");
+                try
+                {
+                    Assert.True(exitCode == 0, error);
+                    string[] lines = File.ReadAllLines(folder + "out.csv");
+                    string[] header = lines[0].Split(',');
+                    string[] first = lines[1].Split(',');
+                    Assert.Equal("BLOOD", first[Array.IndexOf(header, "SPECIMEN")]);
+                    Assert.Equal("ESCCOL", first[Array.IndexOf(header, "PATHOGEN")]);
+                }
+                finally { Directory.Delete(folder, true); }
+            }
+        }
+
+        // PNG (MIMETIA): with the laboratory given by full path the report runs the GLASS export and
+        // its GLASS table counts the 3 patients sampled for blood.
+        [Fact]
+        public void MimetiaReportHoldsTheGlassPatientCount()
+        {
+            using (var commandLine = new CommandLineTests())
+            {
+                var (exitCode, error, folder) = RunJob(commandLine, "PNG", "{folder}LABGBR.TST", "{folder}png.docx", "{folder}data.sqlite");
+                try
+                {
+                    Assert.True(exitCode == 0, error);
+                    using (WordprocessingDocument document = WordprocessingDocument.Open(folder + "png.docx", false))
+                    {
+                        var table = document.MainDocumentPart.Document.Body.Descendants<DocumentFormat.OpenXml.Wordprocessing.Table>()
+                            .First(t => t.InnerText.StartsWith("Specimen typeNumber of patients"));
+                        Assert.Contains("BLOOD3", table.InnerText);
+                    }
+                }
+                finally { Directory.Delete(folder, true); }
             }
         }
     }

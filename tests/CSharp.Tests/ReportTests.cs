@@ -156,13 +156,5 @@ namespace CSharp.Tests
             Assert.Null(Run("DQ", 1, false));
             Assert.Empty(Directory.GetFiles(_folder, "*.docx"));
         }
-
-        // PNG (MIMETIA) needs the GLASS macro templates (MacroTemplates\GLASS\GLASS.rpt), which are
-        // not shipped: the job ends with the error exit and writes no document.
-        [Fact]
-        public void MimetiaReportWithoutTheGlassTemplatesWritesNoDocument()
-        {
-            Assert.Null(Run("PNG", 1, false));
-        }
     }
 }

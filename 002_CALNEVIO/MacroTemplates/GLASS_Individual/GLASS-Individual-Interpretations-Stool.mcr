@@ -1,0 +1,5 @@
+Macro name = GLASS individual interpretations - STOOL
+Study = Isolate listing
+Organisms = sal, shi
+Isolates: SPEC_CODE = 6
+Options, Isolate listing: Test interpretations = True

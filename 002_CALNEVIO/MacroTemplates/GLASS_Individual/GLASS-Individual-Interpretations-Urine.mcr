@@ -1,0 +1,5 @@
+Macro name = GLASS individual interpretations - URINE
+Study = Isolate listing
+Organisms = eco, kpn
+Isolates: SPEC_CODE = 2
+Options, Isolate listing: Test interpretations = True

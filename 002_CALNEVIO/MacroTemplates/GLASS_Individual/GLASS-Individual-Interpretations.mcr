@@ -1,4 +1,0 @@
-Macro name = GLASS individual interpretations
-Study = Isolate listing
-Organisms = ALL
-Options, Isolate listing: Test interpretations = True

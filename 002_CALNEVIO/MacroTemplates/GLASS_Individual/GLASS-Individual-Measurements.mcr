@@ -1,3 +1,0 @@
-Macro name = GLASS individual measurements
-Study = Isolate listing
-Organisms = ALL
