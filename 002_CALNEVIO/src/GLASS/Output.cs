@@ -10,8 +10,8 @@ using CALNEVIO.WelveTecExports;
 
 /*
  * The WHO GLASS export: runs the report and macros that GLASS.Library.MacroPreparation made (their
- * tables go to the SQLite file of the AnalysisFiles), then writes the RIS and the sample statistics
- * files from those tables. Written from its callers: CALNEVIO_Main (GLASS mode), the export form
+ * tables go to the SQLite file of the AnalysisFiles), turns those tables into the GLASS RIS and
+ * sample tables of the same file, then writes the RIS and the sample statistics files from them. Written from its callers: CALNEVIO_Main (GLASS mode), the export form
  * (GLASS, and the sample statistics of the WHO individual and fungal studies), the epidemiology
  * report; and from GLASS/Validation, which reads the same tables and files.
  */
