@@ -172,7 +172,8 @@ namespace CSharp.Tests
 
         // GLASS-AMR aggregated (GLASS mode): GLASS.rpt runs the RIS and samples macros of each
         // specimen; the RIS file counts the woman's resistant E. coli from blood, the samples file
-        // both women sampled for blood (the no-growth culture too).
+        // (GLASS columns only: the analysis's own tables are not GLASS tables) both women sampled
+        // for blood (the no-growth culture too).
         [Fact]
         public void GlassExportWritesTheRisAndSampleCounts()
         {
@@ -183,7 +184,9 @@ namespace CSharp.Tests
                 {
                     Assert.True(exitCode == 0, error);
                     Assert.Contains("GBR,2025,DS3,BLOOD,ESCCOL,F,UNK,UNK,AMP,1,0,0,0,0,0", File.ReadAllLines(folder + "ris.csv"));
-                    Assert.Contains("GBR,2025,DS3,BLOOD,F,UNK,UNK,2", File.ReadAllLines(folder + "samples.csv"));
+                    string[] samples = File.ReadAllLines(folder + "samples.csv");
+                    Assert.Equal("COUNTRY,YEAR,BATCH_ID,SPECIMEN,GENDER,ORIGIN,AGEGROUP,NUMSAMPLEDPATIENTS", samples[0]);
+                    Assert.Contains("GBR,2025,DS3,BLOOD,F,UNK,UNK,2", samples);
                 }
                 finally { Directory.Delete(folder, true); }
             }
