@@ -6,12 +6,12 @@ namespace CALNEVIO
 {
     internal static class DataFieldModules
     {
-        public static string Standard { get; private set; } = "STANDARD";
+        public static string Standard { get; private set; } = "CALNEVIO";
         public static string AMRIS { get; private set; } = "AMRIS";
         public static string CaldaTix { get; private set; } = "CALDATIX";
-        public static string CALNEVIO_Elretia { get; private set; } = "ELRETIA";
+        public static string CALNEVIO_Elretia { get; private set; } = "CALNEVIO-Elretia";
         public static string CYRETIX { get; private set; } = "CYRETIX";
-        public static string EARS_Net_CAESAR { get; private set; } = "EARS-NET-CAESAR";
+        public static string EARS_Net_CAESAR { get; private set; } = "ECDC TESSy AMR";
         public static string QUARIVAN_HealthyAnimals { get; private set; } = "QUARIVAN-HEALTHY-ANIMALS";
         public static string QUARIVAN_DiseasedAnimals { get; private set; } = "QUARIVAN-DISEASED-ANIMALS";
         public static string QUARIVAN_DiseasedAquaticAnimals { get; private set; } = "QUARIVAN-DISEASED-AQUATIC-ANIMALS";

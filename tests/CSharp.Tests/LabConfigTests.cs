@@ -50,6 +50,11 @@ namespace CSharp.Tests
         private void SaveAndReopen()
         {
             modConfigurationRoutines.SaveConfigurationFile();
+            Reopen();
+        }
+
+        private void Reopen()
+        {
             modConfigurationRoutines.CreateNewLabDefault();
             Globals.Laboratory.ConfigurationFile = "LABESP.H1";
             Assert.True(modConfigurationRoutines.ReadConfigurationFile());
@@ -534,7 +539,7 @@ namespace CSharp.Tests
         // CALNEVIO_MainForm.CreateNewLabSpecial as a programme item of the File menu runs it: the new laboratory's
         // description is answered, every other window and message box with its first button of OK/Yes or by closing;
         // returns the windows seen and the routine's result.
-        private static System.Collections.Generic.List<string> ProgrammeLaboratory(string labType, bool update = false)
+        private static System.Collections.Generic.List<string> ProgrammeLaboratory(string labType, bool update = false, Action<System.Windows.Forms.Form> answer = null)
         {
             var seen = new System.Collections.Generic.List<string>();
             var handled = new System.Collections.Generic.HashSet<System.Windows.Forms.Form>();
@@ -557,6 +562,7 @@ namespace CSharp.Tests
                         Handler(create, "OkButton_Click");
                         return;
                     }
+                    answer?.Invoke(form);
                     // the review question after the save is answered No; elsewhere OK or Yes
                     var button = AllButtons(form).FirstOrDefault(b => new[] { "OK", form.GetType().Name == "MessageBoxForm" && seen.Count > 2 ? "No" : "Yes" }.Contains(b.Text.Replace("&", "").Trim()));
                     if (button != null) button.PerformClick(); else form.Close();
@@ -572,12 +578,14 @@ namespace CSharp.Tests
             parent.Controls.Cast<System.Windows.Forms.Control>().SelectMany(c => (c is System.Windows.Forms.Button b ? new[] { b } : new System.Windows.Forms.Button[0]).Concat(AllButtons(c)));
 
         // the programme routine's antibiotics, as saved by CreateNewLabSpecial, come back from the configuration file
-        private static void ProgrammeLaboratoryReadBack(string labType)
+        private static void ProgrammeLaboratoryReadBack(string labType, Action<System.Windows.Forms.Form> answer = null)
         {
-            var seen = ProgrammeLaboratory(labType);
+            var seen = ProgrammeLaboratory(labType, false, answer);
             Assert.Equal("rc=True", seen.Last());
             var set = Globals.s_labDrugs.Skip(1).Select(d => d.DrugCodeComplete).ToArray();
             string file = Globals.Laboratory.ConfigurationFile;
+            // the country chosen in the description
+            Assert.Equal("LABESP.H1", file);
             modConfigurationRoutines.CreateNewLabDefault();
             Globals.Laboratory.ConfigurationFile = file;
             Assert.True(modConfigurationRoutines.ReadConfigurationFile());
@@ -608,6 +616,86 @@ namespace CSharp.Tests
 
         [Fact]
         public void GlassLaboratory() => ProgrammeLaboratoryReadBack(SpecialLabTypes.GLASS_AMR);
+
+        // QUARIVAN: the data field modules of healthy and of diseased aquatic animals (OK stays off until one is
+        // ticked), every panel offered, the guideline, the short field list
+        private static void QuarivanModules(System.Windows.Forms.Form form)
+        {
+            if (form is CALNEVIO.QUARIVAN_AnimalHealth.QUARIVAN_DatafieldSelection)
+                foreach (var box in form.Controls.OfType<System.Windows.Forms.CheckBox>().Where((b, i) => i == 1 || i == 3)) box.Checked = true;
+        }
+
+        [Fact]
+        public void QuarivanLaboratory()
+        {
+            ProgrammeLaboratoryReadBack(SpecialLabTypes.QUARIVAN, QuarivanModules);
+            Assert.True(Globals.Laboratory.AnimalLab && !Globals.Laboratory.HumanLab);
+            Assert.Contains(Globals.s_labDataFields, f => f.dbName == "SPECIES");
+            // oxolinic acid is in the aquatic Gram-negative panel only
+            int oxo = Array.FindIndex(Globals.s_labDrugs, d => d.DrugCode == "OXO");
+            Assert.NotEqual(0, Globals.s_drugPanels[7, oxo]);
+            Assert.Equal(0, Globals.s_drugPanels[1, oxo]);
+        }
+
+        // File > programme > Update: the open laboratory, with an antibiotic of its own, is completed (no description
+        // is asked) and saved; gives the data fields added
+        private string[] ProgrammeUpdate(string labType, Action<System.Windows.Forms.Form> answer = null, Action change = null)
+        {
+            NewLaboratory();
+            AddAntibiotics("Ciprofloxacin (5)");
+            SaveAndReopen();
+            change?.Invoke();
+            var fields = LaboratoryFields();
+            var seen = ProgrammeLaboratory(labType, true, answer);
+            Assert.Equal("rc=True", seen.Last());
+            Assert.DoesNotContain("CreateOrCopyExistingLaboratory", seen);
+            Assert.Equal("LABESP.H1", Globals.Laboratory.ConfigurationFile);
+            SaveAndReopen();
+            Assert.Equal("Hospital Uno", Globals.Laboratory.LaboratoryName);
+            Assert.Equal("CIP_ND5", Globals.s_labDrugs[1].DrugCodeComplete);
+            return LaboratoryFields().Except(fields).ToArray();
+        }
+
+        private static string[] LaboratoryFields() =>
+            Globals.s_labDataFields.Skip(1).Take(Globals.s_numLabDataFieldsWithoutAbx).Select(f => f.dbName).ToArray();
+
+        // the fields of the EARS-Net module that the laboratory lacks (it has the carbapenem field)
+        [Fact]
+        public void EarsNetUpdate() => Assert.Equal(new[] { "INF_ORIGIN", "MECA_PCR", "PBP2A_AGGL" }, ProgrammeUpdate(SpecialLabTypes.EARS_Net_CAESAR_Lab));
+
+        [Fact]
+        public void ElretiaUpdate()
+        {
+            Assert.Equal(new[] { "X_SCO", "X_SCV" }, ProgrammeUpdate(SpecialLabTypes.ElretiaLab));
+            Assert.Contains(Globals.s_labDrugs, d => d.DrugCodeComplete == "AMK_ND");
+        }
+
+        // a laboratory without the date of admission, updated with the GLASS field list
+        [Fact]
+        public void GlassUpdate()
+        {
+            var added = ProgrammeUpdate(SpecialLabTypes.GLASS_AMR,
+                form => { if (form is CALNEVIO.GLASS.Library.GlassConfigurationDialog glass) glass.GlassList.Checked = true; },
+                () =>
+                {
+                    File.WriteAllLines(_dir + "LABESP.H1", File.ReadAllLines(_dir + "LABESP.H1").Where(l => !l.Contains(",DATE_ADMIS,")));
+                    Reopen();
+                });
+            Assert.Equal(new[] { "DATE_ADMIS", "INF_ORIGIN" }, added);
+        }
+
+        // the laboratory kinds already set stay set; the laboratory's antibiotic stays first
+        [Fact]
+        public void QuarivanUpdate()
+        {
+            Assert.Equal(new[] { "SPECIES", "ANIM_TYPE", "MARKET_CAT" }, ProgrammeUpdate(SpecialLabTypes.QUARIVAN, QuarivanModules).Take(3));
+            Assert.True(Globals.Laboratory.HumanLab && Globals.Laboratory.AnimalLab);
+            Assert.Contains(Globals.s_labDrugs, d => d.DrugCodeComplete == "OXO_NM");
+        }
+
+        // a routine without an update mode of its own works on the open laboratory
+        [Fact]
+        public void CyretixUpdate() => Assert.Equal(new[] { "DATE_RECV", "ID_METHOD", "DATE_AST" }, ProgrammeUpdate(SpecialLabTypes.CYRETIX));
 
         // AMRIS adds no antibiotics: its module's data fields and all four laboratory kinds (the description asked human only)
         [Fact]
