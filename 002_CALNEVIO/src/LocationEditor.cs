@@ -360,8 +360,8 @@ namespace CALNEVIO
         #region Major Form Events
 
         /// <summary>
-        /// Order matters here: build and bind the table, set up the code lists or disable the
-        /// missing fields, then add the rows.
+        /// Order matters here: build, fill and bind the table (Mono's grid shows no row added to
+        /// a table after binding), then set up the code lists or disable the missing fields.
         /// </summary>
         private void FormLoadHandler(object eventSender, EventArgs eventArgs)
         {                                 //Loads form controls and enables/disables them as appropriate. 
@@ -372,6 +372,7 @@ namespace CALNEVIO
 
             //****Initialize data grid****
             DataTable LocationData = CreateLocationDataTable(fieldPositions);
+            PopulateLocationTable(Globals.s_locations, LocationData);
             BindGridData(LocationData);
 
             //****Initialize code sources and lists****
@@ -408,7 +409,6 @@ namespace CALNEVIO
             // Applies to every column, and BindGridData then overrides it for the name column.
             LocationDataGrid.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter;
 
-            PopulateLocationTable(Globals.s_locations, LocationData);
             LocationDataGrid.Select();
         }
         

@@ -218,6 +218,14 @@ namespace CSharp.Tests
                 Handler(form, "OkButton_Click");
             }
             SaveAndReopen();
+            // reopened, the editor shows the saved location, and OK keeps it
+            using (var form = new LocationEditor())
+            {
+                form.Show();
+                Assert.Equal("Ward 7", Find<System.Windows.Forms.DataGridView>(form, "LocationDataGrid").Rows[0].Cells[0].Value);
+                Handler(form, "OkButton_Click");
+            }
+            SaveAndReopen();
             Assert.Equal(2, Globals.s_locations.Length);
             Assert.Equal("w7", Globals.s_locations[1].LocationCode);
             Assert.Equal("med", Globals.s_locations[1].PatientDepartment);

@@ -342,6 +342,31 @@ namespace CSharp.Tests
             Assert.NotEqual(_configFolder, Globals.s_applicationDataPathCurrent);
         }
 
+        // On a fresh install antibiotics show their CALNEVIO codes: the Profiles button of the antibiotics window
+        // lists an antibiotic just added (before the window is closed) by its code.
+        [Fact]
+        public void OnAFreshInstallTheProfilesListAnAntibioticJustAddedByItsCode()
+        {
+            modConfigurationRoutines.CreateNewLabDefault();
+            using (var form = new AntibioticConfigurationForm())
+            {
+                form.Show();
+                var grid = (DataGridView)form.Controls.Find("SearchableDataGridView", true)[0];
+                grid.CurrentCell = grid.Rows.Cast<DataGridViewRow>().First(r => (string)r.Cells[1].Value == "Ampicillin (10)").Cells[1];
+                Click(form, "MoveRightButton_Click");
+                // the first profile: ampicillin
+                Globals.s_profileDrugs[1, 1] = 1;
+                Globals.s_numProfileDrugsPrimary[1] = Globals.s_numProfileDrugsTotal[1] = 1;
+                object shown = null;
+                Drive(() => Click(form, "ProfilesButton_Click"), profiles =>
+                {
+                    shown = ((ProfileConfiguration)profiles).ProfilesDataGrid.Rows[0].Cells[1].Value;
+                    return false;
+                });
+                Assert.Equal("AMP  ", shown);
+            }
+        }
+
         [Fact]
         public void EveryMenuItemOfTheMainWindowOpensItsScreen()
         {

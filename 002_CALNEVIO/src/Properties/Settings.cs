@@ -117,7 +117,7 @@ namespace CALNEVIO.Properties
         public string ExpertRulesCultureCode { get => (string)this[nameof(ExpertRulesCultureCode)]; set => this[nameof(ExpertRulesCultureCode)] = value; }
         [UserScopedSetting, DefaultSettingValue("en")]
         public string ReportsCultureCode { get => (string)this[nameof(ReportsCultureCode)]; set => this[nameof(ReportsCultureCode)] = value; }
-        [UserScopedSetting, DefaultSettingValue("")]
+        [UserScopedSetting, DefaultSettingValue("CALNEVIO")]
         public string AntibioticCodes { get => (string)this[nameof(AntibioticCodes)]; set => this[nameof(AntibioticCodes)] = value; }
 
         // Fonts
