@@ -47,6 +47,9 @@ namespace CALNEVIO
         internal System.Windows.Forms.ToolStripMenuItem GlassMenuItem;
         internal System.Windows.Forms.ToolStripMenuItem GlassNewLabMenuItem;
         internal System.Windows.Forms.ToolStripMenuItem GlassUpdateLabMenuItem;
+        internal System.Windows.Forms.ToolStripMenuItem GlassFungiMenuItem;
+        internal System.Windows.Forms.ToolStripMenuItem GlassFungiNewLabMenuItem;
+        internal System.Windows.Forms.ToolStripMenuItem GlassFungiUpdateLabMenuItem;
         internal System.Windows.Forms.ToolStripMenuItem EgaspMenuItem;
         internal System.Windows.Forms.ToolStripMenuItem EgaspNewLabMenuItem;
         internal System.Windows.Forms.ToolStripMenuItem EgaspUpdateLabMenuItem;
@@ -56,6 +59,9 @@ namespace CALNEVIO
         internal System.Windows.Forms.ToolStripMenuItem QuarivanMenuItem;
         internal System.Windows.Forms.ToolStripMenuItem QuarivanNewLabMenuItem;
         internal System.Windows.Forms.ToolStripMenuItem QuarivanUpdateLabMenuItem;
+        internal System.Windows.Forms.ToolStripMenuItem PrilaLiaMenuItem;
+        internal System.Windows.Forms.ToolStripMenuItem PrilaLiaNewLabMenuItem;
+        internal System.Windows.Forms.ToolStripMenuItem PrilaLiaUpdateLabMenuItem;
         internal System.Windows.Forms.ToolStripMenuItem CyretixMenuItem;
         internal System.Windows.Forms.ToolStripMenuItem CyretixNewLabMenuItem;
         internal System.Windows.Forms.ToolStripMenuItem CyretixUpdateLabMenuItem;
@@ -120,6 +126,9 @@ namespace CALNEVIO
             GlassMenuItem.Text = TorroTec.Properties.Resources.NonTranslatedResources.GLASS;
             GlassNewLabMenuItem.Text = TorroTec.TorroTec_Resources.Resources.NewLaboratory1;
             GlassUpdateLabMenuItem.Text = TorroTec.TorroTec_Resources.Resources.UpdateLaboratory;
+            GlassFungiMenuItem.Text = TorroTec.TorroTec_Resources.Resources.WHO_Abbreviation + " " + TorroTec.Properties.Resources.NonTranslatedResources.GLASS + "-" + TorroTec.TorroTec_Resources.Resources.Fungi;
+            GlassFungiNewLabMenuItem.Text = TorroTec.TorroTec_Resources.Resources.NewLaboratory1;
+            GlassFungiUpdateLabMenuItem.Text = TorroTec.TorroTec_Resources.Resources.UpdateLaboratory;
             EgaspMenuItem.Text = TorroTec.Properties.Resources.NonTranslatedResources.EGASP;
             EgaspNewLabMenuItem.Text = TorroTec.TorroTec_Resources.Resources.NewLaboratory1;
             EgaspUpdateLabMenuItem.Text = TorroTec.TorroTec_Resources.Resources.UpdateLaboratory;
@@ -129,6 +138,9 @@ namespace CALNEVIO
             QuarivanMenuItem.Text = TorroTec.TorroTec_Resources.Resources.QUARIVANAnimalHealth;
             QuarivanNewLabMenuItem.Text = TorroTec.TorroTec_Resources.Resources.NewLaboratory1;
             QuarivanUpdateLabMenuItem.Text = TorroTec.TorroTec_Resources.Resources.UpdateLaboratory;
+            PrilaLiaMenuItem.Text = TorroTec.Properties.Resources.NonTranslatedResources.PrilaLia;
+            PrilaLiaNewLabMenuItem.Text = TorroTec.TorroTec_Resources.Resources.NewLaboratory1;
+            PrilaLiaUpdateLabMenuItem.Text = TorroTec.TorroTec_Resources.Resources.UpdateLaboratory;
             CyretixMenuItem.Text = TorroTec.Properties.Resources.NonTranslatedResources.CYRETIX;
             CyretixNewLabMenuItem.Text = TorroTec.TorroTec_Resources.Resources.NewLaboratory1;
             CyretixUpdateLabMenuItem.Text = TorroTec.TorroTec_Resources.Resources.UpdateLaboratory;
@@ -221,6 +233,11 @@ namespace CALNEVIO
             this.GlassNewLabMenuItem.Click += new System.EventHandler(this.NewProgrammeLabMenuItem_Click);
             this.GlassUpdateLabMenuItem = new System.Windows.Forms.ToolStripMenuItem();
             this.GlassUpdateLabMenuItem.Click += new System.EventHandler(this.UpdateProgrammeLabMenuItem_Click);
+            this.GlassFungiMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+            this.GlassFungiNewLabMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+            this.GlassFungiNewLabMenuItem.Click += new System.EventHandler(this.NewProgrammeLabMenuItem_Click);
+            this.GlassFungiUpdateLabMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+            this.GlassFungiUpdateLabMenuItem.Click += new System.EventHandler(this.UpdateProgrammeLabMenuItem_Click);
             this.EgaspMenuItem = new System.Windows.Forms.ToolStripMenuItem();
             this.EgaspNewLabMenuItem = new System.Windows.Forms.ToolStripMenuItem();
             this.EgaspNewLabMenuItem.Click += new System.EventHandler(this.NewProgrammeLabMenuItem_Click);
@@ -236,6 +253,11 @@ namespace CALNEVIO
             this.QuarivanNewLabMenuItem.Click += new System.EventHandler(this.NewProgrammeLabMenuItem_Click);
             this.QuarivanUpdateLabMenuItem = new System.Windows.Forms.ToolStripMenuItem();
             this.QuarivanUpdateLabMenuItem.Click += new System.EventHandler(this.UpdateProgrammeLabMenuItem_Click);
+            this.PrilaLiaMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+            this.PrilaLiaNewLabMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+            this.PrilaLiaNewLabMenuItem.Click += new System.EventHandler(this.NewProgrammeLabMenuItem_Click);
+            this.PrilaLiaUpdateLabMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+            this.PrilaLiaUpdateLabMenuItem.Click += new System.EventHandler(this.UpdateProgrammeLabMenuItem_Click);
             this.CyretixMenuItem = new System.Windows.Forms.ToolStripMenuItem();
             this.CyretixNewLabMenuItem = new System.Windows.Forms.ToolStripMenuItem();
             this.CyretixNewLabMenuItem.Click += new System.EventHandler(this.NewProgrammeLabMenuItem_Click);
@@ -269,7 +291,7 @@ namespace CALNEVIO
             // 
             // FileMenu
             // 
-            this.FileMenu.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] { this.NewLaboratoryMenuItem, this.OpenLaboratoryMenuItem, this.ModifyLaboratoryMenuItem, this.FileSeparator0, this.LabFromDataMenuItem, this.EarsNetMenuItem, this.ElretiaMenuItem, this.GlassMenuItem, this.EgaspMenuItem, this.CaldaTixMenuItem, this.QuarivanMenuItem, this.CyretixMenuItem, this.TriCycleMenuItem, this.EarsVetMenuItem, this.AmrisMenuItem, this.UpdateLabEucastMenuItem, this.FileSeparator1, this.FileLocationsMenuItem, this.SelectLanguageMenuItem, this.FontsMenuItem, this.SelectAntibioticCodesMenuItem, this.ExitSeparator, this.ExitMenuItem });
+            this.FileMenu.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] { this.NewLaboratoryMenuItem, this.OpenLaboratoryMenuItem, this.ModifyLaboratoryMenuItem, this.FileSeparator0, this.LabFromDataMenuItem, this.EarsNetMenuItem, this.ElretiaMenuItem, this.GlassMenuItem, this.GlassFungiMenuItem, this.EgaspMenuItem, this.CaldaTixMenuItem, this.QuarivanMenuItem, this.PrilaLiaMenuItem, this.CyretixMenuItem, this.TriCycleMenuItem, this.EarsVetMenuItem, this.AmrisMenuItem, this.UpdateLabEucastMenuItem, this.FileSeparator1, this.FileLocationsMenuItem, this.SelectLanguageMenuItem, this.FontsMenuItem, this.SelectAntibioticCodesMenuItem, this.ExitSeparator, this.ExitMenuItem });
             this.FileMenu.Name = "FileMenu";
             this.FileMenu.Text = "&File";
             // 
@@ -378,6 +400,16 @@ namespace CALNEVIO
             this.GlassUpdateLabMenuItem.Tag = SpecialLabTypes.GLASS_AMR;
             this.GlassUpdateLabMenuItem.Text = "Update laboratory";
             this.GlassUpdateLabMenuItem.Visible = false;
+            this.GlassFungiMenuItem.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] { this.GlassFungiNewLabMenuItem, this.GlassFungiUpdateLabMenuItem });
+            this.GlassFungiMenuItem.Name = "GlassFungiMenuItem";
+            this.GlassFungiMenuItem.Text = TorroTec.TorroTec_Resources.Resources.WHO_Abbreviation + " " + TorroTec.Properties.Resources.NonTranslatedResources.GLASS + "-" + TorroTec.TorroTec_Resources.Resources.Fungi;
+            this.GlassFungiNewLabMenuItem.Name = "GlassFungiNewLabMenuItem";
+            this.GlassFungiNewLabMenuItem.Tag = SpecialLabTypes.GLASS_Fungi;
+            this.GlassFungiNewLabMenuItem.Text = "New laboratory";
+            this.GlassFungiUpdateLabMenuItem.Name = "GlassFungiUpdateLabMenuItem";
+            this.GlassFungiUpdateLabMenuItem.Tag = SpecialLabTypes.GLASS_Fungi;
+            this.GlassFungiUpdateLabMenuItem.Text = "Update laboratory";
+            this.GlassFungiUpdateLabMenuItem.Visible = false;
             this.EgaspMenuItem.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] { this.EgaspNewLabMenuItem, this.EgaspUpdateLabMenuItem });
             this.EgaspMenuItem.Name = "EgaspMenuItem";
             this.EgaspMenuItem.Text = TorroTec.Properties.Resources.NonTranslatedResources.EGASP;
@@ -408,6 +440,16 @@ namespace CALNEVIO
             this.QuarivanUpdateLabMenuItem.Tag = SpecialLabTypes.QUARIVAN;
             this.QuarivanUpdateLabMenuItem.Text = "Update laboratory";
             this.QuarivanUpdateLabMenuItem.Visible = false;
+            this.PrilaLiaMenuItem.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] { this.PrilaLiaNewLabMenuItem, this.PrilaLiaUpdateLabMenuItem });
+            this.PrilaLiaMenuItem.Name = "PrilaLiaMenuItem";
+            this.PrilaLiaMenuItem.Text = TorroTec.Properties.Resources.NonTranslatedResources.PrilaLia;
+            this.PrilaLiaNewLabMenuItem.Name = "PrilaLiaNewLabMenuItem";
+            this.PrilaLiaNewLabMenuItem.Tag = SpecialLabTypes.TelviRen;
+            this.PrilaLiaNewLabMenuItem.Text = "New laboratory";
+            this.PrilaLiaUpdateLabMenuItem.Name = "PrilaLiaUpdateLabMenuItem";
+            this.PrilaLiaUpdateLabMenuItem.Tag = SpecialLabTypes.TelviRen;
+            this.PrilaLiaUpdateLabMenuItem.Text = "Update laboratory";
+            this.PrilaLiaUpdateLabMenuItem.Visible = false;
             this.CyretixMenuItem.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] { this.CyretixNewLabMenuItem, this.CyretixUpdateLabMenuItem });
             this.CyretixMenuItem.Name = "CyretixMenuItem";
             this.CyretixMenuItem.Text = TorroTec.Properties.Resources.NonTranslatedResources.CYRETIX;
@@ -449,7 +491,7 @@ namespace CALNEVIO
             this.AmrisUpdateLabMenuItem.Text = "Update laboratory";
             this.AmrisUpdateLabMenuItem.Visible = false;
             this._recentDataFileMenuItems = new System.Windows.Forms.ToolStripMenuItem[] { this.RecentDataFile1MenuItem, this.RecentDataFile2MenuItem, this.RecentDataFile3MenuItem, this.RecentDataFile4MenuItem };
-            this._updateProgrammeLabMenuItems = new System.Windows.Forms.ToolStripMenuItem[] { this.EarsNetUpdateLabMenuItem, this.ElretiaUpdateLabMenuItem, this.GlassUpdateLabMenuItem, this.EgaspUpdateLabMenuItem, this.CaldaTixUpdateLabMenuItem, this.QuarivanUpdateLabMenuItem, this.CyretixUpdateLabMenuItem, this.TriCycleUpdateLabMenuItem, this.EarsVetUpdateLabMenuItem, this.AmrisUpdateLabMenuItem };
+            this._updateProgrammeLabMenuItems = new System.Windows.Forms.ToolStripMenuItem[] { this.EarsNetUpdateLabMenuItem, this.ElretiaUpdateLabMenuItem, this.GlassUpdateLabMenuItem, this.GlassFungiUpdateLabMenuItem, this.EgaspUpdateLabMenuItem, this.CaldaTixUpdateLabMenuItem, this.QuarivanUpdateLabMenuItem, this.PrilaLiaUpdateLabMenuItem, this.CyretixUpdateLabMenuItem, this.TriCycleUpdateLabMenuItem, this.EarsVetUpdateLabMenuItem, this.AmrisUpdateLabMenuItem };
             // 
             // CALNEVIO_MainForm
             // 

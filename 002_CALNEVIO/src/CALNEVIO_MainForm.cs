@@ -266,12 +266,16 @@ namespace CALNEVIO
                     rc = global::CALNEVIO.Elretia.Configuration.CreateUpdateLabElretia(ref updateLab);
                 else if (labType == SpecialLabTypes.GLASS_AMR)
                     rc = global::CALNEVIO.GLASS.Library.LabConfig.CreateUpdateLabGlass(this, update);
+                else if (labType == SpecialLabTypes.GLASS_Fungi)
+                    rc = global::CALNEVIO.WelveTecExports.WHO_BloodCultureConfiguration.CreateUpdateLabWhoBloodCulture();
                 else if (labType == SpecialLabTypes.GLASS_EGASP)
                     rc = global::CALNEVIO.CALTELIO.Library.CreateUpdateLab_CALTELIO(this);
                 else if (labType == SpecialLabTypes.CaldaTixLab)
                     rc = global::CALNEVIO.CaldaTix.Library.CreateUpdateLabCaldaTix();
                 else if (labType == SpecialLabTypes.QUARIVAN)
                     rc = global::CALNEVIO.QUARIVAN_AnimalHealth.Library.CreateUpdateLabQUARIVAN_AnimalHealth(this, update);
+                else if (labType == SpecialLabTypes.TelviRen)
+                    rc = global::CALNEVIO.TelviRen.Library.PrilaLia_Configuration.CreateUpdateLabPrilaLia();
                 else if (labType == SpecialLabTypes.CYRETIX)
                     rc = global::CALNEVIO.CYRETIX.Library.CreateUpdateLabCYRETIX();
                 else if (labType == SpecialLabTypes.WHO_GLASS_ESBL_TriCycle)

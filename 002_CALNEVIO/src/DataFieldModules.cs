@@ -15,6 +15,8 @@ namespace CALNEVIO
         public static string QUARIVAN_HealthyAnimals { get; private set; } = "QUARIVAN-HEALTHY-ANIMALS";
         public static string QUARIVAN_DiseasedAnimals { get; private set; } = "QUARIVAN-DISEASED-ANIMALS";
         public static string QUARIVAN_DiseasedAquaticAnimals { get; private set; } = "QUARIVAN-DISEASED-AQUATIC-ANIMALS";
+        public static string QUARIVAN_PrilaLia { get; private set; } = "QUARIVAN-PRILALIA";
+        public static string WHO_BloodCulture { get; private set; } = "WHO-BLOOD-CULTURE";
         public static string WHO_GLASS_ESBL_TriCycle { get; private set; } = "WHO-GLASS-ESBL-TRICYCLE";
     }
 }

@@ -718,5 +718,38 @@ namespace CSharp.Tests
             Assert.True(Globals.Laboratory.FoodLab && Globals.Laboratory.EnvironmentalLab);
             Assert.Equal(fields, Globals.s_labDataFields.Skip(1).Select(f => f.dbName));
         }
+
+        // a programme routine that adds data fields only: the laboratory made through CreateNewLabSpecial and read back
+        private static string[] ProgrammeLaboratoryFields(string labType)
+        {
+            Assert.Equal("rc=True", ProgrammeLaboratory(labType).Last());
+            string file = Globals.Laboratory.ConfigurationFile;
+            modConfigurationRoutines.CreateNewLabDefault();
+            Globals.Laboratory.ConfigurationFile = file;
+            Assert.True(modConfigurationRoutines.ReadConfigurationFile());
+            return LaboratoryFields();
+        }
+
+        // WHO blood-culture study (GLASS-Fungi): the facility type and fungal test fields its export reads
+        [Fact]
+        public void WhoBloodCultureLaboratory()
+        {
+            var fields = ProgrammeLaboratoryFields(SpecialLabTypes.GLASS_Fungi);
+            Assert.Contains("HCF_TYPE", fields);
+            Assert.Contains(TorroTec.CommonFields.Other.WHO_BloodCultureStudy.FungalSusceptibilityTestMethod, fields);
+            Assert.True(Globals.Laboratory.HumanLab);
+        }
+
+        // PrilaLia: an animal laboratory with the fields its export and its filters read, each once
+        [Fact]
+        public void PrilaLiaLaboratory()
+        {
+            var fields = ProgrammeLaboratoryFields(SpecialLabTypes.TelviRen);
+            Assert.True(Globals.Laboratory.AnimalLab);
+            Assert.Contains(TorroTec.VetFields.AnimalSpecies, fields);
+            Assert.Contains(TorroTec.CommonFields.PrilaLia.StrainCode, fields);
+            Assert.Contains(TorroTec.VetFields.SurveillanceProgram, fields);
+            Assert.Equal(fields.Distinct(), fields);
+        }
     }
 }
