@@ -750,6 +750,30 @@ namespace CSharp.Tests
             Assert.Contains(TorroTec.CommonFields.PrilaLia.StrainCode, fields);
             Assert.Contains(TorroTec.VetFields.SurveillanceProgram, fields);
             Assert.Equal(fields.Distinct(), fields);
+            // the PrilaLia export (model A) runs on it, once the user has added an antibiotic
+            AddAntibiotics("Ampicillin (10)");
+            modConfigurationRoutines.SaveConfigurationFile();
+            string data = _dir + "data.sqlite";
+            using (var connection = new System.Data.SQLite.SQLiteConnection($"Data Source={data}"))
+            {
+                connection.Open();
+                new System.Data.SQLite.SQLiteCommand("CREATE TABLE Isolates (LABORATORY TEXT, COUNTRY_A TEXT, SPEC_NUM TEXT, SPEC_DATE DATE, ORGANISM TEXT, SPECIES TEXT, STRAIN TEXT, DATA_YEAR TEXT, AMP_ND10 TEXT);" +
+                    "INSERT INTO Isolates VALUES ('H1', 'ESP', 'S1', '2025-02-05', 'eco', 'CATTLE', 'ST131', '2025', '20');", connection).ExecuteNonQuery();
+            }
+            System.Data.SQLite.SQLiteConnection.ClearAllPools();
+            using (var commandLine = new CommandLineTests())
+            {
+                var (exitCode, error) = commandLine.Run("TELVIREN_A", _dir + "LABESP.H1", "2025", "true", "X", "false", "ANIMAH", "false", "false", "false", _dir + "out.csv", data);
+                Assert.True(exitCode == 0, error);
+            }
+            // the isolate's row: the strain and the ampicillin zone of the laboratory's fields; the species not in the
+            // PrilaLia codes goes as other, with the value in its notes
+            var lines = File.ReadAllLines(_dir + "out.csv").Select(l => l.Split(',')).ToArray();
+            Func<string, string> value = name => lines[1][Array.IndexOf(lines[0], "\"" + name + "\"")].Trim('"');
+            Assert.Equal("ST131", value("CLONE_STRAIN"));
+            Assert.Equal("20", value("VALUE_AMP"));
+            Assert.Equal("O", value("SPECIES"));
+            Assert.Equal("CATTLE", value("SPECIES_NOTES"));
         }
     }
 }
