@@ -675,7 +675,7 @@ namespace CSharp.Tests
         public void ElretiaUpdate()
         {
             Assert.Equal(new[] { "X_SCO", "X_SCV" }, ProgrammeUpdate(SpecialLabTypes.ElretiaLab));
-            Assert.Contains(Globals.s_labDrugs, d => d.DrugCodeComplete == "AMK_ND");
+            Assert.Contains(Globals.s_labDrugs, d => d.DrugCodeComplete == "AMK_ND30");
         }
 
         // a laboratory without the date of admission, updated with the GLASS field list
