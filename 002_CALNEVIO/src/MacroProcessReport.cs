@@ -223,7 +223,7 @@ namespace CALNEVIO
 			if (!declared && !automatic) return false;
 			if (Globals.s_glassExportRunning) throw new InvalidDataException("GLASS report macros must remain serial because they share an output database.");
 			// Only file output is allowed, and criteria beyond the first entry are rejected.
-			if (outputChoice != OutputModes.File || criteria.Skip(1).Any()) throw new InvalidDataException("Process reports do not support caller output overrides or additional criteria.");
+			if (outputChoice != OutputModes.NotSet || criteria.Skip(1).Any()) throw new InvalidDataException("Process reports do not support caller output overrides or additional criteria.");
 			// Automatic mode uses the requested epidemiology count. A declared report starts at 1
 			// until a Maximum workers line sets it.
 			int maximumWorkers = automatic ? epiWorkers : 1;

@@ -193,12 +193,44 @@ namespace CALNEVIO
             /// <summary>
             /// Ends the writing of the study's output tables: the cached insert commands of the
             /// listings and profiles are freed, so the tables can be read and the next study starts anew.
+            /// A scatterplot ends with its regression (ScattOut) and writes its totals as the one row
+            /// of the ScatterplotTable that its output reads (the point counts stay in s_nxy).
             /// </summary>
             internal static void CloseStudy()
             {
                 IsolateListingRoutines.Dispose();
                 ResistanceProfileRoutines.Dispose();
                 IsolateListingRoutines.CompleteListingSummary();
+                if (Globals.Analysis.Study != AnalysisStudyTypes.ScatterplotSameTestMethod && Globals.Analysis.Study != AnalysisStudyTypes.ScatterplotDifferentTestMethod) return;
+
+                ScatterplotAnalysisRoutines.ScattOut();
+                string tableName = ScatterplotTable;
+                DataField[] fields = Array.Empty<DataField>();
+                DataFieldOtherInfo[] otherInfo = Array.Empty<DataFieldOtherInfo>();
+                int outputLabDataFieldCount = 0, outputProfileDrugs = 0;
+                string outputProfileDrugCodes = string.Empty;
+                DateTime outputProfileDrugTestDate = default, outputProfileDrugStartDate = default;
+                modReports.DefineOutputDataFields(ref tableName, ref m1_AnalysisLabDataFields, ref fields, ref otherInfo, ref m1_SummaryColumnHeadings, ref outputLabDataFieldCount, ref m1_ProfileDrugsTotalCurrent, ref outputProfileDrugs, ref outputProfileDrugCodes, ref outputProfileDrugTestDate, ref outputProfileDrugStartDate, true);
+                string sessionDatabase = Globals.TemporaryFilesPath + Globals.TempFileCalnevioSessionSQLite;
+                using (var connection = new SQLiteConnection(SQLite_Database.GetSQLiteConnectionString(sessionDatabase, false)))
+                {
+                    connection.Open();
+                    using (var drop = new SQLiteCommand($"DROP TABLE IF EXISTS [{tableName}]", connection)) drop.ExecuteNonQuery();
+                }
+                SQLite_Database.CreateSQLiteTableDef(sessionDatabase, tableName, fields);
+                using (var connection = new SQLiteConnection(SQLite_Database.GetSQLiteConnectionString(sessionDatabase, false)))
+                {
+                    connection.Open();
+                    using (var insert = new SQLiteCommand($"INSERT INTO [{tableName}] (GRAPH_TOT, REG_TOT, REG_BETA0, REG_BETA1, REG_R) VALUES (@total, @regressionTotal, @intercept, @slope, @r)", connection))
+                    {
+                        insert.Parameters.AddWithValue("@total", s_graphTot);
+                        insert.Parameters.AddWithValue("@regressionTotal", s_regressTot);
+                        insert.Parameters.AddWithValue("@intercept", s_yIntercept);
+                        insert.Parameters.AddWithValue("@slope", s_regressionSlope);
+                        insert.Parameters.AddWithValue("@r", R);
+                        insert.ExecuteNonQuery();
+                    }
+                }
             }
         }
     }

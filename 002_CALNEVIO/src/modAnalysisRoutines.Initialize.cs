@@ -1,7 +1,7 @@
 /*
  * Resetting the analysis settings: InitializeAnalysisParameters gives the five settings structures
  * their defaults (the values a macro leaves out), and InitializeAnalysis also clears the organisms,
- * isolate criteria and antibiotic criteria chosen for the analysis.
+ * data files, isolate criteria and antibiotic criteria chosen for the analysis.
  */
 using System.Collections.Generic;
 using TorroTec;
@@ -53,6 +53,7 @@ namespace CALNEVIO
         {
             InitializeAnalysisParameters(ref analysis, ref analysisOptions, ref analysisAlerts, ref analysisExportFiles, ref clusterAlertOptions);
             Globals.s_analysisOrganisms = new Organism[1];
+            Globals.s_analysisFiles = new FileNameInfo[1];
             Globals.s_criteria = new Criteria[1];
             Globals.s_drugCriteria = new Criteria[1];
             Globals.s_drugCriteriaAbridged = new Criteria[1];

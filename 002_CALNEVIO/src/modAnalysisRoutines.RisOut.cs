@@ -42,7 +42,9 @@ namespace CALNEVIO
                             var values = new Dictionary<string, object>
                             {
                                 ["@" + CommonFields.AnalysisOutput.MacroName] = Globals.Analysis.MacroName,
-                                ["@ORGANISMS"] = string.IsNullOrEmpty(theOrganism) ? m1_CurrentAnalysisOrg.Name : theOrganism,
+                                // Organisms analysed together (ALL, a group, grouped organisms) are named as the analysis
+                                // names them, not by the organism of the group's last record
+                                ["@ORGANISMS"] = string.IsNullOrEmpty(theOrganism) || s_groupOrganisms || s_groupOrganismCodeIteration ? m1_CurrentAnalysisOrg.Name : theOrganism,
                                 ["@DRUG_CODE"] = drug.DrugCodeDisplay,
                                 ["@DRUG_NAME"] = drug.DrugName,
                                 ["@CLASS"] = drug.DrugClass,

@@ -49,7 +49,7 @@ namespace CALNEVIO
                     fieldNames.Add(TheDatabaseFields[i].dbName);
                 writer.WriteLine(string.Join(delimiter, fieldNames));
                 while (outputReader.Read())
-                    writer.WriteLine(string.Join(delimiter, fieldNames.Select(name => DatabaseHelper.NullSafeString(outputReader[name]))));
+                    writer.WriteLine(string.Join(delimiter, fieldNames.Select(name => System.Convert.ToString(outputReader[name], System.Globalization.CultureInfo.InvariantCulture))));
             }
         }
     }

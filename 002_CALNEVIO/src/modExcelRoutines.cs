@@ -697,14 +697,14 @@ namespace CALNEVIO
                 if (!formatForAMASS)
                 { 
                     // Deletes run from the right-most column leftwards, so each shift-left does
-                    // not move columns still waiting to be checked. With col = 2 the column
-                    // deleted is column dataFieldCounter. The loop stops at index 2 because index
-                    // 1 lands in the cleared column 1.
-                    for (int dataFieldCounter = includeFields.Length - 1; dataFieldCounter >= 2; dataFieldCounter--)
+                    // not move columns still waiting to be checked. The reader's first column
+                    // (the row index, which the field list leaves out) lands in the cleared
+                    // column 1, so with col = 2 field dataFieldCounter is column dataFieldCounter + 1.
+                    for (int dataFieldCounter = includeFields.Length - 1; dataFieldCounter >= 1; dataFieldCounter--)
                     {
                         if (!includeFields[dataFieldCounter])
                         {
-                            int columnFirstRow = col + (dataFieldCounter - 2);
+                            int columnFirstRow = col + (dataFieldCounter - 1);
                             // EPPlus 4.5 has no range delete with shift-left: the cells to the right move one column left and the last column is cleared.
                             int lastDataColumn = dataRange.End.Column;
                             if (columnFirstRow < lastDataColumn)

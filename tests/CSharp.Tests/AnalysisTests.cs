@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Data.SQLite;
 using System.IO;
 using System.Linq;
@@ -105,7 +106,7 @@ namespace CSharp.Tests
             using (var connection = new SQLiteConnection("Data Source=" + Globals.TemporaryFilesPath + Globals.TempFileCalnevioSessionSQLite))
             {
                 var result = new System.Data.DataTable();
-                new SQLiteDataAdapter("SELECT * FROM [" + Table(study) + "]", connection).Fill(result);
+                new SQLiteDataAdapter("SELECT * FROM [" + (study == modAnalysisRoutines.ScatterplotTable ? study : Table(study)) + "]", connection).Fill(result);
                 return result;
             }
         }
@@ -127,6 +128,55 @@ namespace CSharp.Tests
             AnalysisExportFiles exportFiles = default;
             Assert.True(modAnalysisRoutines.MacroAnalyses.ReadRunMacro(ref caller, ref path, ref file, ref nameOnly, ref macroName, ref keep, ref first, ref files, ref criteria, ref outputMode, ref exportFiles));
             modAnalysisRoutines.ParseDrugCriteriaAbridged(ref Globals.s_drugCriteria, ref Globals.s_drugCriteriaAbridged);
+        }
+
+        // NewMacroCreationForm's Save: the current settings written with all sections chosen
+        static void SaveMacro(string macroName, string macroFile)
+        {
+            string saveType = "MACROS", name = macroName;
+            var selections = new MacroSaveSelections { Laboratory = true, AnalysisType = true, Organisms = true, Isolates = true, DataFiles = true, Output = true, IsolateAlerts = true };
+            var rules = new ExpertRule[1];
+            using (var macro = new StreamWriter(Folder + macroFile))
+                modAnalysisRoutines.ExpertRules.SaveMacroExpertRulesParameters(ref saveType, macro, ref name, ref selections, ref rules);
+        }
+
+        // Runs `CALNEVIO.exe <file>` with fresh user settings; the run must end without error.
+        static void RunFromCommandLine(string file)
+        {
+            Directory.CreateDirectory(Folder + "home");
+            var (exitCode, error) = CommandLineTests.RunCalnevio(Folder + "home", Folder + file);
+            Assert.True(exitCode == 0, file + " ended with " + exitCode + ": " + error);
+        }
+
+        // The first row of a written text output (tab-separated, field names in the first line) whose column holds the value
+        static Dictionary<string, string> TextRow(string file, string column, string value)
+        {
+            string[][] lines = File.ReadAllLines(Folder + file).Select(line => line.Split('\t')).ToArray();
+            string[] row = lines.Skip(1).First(line => line[Array.IndexOf(lines[0], column)] == value);
+            return lines[0].Select((name, i) => (name, i)).ToDictionary(field => field.name, field => row[field.i]);
+        }
+
+        // The row of a written Excel sheet whose cell under the heading holds the value, by heading
+        // (the first of two columns of one heading)
+        static Dictionary<string, string> SheetRow(System.Data.DataTable sheet, string heading, string value)
+        {
+            var rows = sheet.Rows.Cast<System.Data.DataRow>().Select(r => r.ItemArray.Select(cell => cell.ToString()).ToList()).ToList();
+            var headings = rows.First(r => r.Contains(heading));
+            var row = rows.Single(r => r[headings.IndexOf(heading)] == value);
+            return headings.Select((name, i) => (name, i)).Where(field => field.name != "").GroupBy(field => field.name).ToDictionary(g => g.Key, g => row[g.First().i]);
+        }
+
+        // Macros of the %RIS of one organism each, with a text file output named after the macro,
+        // and a report of them (its first lines given)
+        static void WriteReport(string report, string[] reportLines, params string[] organisms)
+        {
+            foreach (string organism in organisms)
+            {
+                File.WriteAllLines(Folder + report + "-" + organism + ".mcr", new[] { "Macro name = " + organism, "Laboratory = " + Folder + "labTST.T1", "Study = %RIS",
+                    "Organisms = " + organism, "Data file = " + Folder + "data.sqlite", "Output = Text File (" + Folder + report + "-" + organism + ".txt)" });
+                File.Delete(Folder + report + "-" + organism + ".txt");
+            }
+            File.WriteAllLines(Folder + report + ".rpt", reportLines.Concat(organisms.Select(organism => report + "-" + organism + ".mcr")));
         }
 
         // The study's table of the first file and organism iteration, named as the analysis names it
@@ -192,11 +242,7 @@ namespace CSharp.Tests
             File.WriteAllLines(Folder + "first.mcr", new[] { "Data file = " + Folder + "data.sqlite", "Study = Isolate listing", "Organisms = eco",
                 "Antibiotics: AMP_ND10 =R", "One per patient, unit = By patient, First isolate" });
             LoadMacro("first.mcr");
-            string saveType = "MACROS", name = "Resistant E. coli";
-            var selections = new MacroSaveSelections { Laboratory = true, AnalysisType = true, Organisms = true, Isolates = true, DataFiles = true, Output = true, IsolateAlerts = true };
-            var rules = new ExpertRule[1];
-            using (var macro = new StreamWriter(Folder + "saved.mcr"))
-                modAnalysisRoutines.ExpertRules.SaveMacroExpertRulesParameters(ref saveType, macro, ref name, ref selections, ref rules);
+            SaveMacro("Resistant E. coli", "saved.mcr");
 
             modAnalysisRoutines.InitializeAnalysis(ref Globals.Analysis, ref Globals.s_analysisOptions, ref Globals.s_analysisAlerts, ref Globals.s_analysisExportFiles, ref Globals.s_analysisClusterDetectionOptions);
             LoadMacro("saved.mcr");
@@ -227,7 +273,8 @@ namespace CSharp.Tests
 
         // Quick analysis, standard report "Organism and antibiotic statistics" (as shipped beside the
         // program) over the data file chosen on the screen: the %RIS of all organisms together, first
-        // isolate of each of the 11 patients: ampicillin R 5 of 11. (Its output, the AnalysisOutput
+        // isolate of each of the 11 patients: ampicillin R 5 of 11, its row named for all organisms
+        // (not for the organism of the last isolate). (Its output, the AnalysisOutput
         // form, holds a chart, which Mono cannot build: the report logs that error.)
         [Fact]
         public void QuickAnalysisRunsTheStandardReportOverTheChosenFile()
@@ -249,6 +296,7 @@ namespace CSharp.Tests
                 new SQLiteDataAdapter("SELECT * FROM [" + Table("RIS") + "]", connection).Fill(result);
                 var ampicillin = Row(result, "DRUG_CODE", "AMP");
                 Assert.Equal("Organism and antibiotic statistics", ampicillin["MACRO"]);
+                Assert.Equal("All Organisms", ampicillin["ORGANISMS"]);
                 Assert.Equal("data.sqlite", ampicillin["FILENAME"]);
                 Assert.Equal(11, Convert.ToInt32(ampicillin["NUM_TESTED"]));
                 Assert.Equal(45.5, Convert.ToDouble(ampicillin["PERC_RES"]), 1);
@@ -287,6 +335,85 @@ namespace CSharp.Tests
             var ampicillin = ris.Rows.Cast<System.Data.DataRow>().Where(r => r["DRUG_CODE"].ToString() == "AMP").ToList();
             Assert.Equal(new[] { "copy.sqlite", "data.sqlite" }, ampicillin.Select(r => r["FILENAME"].ToString()).OrderBy(x => x));
             Assert.All(ampicillin, r => Assert.Equal(6, Convert.ToInt32(r["NUM_TESTED"])));
+        }
+
+        // %RIS of the E. coli written to an Excel file (the macro's Output line): the ampicillin row
+        // under the sheet's headings holds the counts of the analysis (6 patients, R 33.3 %, I 16.7 %,
+        // S 50 %) and the drug's WHO AWaRe group in its own column (the hidden antibiotic numbers
+        // are left out of the sheet).
+        [Fact]
+        public void RisAnalysisWritesItsCountsAndPercentagesToExcel()
+        {
+            File.Delete(Folder + "ris.xlsx");
+            Analyse("RIS", "Study = %RIS", "Organisms = eco", "One per patient, unit = By patient, First isolate", "Output = Excel File (" + Folder + "ris.xlsx)");
+            var ampicillin = SheetRow(ExcelLibrary.GetDataTable(Folder, "ris.xlsx"), "Antibiotic Name", "Ampicillin");
+            Assert.Equal("Access", ampicillin["WHO AWaRe"]);
+            Assert.Equal(6, Convert.ToInt32(ampicillin["Number"]));
+            Assert.Equal(33.3, Convert.ToDouble(ampicillin["%R"]), 1);
+            Assert.Equal(16.7, Convert.ToDouble(ampicillin["%I"]), 1);
+            Assert.Equal(50.0, Convert.ToDouble(ampicillin["%S-"]), 1);
+        }
+
+        // Scatterplot of the ampicillin zones (x) against the ciprofloxacin MICs (y) of the first
+        // E. coli isolate of each patient, with its regression line: the totals its output reads
+        // count the 6 isolates, 5 of them in the regression (a 6 mm zone, no inhibition, is left
+        // out of it), and the line falls: the larger zones go with the lower MICs.
+        [Fact]
+        public void ScatterplotGivesItsTotalsAndRegressionLine()
+        {
+            var totals = Analyse(modAnalysisRoutines.ScatterplotTable, "Study = Scatterplot (X = AMP_ND10, Y = CIP_NM)", "Organisms = eco",
+                "One per patient, unit = By patient, First isolate", "Options, Scatterplot: Regression line = True").Rows.Cast<System.Data.DataRow>().Single();
+            Assert.Equal(6, Convert.ToInt32(totals["GRAPH_TOT"]));
+            Assert.Equal(5, Convert.ToInt32(totals["REG_TOT"]));
+            Assert.True(Convert.ToDouble(totals["REG_BETA1"]) < 0);
+        }
+
+        // A macro saved from the macro screen, with a text file output, run as `CALNEVIO.exe
+        // <file>.mcr`: the file holds the %RIS of the E. coli, first isolate per patient
+        // (ampicillin: 6 tested, R 33.3 %).
+        [Fact]
+        public void SavedMacroRunsFromTheCommandLine()
+        {
+            StartProgram();
+            File.WriteAllLines(Folder + "cli.mcr", new[] { "Data file = " + Folder + "data.sqlite", "Study = %RIS", "Organisms = eco",
+                "One per patient, unit = By patient, First isolate", "Output = Text File (" + Folder + "cli.txt)" });
+            LoadMacro("cli.mcr");
+            SaveMacro("E. coli %RIS", "saved-cli.mcr");
+            File.Delete(Folder + "cli.txt");
+            RunFromCommandLine("saved-cli.mcr");
+            var ampicillin = TextRow("cli.txt", "DRUG_CODE", "AMP");
+            Assert.Equal("E. coli %RIS", ampicillin["MACRO"]);
+            Assert.Equal("6", ampicillin["NUM_TESTED"]);
+            Assert.Equal(33.3, double.Parse(ampicillin["PERC_RES"], System.Globalization.CultureInfo.InvariantCulture), 1);
+        }
+
+        // `CALNEVIO.exe <file>.rpt` runs the report's macros one after the other, each on its own
+        // data file list: 7 E. coli, then 3 S. aureus isolates tested with ampicillin (not the
+        // first macro's file counted again).
+        [Fact]
+        public void ReportRunsEachOfItsMacrosFromTheCommandLine()
+        {
+            StartProgram();
+            WriteReport("serial", new[] { "Report name = Serial" }, "eco", "sau");
+            RunFromCommandLine("serial.rpt");
+            Assert.Equal("7", TextRow("serial-eco.txt", "DRUG_CODE", "AMP")["NUM_TESTED"]);
+            Assert.Equal("3", TextRow("serial-sau.txt", "DRUG_CODE", "AMP")["NUM_TESTED"]);
+        }
+
+        // A report declaring parallel processes runs each macro in a worker process of the program
+        // (CALNEVIO_MACRO_WORKER), which the report takes the outputs from: both files are written
+        // where the macros name them, with their counts. (The program's data, output, macro and
+        // document folders, which the workers are given, are there.)
+        [Fact]
+        public void ParallelReportRunsItsMacrosInWorkerProcesses()
+        {
+            StartProgram();
+            foreach (string folder in new[] { "Data", "Output", "Macros", "Documents" })
+                Directory.CreateDirectory(Path.Combine(Path.GetDirectoryName(typeof(Globals).Assembly.Location), folder));
+            WriteReport("parallel", new[] { "Report name = Parallel", "Execution mode = Parallel processes", "Maximum workers = 2" }, "eco", "sau");
+            RunFromCommandLine("parallel.rpt");
+            Assert.Equal("7", TextRow("parallel-eco.txt", "DRUG_CODE", "AMP")["NUM_TESTED"]);
+            Assert.Equal("3", TextRow("parallel-sau.txt", "DRUG_CODE", "AMP")["NUM_TESTED"]);
         }
     }
 }

@@ -35,7 +35,10 @@ namespace CSharp.Tests
 
         public void Dispose() => Directory.Delete(_dir, true);
 
-        private (int exitCode, string error) Run(params string[] args)
+        private (int exitCode, string error) Run(params string[] args) => RunCalnevio(_dir + "home", args);
+
+        // Also run by the macro and report tests (AnalysisTests), with their own user folder.
+        internal static (int exitCode, string error) RunCalnevio(string home, params string[] args)
         {
             string program = Path.Combine(Path.GetDirectoryName(typeof(CALNEVIO.Globals).Assembly.Location), "CALNEVIO.exe");
             var start = new ProcessStartInfo("mono", "\"" + program + "\" " + string.Join(" ", Array.ConvertAll(args, a => "\"" + a + "\"")))
@@ -45,7 +48,7 @@ namespace CSharp.Tests
                 RedirectStandardOutput = true,
                 WorkingDirectory = Path.GetDirectoryName(program),
             };
-            start.EnvironmentVariables["HOME"] = _dir + "home";
+            start.EnvironmentVariables["HOME"] = home;
             start.EnvironmentVariables["MONO_IOMAP"] = "all";
             using (var process = Process.Start(start))
             {
