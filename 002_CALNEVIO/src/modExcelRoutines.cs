@@ -543,7 +543,8 @@ namespace CALNEVIO
             int col = 0;
             int row = 0;
             string tempColExport = string.Empty;
-            row = 0;
+            // The AMASS sheet has no heading: its column names stand on the caller's first row
+            row = formatForAMASS ? outputFirstRow : 0;
             if (includeHeading & !formatForAMASS)
             {
                 string analysisInfo = string.Empty;

@@ -415,5 +415,38 @@ namespace CSharp.Tests
             Assert.Equal("7", TextRow("parallel-eco.txt", "DRUG_CODE", "AMP")["NUM_TESTED"]);
             Assert.Equal("3", TextRow("parallel-sau.txt", "DRUG_CODE", "AMP")["NUM_TESTED"]);
         }
+    
+
+        // Quick analysis, AMASS report (PDF) of the standard reports beside the program: the isolate
+        // listing of all organisms goes to the AMASS folder (found beside the program) as
+        // microbiology_data.xlsx with the dictionary of the code tables, AMASS runs there (here its
+        // stand-in, stubs/AMASS) and its report becomes the chosen PDF file; the folder is left as it was.
+        [Fact]
+        public void QuickAnalysisAmassReportRunsAmassAndTakesItsReport()
+        {
+            StartProgram();
+            Globals.s_applicationConfigPath = Folder;
+            Globals.Laboratory.ConfigurationFile = "labTST.T1";
+            Assert.True(modConfigurationRoutines.ReadConfigurationFile());
+            string amassFolder = Path.Combine(Path.GetDirectoryName(typeof(Globals).Assembly.Location), "AMASS3.1") + Path.DirectorySeparatorChar;
+            string savedAmassFolder = CALNEVIO.Properties.Settings.Default.AMASS_3_1_Path;
+            CALNEVIO.Properties.Settings.Default.AMASS_3_1_Path = amassFolder;
+            try
+            {
+                string reports = Path.Combine(Root, "002_CALNEVIO", "MacroTemplates", "StandardReports") + Path.DirectorySeparatorChar, report = "5. AMASS report (PDF).rpt";
+                var output = OutputModes.File;
+                var outputFiles = new AnalysisExportFiles { OutputFileFormat = DataFileFormats.PDF, NumExportFiles = 1, FirstExportFilePath = Folder, FirstExportFileName = "amass.pdf", AMASS_Export = true };
+                int rowHeight = 10;
+                FileNameInfo[] files = { null, new FileNameInfo(Folder + "data.sqlite") };
+                Criteria[] criteria = new Criteria[1];
+                modAnalysisRoutines.QuickAnalysis.QuickAnalysisReport(ref output, ref outputFiles, ref rowHeight, ref files, ref criteria, ref reports, ref report, 20, 20, false);
+                Assert.StartsWith("%PDF", File.ReadAllText(Folder + "amass.pdf"));
+                Assert.Equal(new[] { "AMASS.bat" }, Directory.GetFiles(amassFolder).Select(Path.GetFileName));
+            }
+            finally
+            {
+                CALNEVIO.Properties.Settings.Default.AMASS_3_1_Path = savedAmassFolder;
+            }
+        }
     }
 }

@@ -1,0 +1,3 @@
+Macro name = AMASS
+Study = Isolate listing
+Organisms = ALL
