@@ -193,7 +193,7 @@ namespace CALNEVIO
             /// <summary>
             /// Ends the writing of the study's output tables: the cached insert commands of the
             /// listings and profiles are freed, so the tables can be read and the next study starts anew.
-            /// A scatterplot ends with its regression (ScattOut) and writes its totals as the one row
+            /// A profile summary study then summarises its listing (ResistanceProfileSummary). A scatterplot ends with its regression (ScattOut) and writes its totals as the one row
             /// of the ScatterplotTable that its output reads (the point counts stay in s_nxy).
             /// </summary>
             internal static void CloseStudy()
@@ -201,6 +201,15 @@ namespace CALNEVIO
                 IsolateListingRoutines.Dispose();
                 ResistanceProfileRoutines.Dispose();
                 IsolateListingRoutines.CompleteListingSummary();
+                // A profile summary is made from the finished profile listing
+                if (Globals.Analysis.Study == AnalysisStudyTypes.ResistanceProfiles && Globals.Analysis.ProfileListingAndSummaryOption != ResistanceProfileAnalysisOptions.Listing)
+                {
+                    using (var connection = new SQLiteConnection(SQLite_Database.GetSQLiteConnectionString(Globals.TemporaryFilesPath + Globals.TempFileCalnevioSessionSQLite, false)))
+                    {
+                        connection.Open();
+                        ResistanceProfileRoutines.ResistanceProfileSummary(connection);
+                    }
+                }
                 if (Globals.Analysis.Study != AnalysisStudyTypes.ScatterplotSameTestMethod && Globals.Analysis.Study != AnalysisStudyTypes.ScatterplotDifferentTestMethod) return;
 
                 ScatterplotAnalysisRoutines.ScattOut();

@@ -448,5 +448,16 @@ namespace CSharp.Tests
                 CALNEVIO.Properties.Settings.Default.AMASS_3_1_Path = savedAmassFolder;
             }
         }
+
+        // Resistance profiles summary of the E. coli (first isolate per patient), by ward: one row per
+        // profile with the number and share of the 6 isolates that have it (the profiles of the
+        // listing above).
+        [Fact]
+        public void ResistanceProfileSummaryCountsTheIsolatesOfEachProfile()
+        {
+            var summary = Analyse("ProfileSummary", "Study = Resistance profiles summary (Rows = Resistance profile, Columns = WARD)", "Organisms = eco", "One per patient, unit = By patient, First isolate");
+            Assert.Equal(new[] { "  -:2", " C-:1", "A -:1", "AC-:2" }, summary.Rows.Cast<System.Data.DataRow>().Select(r => r["PROFILE"] + ":" + r["NUMISOLATE"]).OrderBy(x => x));
+            Assert.Equal(33.3, Convert.ToDouble(Row(summary, "PROFILE", "AC-")["PERC_ISOL"]), 1);
+        }
     }
 }
