@@ -62,9 +62,10 @@ namespace CALNEVIO
                     lookedUpOrg.Name = modAnalysisRoutines.m1_CurrentAnalysisOrg.Name;
                 }
 
-                // Built once on first use and then kept, so every later call inserts into the same
-                // table with the same field list, whatever connection is passed in.
-                if (s_multiSuscInsertCmd == null)
+                // Built on first use and kept while the calls pass the same connection, so they
+                // insert into the same table with the same field list (a later study or file opens
+                // its own connection).
+                if (s_multiSuscInsertCmd == null || s_multiSuscInsertCmd.Connection != connection)
                 {
                     s_multiSuscInsertCmd = TorroTec.SQLite_Database.CreateInsertCommand(connection, modAnalysisRoutines.s_multiSuscTableName,
                         modAnalysisRoutines.m1_OutputFileFields, ref s_multiSuscParameters);

@@ -2,7 +2,8 @@
  * The output of a %RIS row group: when the analysis leaves an organism (or a summary row), the
  * per-drug sums gathered by RisIn and SummaryEpisodePhenotype are turned into percentages of the
  * isolates (or patients) tested and written, one row per antibiotic, into the RIS table of the
- * run; the sums then start again from zero for the next group.
+ * run (a susceptibility summary writes one row of the group, MakeSuscSummaryTempFile); the sums
+ * then start again from zero for the next group.
  */
 using System;
 using System.Collections.Generic;
@@ -21,6 +22,14 @@ namespace CALNEVIO
                 int numDrugs = Information.UBound(Globals.s_analysisCurrentLabDrugs, 1) + Information.UBound(Globals.s_analysisCurrentDrugAdditionalBreakpoints, 1);
                 // The %RIS table of the study, or of the multi-file study (MRIS: one row group per file)
                 bool multiFileRis = Globals.Analysis.Study == AnalysisStudyTypes.MultiFileRisAndDistributions || (Globals.Analysis.Study == AnalysisStudyTypes.MultiFileSusceptibilitySummary && Globals.Analysis.MultiSuscAndRis);
+                bool susceptibilitySummary = Globals.Analysis.Study == AnalysisStudyTypes.SusceptibilitySummary || Globals.Analysis.Study == AnalysisStudyTypes.MultiFileSusceptibilitySummary;
+                bool anyTested = false;
+                for (int ab = 1; (Globals.Analysis.Study == AnalysisStudyTypes.RIS || multiFileRis || susceptibilitySummary) && ab <= numDrugs; ab++)
+                {
+                    if (Globals.s_numTestedByDrug[ab] == 0) continue;
+                    ConvertSumsToPercentages(ab, Globals.s_numTestedByDrug[ab]);
+                    anyTested = true;
+                }
                 if ((Globals.Analysis.Study == AnalysisStudyTypes.RIS || multiFileRis) && !string.IsNullOrEmpty(s_multiRisTableName))
                 {
                     var parameters = new Dictionary<string, int>();
@@ -30,7 +39,6 @@ namespace CALNEVIO
                         {
                             int tested = Globals.s_numTestedByDrug[ab];
                             if (tested == 0) continue;
-                            ConvertSumsToPercentages(ab, tested);
 
                             CurrentDrug currentDrug = ab <= Information.UBound(Globals.s_analysisCurrentLabDrugs, 1)
                                 ? Globals.s_analysisCurrentLabDrugs[ab]
@@ -86,6 +94,13 @@ namespace CALNEVIO
                             insert.ExecuteNonQuery();
                         }
                     }
+                }
+
+                // The susceptibility summaries write the group's row of rates (a group already written,
+                // its sums started again, has nothing tested)
+                if (susceptibilitySummary && anyTested)
+                {
+                    MakeSuscSummaryTempFile(connection, theOrganism, ref theSummaryValue2, ref theSummaryValue3);
                 }
 
                 // The next organism or summary row starts from zero

@@ -695,7 +695,8 @@ namespace CALNEVIO
                 // normal layout.
                 worksheet.Cells[row, 1, lastDataRow, 1].Value = null;
 
-                if (!formatForAMASS)
+                // (A reader without rows leaves no cells to move.)
+                if (!formatForAMASS && lastDataRow >= row)
                 { 
                     // Deletes run from the right-most column leftwards, so each shift-left does
                     // not move columns still waiting to be checked. The reader's first column

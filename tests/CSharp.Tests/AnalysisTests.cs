@@ -459,5 +459,33 @@ namespace CSharp.Tests
             Assert.Equal(new[] { "  -:2", " C-:1", "A -:1", "AC-:2" }, summary.Rows.Cast<System.Data.DataRow>().Select(r => r["PROFILE"] + ":" + r["NUMISOLATE"]).OrderBy(x => x));
             Assert.Equal(33.3, Convert.ToDouble(Row(summary, "PROFILE", "AC-")["PERC_ISOL"]), 1);
         }
+    
+
+        // Susceptibility summaries by ward (%R and %S columns, as the macro names them), one after
+        // the other as the analysis screen runs them: the E. coli row gives ampicillin R 33.3 %,
+        // S 50 % of 6 tested; then the S. aureus row, R 33.3 %, S 66.7 % of 3.
+        [Fact]
+        public void SusceptibilitySummaryGivesTheRatesOfEachRow()
+        {
+            foreach (var (organism, resistant, susceptible, tested) in new[] { ("eco", 33.3, 50.0, 6), ("sau", 33.3, 66.7, 3) })
+            {
+                var ward = Row(Analyse("SUSC", "Study = Susceptibility summary (Rows = WARD, Columns = %Resistant+%Susceptible)", "Study antibiotics = All",
+                    "Organisms = " + organism, "One per patient, unit = By patient, First isolate"), "CODE1", "W1");
+                Assert.Equal(resistant, Convert.ToDouble(ward["RAMP_ND10"]), 1);
+                Assert.Equal(susceptible, Convert.ToDouble(ward["SAMP_ND10"]), 1);
+                Assert.Equal(tested, Convert.ToInt32(ward["NAMP_ND10"]));
+            }
+        }
+
+        // Microbiological alerts to an Excel file when no alert is found (no alert rules): the sheet
+        // is written with the study's headings and no row.
+        [Fact]
+        public void AlertsWithoutAnAlertWriteTheirEmptySheetToExcel()
+        {
+            File.Delete(Folder + "alerts.xlsx");
+            Assert.Empty(Analyse("AlertSummary", "Study = Isolate alerts", "Organisms = eco", "Output = Excel File (" + Folder + "alerts.xlsx)").Rows);
+            var sheet = ExcelLibrary.GetDataTable(Folder, "alerts.xlsx").Rows.Cast<System.Data.DataRow>().Select(r => r.ItemArray.Select(cell => cell.ToString()).ToList()).ToList();
+            Assert.Contains("Alert", sheet.Last());
+        }
     }
 }
