@@ -487,6 +487,5 @@ namespace CSharp.Tests
             var sheet = ExcelLibrary.GetDataTable(Folder, "alerts.xlsx").Rows.Cast<System.Data.DataRow>().Select(r => r.ItemArray.Select(cell => cell.ToString()).ToList()).ToList();
             Assert.Contains("Alert", sheet.Last());
         }
-    
     }
 }
