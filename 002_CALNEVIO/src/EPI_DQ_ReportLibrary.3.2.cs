@@ -129,12 +129,14 @@ namespace CALNEVIO
                 var existingBatchMode = Globals.s_batchMode; // We can't create Word Docs unless Globals.s_batchMode = False, 
                                                              //however we want to avoid the windowForms dialog, so restore 
                                                              //existingBatchmode after the report runs (for WHONETplayer)
+                var existingOutputPath = Globals.s_applicationOutputPathCurrent; // the report's macros write to the temporary files folder
                 try
                 {
                     // Batch mode is forced on here so the analysis runs without dialogs. Note that
                     // ReplaceFile above was called with the caller's own setting, before this
                     // override.
                     Globals.s_batchMode = true;
+                    Globals.s_applicationOutputPathCurrent = Globals.TemporaryFilesPath;
                     if (!Globals.CancelAnalysis)
                     {
                         //Initialize the analysis variables
@@ -191,6 +193,7 @@ namespace CALNEVIO
                 }
                 finally
                 {
+                    Globals.s_applicationOutputPathCurrent = existingOutputPath;
                     Globals.s_batchMode = existingBatchMode;
                 }
                 // CancelAnalysis may be set by the replace check or by the analysis itself. Either

@@ -140,11 +140,15 @@ namespace CALNEVIO
             componentSelected[1] = true;
 
             bool existingBatchMode = Globals.s_batchMode;
+            string existingOutputPath = Globals.s_applicationOutputPathCurrent;
             bool setIntrinsicResistance = antibiogramUseIntrinsicResistanceRules.HasValue && Globals.Laboratory.UseDynamicBreakpoints && Globals.Laboratory.AMR_EngineConfig != null;
             bool existingIntrinsicResistanceStatus = setIntrinsicResistance && Globals.Laboratory.AMR_EngineConfig.UseIntrinsicResistanceRules;
             try
             {
                 Globals.s_batchMode = true;
+                // the saved report's macros name their outputs "{SessionKey}_<table>.txt"; the
+                // sections read them from the temporary files folder
+                Globals.s_applicationOutputPathCurrent = Globals.TemporaryFilesPath;
                 if (setIntrinsicResistance)
                     Globals.Laboratory.AMR_EngineConfig.UseIntrinsicResistanceRules = antibiogramUseIntrinsicResistanceRules.Value;
                 if (!Globals.CancelAnalysis)
@@ -164,6 +168,7 @@ namespace CALNEVIO
             {
                 if (setIntrinsicResistance)
                     Globals.Laboratory.AMR_EngineConfig.UseIntrinsicResistanceRules = existingIntrinsicResistanceStatus;
+                Globals.s_applicationOutputPathCurrent = existingOutputPath;
                 Globals.s_batchMode = existingBatchMode;
             }
 

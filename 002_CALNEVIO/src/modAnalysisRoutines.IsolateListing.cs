@@ -105,6 +105,9 @@ namespace CALNEVIO
                     ["@CODE1"] = theSummaryValue1,
                     ["@CODE2"] = theSummaryValue2,
                     ["@CODE3"] = theSummaryValue3,
+                    ["@DESCRIPT1"] = SummaryDescription(m1_AnalysisSummaryRowVariable1, theSummaryValue1),
+                    ["@DESCRIPT2"] = SummaryDescription(m1_AnalysisSummaryRowVariable2, theSummaryValue2),
+                    ["@DESCRIPT3"] = SummaryDescription(m1_AnalysisSummaryRowVariable3, theSummaryValue3),
                     ["@NUMISOLATE"] = s_thisOrganismRecordCount,
                     ["@NUMPATIENT"] = s_thisOrganismPatientCount,
                     ["@" + CommonFields.AnalysisOutput.IsolatesPerPatient] = s_thisOrganismPatientCount > 0 ? (object)((double)s_thisOrganismRecordCount / s_thisOrganismPatientCount) : DBNull.Value,
@@ -114,6 +117,15 @@ namespace CALNEVIO
                     if (s_lineListingSummaryParameters.ContainsKey(value.Key)) AddParameterByName(s_lineListingSummaryInsertCmd, value.Key, s_lineListingSummaryParameters, value.Value ?? DBNull.Value);
                 }
                 s_lineListingSummaryInsertCmd.ExecuteNonQuery();
+            }
+
+            /// <summary>The description of a summary row value (organism name, code list text), as the other summaries write it.</summary>
+            private static string SummaryDescription(int rowVariable, string summaryValue)
+            {
+                if (rowVariable <= 0 || string.IsNullOrEmpty(summaryValue)) return null;
+                string description = string.Empty;
+                GetCodeDescription(m1_AnalysisLabDataFields[rowVariable].dbName, summaryValue, ref description);
+                return description;
             }
 
             /// <summary>The share of each summary row in all isolates and all patients of the listing summary, in percent.</summary>

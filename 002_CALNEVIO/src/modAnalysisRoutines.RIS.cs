@@ -588,6 +588,8 @@ namespace CALNEVIO
                     // The base name is passed by ref together with the iteration numbers, so the
                     // same study gets a different table name on each file or organism pass.
                     s_multiSuscTableName = AdjustOutputRecordsetName(ref myTableName, ref m1_AnalysisFileIterationNumber, ref m1_OrganismIterationNumber);
+                    // the rows of this table are inserted by a command made for it
+                    s_multiSuscInsertCmd = null;
                     // The not-tested count and name, and the two record dates, are filled by
                     // DefineOutputDataFields through ref. They are not read again in this method.
                     int argNumDrugsNotTested = 0;

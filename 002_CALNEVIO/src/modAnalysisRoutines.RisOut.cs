@@ -86,6 +86,15 @@ namespace CALNEVIO
                     }
                 }
 
+                // The susceptibility summary: one row per organism and summary row, the rates as
+                // percentages of the number tested
+                if (Globals.Analysis.Study == AnalysisStudyTypes.SusceptibilitySummary && !string.IsNullOrEmpty(s_multiSuscTableName))
+                {
+                    for (int ab = 1; ab <= numDrugs; ab++)
+                        if (Globals.s_numTestedByDrug[ab] > 0) ConvertSumsToPercentages(ab, Globals.s_numTestedByDrug[ab]);
+                    MakeSuscSummaryTempFile(connection, theOrganism, ref theSummaryValue2, ref theSummaryValue3);
+                }
+
                 // The next organism or summary row starts from zero
                 bool preserveValues = false;
                 InitializeRisStats(ref preserveValues, ref numDrugs);

@@ -18,10 +18,10 @@ namespace CALNEVIO
         /// location columns, then the isolate count, then the time variable); each row becomes the tab-
         /// separated line "location, count, date" that the SaTScan routines read back, with the location
         /// parts joined by ':' and formatted by FormatSaTScanLocation and the date written as yyyy/M/d.
-        /// Other formats: a header line of field names, then one line per row with the fields of
-        /// TheDatabaseFields (1-based), separated by '|' for TEXT-PIPE and by a tab otherwise.
-        /// TheDatabaseFieldsOtherInfo, TheColumnHasData and EnforceCodeLists are not needed here: the
-        /// text formats take every field, and the values are written as the analysis stored them.
+        /// Other formats: a header line of field names (of field descriptions for TEXT), then one line per row with the fields of
+        /// TheDatabaseFields (1-based), separated by '|' for TEXT-PIPE, by a comma for TEXT (the Word reports read it so) and by a tab otherwise.
+        /// The fields are chosen by their export status (TheDatabaseFieldsOtherInfo, TheColumnHasData) as
+        /// for the dBASE files; the values are written as the analysis stored them.
         /// </summary>
         public static void SaveRecordsetToTextFile(string TheOutputFilePath, string TheOutputFileName, DataField[] TheDatabaseFields,
             DataFieldOtherInfo[] TheDatabaseFieldsOtherInfo, bool[] TheColumnHasData, string TheSaTScanLocationVariable1,
@@ -43,13 +43,22 @@ namespace CALNEVIO
                     return;
                 }
 
-                string delimiter = DatabaseFormat == DataFileFormats.Text_Pipe ? "|" : "\t";
-                var fieldNames = new List<string>();
+                string delimiter = DatabaseFormat == DataFileFormats.Text_Pipe ? "|" : DatabaseFormat == DataFileFormats.Text ? "," : "\t";
+                // the export status decides the columns, as for the dBASE files: NO_EXPORT is left
+                // out, EXPORTABLE only when its column holds data
+                var fields = new List<DataField>();
                 for (int i = 1; i <= Information.UBound(TheDatabaseFields, 1); i++)
-                    fieldNames.Add(TheDatabaseFields[i].dbName);
-                writer.WriteLine(string.Join(delimiter, fieldNames));
+                {
+                    string exportStatus = TheDatabaseFieldsOtherInfo != null && i < TheDatabaseFieldsOtherInfo.Length ? TheDatabaseFieldsOtherInfo[i].ColumnExportStatus : null;
+                    if (Globals.Analysis.Study == AnalysisStudyTypes.NosocomialListing || exportStatus != "NO_EXPORT" && (exportStatus != "EXPORTABLE" || TheColumnHasData[i]))
+                        fields.Add(TheDatabaseFields[i]);
+                }
+                var fieldNames = fields.Select(field => field.dbName).ToList();
+                // the TEXT header holds the field descriptions (the report tables show them as
+                // headings), a two-line heading such as "AMP\r%S" on one line
+                writer.WriteLine(DatabaseFormat == DataFileFormats.Text ? fields.Select(field => (field.Description ?? string.Empty).Replace("\r\n", " ").Replace('\r', ' ').Replace('\n', ' ')).ToLine(delimiter) : fieldNames.ToLine(delimiter));
                 while (outputReader.Read())
-                    writer.WriteLine(string.Join(delimiter, fieldNames.Select(name => DatabaseHelper.NullSafeString(outputReader[name]))));
+                    writer.WriteLine(fieldNames.Select(name => System.Convert.ToString(outputReader[name], System.Globalization.CultureInfo.InvariantCulture)).ToLine(delimiter));
             }
         }
     }
