@@ -271,11 +271,11 @@ namespace CALNEVIO
                     int lineCount = 0;
                     // The first line is parsed into columnNames as the header, so only the lines
                     // after it are collected as data rows.
-                    Misc.ParseDelimitedLine(reader.ReadLine(), Conversions.ToString(','), true, ref lineCount, ref columnNames);
+                    Misc.ParseDelimitedLine(reader.ReadLine(), Conversions.ToString(','), true, ref lineCount, ref columnNames, 0, false);
                     while (!reader.EndOfStream)
                     {
                         string[] row = [];
-                        Misc.ParseDelimitedLine(reader.ReadLine(), Conversions.ToString(','), true, ref lineCount, ref row);
+                        Misc.ParseDelimitedLine(reader.ReadLine(), Conversions.ToString(','), true, ref lineCount, ref row, 0, false);
                         lines.Add(row);
                     }
                 }
@@ -325,11 +325,11 @@ namespace CALNEVIO
                 using (var reader = new StreamReader(fileName))
                 {
                     int lineCount = 0;
-                    Misc.ParseDelimitedLine(reader.ReadLine(), Conversions.ToString(','), true, ref lineCount, ref columnNames);
+                    Misc.ParseDelimitedLine(reader.ReadLine(), Conversions.ToString(','), true, ref lineCount, ref columnNames, 0, false);
                     while (!reader.EndOfStream)
                     {
                         string[] row = [];
-                        Misc.ParseDelimitedLine(reader.ReadLine(), Conversions.ToString(','), true, ref lineCount, ref row);
+                        Misc.ParseDelimitedLine(reader.ReadLine(), Conversions.ToString(','), true, ref lineCount, ref row, 0, false);
                         lines.Add(row);
                     }
                 }
@@ -375,11 +375,11 @@ namespace CALNEVIO
                 using (var reader = new StreamReader(fileName))
                 {
                     int lineCount = 0;
-                    Misc.ParseDelimitedLine(reader.ReadLine(), Conversions.ToString(','), true, ref lineCount, ref columnNames);
+                    Misc.ParseDelimitedLine(reader.ReadLine(), Conversions.ToString(','), true, ref lineCount, ref columnNames, 0, false);
                     while (!reader.EndOfStream)
                     {
                         string[] row = [];
-                        Misc.ParseDelimitedLine(reader.ReadLine(), Conversions.ToString(','), true, ref lineCount, ref row);
+                        Misc.ParseDelimitedLine(reader.ReadLine(), Conversions.ToString(','), true, ref lineCount, ref row, 0, false);
                         lines.Add(row);
                     }
                 }
@@ -428,11 +428,11 @@ namespace CALNEVIO
                 using (var reader = new StreamReader(fileName))
                 {
                     int lineCount = 0;
-                    Misc.ParseDelimitedLine(reader.ReadLine(), Conversions.ToString(','), true, ref lineCount, ref columnNames);
+                    Misc.ParseDelimitedLine(reader.ReadLine(), Conversions.ToString(','), true, ref lineCount, ref columnNames, 0, false);
                     while (!reader.EndOfStream)
                     {
                         string[] row = [];
-                        Misc.ParseDelimitedLine(reader.ReadLine(), Conversions.ToString(','), true, ref lineCount, ref row);
+                        Misc.ParseDelimitedLine(reader.ReadLine(), Conversions.ToString(','), true, ref lineCount, ref row, 0, false);
                         lines.Add(row);
                     }
                 }

@@ -160,11 +160,11 @@ namespace CALNEVIO
             var rows = new List<string[]>();
             using var reader = new StreamReader(fileName);
             int lineCount = 0;
-            Misc.ParseDelimitedLine(reader.ReadLine(), Conversions.ToString(','), true, ref lineCount, ref columnNames);
+            Misc.ParseDelimitedLine(reader.ReadLine(), Conversions.ToString(','), true, ref lineCount, ref columnNames, 0, false);
             while (!reader.EndOfStream)
             {
                 string[] row = { };
-                Misc.ParseDelimitedLine(reader.ReadLine(), Conversions.ToString(','), true, ref lineCount, ref row);
+                Misc.ParseDelimitedLine(reader.ReadLine(), Conversions.ToString(','), true, ref lineCount, ref row, 0, false);
                 rows.Add(row);
             }
             return rows;
