@@ -202,9 +202,19 @@ namespace CALNEVIO
                 // Reads and runs the saved report named by reportPath and reportName over
                 // inputDataFiles. The analysis output descriptor goes in analysisOutputFile, and
                 // the trailing literal arguments are passed exactly as shown.
-                modAnalysisRoutines.MacroAnalyses.ReadRunReport(ref selectedCommand, ref reportPath, reportName, ref options, ref checkedReports,
-                    ref inputDataFiles, ref criteria, ref selectedOutputMode, ref analysisOutputFile, ref useInvalidIsolates,
-                    ref showDefinedOutputFiles, ref organismCount, -1, false, DateTime.MinValue, DateTime.MinValue, -1, true, 20, 20, false, 0);
+                // The saved report's macros write their tables to the temporary files folder.
+                string existingOutputPath = Globals.s_applicationOutputPathCurrent;
+                Globals.s_applicationOutputPathCurrent = Globals.TemporaryFilesPath;
+                try
+                {
+                    modAnalysisRoutines.MacroAnalyses.ReadRunReport(ref selectedCommand, ref reportPath, reportName, ref options, ref checkedReports,
+                        ref inputDataFiles, ref criteria, ref selectedOutputMode, ref analysisOutputFile, ref useInvalidIsolates,
+                        ref showDefinedOutputFiles, ref organismCount, -1, false, DateTime.MinValue, DateTime.MinValue, -1, true, 20, 20, false, 0);
+                }
+                finally
+                {
+                    Globals.s_applicationOutputPathCurrent = existingOutputPath;
+                }
             }
 
             // The cancel flag is checked again because the analysis run may have set it, and in
