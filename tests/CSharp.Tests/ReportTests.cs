@@ -35,22 +35,37 @@ namespace CSharp.Tests
                 "Sex,SEX,1,Text,Origin",
                 "Age,AGE,3,Text,Origin",
                 "Location,WARD,20,Text,Location",
+                "Location type,WARD_TYPE,10,Text,Location",
+                "Specimen number,SPEC_NUM,12,Text,Specimen",
                 "Specimen date,SPEC_DATE,8,Date,Specimen",
                 "Specimen type,SPEC_TYPE,15,Text,Specimen",
+                "Specimen code,SPEC_CODE,15,Text,Specimen",
                 "Organism,ORGANISM,3,Text,Microbiology",
                 "",
                 "[Antibiotics]",
                 "Default Breakpoints = CLSI",
-                "AMP_ND10,Ampicillin,13,14-16,17",
+                "AMP_ND10,Ampicillin_CLSI_Disk_10,13,14-16,17",
             });
+            // 20 E. coli of 20 patients, ten women (all susceptible to ampicillin, zone 25) and ten
+            // men (five resistant, zone 8): 75 %S, 100 %S in women, 50 %S in men; and 5 S. aureus of
+            // women, untested. 15 women of 25 isolates: 60 %; 13 isolates from ward W1.
             using (var connection = new SQLiteConnection("Data Source=" + _folder + "data.sqlite"))
             {
                 connection.Open();
-                using (var command = new SQLiteCommand("CREATE TABLE Isolates (ROW_IDX INTEGER, LABORATORY TEXT, COUNTRY_A TEXT, PATIENT_ID TEXT, SEX TEXT, AGE TEXT, WARD TEXT, SPEC_DATE DATE, SPEC_TYPE TEXT, ORGANISM TEXT, AMP_ND10 TEXT);" +
-                    "INSERT INTO Isolates VALUES (1, 'TST', 'XYZ', 'P1', 'f', '30', 'W1', '2026-01-05', 'ur', 'eco', '6');" +
-                    "INSERT INTO Isolates VALUES (2, 'TST', 'XYZ', 'P2', 'm', '40', 'W1', '2026-02-05', 'bl', 'eco', '20');" +
-                    "INSERT INTO Isolates VALUES (3, 'TST', 'XYZ', 'P3', 'f', '', 'W2', '2026-03-05', 'ur', 'sau', '');", connection))
+                new SQLiteCommand("CREATE TABLE Isolates (ROW_IDX INTEGER, LABORATORY TEXT, COUNTRY_A TEXT, PATIENT_ID TEXT, SEX TEXT, AGE TEXT, WARD TEXT, WARD_TYPE TEXT, SPEC_NUM TEXT, SPEC_DATE DATE, SPEC_TYPE TEXT, SPEC_CODE TEXT, ORGANISM TEXT, AMP_ND10 TEXT)", connection).ExecuteNonQuery();
+                for (int i = 1; i <= 25; i++)
+                {
+                    var command = new SQLiteCommand("INSERT INTO Isolates VALUES (@i, 'TST', 'XYZ', @p, @sex, '30', @ward, 'in', @n, @d, 'ur', '', @org, @amp)", connection);
+                    command.Parameters.AddWithValue("@i", i);
+                    command.Parameters.AddWithValue("@p", "P" + i);
+                    command.Parameters.AddWithValue("@sex", i <= 10 || i > 20 ? "f" : "m");
+                    command.Parameters.AddWithValue("@ward", i <= 13 ? "W1" : "W2");
+                    command.Parameters.AddWithValue("@n", "S" + i);
+                    command.Parameters.AddWithValue("@d", new DateTime(2026, 1 + i % 12, 10));
+                    command.Parameters.AddWithValue("@org", i <= 20 ? "eco" : "sau");
+                    command.Parameters.AddWithValue("@amp", i > 20 ? "" : i > 15 ? "8" : "25");
                     command.ExecuteNonQuery();
+                }
             }
             SQLiteConnection.ClearAllPools();
         }
@@ -87,7 +102,9 @@ namespace CSharp.Tests
         }
 
         // EPI: the human wording, and the location table by sex (the laboratory has location and
-        // sex fields) stands in section 2, with its caption.
+        // sex fields) stands in section 2, with its caption; the figures are those the saved
+        // report's analyses computed from the data: the share of each sex (from the listing
+        // summary by sex) and the E. coli row of the organism table (isolates, %, patients).
         [Fact]
         public void EpidemiologyReportWritesTheHumanReport()
         {
@@ -95,24 +112,15 @@ namespace CSharp.Tests
             Assert.Contains("Epidemiology Report", text);
             Assert.Contains("the number of isolate records and the number of patients over time", text);
             Assert.Contains("The distribution of isolates and patients by location.", text);
+            Assert.Contains("Sex: Male - 40%, Female - 60%", text);
+            Assert.Contains("Escherichia coli2080201", text);
         }
 
-        // EPI with a specimen code field (SPEC_CODE): the specimen category pie charts are drawn
+        // EPI (the laboratory has a specimen code field, SPEC_CODE): the specimen category pie charts are drawn
         // (the charts stand-in under Mono) from the category totals file and put in the document.
         [Fact]
         public void EpidemiologyReportDrawsTheSpecimenCategoryPies()
         {
-            var lines = new System.Collections.Generic.List<string>(File.ReadAllLines(s_programFolder + _configurationFile));
-            lines.Insert(lines.IndexOf("Organism,ORGANISM,3,Text,Microbiology"), "Specimen code,SPEC_CODE,15,Text,Specimen");
-            File.WriteAllLines(s_programFolder + _configurationFile, lines);
-            using (var connection = new SQLiteConnection("Data Source=" + _folder + "data.sqlite"))
-            {
-                connection.Open();
-                using (var command = new SQLiteCommand("ALTER TABLE Isolates ADD COLUMN SPEC_CODE TEXT", connection))
-                    command.ExecuteNonQuery();
-            }
-            SQLiteConnection.ClearAllPools();
-
             Assert.Contains("The figure shows the percentage of isolates stratified by specimen category.", Run("EPI"));
             using (WordprocessingDocument written = WordprocessingDocument.Open(_folder + "EPI.docx", false))
                 Assert.NotEmpty(written.MainDocumentPart.ImageParts);
@@ -126,6 +134,8 @@ namespace CSharp.Tests
             Assert.Contains("QUARIVAN Animal Health", text);
             Assert.Contains("the number of isolate records and the number of animals over time", text);
             Assert.DoesNotContain("number of patients over time", text);
+            // the location table: ward W1, 13 of the 25 isolates
+            Assert.Contains("W11352131", text);
         }
 
         // CYRETIX: the human epidemiology report of its own saved report; the job ends with exit code 0.
@@ -135,6 +145,8 @@ namespace CSharp.Tests
             string text = Run("CYRETIX");
             Assert.Contains("Cluster detection by organism", text);
             Assert.Contains("Appendix A. Antibiograms", text);
+            // the Gram-negative antibiogram: 20 E. coli patients, 75 % susceptible to ampicillin
+            Assert.Contains("Escherichia coli2075", text);
         }
 
         // ANTIBIOGRAM: one numbered table per Gram group and stratification, each with its legend.
@@ -145,6 +157,8 @@ namespace CSharp.Tests
             Assert.Contains("Antibiogram Report", text);
             // the caption number is a sequence field; its shown value is the table's place
             Assert.Matches("Table[^:]*3: Gram-negative antibiogram", text);
+            // by sex: the ten women all susceptible, five of the ten men resistant
+            Assert.Contains("Escherichia colif10100Escherichia colim1050", text);
         }
 
         // DQ publishes its document only after Microsoft Word has updated its fields

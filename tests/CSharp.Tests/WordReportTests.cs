@@ -37,9 +37,9 @@ namespace CSharp.Tests
             {
                 File.WriteAllLines(summaryPath, new[]
                 {
-                    "Macro,Country,Lab,File,Org,Organism,Code,Sex,Code,Description,Number,AMP %S,CIP %S,TCY %S,AMP N,CIP N,TCY N",
-                    ",,,,eco,Escherichia coli,f,Female,,,1250,62.5,,,1250,,",
-                    ",,,,eco,Escherichia coli,,,,,3,,100,,,3,"
+                    "Macro,Lab,File,Org,Organism,Code,Sex,Code,Description,Number,AMP %S,CIP %S,TCY %S,AMP N,CIP N,TCY N",
+                    ",,,eco,Escherichia coli,f,Female,,,1250,62.5,,,1250,,",
+                    ",,,eco,Escherichia coli,,,,,3,,100,,,3,"
                 });
                 Globals.s_labDrugs = new[] { new Drug(), new Drug { DrugCodeDisplay = "AMP", DrugNameComplete = "Ampicillin" } };
 
