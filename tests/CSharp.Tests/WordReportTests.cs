@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Data.SQLite;
 using System.IO;
 using System.Linq;
 using CALNEVIO;
@@ -66,6 +67,40 @@ namespace CSharp.Tests
                 WordLibrary.CleanupWord();
                 foreach (string file in new[] { summaryPath, folder + antibiogram.FileName, folder + legend.FileName, Path.Combine(folder, documentName) })
                     File.Delete(file);
+            }
+        }
+
+        // The text output of an analysis, which the Word reports read: comma-separated (a value with
+        // a comma in quotes), headed by the field descriptions with a two-line heading on one line,
+        // numbers as written, and without the columns that are not exported (NO_EXPORT) or that
+        // may be exported but hold no data (EXPORTABLE).
+        [Fact]
+        public void TextOutputHoldsTheExportedColumnsUnderTheirDescriptions()
+        {
+            string folder = Globals.TemporaryFilesPath, file = Guid.NewGuid() + ".txt";
+            var fields = new TorroTec.DataField[5];
+            var otherInfo = new DataFieldOtherInfo[5];
+            var columns = new[] { ("MACRO", "Macro Name", "EXPORT", true), ("COUNTRY_A", "Country", "NO_EXPORT", true), ("SAMP", "AMP\r%S", "EXPORTABLE", true), ("NAMP", "AMP\rNumber", "EXPORTABLE", false) };
+            for (int i = 1; i <= 4; i++)
+            {
+                fields[i].dbName = columns[i - 1].Item1;
+                fields[i].Description = columns[i - 1].Item2;
+                otherInfo[i].ColumnExportStatus = columns[i - 1].Item3;
+            }
+            try
+            {
+                using (var connection = new SQLiteConnection("Data Source=:memory:"))
+                {
+                    connection.Open();
+                    new SQLiteCommand("CREATE TABLE SUSC (MACRO TEXT, COUNTRY_A TEXT, SAMP DOUBLE, NAMP INTEGER); INSERT INTO SUSC VALUES ('Gram negative, by sex', 'XYZ', 70.8, NULL)", connection).ExecuteNonQuery();
+                    using (SQLiteDataReader reader = new SQLiteCommand("SELECT * FROM SUSC", connection).ExecuteReader())
+                        modDatabaseTools.SaveRecordsetToTextFile(folder, file, fields, otherInfo, new[] { false, true, true, true, false }, "", "", "", "", TorroTec.DataFileFormats.Text, reader, false);
+                }
+                Assert.Equal(new[] { "Macro Name,AMP %S", "\"Gram negative, by sex\",70.8" }, File.ReadAllLines(folder + file));
+            }
+            finally
+            {
+                File.Delete(folder + file);
             }
         }
 
