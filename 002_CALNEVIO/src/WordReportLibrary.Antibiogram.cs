@@ -2,10 +2,10 @@
  * Turns a %Susceptible summary of the analysis (the SUSC layout of modReports as a text output
  * writes it: 10 fixed columns - macro, laboratory, file, organism code, organism name, code and
  * description of the first and second row variables, number tested; the country is not exported -
- * then one %S column per antibiotic, then one count column per antibiotic) into an antibiogram table and its legend. The table has the
- * organism (and, when stratified, the first row variable), the number tested and the %S of each
- * antibiotic that has a result in at least one row, headed by the antibiotic code. The legend
- * lists "code, antibiotic name" three to a row.
+ * then one %S column per antibiotic, then one count column per antibiotic) into an antibiogram
+ * table and its legend. The table has the organism (and, when stratified, the first row
+ * variable), the number tested and the %S of each antibiotic that has a result in at least one
+ * row, headed by the antibiotic code. The legend lists "code, antibiotic name" three to a row.
  */
 using System;
 using System.Collections.Generic;

@@ -18,10 +18,11 @@ namespace CALNEVIO
         /// location columns, then the isolate count, then the time variable); each row becomes the tab-
         /// separated line "location, count, date" that the SaTScan routines read back, with the location
         /// parts joined by ':' and formatted by FormatSaTScanLocation and the date written as yyyy/M/d.
-        /// Other formats: a header line of field names (of field descriptions for TEXT), then one line per row with the fields of
-        /// TheDatabaseFields (1-based), separated by '|' for TEXT-PIPE, by a comma for TEXT (the Word reports read it so) and by a tab otherwise.
-        /// The fields are chosen by their export status (TheDatabaseFieldsOtherInfo, TheColumnHasData) as
-        /// for the dBASE files; the values are written as the analysis stored them.
+        /// Other formats: a header line of field names (of field descriptions for TEXT), then one line
+        /// per row with the fields of TheDatabaseFields (1-based), separated by '|' for TEXT-PIPE, by a
+        /// comma for TEXT (the Word reports read it so) and by a tab otherwise. The fields are chosen
+        /// by their export status (TheDatabaseFieldsOtherInfo, TheColumnHasData) as for the dBASE
+        /// files; the values are written as the analysis stored them.
         /// </summary>
         public static void SaveRecordsetToTextFile(string TheOutputFilePath, string TheOutputFileName, DataField[] TheDatabaseFields,
             DataFieldOtherInfo[] TheDatabaseFieldsOtherInfo, bool[] TheColumnHasData, string TheSaTScanLocationVariable1,
