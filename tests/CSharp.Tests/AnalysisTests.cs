@@ -148,12 +148,13 @@ namespace CSharp.Tests
             Assert.True(exitCode == 0, file + " ended with " + exitCode + ": " + error);
         }
 
-        // The first row of a written text output (tab-separated, field names in the first line) whose column holds the value
+        // The first row of a written text output (comma-separated, field descriptions in the first line) whose column
+        // holds the value, by description (the first of two columns of one description)
         static Dictionary<string, string> TextRow(string file, string column, string value)
         {
-            string[][] lines = File.ReadAllLines(Folder + file).Select(line => line.Split('\t')).ToArray();
+            string[][] lines = File.ReadAllLines(Folder + file).Select(line => line.Split(',')).ToArray();
             string[] row = lines.Skip(1).First(line => line[Array.IndexOf(lines[0], column)] == value);
-            return lines[0].Select((name, i) => (name, i)).ToDictionary(field => field.name, field => row[field.i]);
+            return lines[0].Select((name, i) => (name, i)).GroupBy(field => field.name).ToDictionary(field => field.Key, field => row[field.First().i]);
         }
 
         // The row of a written Excel sheet whose cell under the heading holds the value, by heading
@@ -381,10 +382,10 @@ namespace CSharp.Tests
             SaveMacro("E. coli %RIS", "saved-cli.mcr");
             File.Delete(Folder + "cli.txt");
             RunFromCommandLine("saved-cli.mcr");
-            var ampicillin = TextRow("cli.txt", "DRUG_CODE", "AMP");
-            Assert.Equal("E. coli %RIS", ampicillin["MACRO"]);
-            Assert.Equal("6", ampicillin["NUM_TESTED"]);
-            Assert.Equal(33.3, double.Parse(ampicillin["PERC_RES"], System.Globalization.CultureInfo.InvariantCulture), 1);
+            var ampicillin = TextRow("cli.txt", "Code", "AMP");
+            Assert.Equal("E. coli %RIS", ampicillin["Macro Name"]);
+            Assert.Equal("6", ampicillin["Number"]);
+            Assert.Equal(33.3, double.Parse(ampicillin["%R"], System.Globalization.CultureInfo.InvariantCulture), 1);
         }
 
         // `CALNEVIO.exe <file>.rpt` runs the report's macros one after the other, each on its own
@@ -396,8 +397,8 @@ namespace CSharp.Tests
             StartProgram();
             WriteReport("serial", new[] { "Report name = Serial" }, "eco", "sau");
             RunFromCommandLine("serial.rpt");
-            Assert.Equal("7", TextRow("serial-eco.txt", "DRUG_CODE", "AMP")["NUM_TESTED"]);
-            Assert.Equal("3", TextRow("serial-sau.txt", "DRUG_CODE", "AMP")["NUM_TESTED"]);
+            Assert.Equal("7", TextRow("serial-eco.txt", "Code", "AMP")["Number"]);
+            Assert.Equal("3", TextRow("serial-sau.txt", "Code", "AMP")["Number"]);
         }
 
         // A report declaring parallel processes runs each macro in a worker process of the program
@@ -412,8 +413,8 @@ namespace CSharp.Tests
                 Directory.CreateDirectory(Path.Combine(Path.GetDirectoryName(typeof(Globals).Assembly.Location), folder));
             WriteReport("parallel", new[] { "Report name = Parallel", "Execution mode = Parallel processes", "Maximum workers = 2" }, "eco", "sau");
             RunFromCommandLine("parallel.rpt");
-            Assert.Equal("7", TextRow("parallel-eco.txt", "DRUG_CODE", "AMP")["NUM_TESTED"]);
-            Assert.Equal("3", TextRow("parallel-sau.txt", "DRUG_CODE", "AMP")["NUM_TESTED"]);
+            Assert.Equal("7", TextRow("parallel-eco.txt", "Code", "AMP")["Number"]);
+            Assert.Equal("3", TextRow("parallel-sau.txt", "Code", "AMP")["Number"]);
         }
     
 
