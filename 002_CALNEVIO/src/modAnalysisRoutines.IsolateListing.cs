@@ -78,11 +78,30 @@ namespace CALNEVIO
                     s_lineListingParameterNames = parameters.OrderBy(parameter => parameter.Value).Select(parameter => parameter.Key.TrimStart('@')).ToList();
                 }
                 var columns = new HashSet<string>(Enumerable.Range(0, inputReader.FieldCount).Select(inputReader.GetName), StringComparer.OrdinalIgnoreCase);
+                // With "Test interpretations" the antibiotic columns list the interpretations read for the record, not its
+                // results; with the engine's breakpoints (additional ones, in its order of preference) the first that applies.
+                var interpretations = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
+                if (Globals.s_analysisOptions.LineListTestInterpretations)
+                {
+                    for (int i = 1; i < Globals.s_analysisCurrentLabDrugs.Length && i < s_analysisLabDrugs.Length; i++)
+                    {
+                        CurrentDrug drug = Globals.s_analysisCurrentLabDrugs[i];
+                        foreach (CurrentDrug breakpoint in Globals.s_analysisCurrentDrugAdditionalBreakpoints.Skip(1))
+                        {
+                            if (Globals.s_analysisOptions.UseDynamicBreakpoints && breakpoint.DrugNumber == i && !string.IsNullOrEmpty(breakpoint.TestInterpretationRaw))
+                            {
+                                drug = breakpoint;
+                                break;
+                            }
+                        }
+                        interpretations[s_analysisLabDrugs[i].DrugCodeComplete ?? string.Empty] = Globals.s_analysisOptions.UseExpertInterpretations ? drug.TestInterpretationExpert : drug.TestInterpretationRaw;
+                    }
+                }
                 ResetAllParameters(s_lineListingInsertCmd);
                 int parameterIndex = 0;
                 foreach (string fieldName in s_lineListingParameterNames)
                 {
-                    object value = columns.Contains(fieldName) ? inputReader[fieldName] : null;
+                    object value = interpretations.TryGetValue(fieldName, out string interpretation) ? interpretation : columns.Contains(fieldName) ? inputReader[fieldName] : null;
                     AddOrderedParameter(s_lineListingInsertCmd, value ?? DBNull.Value, ref parameterIndex);
                 }
                 s_lineListingInsertCmd.ExecuteNonQuery();
