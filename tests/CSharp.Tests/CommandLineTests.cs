@@ -137,7 +137,9 @@ namespace CSharp.Tests
         }
 
         // DALMERIX reads the isolate listing table of the run itself and writes one fixed-width
-        // record per sample, with its patient, specimen date and specimen number.
+        // record per sample, with its patient, specimen date and specimen number, and the isolate's
+        // ampicillin result through the code tables of Codes/IXROVIO-Net.sqlite: agent 1 (AMP),
+        // method 52 (disk), no MIC, zone 20, interpretation S.
         [Fact]
         public void DalmeRixWritesOneRecordPerSample()
         {
@@ -152,6 +154,7 @@ namespace CSharp.Tests
             Assert.Contains("P1", lines[0]);
             Assert.Contains("20250205", lines[0]);
             Assert.Contains("S1 GBR", lines[0]);
+            Assert.Contains("   152 0000020S", lines[0]);
         }
 
         // A laboratory with one MIC antibiotic and a data file holding one E. coli isolate
@@ -176,7 +179,8 @@ namespace CSharp.Tests
         }
 
         // INFECT-AMR runs its two macro templates (measurements, interpretations) into one SQLite
-        // file and writes one row per antibiotic result of the isolate.
+        // file and writes one row per antibiotic result of the isolate: its MIC and its
+        // interpretation by the engine's CLSI breakpoints (16 mg/L is intermediate, "i").
         [Fact]
         public void InfectAmrWritesTheIsolatesResult()
         {
@@ -185,7 +189,7 @@ namespace CSharp.Tests
             var (exitCode, error) = Run("INFECT-AMR", _lab, "none", _dir + "out.csv", _data);
 
             Assert.True(exitCode == 0, error);
-            Assert.Contains(",Escherichia coli,Ampicillin,,16,,2025-02-05,45y,", File.ReadAllLines(_dir + "out.csv")[1]);
+            Assert.Contains(",Escherichia coli,Ampicillin,i,16,,2025-02-05,45y,", File.ReadAllLines(_dir + "out.csv")[1]);
         }
 
         // GARRARIX fills its two templates' origin and specimen-date markers and writes the
