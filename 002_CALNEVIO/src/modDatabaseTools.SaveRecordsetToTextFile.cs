@@ -21,7 +21,7 @@ namespace CALNEVIO
         /// Other formats: a header line of field names, then one line per row with the fields of
         /// TheDatabaseFields (1-based), separated by '|' for TEXT-PIPE and by a tab otherwise.
         /// TheDatabaseFieldsOtherInfo, TheColumnHasData and EnforceCodeLists are not needed here: the
-        /// text formats take every field, and the values are written as the analysis stored them.
+        /// text formats take every field, and the values are written as the analysis stored them (dates as yyyy-MM-dd).
         /// </summary>
         public static void SaveRecordsetToTextFile(string TheOutputFilePath, string TheOutputFileName, DataField[] TheDatabaseFields,
             DataFieldOtherInfo[] TheDatabaseFieldsOtherInfo, bool[] TheColumnHasData, string TheSaTScanLocationVariable1,
@@ -49,7 +49,7 @@ namespace CALNEVIO
                     fieldNames.Add(TheDatabaseFields[i].dbName);
                 writer.WriteLine(string.Join(delimiter, fieldNames));
                 while (outputReader.Read())
-                    writer.WriteLine(string.Join(delimiter, fieldNames.Select(name => DatabaseHelper.NullSafeString(outputReader[name]))));
+                    writer.WriteLine(string.Join(delimiter, fieldNames.Select(name => outputReader[name] is System.DateTime date ? date.ToString("yyyy-MM-dd", System.Globalization.CultureInfo.InvariantCulture) : System.Convert.ToString(outputReader[name], System.Globalization.CultureInfo.InvariantCulture))));
             }
         }
     }

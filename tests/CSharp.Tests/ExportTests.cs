@@ -231,6 +231,102 @@ namespace CSharp.Tests
             }
         }
 
+        // A laboratory (ampicillin disk with its CLSI breakpoints) and a data file of one blood E. coli
+        // isolate (zone 20 mm: S), read as "Open laboratory" leaves them, with the session database
+        // the program makes on start. Returns the folder.
+        private static string OpenLaboratoryWithIsolate()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "exportform_" + System.Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(dir);
+            File.WriteAllLines(dir + "LABTST.TST", new[]
+            {
+                "[CALNEVIO Configuration File]", "Laboratory Name = Test lab", "Laboratory Types = Human", "", "[Data Fields]",
+                "Laboratory,LABORATORY,10,Text,Hidden", "Country,COUNTRY_A,3,Text,Hidden", "Identification number,PATIENT_ID,12,Text,Origin",
+                "Sex,SEX,1,Text,Origin", "Age,AGE,3,Text,Origin", "Specimen number,SPEC_NUM,12,Text,Specimen", "Specimen date,SPEC_DATE,8,Date,Specimen",
+                "Specimen type,SPEC_TYPE,15,Text,Specimen", "Organism,ORGANISM,3,Text,Microbiology", "", "[Antibiotics]",
+                "AMP_ND10,Ampicillin_CLSI_Disk_10,13,14-16,17",
+            });
+            using (var connection = new SQLiteConnection($"Data Source={dir}data.sqlite"))
+            {
+                connection.Open();
+                new SQLiteCommand("CREATE TABLE Isolates (LABORATORY TEXT, COUNTRY_A TEXT, PATIENT_ID TEXT, SEX TEXT, AGE TEXT, SPEC_NUM TEXT, SPEC_DATE DATE, SPEC_TYPE TEXT, ORGANISM TEXT, AMP_ND10 TEXT);" +
+                    "INSERT INTO Isolates VALUES ('TST', 'GBR', 'P1', 'f', '45', 'S1', '2025-02-05', 'bl', 'eco', '20');", connection).ExecuteNonQuery();
+            }
+            SQLiteConnection.ClearAllPools();
+            Globals.s_batchMode = false;
+            Globals.Laboratory = new LaboratoryInfo();
+            CalnevioCodeTables.Read();
+            typeof(CALNEVIO_Main).GetMethod("SetGlobalVariables", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null);
+            modConfigurationRoutines.SetGlobalVariablesWithLanguage();
+            Globals.s_applicationConfigPath = dir;
+            Globals.s_applicationDataPathCurrent = dir;
+            Globals.s_applicationOutputPathCurrent = dir;
+            Globals.SetTemporaryFilesPath(dir);
+            TorroTec.SQLite_Database.CreateDatabase(Globals.TemporaryFilesPath + Globals.TempFileCalnevioSessionSQLite);
+            Globals.Laboratory.ConfigurationFile = "LABTST.TST";
+            Assert.True(modConfigurationRoutines.ReadConfigurationFile());
+            return dir;
+        }
+
+        // Data entry > Combine or export data files, as a user runs an export: the target chosen in
+        // the format list, the data file, the output file typed, the export's own options set, then
+        // the run button; the messages the form shows are answered (OK, or No to "open the file
+        // now?"). Returns the captions of the messages shown.
+        private static List<string> RunExportFromForm(string dir, string format, string outputFile, System.Action<ExportCALNEVIO_Data> setOptions = null)
+        {
+            var messages = new List<string>();
+            using (var form = new ExportCALNEVIO_Data())
+            {
+                form.Show();
+                form.CombineFileFormatComboBox.SelectedValue = format;
+                typeof(ExportCALNEVIO_Data).GetField("_combineDataFiles", BindingFlags.Instance | BindingFlags.NonPublic).SetValue(form, new[] { null, new TorroTec.FileNameInfo("data.sqlite", dir) });
+                form.OutputFile1TextBox.Text = outputFile;
+                setOptions?.Invoke(form);
+                var timer = new System.Windows.Forms.Timer { Interval = 100 };
+                timer.Tick += (s, e) =>
+                {
+                    var box = System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().FirstOrDefault(f => f.Visible && f.GetType().Name == "MessageBoxForm");
+                    var button = box?.Controls.OfType<System.Windows.Forms.Button>().FirstOrDefault(b => new[] { "OK", "No" }.Contains(b.Text.Replace("&", "")));
+                    if (button == null) return;
+                    messages.Add(box.Text);
+                    button.PerformClick();
+                };
+                timer.Start();
+                typeof(ExportCALNEVIO_Data).GetMethod("MergeDataFilesButton_Click", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form, new object[] { form, System.EventArgs.Empty });
+                var waited = System.Diagnostics.Stopwatch.StartNew();
+                while (messages.Count == 0 && waited.Elapsed.TotalSeconds < 60)
+                {
+                    System.Windows.Forms.Application.DoEvents();
+                    System.Threading.Thread.Sleep(20);
+                }
+                timer.Stop();
+                form.Close();
+            }
+            SQLiteConnection.ClearAllPools();
+            return messages;
+        }
+
+        // Plain text export (form only), with test interpretations: the isolate listing is written
+        // as a tab-delimited file, the ampicillin column holding the interpretation of the zone.
+        [Fact]
+        public void ExportFormWritesTheTextExportWithInterpretations()
+        {
+            string dir = OpenLaboratoryWithIsolate();
+            try
+            {
+                RunExportFromForm(dir, TorroTec.DataFileFormats.Text, dir + "out.txt", form => form.ExportOptions_TestInterpretationsRadioButton.Checked = true);
+
+                string[] lines = File.ReadAllLines(dir + "out.txt");
+                Assert.Equal(2, lines.Length);
+                string[] header = lines[0].Split('\t');
+                Assert.Equal("S", lines[1].Split('\t')[System.Array.FindIndex(header, h => h.Trim('"') == "AMP_ND10")].Trim('"'));
+            }
+            finally
+            {
+                Directory.Delete(dir, true);
+            }
+        }
+
         // GLASS individual record: its gender comes through the WHO line-listing code map beside
         // the program: a mapped code is written as mapped, an unmapped one as "O", a blank "UNK".
         [Fact]
