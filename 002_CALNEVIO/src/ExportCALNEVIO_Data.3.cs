@@ -176,6 +176,7 @@ namespace CALNEVIO
                 }
 
                 EncryptPatientInformation = EncryptPatientInformationCheckbox.Checked;
+                ExportOptions_TestInterpretations = ExportOptions_TestInterpretationsRadioButton.Checked;
             }
             else if ((_combineFileFormat ?? "") == (DataFileFormats.GARRARIX ?? "")) // GARRARIX
             {

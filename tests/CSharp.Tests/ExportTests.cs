@@ -272,8 +272,10 @@ namespace CSharp.Tests
         // the format list, the data file, the output file typed, the export's own options set, then
         // the run button; the messages the form shows are answered (OK, or No to "open the file
         // now?"). Returns the captions of the messages shown.
-        private static List<string> RunExportFromForm(string dir, string format, string outputFile, System.Action<ExportCALNEVIO_Data> setOptions = null)
+        private static List<string> RunExportFromForm(string dir, string format, string outputFile, System.Action<ExportCALNEVIO_Data> setOptions = null,
+            System.Action<System.Windows.Forms.Form> fillDialog = null)
         {
+            var filled = new HashSet<System.Windows.Forms.Form>();
             var messages = new List<string>();
             using (var form = new ExportCALNEVIO_Data())
             {
@@ -285,6 +287,8 @@ namespace CSharp.Tests
                 var timer = new System.Windows.Forms.Timer { Interval = 100 };
                 timer.Tick += (s, e) =>
                 {
+                    var dialog = System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().FirstOrDefault(f => f.Visible && f.Modal && f.GetType().Name != "MessageBoxForm");
+                    if (dialog != null && fillDialog != null && filled.Add(dialog)) fillDialog(dialog);
                     var box = System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().FirstOrDefault(f => f.Visible && f.GetType().Name == "MessageBoxForm");
                     var button = box?.Controls.OfType<System.Windows.Forms.Button>().FirstOrDefault(b => new[] { "OK", "No" }.Contains(b.Text.Replace("&", "")));
                     if (button == null) return;
@@ -320,6 +324,36 @@ namespace CSharp.Tests
                 Assert.Equal(2, lines.Length);
                 string[] header = lines[0].Split('\t');
                 Assert.Equal("S", lines[1].Split('\t')[System.Array.FindIndex(header, h => h.Trim('"') == "AMP_ND10")].Trim('"'));
+            }
+            finally
+            {
+                Directory.Delete(dir, true);
+            }
+        }
+
+        // DHIS2 (form only): the run asks for the DHIS2 options (parent organisation unit, events and
+        // metadata files) and writes the isolate listing as DHIS2 events: the isolate's organism
+        // and, with test interpretations chosen, its ampicillin interpretation (S), not its zone.
+        [Fact]
+        public void ExportFormWritesTheDhis2Events()
+        {
+            string dir = OpenLaboratoryWithIsolate();
+            try
+            {
+                RunExportFromForm(dir, TorroTec.DataFileFormats.DHIS2, "", form => form.ExportOptions_TestInterpretationsRadioButton.Checked = true, dialog =>
+                {
+                    var options = (TorroTec.DHIS2AdditionalInputDialog)dialog;
+                    options.ParentOrgUnitUIDTextBox.Text = "ImspTQPwCqd";
+                    options.OutputFile1TextBox.Text = dir + "events.csv";
+                    options.MetadataOutputFileTextBox.Text = dir + "metadata.json";
+                    options.OkButton.PerformClick();
+                });
+
+                string[] lines = File.ReadAllLines(dir + "events.csv");
+                Assert.Contains(lines, l => l.EndsWith(",eco"));
+                Assert.Contains(lines, l => l.EndsWith(",S"));
+                Assert.DoesNotContain(lines, l => l.EndsWith(",20"));
+                Assert.Contains("\"name\":\"TST\"", File.ReadAllText(dir + "metadata.json"));
             }
             finally
             {
