@@ -270,12 +270,17 @@ namespace CSharp.Tests
 
         // Data entry > Combine or export data files, as a user runs an export: the target chosen in
         // the format list, the data file, the output file typed, the export's own options set, then
-        // the run button; the messages the form shows are answered (OK, or No to "open the file
-        // now?"). Returns the captions of the messages shown.
+        // the run button; the messages the form shows are answered with the given answers in turn,
+        // then OK, or No to "open the file now?". Returns the captions of the messages shown.
         private static List<string> RunExportFromForm(string dir, string format, string outputFile, System.Action<ExportCALNEVIO_Data> setOptions = null,
-            System.Action<System.Windows.Forms.Form> fillDialog = null)
+            System.Action<System.Windows.Forms.Form> fillDialog = null, params string[] answers)
         {
             var filled = new HashSet<System.Windows.Forms.Form>();
+            var answerQueue = new Queue<string>(answers);
+            // The program's folder (its macro templates) is the one beside the program, not the test runner's.
+            var applicationPath = typeof(Globals).GetField("<ApplicationPath>k__BackingField", BindingFlags.Static | BindingFlags.NonPublic);
+            object savedApplicationPath = applicationPath.GetValue(null);
+            applicationPath.SetValue(null, Path.GetDirectoryName(typeof(Globals).Assembly.Location) + Path.DirectorySeparatorChar);
             var messages = new List<string>();
             using (var form = new ExportCALNEVIO_Data())
             {
@@ -289,16 +294,24 @@ namespace CSharp.Tests
                 {
                     var dialog = System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().FirstOrDefault(f => f.Visible && f.Modal && f.GetType().Name != "MessageBoxForm");
                     if (dialog != null && fillDialog != null && filled.Add(dialog)) fillDialog(dialog);
+                    else if (dialog != null)
+                    {
+                        // any other window (an error report): noted and closed
+                        messages.Add(dialog.GetType().Name + ": " + string.Join(" ", dialog.Controls.Cast<System.Windows.Forms.Control>().Select(c => c.Text)));
+                        dialog.Close();
+                    }
                     var box = System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().FirstOrDefault(f => f.Visible && f.GetType().Name == "MessageBoxForm");
-                    var button = box?.Controls.OfType<System.Windows.Forms.Button>().FirstOrDefault(b => new[] { "OK", "No" }.Contains(b.Text.Replace("&", "")));
+                    var buttons = box?.Controls.OfType<System.Windows.Forms.Button>().ToList() ?? new List<System.Windows.Forms.Button>();
+                    var button = buttons.FirstOrDefault(b => answerQueue.Count > 0 && b.Text.Replace("&", "") == answerQueue.Peek()) ?? buttons.FirstOrDefault(b => new[] { "OK", "No" }.Contains(b.Text.Replace("&", "")));
                     if (button == null) return;
+                    if (answerQueue.Count > 0 && button.Text.Replace("&", "") == answerQueue.Peek()) answerQueue.Dequeue();
                     messages.Add(box.Text);
                     button.PerformClick();
                 };
                 timer.Start();
                 typeof(ExportCALNEVIO_Data).GetMethod("MergeDataFilesButton_Click", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form, new object[] { form, System.EventArgs.Empty });
                 var waited = System.Diagnostics.Stopwatch.StartNew();
-                while (messages.Count == 0 && waited.Elapsed.TotalSeconds < 60)
+                while (!form.MainOpitonsGroupBox.Enabled && waited.Elapsed.TotalSeconds < 60)
                 {
                     System.Windows.Forms.Application.DoEvents();
                     System.Threading.Thread.Sleep(20);
@@ -306,6 +319,7 @@ namespace CSharp.Tests
                 timer.Stop();
                 form.Close();
             }
+            applicationPath.SetValue(null, savedApplicationPath);
             SQLiteConnection.ClearAllPools();
             return messages;
         }
@@ -354,6 +368,38 @@ namespace CSharp.Tests
                 Assert.Contains(lines, l => l.EndsWith(",S"));
                 Assert.DoesNotContain(lines, l => l.EndsWith(",20"));
                 Assert.Contains("\"name\":\"TST\"", File.ReadAllText(dir + "metadata.json"));
+            }
+            finally
+            {
+                Directory.Delete(dir, true);
+            }
+        }
+
+        // PrilaLia model A from the form, with the feedback report and "suppress invalid records"
+        // (confirmed; the form's own path): the export holds the isolate with its ampicillin zone and
+        // interpretation, the data check report is written, and the isolate, lacking the
+        // programme's mandatory data (origin, species...), is suppressed: no sanitized
+        // <name>_VALID.csv is written. (The report reads the surveillance-programme columns of the
+        // code maps in Codes/QUARIVAN-PrilaLia.sqlite.)
+        [Fact]
+        public void ExportFormSuppressesInvalidPrilaLiaRecords()
+        {
+            string dir = OpenLaboratoryWithIsolate();
+            try
+            {
+                RunExportFromForm(dir, TorroTec.DataFileFormats.TelviRen_Model_A, dir + "prilalia.csv", form =>
+                {
+                    form.PrilaLia_GenerateFeedbackReportCheckbox.Checked = true;
+                    form.PrilaLia_SuppressInvalidDataCheckbox.Checked = true;
+                }, null, "Yes");
+
+                string[] lines = File.ReadAllLines(dir + "prilalia.csv");
+                Assert.Equal(2, lines.Length);
+                string[] header = lines[0].Split(',');
+                Assert.Equal("\"20\"", lines[1].Split(',')[System.Array.IndexOf(header, "\"VALUE_AMP\"")]);
+                Assert.Equal("\"S\"", lines[1].Split(',')[System.Array.IndexOf(header, "\"INT_AMP\"")]);
+                Assert.Single(Directory.GetFiles(dir, "*.xlsx"));
+                Assert.False(File.Exists(dir + "prilalia_VALID.csv"));
             }
             finally
             {
