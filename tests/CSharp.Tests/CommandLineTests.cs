@@ -264,13 +264,9 @@ namespace CSharp.Tests
             Assert.Equal("\"1\"", Column(lines, 1, "\"N_AST\""));
         }
 
-        // CALTELIO (EGASP) runs the WHO-EGASP template, appends the isolate to the "Data Entry"
-        // sheet of the user's Excel template and writes the data check report (which reads the
-        // numeric columns of the EGASP table, e.g. the age, as text).
-        [Fact]
-        public void CaltelioAppendsTheIsolateToTheTemplateAndWritesTheReport()
+        // An EGASP Excel template: a workbook with an empty "Data Entry" sheet.
+        private string WriteEgaspTemplate()
         {
-            WriteIsolate("h", "Human");
             string template = _dir + "template.xlsx";
             using (var document = SpreadsheetDocument.Create(template, DocumentFormat.OpenXml.SpreadsheetDocumentType.Workbook))
             {
@@ -280,16 +276,47 @@ namespace CSharp.Tests
                 worksheetPart.Worksheet = new Worksheet(new SheetData(new Row { RowIndex = 1 }));
                 workbookPart.Workbook.AppendChild(new Sheets(new Sheet { Id = workbookPart.GetIdOfPart(worksheetPart), SheetId = 1, Name = "Data Entry" }));
             }
+            return template;
+        }
 
-            var (exitCode, error) = Run("CALTELIO", _lab, template, _dir + "report.xlsx", "20250101", "20251231", _data);
-
-            Assert.True(exitCode == 0, error);
-            Assert.True(File.Exists(_dir + "report.xlsx"));
+        // The isolate's row (row 2) of the template's "Data Entry" sheet holds its patient ID.
+        private static void AssertTemplateHoldsTheIsolate(string template)
+        {
             using (var document = SpreadsheetDocument.Open(template, false))
             {
                 var row = document.WorkbookPart.WorksheetParts.Single().Worksheet.Descendants<Row>().Single(r => r.RowIndex == 2);
                 Assert.Contains(row.Descendants<Cell>(), c => c.InnerText == "P1");
             }
+        }
+
+        // CALTELIO (EGASP) runs the WHO-EGASP template, appends the isolate to the "Data Entry"
+        // sheet of the user's Excel template and writes the data check report (which reads the
+        // numeric columns of the EGASP table, e.g. the age, as text).
+        [Fact]
+        public void CaltelioAppendsTheIsolateToTheTemplateAndWritesTheReport()
+        {
+            WriteIsolate("h", "Human");
+            string template = WriteEgaspTemplate();
+
+            var (exitCode, error) = Run("CALTELIO", _lab, template, _dir + "report.xlsx", "20250101", "20251231", _data);
+
+            Assert.True(exitCode == 0, error);
+            Assert.True(File.Exists(_dir + "report.xlsx"));
+            AssertTemplateHoldsTheIsolate(template);
+        }
+
+        // CALTELIO_NO_REPORT fills the template the same way but writes no data check report.
+        [Fact]
+        public void CaltelioNoReportFillsTheTemplateOnly()
+        {
+            WriteIsolate("h", "Human");
+            string template = WriteEgaspTemplate();
+
+            var (exitCode, error) = Run("CALTELIO_NO_REPORT", _lab, template, _dir + "report.xlsx", "20250101", "20251231", _data);
+
+            Assert.True(exitCode == 0, error);
+            Assert.False(File.Exists(_dir + "report.xlsx"));
+            AssertTemplateHoldsTheIsolate(template);
         }
 
         // GLASS-Fungi (WHO_FUNGAL) runs Fungal.rpt and writes a row for the isolate.

@@ -232,7 +232,7 @@ namespace CSharp.Tests
         }
 
         // A laboratory (ampicillin disk with its CLSI breakpoints) and a data file of one blood E. coli
-        // isolate (zone 20 mm: S), read as "Open laboratory" leaves them, with the session database
+        // isolate of Germany (zone 20 mm: S), read as "Open laboratory" leaves them, with the session database
         // the program makes on start. Returns the folder.
         private static string OpenLaboratoryWithIsolate()
         {
@@ -243,14 +243,14 @@ namespace CSharp.Tests
                 "[CALNEVIO Configuration File]", "Laboratory Name = Test lab", "Laboratory Types = Human", "", "[Data Fields]",
                 "Laboratory,LABORATORY,10,Text,Hidden", "Country,COUNTRY_A,3,Text,Hidden", "Identification number,PATIENT_ID,12,Text,Origin",
                 "Sex,SEX,1,Text,Origin", "Age,AGE,3,Text,Origin", "Specimen number,SPEC_NUM,12,Text,Specimen", "Specimen date,SPEC_DATE,8,Date,Specimen",
-                "Specimen type,SPEC_TYPE,15,Text,Specimen", "Organism,ORGANISM,3,Text,Microbiology", "", "[Antibiotics]",
-                "AMP_ND10,Ampicillin_CLSI_Disk_10,13,14-16,17",
+                "Specimen type,SPEC_TYPE,15,Text,Specimen", "Specimen type (numeric),SPEC_CODE,3,Text,Hidden", "Organism,ORGANISM,3,Text,Microbiology", "",
+                "[Antibiotics]", "AMP_ND10,Ampicillin_CLSI_Disk_10,13,14-16,17",
             });
             using (var connection = new SQLiteConnection($"Data Source={dir}data.sqlite"))
             {
                 connection.Open();
-                new SQLiteCommand("CREATE TABLE Isolates (LABORATORY TEXT, COUNTRY_A TEXT, PATIENT_ID TEXT, SEX TEXT, AGE TEXT, SPEC_NUM TEXT, SPEC_DATE DATE, SPEC_TYPE TEXT, ORGANISM TEXT, AMP_ND10 TEXT);" +
-                    "INSERT INTO Isolates VALUES ('TST', 'GBR', 'P1', 'f', '45', 'S1', '2025-02-05', 'bl', 'eco', '20');", connection).ExecuteNonQuery();
+                new SQLiteCommand("CREATE TABLE Isolates (LABORATORY TEXT, COUNTRY_A TEXT, PATIENT_ID TEXT, SEX TEXT, AGE TEXT, SPEC_NUM TEXT, SPEC_DATE DATE, SPEC_TYPE TEXT, SPEC_CODE TEXT, ORGANISM TEXT, AMP_ND10 TEXT);" +
+                    "INSERT INTO Isolates VALUES ('TST', 'DEU', 'P1', 'f', '45', 'S1', '2025-02-05', 'bl', '1', 'eco', '20');", connection).ExecuteNonQuery();
             }
             SQLiteConnection.ClearAllPools();
             Globals.s_batchMode = false;
@@ -321,6 +321,7 @@ namespace CSharp.Tests
             }
             applicationPath.SetValue(null, savedApplicationPath);
             SQLiteConnection.ClearAllPools();
+            Assert.DoesNotContain(messages, m => m.StartsWith("ErrorDialog"));
             return messages;
         }
 
@@ -400,6 +401,31 @@ namespace CSharp.Tests
                 Assert.Equal("\"S\"", lines[1].Split(',')[System.Array.IndexOf(header, "\"INT_AMP\"")]);
                 Assert.Single(Directory.GetFiles(dir, "*.xlsx"));
                 Assert.False(File.Exists(dir + "prilalia_VALID.csv"));
+            }
+            finally
+            {
+                Directory.Delete(dir, true);
+            }
+        }
+
+        // EARS-Net from the form: the data year chosen (EUCAST 2025), the file is written with the
+        // blood isolate's ampicillin result, and the form then shows its scan of the file
+        // (the EARS-Net data file report).
+        [Fact]
+        public void ExportFormWritesTheEarsNetFileAndShowsItsReport()
+        {
+            string dir = OpenLaboratoryWithIsolate();
+            try
+            {
+                var messages = RunExportFromForm(dir, TorroTec.DataFileFormats.EARSNetCAESAR, dir + "earsnet.csv",
+                    form => form.EARSNetDataYearComboBox.SelectedValue = 2025);
+
+                string[] lines = File.ReadAllLines(dir + "earsnet.csv");
+                Assert.Equal(2, lines.Length);
+                string[] header = lines[0].Split(',');
+                Assert.Equal("AMP", lines[1].Split(',')[System.Array.IndexOf(header, "AntimicrobialAgent")]);
+                Assert.Equal("S", lines[1].Split(',')[System.Array.IndexOf(header, "SIR")]);
+                Assert.Contains(messages, m => m.StartsWith(nameof(StandardReportOutput)));
             }
             finally
             {
