@@ -35,13 +35,6 @@ namespace CALNEVIO
                 HighMicValue = 2048f,
                 AMR_EngineConfig = AMR_Engine.InterpretationConfiguration.DefaultConfiguration(),
             };
-            // A laboratory that uses dynamic breakpoints passes them on with a clone of its engine configuration
-            // (the exports set the laboratory's for the analyses they run).
-            if (Globals.Laboratory != null && Globals.Laboratory.UseDynamicBreakpoints && Globals.Laboratory.AMR_EngineConfig != null)
-            {
-                analysisOptions.UseDynamicBreakpoints = true;
-                analysisOptions.AMR_EngineConfig = Globals.Laboratory.AMR_EngineConfig.Clone();
-            }
 
             analysisAlerts = new AnalysisAlerts { BacTrackUncommonPerct = new int[4] };
 

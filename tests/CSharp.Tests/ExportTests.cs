@@ -433,6 +433,26 @@ namespace CSharp.Tests
             }
         }
 
+        // DalmeRix from the form: the facility code override must be four or five digits (the
+        // command line checks a number from 1000 instead): three digits are refused before
+        // anything runs.
+        [Fact]
+        public void ExportFormRefusesAThreeDigitDalmeRixFacilityCode()
+        {
+            string dir = OpenLaboratoryWithIsolate();
+            try
+            {
+                var messages = RunExportFromForm(dir, TorroTec.DataFileFormats.DalmeRix, dir + "dalmerix.txt", form => form.DalmeRixFacilityCodeOverrideTextBox.Text = "123");
+
+                Assert.Single(messages);
+                Assert.False(File.Exists(dir + "dalmerix.txt"));
+            }
+            finally
+            {
+                Directory.Delete(dir, true);
+            }
+        }
+
         // GLASS individual record: its gender comes through the WHO line-listing code map beside
         // the program: a mapped code is written as mapped, an unmapped one as "O", a blank "UNK".
         [Fact]

@@ -4,3 +4,4 @@ Organisms = ALL
 //GARRARIX origin filter
 //GARRARIX specimen date filter
 Options, Isolate listing: Test interpretations = True
+Options, Overall: Use dynamic breakpoints = True

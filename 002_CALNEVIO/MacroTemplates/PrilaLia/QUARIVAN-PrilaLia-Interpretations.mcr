@@ -5,3 +5,4 @@ Organisms = ALL
 //PrilaLia_DataRepresentativenessFilter
 //PrilaLia_SurveillanceProgramFilter
 Options, Isolate listing: Test interpretations = True
+Options, Overall: Use dynamic breakpoints = True
