@@ -453,6 +453,30 @@ namespace CSharp.Tests
             }
         }
 
+        // EARS-Vet from the form: the partner is chosen from the list of Codes/EARS-Vet.sqlite and
+        // the data year from the form's list; the file holds the isolate, its partner and its zone.
+        [Fact]
+        public void ExportFormWritesTheEarsVetFileForTheChosenPartner()
+        {
+            string dir = OpenLaboratoryWithIsolate();
+            try
+            {
+                RunExportFromForm(dir, TorroTec.DataFileFormats.EARSVet, dir + "earsvet.csv", form =>
+                {
+                    form.EV_PartnerComboBox.SelectedValue = "DEU";
+                    form.EV_DataYearComboBox.SelectedItem = 2025;
+                });
+
+                string row = File.ReadAllLines(dir + "earsvet.csv")[1];
+                Assert.StartsWith("S1,,DEU,", row);
+                Assert.Contains(",Ampicillin,20,", row);
+            }
+            finally
+            {
+                Directory.Delete(dir, true);
+            }
+        }
+
         // GLASS individual record: its gender comes through the WHO line-listing code map beside
         // the program: a mapped code is written as mapped, an unmapped one as "O", a blank "UNK".
         [Fact]
