@@ -86,12 +86,15 @@ namespace CALNEVIO
                     for (int i = 1; i < Globals.s_analysisCurrentLabDrugs.Length && i < s_analysisLabDrugs.Length; i++)
                     {
                         CurrentDrug drug = Globals.s_analysisCurrentLabDrugs[i];
-                        foreach (CurrentDrug breakpoint in Globals.s_analysisCurrentDrugAdditionalBreakpoints.Skip(1))
+                        if (Globals.s_analysisOptions.UseDynamicBreakpoints)
                         {
-                            if (Globals.s_analysisOptions.UseDynamicBreakpoints && breakpoint.DrugNumber == i && !string.IsNullOrEmpty(breakpoint.TestInterpretationRaw))
+                            foreach (CurrentDrug breakpoint in Globals.s_analysisCurrentDrugAdditionalBreakpoints.Skip(1))
                             {
-                                drug = breakpoint;
-                                break;
+                                if (breakpoint.DrugNumber == i && !string.IsNullOrEmpty(breakpoint.TestInterpretationRaw))
+                                {
+                                    drug = breakpoint;
+                                    break;
+                                }
                             }
                         }
                         interpretations[s_analysisLabDrugs[i].DrugCodeComplete ?? string.Empty] = Globals.s_analysisOptions.UseExpertInterpretations ? drug.TestInterpretationExpert : drug.TestInterpretationRaw;
