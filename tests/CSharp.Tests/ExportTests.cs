@@ -231,11 +231,16 @@ namespace CSharp.Tests
             }
         }
 
-        // A laboratory (ampicillin disk with its CLSI breakpoints) and a data file of one blood E. coli
-        // isolate of Germany (zone 20 mm: S), read as "Open laboratory" leaves them, with the session database
-        // the program makes on start. Returns the folder.
-        private static string OpenLaboratoryWithIsolate()
+        // Runs a test over a laboratory (ampicillin disk with its CLSI breakpoints) and a data file of
+        // one blood E. coli isolate of Germany (zone 20 mm: S), read as "Open laboratory" leaves them,
+        // with the session database the program makes on start; given the folder. The shared
+        // settings it changes are put back afterwards.
+        private static void WithLaboratoryAndIsolate(System.Action<string> test)
         {
+            string savedTemporaryPath = Globals.TemporaryFilesPath, savedConfigPath = Globals.s_applicationConfigPath;
+            string savedDataPath = Globals.s_applicationDataPathCurrent, savedOutputPath = Globals.s_applicationOutputPathCurrent;
+            bool savedBatchMode = Globals.s_batchMode;
+            var savedLaboratory = Globals.Laboratory;
             string dir = Path.Combine(Path.GetTempPath(), "exportform_" + System.Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
             Directory.CreateDirectory(dir);
             File.WriteAllLines(dir + "LABTST.TST", new[]
@@ -264,8 +269,22 @@ namespace CSharp.Tests
             Globals.SetTemporaryFilesPath(dir);
             TorroTec.SQLite_Database.CreateDatabase(Globals.TemporaryFilesPath + Globals.TempFileCalnevioSessionSQLite);
             Globals.Laboratory.ConfigurationFile = "LABTST.TST";
-            Assert.True(modConfigurationRoutines.ReadConfigurationFile());
-            return dir;
+            try
+            {
+                Assert.True(modConfigurationRoutines.ReadConfigurationFile());
+                test(dir);
+            }
+            finally
+            {
+                Globals.SetTemporaryFilesPath(savedTemporaryPath);
+                Globals.s_applicationConfigPath = savedConfigPath;
+                Globals.s_applicationDataPathCurrent = savedDataPath;
+                Globals.s_applicationOutputPathCurrent = savedOutputPath;
+                Globals.s_batchMode = savedBatchMode;
+                Globals.Laboratory = savedLaboratory;
+                SQLiteConnection.ClearAllPools();
+                Directory.Delete(dir, true);
+            }
         }
 
         // Data entry > Combine or export data files, as a user runs an export: the target chosen in
@@ -330,8 +349,7 @@ namespace CSharp.Tests
         [Fact]
         public void ExportFormWritesTheTextExportWithInterpretations()
         {
-            string dir = OpenLaboratoryWithIsolate();
-            try
+            WithLaboratoryAndIsolate(dir =>
             {
                 RunExportFromForm(dir, TorroTec.DataFileFormats.Text, dir + "out.txt", form => form.ExportOptions_TestInterpretationsRadioButton.Checked = true);
 
@@ -339,11 +357,7 @@ namespace CSharp.Tests
                 Assert.Equal(2, lines.Length);
                 string[] header = lines[0].Split('\t');
                 Assert.Equal("S", lines[1].Split('\t')[System.Array.FindIndex(header, h => h.Trim('"') == "AMP_ND10")].Trim('"'));
-            }
-            finally
-            {
-                Directory.Delete(dir, true);
-            }
+            });
         }
 
         // DHIS2 (form only): the run asks for the DHIS2 options (parent organisation unit, events and
@@ -352,8 +366,7 @@ namespace CSharp.Tests
         [Fact]
         public void ExportFormWritesTheDhis2Events()
         {
-            string dir = OpenLaboratoryWithIsolate();
-            try
+            WithLaboratoryAndIsolate(dir =>
             {
                 RunExportFromForm(dir, TorroTec.DataFileFormats.DHIS2, "", form => form.ExportOptions_TestInterpretationsRadioButton.Checked = true, dialog =>
                 {
@@ -369,11 +382,7 @@ namespace CSharp.Tests
                 Assert.Contains(lines, l => l.EndsWith(",S"));
                 Assert.DoesNotContain(lines, l => l.EndsWith(",20"));
                 Assert.Contains("\"name\":\"TST\"", File.ReadAllText(dir + "metadata.json"));
-            }
-            finally
-            {
-                Directory.Delete(dir, true);
-            }
+            });
         }
 
         // PrilaLia model A from the form, with the feedback report and "suppress invalid records"
@@ -385,8 +394,7 @@ namespace CSharp.Tests
         [Fact]
         public void ExportFormSuppressesInvalidPrilaLiaRecords()
         {
-            string dir = OpenLaboratoryWithIsolate();
-            try
+            WithLaboratoryAndIsolate(dir =>
             {
                 RunExportFromForm(dir, TorroTec.DataFileFormats.TelviRen_Model_A, dir + "prilalia.csv", form =>
                 {
@@ -401,11 +409,7 @@ namespace CSharp.Tests
                 Assert.Equal("\"S\"", lines[1].Split(',')[System.Array.IndexOf(header, "\"INT_AMP\"")]);
                 Assert.Single(Directory.GetFiles(dir, "*.xlsx"));
                 Assert.False(File.Exists(dir + "prilalia_VALID.csv"));
-            }
-            finally
-            {
-                Directory.Delete(dir, true);
-            }
+            });
         }
 
         // EARS-Net from the form: the data year chosen (EUCAST 2025), the file is written with the
@@ -414,8 +418,7 @@ namespace CSharp.Tests
         [Fact]
         public void ExportFormWritesTheEarsNetFileAndShowsItsReport()
         {
-            string dir = OpenLaboratoryWithIsolate();
-            try
+            WithLaboratoryAndIsolate(dir =>
             {
                 var messages = RunExportFromForm(dir, TorroTec.DataFileFormats.EARSNetCAESAR, dir + "earsnet.csv",
                     form => form.EARSNetDataYearComboBox.SelectedValue = 2025);
@@ -426,11 +429,7 @@ namespace CSharp.Tests
                 Assert.Equal("AMP", lines[1].Split(',')[System.Array.IndexOf(header, "AntimicrobialAgent")]);
                 Assert.Equal("S", lines[1].Split(',')[System.Array.IndexOf(header, "SIR")]);
                 Assert.Contains(messages, m => m.StartsWith(nameof(StandardReportOutput)));
-            }
-            finally
-            {
-                Directory.Delete(dir, true);
-            }
+            });
         }
 
         // DalmeRix from the form: the facility code override must be four or five digits (the
@@ -439,18 +438,13 @@ namespace CSharp.Tests
         [Fact]
         public void ExportFormRefusesAThreeDigitDalmeRixFacilityCode()
         {
-            string dir = OpenLaboratoryWithIsolate();
-            try
+            WithLaboratoryAndIsolate(dir =>
             {
                 var messages = RunExportFromForm(dir, TorroTec.DataFileFormats.DalmeRix, dir + "dalmerix.txt", form => form.DalmeRixFacilityCodeOverrideTextBox.Text = "123");
 
                 Assert.Single(messages);
                 Assert.False(File.Exists(dir + "dalmerix.txt"));
-            }
-            finally
-            {
-                Directory.Delete(dir, true);
-            }
+            });
         }
 
         // EARS-Vet from the form: the partner is chosen from the list of Codes/EARS-Vet.sqlite and
@@ -458,8 +452,7 @@ namespace CSharp.Tests
         [Fact]
         public void ExportFormWritesTheEarsVetFileForTheChosenPartner()
         {
-            string dir = OpenLaboratoryWithIsolate();
-            try
+            WithLaboratoryAndIsolate(dir =>
             {
                 RunExportFromForm(dir, TorroTec.DataFileFormats.EARSVet, dir + "earsvet.csv", form =>
                 {
@@ -470,11 +463,7 @@ namespace CSharp.Tests
                 string row = File.ReadAllLines(dir + "earsvet.csv")[1];
                 Assert.StartsWith("S1,,DEU,", row);
                 Assert.Contains(",Ampicillin,20,", row);
-            }
-            finally
-            {
-                Directory.Delete(dir, true);
-            }
+            });
         }
 
         // GLASS individual record: its gender comes through the WHO line-listing code map beside
