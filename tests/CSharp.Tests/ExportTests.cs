@@ -328,17 +328,23 @@ namespace CSharp.Tests
                     button.PerformClick();
                 };
                 timer.Start();
-                typeof(ExportCALNEVIO_Data).GetMethod("MergeDataFilesButton_Click", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form, new object[] { form, System.EventArgs.Empty });
-                var waited = System.Diagnostics.Stopwatch.StartNew();
-                while (!form.MainOpitonsGroupBox.Enabled && waited.Elapsed.TotalSeconds < 60)
+                try
                 {
-                    System.Windows.Forms.Application.DoEvents();
-                    System.Threading.Thread.Sleep(20);
+                    typeof(ExportCALNEVIO_Data).GetMethod("MergeDataFilesButton_Click", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form, new object[] { form, System.EventArgs.Empty });
+                    var waited = System.Diagnostics.Stopwatch.StartNew();
+                    while (!form.MainOpitonsGroupBox.Enabled && waited.Elapsed.TotalSeconds < 60)
+                    {
+                        System.Windows.Forms.Application.DoEvents();
+                        System.Threading.Thread.Sleep(20);
+                    }
                 }
-                timer.Stop();
-                form.Close();
+                finally
+                {
+                    timer.Stop();
+                    form.Close();
+                    applicationPath.SetValue(null, savedApplicationPath);
+                }
             }
-            applicationPath.SetValue(null, savedApplicationPath);
             SQLiteConnection.ClearAllPools();
             Assert.DoesNotContain(messages, m => m.StartsWith("ErrorDialog"));
             return messages;
@@ -366,23 +372,36 @@ namespace CSharp.Tests
         [Fact]
         public void ExportFormWritesTheDhis2Events()
         {
-            WithLaboratoryAndIsolate(dir =>
+            // The options dialog starts from no saved parent organisation unit (the user settings are shared).
+            string savedParentUid = CALNEVIO.Properties.Settings.Default.DHIS2_ParentUID;
+            int savedParentLevel = CALNEVIO.Properties.Settings.Default.DHIS2_ParentLevel;
+            CALNEVIO.Properties.Settings.Default.DHIS2_ParentUID = string.Empty;
+            try
             {
-                RunExportFromForm(dir, TorroTec.DataFileFormats.DHIS2, "", form => form.ExportOptions_TestInterpretationsRadioButton.Checked = true, dialog =>
+                WithLaboratoryAndIsolate(dir =>
                 {
-                    var options = (TorroTec.DHIS2AdditionalInputDialog)dialog;
-                    options.ParentOrgUnitUIDTextBox.Text = "ImspTQPwCqd";
-                    options.OutputFile1TextBox.Text = dir + "events.csv";
-                    options.MetadataOutputFileTextBox.Text = dir + "metadata.json";
-                    options.OkButton.PerformClick();
-                });
+                    RunExportFromForm(dir, TorroTec.DataFileFormats.DHIS2, "", form => form.ExportOptions_TestInterpretationsRadioButton.Checked = true, dialog =>
+                    {
+                        var options = (TorroTec.DHIS2AdditionalInputDialog)dialog;
+                        options.ParentOrgUnitUIDTextBox.Text = "ImspTQPwCqd";
+                        options.OutputFile1TextBox.Text = dir + "events.csv";
+                        options.MetadataOutputFileTextBox.Text = dir + "metadata.json";
+                        options.OkButton.PerformClick();
+                    });
 
-                string[] lines = File.ReadAllLines(dir + "events.csv");
-                Assert.Contains(lines, l => l.EndsWith(",eco"));
-                Assert.Contains(lines, l => l.EndsWith(",S"));
-                Assert.DoesNotContain(lines, l => l.EndsWith(",20"));
-                Assert.Contains("\"name\":\"TST\"", File.ReadAllText(dir + "metadata.json"));
-            });
+                    string[] lines = File.ReadAllLines(dir + "events.csv");
+                    Assert.Contains(lines, l => l.EndsWith(",eco"));
+                    Assert.Contains(lines, l => l.EndsWith(",S"));
+                    Assert.DoesNotContain(lines, l => l.EndsWith(",20"));
+                    Assert.Contains("\"name\":\"TST\"", File.ReadAllText(dir + "metadata.json"));
+                });
+            }
+            finally
+            {
+                CALNEVIO.Properties.Settings.Default.DHIS2_ParentUID = savedParentUid;
+                CALNEVIO.Properties.Settings.Default.DHIS2_ParentLevel = savedParentLevel;
+                CALNEVIO.Properties.Settings.Default.Save();
+            }
         }
 
         // PrilaLia model A from the form, with the feedback report and "suppress invalid records"
