@@ -22,7 +22,7 @@ namespace CALNEVIO
         /// per row with the fields of TheDatabaseFields (1-based), separated by '|' for TEXT-PIPE, by a
         /// comma for TEXT (the Word reports read it so) and by a tab otherwise. The fields are chosen
         /// by their export status (TheDatabaseFieldsOtherInfo, TheColumnHasData) as for the dBASE
-        /// files; the values are written as the analysis stored them.
+        /// files; the values are written as the analysis stored them (dates as yyyy-MM-dd).
         /// </summary>
         public static void SaveRecordsetToTextFile(string TheOutputFilePath, string TheOutputFileName, DataField[] TheDatabaseFields,
             DataFieldOtherInfo[] TheDatabaseFieldsOtherInfo, bool[] TheColumnHasData, string TheSaTScanLocationVariable1,
@@ -59,7 +59,7 @@ namespace CALNEVIO
                 // headings), a two-line heading such as "AMP\r%S" on one line
                 writer.WriteLine(DatabaseFormat == DataFileFormats.Text ? fields.Select(field => (field.Description ?? string.Empty).Replace("\r\n", " ").Replace('\r', ' ').Replace('\n', ' ')).ToLine(delimiter) : fieldNames.ToLine(delimiter));
                 while (outputReader.Read())
-                    writer.WriteLine(fieldNames.Select(name => System.Convert.ToString(outputReader[name], System.Globalization.CultureInfo.InvariantCulture)).ToLine(delimiter));
+                    writer.WriteLine(fieldNames.Select(name => outputReader[name] is System.DateTime date ? date.ToString("yyyy-MM-dd", System.Globalization.CultureInfo.InvariantCulture) : System.Convert.ToString(outputReader[name], System.Globalization.CultureInfo.InvariantCulture)).ToLine(delimiter));
             }
         }
     }

@@ -141,7 +141,9 @@ namespace CSharp.Tests
         }
 
         // DALMERIX reads the isolate listing table of the run itself and writes one fixed-width
-        // record per sample, with its patient, specimen date and specimen number.
+        // record per sample, with its patient, specimen date and specimen number, and the isolate's
+        // ampicillin result through the code tables of Codes/IXROVIO-Net.sqlite: agent 1 (AMP),
+        // method 52 (disk), no MIC, zone 20, interpretation S.
         [Fact]
         public void DalmeRixWritesOneRecordPerSample()
         {
@@ -156,6 +158,7 @@ namespace CSharp.Tests
             Assert.Contains("P1", lines[0]);
             Assert.Contains("20250205", lines[0]);
             Assert.Contains("S1 GBR", lines[0]);
+            Assert.Contains("   152 0000020S", lines[0]);
         }
 
         // A laboratory with one MIC antibiotic and a data file holding one E. coli isolate
@@ -180,7 +183,8 @@ namespace CSharp.Tests
         }
 
         // INFECT-AMR runs its two macro templates (measurements, interpretations) into one SQLite
-        // file and writes one row per antibiotic result of the isolate.
+        // file and writes one row per antibiotic result of the isolate: its MIC and its
+        // interpretation by the engine's CLSI breakpoints (16 mg/L is intermediate, "i").
         [Fact]
         public void InfectAmrWritesTheIsolatesResult()
         {
@@ -189,7 +193,7 @@ namespace CSharp.Tests
             var (exitCode, error) = Run("INFECT-AMR", _lab, "none", _dir + "out.csv", _data);
 
             Assert.True(exitCode == 0, error);
-            Assert.Contains(",Escherichia coli,Ampicillin,,16,,2025-02-05,45y,", File.ReadAllLines(_dir + "out.csv")[1]);
+            Assert.Contains(",Escherichia coli,Ampicillin,i,16,,2025-02-05,45y,", File.ReadAllLines(_dir + "out.csv")[1]);
         }
 
         // GARRARIX fills its two templates' origin and specimen-date markers and writes the
@@ -264,13 +268,9 @@ namespace CSharp.Tests
             Assert.Equal("\"1\"", Column(lines, 1, "\"N_AST\""));
         }
 
-        // CALTELIO (EGASP) runs the WHO-EGASP template, appends the isolate to the "Data Entry"
-        // sheet of the user's Excel template and writes the data check report (which reads the
-        // numeric columns of the EGASP table, e.g. the age, as text).
-        [Fact]
-        public void CaltelioAppendsTheIsolateToTheTemplateAndWritesTheReport()
+        // An EGASP Excel template: a workbook with an empty "Data Entry" sheet.
+        private string WriteEgaspTemplate()
         {
-            WriteIsolate("h", "Human");
             string template = _dir + "template.xlsx";
             using (var document = SpreadsheetDocument.Create(template, DocumentFormat.OpenXml.SpreadsheetDocumentType.Workbook))
             {
@@ -280,16 +280,47 @@ namespace CSharp.Tests
                 worksheetPart.Worksheet = new Worksheet(new SheetData(new Row { RowIndex = 1 }));
                 workbookPart.Workbook.AppendChild(new Sheets(new Sheet { Id = workbookPart.GetIdOfPart(worksheetPart), SheetId = 1, Name = "Data Entry" }));
             }
+            return template;
+        }
 
-            var (exitCode, error) = Run("CALTELIO", _lab, template, _dir + "report.xlsx", "20250101", "20251231", _data);
-
-            Assert.True(exitCode == 0, error);
-            Assert.True(File.Exists(_dir + "report.xlsx"));
+        // The isolate's row (row 2) of the template's "Data Entry" sheet holds its patient ID.
+        private static void AssertTemplateHoldsTheIsolate(string template)
+        {
             using (var document = SpreadsheetDocument.Open(template, false))
             {
                 var row = document.WorkbookPart.WorksheetParts.Single().Worksheet.Descendants<Row>().Single(r => r.RowIndex == 2);
                 Assert.Contains(row.Descendants<Cell>(), c => c.InnerText == "P1");
             }
+        }
+
+        // CALTELIO (EGASP) runs the WHO-EGASP template, appends the isolate to the "Data Entry"
+        // sheet of the user's Excel template and writes the data check report (which reads the
+        // numeric columns of the EGASP table, e.g. the age, as text).
+        [Fact]
+        public void CaltelioAppendsTheIsolateToTheTemplateAndWritesTheReport()
+        {
+            WriteIsolate("h", "Human");
+            string template = WriteEgaspTemplate();
+
+            var (exitCode, error) = Run("CALTELIO", _lab, template, _dir + "report.xlsx", "20250101", "20251231", _data);
+
+            Assert.True(exitCode == 0, error);
+            Assert.True(File.Exists(_dir + "report.xlsx"));
+            AssertTemplateHoldsTheIsolate(template);
+        }
+
+        // CALTELIO_NO_REPORT fills the template the same way but writes no data check report.
+        [Fact]
+        public void CaltelioNoReportFillsTheTemplateOnly()
+        {
+            WriteIsolate("h", "Human");
+            string template = WriteEgaspTemplate();
+
+            var (exitCode, error) = Run("CALTELIO_NO_REPORT", _lab, template, _dir + "report.xlsx", "20250101", "20251231", _data);
+
+            Assert.True(exitCode == 0, error);
+            Assert.False(File.Exists(_dir + "report.xlsx"));
+            AssertTemplateHoldsTheIsolate(template);
         }
 
         // GLASS-Fungi (WHO_FUNGAL) runs Fungal.rpt and writes a row for the isolate.

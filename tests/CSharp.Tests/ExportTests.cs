@@ -231,6 +231,260 @@ namespace CSharp.Tests
             }
         }
 
+        // Runs a test over a laboratory (ampicillin disk with its CLSI breakpoints) and a data file of
+        // one blood E. coli isolate of Germany (zone 20 mm: S), read as "Open laboratory" leaves them,
+        // with the session database the program makes on start; given the folder. The shared
+        // settings it changes are put back afterwards.
+        private static void WithLaboratoryAndIsolate(System.Action<string> test)
+        {
+            string savedTemporaryPath = Globals.TemporaryFilesPath, savedConfigPath = Globals.s_applicationConfigPath;
+            string savedDataPath = Globals.s_applicationDataPathCurrent, savedOutputPath = Globals.s_applicationOutputPathCurrent;
+            bool savedBatchMode = Globals.s_batchMode;
+            var savedLaboratory = Globals.Laboratory;
+            string dir = Path.Combine(Path.GetTempPath(), "exportform_" + System.Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(dir);
+            File.WriteAllLines(dir + "LABTST.TST", new[]
+            {
+                "[CALNEVIO Configuration File]", "Laboratory Name = Test lab", "Laboratory Types = Human", "", "[Data Fields]",
+                "Laboratory,LABORATORY,10,Text,Hidden", "Country,COUNTRY_A,3,Text,Hidden", "Identification number,PATIENT_ID,12,Text,Origin",
+                "Sex,SEX,1,Text,Origin", "Age,AGE,3,Text,Origin", "Specimen number,SPEC_NUM,12,Text,Specimen", "Specimen date,SPEC_DATE,8,Date,Specimen",
+                "Specimen type,SPEC_TYPE,15,Text,Specimen", "Specimen type (numeric),SPEC_CODE,3,Text,Hidden", "Organism,ORGANISM,3,Text,Microbiology", "",
+                "[Antibiotics]", "AMP_ND10,Ampicillin_CLSI_Disk_10,13,14-16,17",
+            });
+            using (var connection = new SQLiteConnection($"Data Source={dir}data.sqlite"))
+            {
+                connection.Open();
+                new SQLiteCommand("CREATE TABLE Isolates (LABORATORY TEXT, COUNTRY_A TEXT, PATIENT_ID TEXT, SEX TEXT, AGE TEXT, SPEC_NUM TEXT, SPEC_DATE DATE, SPEC_TYPE TEXT, SPEC_CODE TEXT, ORGANISM TEXT, AMP_ND10 TEXT);" +
+                    "INSERT INTO Isolates VALUES ('TST', 'DEU', 'P1', 'f', '45', 'S1', '2025-02-05', 'bl', '1', 'eco', '20');", connection).ExecuteNonQuery();
+            }
+            SQLiteConnection.ClearAllPools();
+            Globals.s_batchMode = false;
+            Globals.Laboratory = new LaboratoryInfo();
+            CalnevioCodeTables.Read();
+            typeof(CALNEVIO_Main).GetMethod("SetGlobalVariables", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null);
+            modConfigurationRoutines.SetGlobalVariablesWithLanguage();
+            Globals.s_applicationConfigPath = dir;
+            Globals.s_applicationDataPathCurrent = dir;
+            Globals.s_applicationOutputPathCurrent = dir;
+            Globals.SetTemporaryFilesPath(dir);
+            TorroTec.SQLite_Database.CreateDatabase(Globals.TemporaryFilesPath + Globals.TempFileCalnevioSessionSQLite);
+            Globals.Laboratory.ConfigurationFile = "LABTST.TST";
+            try
+            {
+                Assert.True(modConfigurationRoutines.ReadConfigurationFile());
+                test(dir);
+            }
+            finally
+            {
+                Globals.SetTemporaryFilesPath(savedTemporaryPath);
+                Globals.s_applicationConfigPath = savedConfigPath;
+                Globals.s_applicationDataPathCurrent = savedDataPath;
+                Globals.s_applicationOutputPathCurrent = savedOutputPath;
+                Globals.s_batchMode = savedBatchMode;
+                Globals.Laboratory = savedLaboratory;
+                SQLiteConnection.ClearAllPools();
+                Directory.Delete(dir, true);
+            }
+        }
+
+        // Data entry > Combine or export data files, as a user runs an export: the target chosen in
+        // the format list, the data file, the output file typed, the export's own options set, then
+        // the run button; the messages the form shows are answered with the given answers in turn,
+        // then OK, or No to "open the file now?". Returns the captions of the messages shown.
+        private static List<string> RunExportFromForm(string dir, string format, string outputFile, System.Action<ExportCALNEVIO_Data> setOptions = null,
+            System.Action<System.Windows.Forms.Form> fillDialog = null, params string[] answers)
+        {
+            var filled = new HashSet<System.Windows.Forms.Form>();
+            var answerQueue = new Queue<string>(answers);
+            // The program's folder (its macro templates) is the one beside the program, not the test runner's.
+            var applicationPath = typeof(Globals).GetField("<ApplicationPath>k__BackingField", BindingFlags.Static | BindingFlags.NonPublic);
+            object savedApplicationPath = applicationPath.GetValue(null);
+            applicationPath.SetValue(null, Path.GetDirectoryName(typeof(Globals).Assembly.Location) + Path.DirectorySeparatorChar);
+            var messages = new List<string>();
+            using (var form = new ExportCALNEVIO_Data())
+            {
+                form.Show();
+                form.CombineFileFormatComboBox.SelectedValue = format;
+                typeof(ExportCALNEVIO_Data).GetField("_combineDataFiles", BindingFlags.Instance | BindingFlags.NonPublic).SetValue(form, new[] { null, new TorroTec.FileNameInfo("data.sqlite", dir) });
+                form.OutputFile1TextBox.Text = outputFile;
+                setOptions?.Invoke(form);
+                var timer = new System.Windows.Forms.Timer { Interval = 100 };
+                timer.Tick += (s, e) =>
+                {
+                    var dialog = System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().FirstOrDefault(f => f.Visible && f.Modal && f.GetType().Name != "MessageBoxForm");
+                    if (dialog != null && fillDialog != null && filled.Add(dialog)) fillDialog(dialog);
+                    else if (dialog != null)
+                    {
+                        // any other window (an error report): noted and closed
+                        messages.Add(dialog.GetType().Name + ": " + string.Join(" ", dialog.Controls.Cast<System.Windows.Forms.Control>().Select(c => c.Text)));
+                        dialog.Close();
+                    }
+                    var box = System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().FirstOrDefault(f => f.Visible && f.GetType().Name == "MessageBoxForm");
+                    var buttons = box?.Controls.OfType<System.Windows.Forms.Button>().ToList() ?? new List<System.Windows.Forms.Button>();
+                    var button = buttons.FirstOrDefault(b => answerQueue.Count > 0 && b.Text.Replace("&", "") == answerQueue.Peek()) ?? buttons.FirstOrDefault(b => new[] { "OK", "No" }.Contains(b.Text.Replace("&", "")));
+                    if (button == null) return;
+                    if (answerQueue.Count > 0 && button.Text.Replace("&", "") == answerQueue.Peek()) answerQueue.Dequeue();
+                    messages.Add(box.Text);
+                    button.PerformClick();
+                };
+                timer.Start();
+                try
+                {
+                    typeof(ExportCALNEVIO_Data).GetMethod("MergeDataFilesButton_Click", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form, new object[] { form, System.EventArgs.Empty });
+                    var waited = System.Diagnostics.Stopwatch.StartNew();
+                    while (!form.MainOpitonsGroupBox.Enabled && waited.Elapsed.TotalSeconds < 60)
+                    {
+                        System.Windows.Forms.Application.DoEvents();
+                        System.Threading.Thread.Sleep(20);
+                    }
+                }
+                finally
+                {
+                    timer.Stop();
+                    form.Close();
+                    applicationPath.SetValue(null, savedApplicationPath);
+                }
+            }
+            SQLiteConnection.ClearAllPools();
+            Assert.DoesNotContain(messages, m => m.StartsWith("ErrorDialog"));
+            return messages;
+        }
+
+        // Plain text export (form only), with test interpretations: the isolate listing is written
+        // as a tab-delimited file, the ampicillin column holding the interpretation of the zone.
+        [Fact]
+        public void ExportFormWritesTheTextExportWithInterpretations()
+        {
+            WithLaboratoryAndIsolate(dir =>
+            {
+                RunExportFromForm(dir, TorroTec.DataFileFormats.Text, dir + "out.txt", form => form.ExportOptions_TestInterpretationsRadioButton.Checked = true);
+
+                string[] lines = File.ReadAllLines(dir + "out.txt");
+                Assert.Equal(2, lines.Length);
+                string[] header = lines[0].Split('\t');
+                Assert.Equal("S", lines[1].Split('\t')[System.Array.FindIndex(header, h => h.Trim('"') == "AMP_ND10")].Trim('"'));
+            });
+        }
+
+        // DHIS2 (form only): the run asks for the DHIS2 options (parent organisation unit, events and
+        // metadata files) and writes the isolate listing as DHIS2 events: the isolate's organism
+        // and, with test interpretations chosen, its ampicillin interpretation (S), not its zone.
+        [Fact]
+        public void ExportFormWritesTheDhis2Events()
+        {
+            // The options dialog starts from no saved parent organisation unit (the user settings are shared).
+            string savedParentUid = CALNEVIO.Properties.Settings.Default.DHIS2_ParentUID;
+            int savedParentLevel = CALNEVIO.Properties.Settings.Default.DHIS2_ParentLevel;
+            CALNEVIO.Properties.Settings.Default.DHIS2_ParentUID = string.Empty;
+            try
+            {
+                WithLaboratoryAndIsolate(dir =>
+                {
+                    RunExportFromForm(dir, TorroTec.DataFileFormats.DHIS2, "", form => form.ExportOptions_TestInterpretationsRadioButton.Checked = true, dialog =>
+                    {
+                        var options = (TorroTec.DHIS2AdditionalInputDialog)dialog;
+                        options.ParentOrgUnitUIDTextBox.Text = "ImspTQPwCqd";
+                        options.OutputFile1TextBox.Text = dir + "events.csv";
+                        options.MetadataOutputFileTextBox.Text = dir + "metadata.json";
+                        options.OkButton.PerformClick();
+                    });
+
+                    string[] lines = File.ReadAllLines(dir + "events.csv");
+                    Assert.Contains(lines, l => l.EndsWith(",eco"));
+                    Assert.Contains(lines, l => l.EndsWith(",S"));
+                    Assert.DoesNotContain(lines, l => l.EndsWith(",20"));
+                    Assert.Contains("\"name\":\"TST\"", File.ReadAllText(dir + "metadata.json"));
+                });
+            }
+            finally
+            {
+                CALNEVIO.Properties.Settings.Default.DHIS2_ParentUID = savedParentUid;
+                CALNEVIO.Properties.Settings.Default.DHIS2_ParentLevel = savedParentLevel;
+                CALNEVIO.Properties.Settings.Default.Save();
+            }
+        }
+
+        // PrilaLia model A from the form, with the feedback report and "suppress invalid records"
+        // (confirmed; the form's own path): the export holds the isolate with its ampicillin zone and
+        // interpretation, the data check report is written, and the isolate, lacking the
+        // programme's mandatory data (origin, species...), is suppressed: no sanitized
+        // <name>_VALID.csv is written. (The report reads the surveillance-programme columns of the
+        // code maps in Codes/QUARIVAN-PrilaLia.sqlite.)
+        [Fact]
+        public void ExportFormSuppressesInvalidPrilaLiaRecords()
+        {
+            WithLaboratoryAndIsolate(dir =>
+            {
+                RunExportFromForm(dir, TorroTec.DataFileFormats.TelviRen_Model_A, dir + "prilalia.csv", form =>
+                {
+                    form.PrilaLia_GenerateFeedbackReportCheckbox.Checked = true;
+                    form.PrilaLia_SuppressInvalidDataCheckbox.Checked = true;
+                }, null, "Yes");
+
+                string[] lines = File.ReadAllLines(dir + "prilalia.csv");
+                Assert.Equal(2, lines.Length);
+                string[] header = lines[0].Split(',');
+                Assert.Equal("\"20\"", lines[1].Split(',')[System.Array.IndexOf(header, "\"VALUE_AMP\"")]);
+                Assert.Equal("\"S\"", lines[1].Split(',')[System.Array.IndexOf(header, "\"INT_AMP\"")]);
+                Assert.Single(Directory.GetFiles(dir, "*.xlsx"));
+                Assert.False(File.Exists(dir + "prilalia_VALID.csv"));
+            });
+        }
+
+        // EARS-Net from the form: the data year chosen (EUCAST 2025), the file is written with the
+        // blood isolate's ampicillin result, and the form then shows its scan of the file
+        // (the EARS-Net data file report).
+        [Fact]
+        public void ExportFormWritesTheEarsNetFileAndShowsItsReport()
+        {
+            WithLaboratoryAndIsolate(dir =>
+            {
+                var messages = RunExportFromForm(dir, TorroTec.DataFileFormats.EARSNetCAESAR, dir + "earsnet.csv",
+                    form => form.EARSNetDataYearComboBox.SelectedValue = 2025);
+
+                string[] lines = File.ReadAllLines(dir + "earsnet.csv");
+                Assert.Equal(2, lines.Length);
+                string[] header = lines[0].Split(',');
+                Assert.Equal("AMP", lines[1].Split(',')[System.Array.IndexOf(header, "AntimicrobialAgent")]);
+                Assert.Equal("S", lines[1].Split(',')[System.Array.IndexOf(header, "SIR")]);
+                Assert.Contains(messages, m => m.StartsWith(nameof(StandardReportOutput)));
+            });
+        }
+
+        // DalmeRix from the form: the facility code override must be four or five digits (the
+        // command line checks a number from 1000 instead): three digits are refused before
+        // anything runs.
+        [Fact]
+        public void ExportFormRefusesAThreeDigitDalmeRixFacilityCode()
+        {
+            WithLaboratoryAndIsolate(dir =>
+            {
+                var messages = RunExportFromForm(dir, TorroTec.DataFileFormats.DalmeRix, dir + "dalmerix.txt", form => form.DalmeRixFacilityCodeOverrideTextBox.Text = "123");
+
+                Assert.Single(messages);
+                Assert.False(File.Exists(dir + "dalmerix.txt"));
+            });
+        }
+
+        // EARS-Vet from the form: the partner is chosen from the list of Codes/EARS-Vet.sqlite and
+        // the data year from the form's list; the file holds the isolate, its partner and its zone.
+        [Fact]
+        public void ExportFormWritesTheEarsVetFileForTheChosenPartner()
+        {
+            WithLaboratoryAndIsolate(dir =>
+            {
+                RunExportFromForm(dir, TorroTec.DataFileFormats.EARSVet, dir + "earsvet.csv", form =>
+                {
+                    form.EV_PartnerComboBox.SelectedValue = "DEU";
+                    form.EV_DataYearComboBox.SelectedItem = 2025;
+                });
+
+                string row = File.ReadAllLines(dir + "earsvet.csv")[1];
+                Assert.StartsWith("S1,,DEU,", row);
+                Assert.Contains(",Ampicillin,20,", row);
+            });
+        }
+
         // GLASS individual record: its gender comes through the WHO line-listing code map beside
         // the program: a mapped code is written as mapped, an unmapped one as "O", a blank "UNK".
         [Fact]
