@@ -351,7 +351,8 @@ namespace CSharp.Tests
         }
 
         // Plain text export (form only), with test interpretations: the isolate listing is written
-        // as a tab-delimited file, the ampicillin column holding the interpretation of the zone.
+        // as a comma-separated file headed by the field descriptions, the ampicillin column holding
+        // the interpretation of the zone.
         [Fact]
         public void ExportFormWritesTheTextExportWithInterpretations()
         {
@@ -361,8 +362,8 @@ namespace CSharp.Tests
 
                 string[] lines = File.ReadAllLines(dir + "out.txt");
                 Assert.Equal(2, lines.Length);
-                string[] header = lines[0].Split('\t');
-                Assert.Equal("S", lines[1].Split('\t')[System.Array.FindIndex(header, h => h.Trim('"') == "AMP_ND10")].Trim('"'));
+                string[] header = lines[0].Split(',');
+                Assert.Equal("S", lines[1].Split(',')[System.Array.FindIndex(header, h => h == "AMP")]);
             });
         }
 
