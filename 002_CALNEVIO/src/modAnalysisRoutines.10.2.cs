@@ -1,4 +1,5 @@
 using System;
+using System.Linq;
 using System.Windows.Forms;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
@@ -396,6 +397,16 @@ namespace CALNEVIO
                     {
                         break;
                     }
+            }
+
+            // Rows by age are rows by age group (GetSummaryRowSortVariable sorts them by AGE_GROUP): the work
+            // table gets that field, which ReadDataRecords fills from each record's age (CalculateAgeGroup)
+            s_calculateAgeGroupRows = new[] { m1_AnalysisSummaryRowVariable1, m1_AnalysisSummaryRowVariable2, m1_AnalysisSummaryRowVariable3 }.Any(row => row > 0 && m1_AnalysisLabDataFields[row].dbName == CommonFields.Origin.Age);
+            if (s_calculateAgeGroupRows && s_labFieldsFieldNumber.AgeGroup <= 0)
+            {
+                m1_AnalysisLabDataFields = m1_AnalysisLabDataFields.Append(new DataField { dbName = CommonFields.Origin.AgeGroup, Description = Resources.AgeGroup, dbType = FieldTypes.Text, dbLength = Math.Max(10, Resources.Unknown.Length * (Globals.s_twoByteSystem ? 2 : 1)), IsolateListing = true }).ToArray();
+                Array.Resize(ref m1_AnalysisLabDataFieldsOtherInfo, m1_AnalysisLabDataFields.Length);
+                s_labFieldsFieldNumber.FindStandardFields(m1_AnalysisLabDataFields, 1);
             }
 
             retval = true;

@@ -112,6 +112,9 @@ namespace CALNEVIO
                     ["@NUMPATIENT"] = s_thisOrganismPatientCount,
                     ["@" + CommonFields.AnalysisOutput.IsolatesPerPatient] = s_thisOrganismPatientCount > 0 ? (object)((double)s_thisOrganismRecordCount / s_thisOrganismPatientCount) : DBNull.Value,
                 };
+                // The summary columns: the patients, or the isolates with the summary by isolate option, of each column
+                for (int column = 0; column <= 200; column++)
+                    values["@COLUMN" + column] = Globals.s_analysisOptions.LineListSummaryByIsolate ? Globals.s_numIsolatesByColumn[column] : Globals.s_numPatientsByColumn[column];
                 foreach (var value in values)
                 {
                     if (s_lineListingSummaryParameters.ContainsKey(value.Key)) AddParameterByName(s_lineListingSummaryInsertCmd, value.Key, s_lineListingSummaryParameters, value.Value ?? DBNull.Value);

@@ -1334,7 +1334,7 @@ namespace CALNEVIO
                                         // All isolates: each record adds to its column's isolate
                                         // count, and the column's patient count rises only the
                                         // first time this patient lands in that column.
-                                        if (Globals.s_analysisOptions.OnePerPatientOption == AnalysisOptions.OnePerPatientOptions.AllIsolates)
+                                        if (Globals.s_analysisOptions.OnePerPatientOption == AnalysisOptions.OnePerPatientOptions.AllIsolates || Globals.s_analysisOptions.OnePerPatientOption == AnalysisOptions.OnePerPatientOptions.NotSet)
                                         {
                                             Globals.s_numIsolatesByColumn[summaryColumnIndexNum] = Globals.s_numIsolatesByColumn[summaryColumnIndexNum] + 1;
                                             if (!s_patientColumnFlag[summaryColumnIndexNum])

@@ -55,10 +55,13 @@ namespace CSharp.Tests
                 "[CALNEVIO Configuration File]", "Laboratory Name = Test laboratory", "",
                 "[Antibiotics]", "AMP_ND10,Ampicillin_CLSI_Disk_10,13,14-16,17", "CIP_NM,Ciprofloxacin_CLSI_MIC,0.25,1", "FOX_ND30,Cefoxitin_CLSI_Disk_30,,,", "",
                 "[Data Fields]", "Country,COUNTRY_A,3,TEXT,HIDDEN", "Laboratory,LABORATORY,10,TEXT,HIDDEN", "Identification number,PATIENT_ID,12,TEXT,ORIGIN", "Location,WARD,20,TEXT,LOCATION",
+                "Sex,SEX,1,TEXT,ORIGIN", "Age,AGE,4,TEXT,ORIGIN",
                 "Specimen number,SPEC_NUM,12,TEXT,SPECIMEN", "Specimen date,SPEC_DATE,8,DATE,SPECIMEN",
                 "Specimen type,SPEC_TYPE,15,TEXT,SPECIMEN", "Organism,ORGANISM,3,TEXT,MICROBIOLOGY", "Organism type,ORG_TYPE,1,TEXT,HIDDEN",
             });
-            // Twelve isolates: E. coli (eco) of six patients, one of them twice, S. aureus (sau) and K. pneumoniae (kpn).
+            // Twelve isolates: E. coli (eco) of six patients, one of them twice, S. aureus (sau) and K. pneumoniae (kpn);
+            // the E. coli patients P2 and P5 are men, the others women; the ages fall in the groups 25-34 (P1, P6),
+            // 1-4 (P2, P3: 30 months) and 65-74 (P4, P5).
             // Ampicillin disk zones: S >= 17, R <= 13; the S. aureus zones serve for cefoxitin too (which
             // the laboratory gave no breakpoints).
             var isolates = new[]
@@ -70,11 +73,13 @@ namespace CSharp.Tests
             using (var connection = new SQLiteConnection("Data Source=" + Folder + "data.sqlite"))
             {
                 connection.Open();
-                new SQLiteCommand("CREATE TABLE Isolates (COUNTRY_A TEXT, LABORATORY TEXT, PATIENT_ID TEXT, WARD TEXT, SPEC_NUM TEXT, SPEC_DATE DATE, SPEC_TYPE TEXT, ORGANISM TEXT, ORG_TYPE TEXT, AMP_ND10 TEXT, CIP_NM TEXT, FOX_ND30 TEXT)", connection).ExecuteNonQuery();
+                new SQLiteCommand("CREATE TABLE Isolates (COUNTRY_A TEXT, LABORATORY TEXT, PATIENT_ID TEXT, SEX TEXT, AGE TEXT, WARD TEXT, SPEC_NUM TEXT, SPEC_DATE DATE, SPEC_TYPE TEXT, ORGANISM TEXT, ORG_TYPE TEXT, AMP_ND10 TEXT, CIP_NM TEXT, FOX_ND30 TEXT)", connection).ExecuteNonQuery();
                 for (int i = 0; i < isolates.Length; i++)
                 {
-                    var command = new SQLiteCommand("INSERT INTO Isolates VALUES ('TST', 'T1', @p, 'W1', @n, @d, 'bl', @o, @t, @amp, @cip, @fox)", connection);
+                    var command = new SQLiteCommand("INSERT INTO Isolates VALUES ('TST', 'T1', @p, @sex, @age, 'W1', @n, @d, 'bl', @o, @t, @amp, @cip, @fox)", connection);
                     command.Parameters.AddWithValue("@p", isolates[i].Item1);
+                    command.Parameters.AddWithValue("@sex", isolates[i].Item1 == "P2" || isolates[i].Item1 == "P5" || isolates[i].Item1 == "P7" ? "m" : "f");
+                    command.Parameters.AddWithValue("@age", new[] { "30", "2", "30m", "70", "65", "25", "31", "40", "50", "60", "70", "80" }[i]);
                     command.Parameters.AddWithValue("@n", "S" + i);
                     command.Parameters.AddWithValue("@d", new DateTime(2024, 1, 1).AddDays(i * 3));
                     command.Parameters.AddWithValue("@o", isolates[i].Item2);
@@ -487,6 +492,32 @@ namespace CSharp.Tests
             Assert.Empty(Analyse("AlertSummary", "Study = Isolate alerts", "Organisms = eco", "Output = Excel File (" + Folder + "alerts.xlsx)").Rows);
             var sheet = ExcelLibrary.GetDataTable(Folder, "alerts.xlsx").Rows.Cast<System.Data.DataRow>().Select(r => r.ItemArray.Select(cell => cell.ToString()).ToList()).ToList();
             Assert.Contains("Alert", sheet.Last());
+        }
+    
+        // Isolate listing summary of the E. coli by ward (all W1) with a column per sex, to a text file: the
+        // patients of each column, f 4 (P1, with two isolates, P3, P4, P6) and m 2 (P2, P5), with all isolates
+        // (no one-per-patient line) and with the first isolate of each patient.
+        [Fact]
+        public void ListingSummaryCountsThePatientsOfEachColumn()
+        {
+            foreach (string option in new[] { "", "One per patient, unit = By patient, First isolate" })
+            {
+                File.Delete(Folder + "bysex.txt");
+                Analyse("ListingSummary", "Study = Isolate listing summary (Rows = WARD, Columns = SEX)", "Organisms = eco", option,
+                    "Output = Text File (" + Folder + "bysex.txt)");
+                var ward = TextRow("bysex.txt", "Code", "W1");
+                Assert.Equal(("4", "2"), (ward["f"], ward["m"]));
+            }
+        }
+
+        // Isolate listing summary of the E. coli by age: one row per age group (an age in months
+        // counted in years), with the first isolate of each patient: 2 each in 1-4, 25-34 and 65-74.
+        [Fact]
+        public void ListingSummaryByAgeCountsEachAgeGroup()
+        {
+            var summary = Analyse("ListingSummary", "Study = Isolate listing summary (Rows = AGE)", "Organisms = eco", "One per patient, unit = By patient, First isolate");
+            Assert.Equal(new[] { AgeGroups._01_04 + ":2", AgeGroups._25_34 + ":2", AgeGroups._65_74 + ":2" },
+                summary.Rows.Cast<System.Data.DataRow>().Select(r => r["CODE1"] + ":" + r["NUMISOLATE"]).OrderBy(x => x));
         }
     }
 }
