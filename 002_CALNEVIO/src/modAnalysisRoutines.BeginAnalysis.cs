@@ -172,20 +172,30 @@ namespace CALNEVIO
         {
             string dataRecordsetName = "STUDYDAT";
             string tableName = AdjustOutputRecordsetName(ref dataRecordsetName, ref m1_AnalysisFileIterationNumber, ref m1_OrganismIterationNumber);
+            CreateSessionOutputTable(tableName, ref m_MainTempFileFields);
+            return tableName;
+        }
+
+        /// <summary>
+        /// Creates (empty) a table of the session database with the fields DefineOutputDataFields
+        /// gives a table of its name, and returns the session database's path.
+        /// </summary>
+        private static string CreateSessionOutputTable(string tableName, ref DataField[] fields)
+        {
             DataFieldOtherInfo[] otherInfo = Array.Empty<DataFieldOtherInfo>();
             int outputLabDataFieldCount = 0, outputProfileDrugs = 0;
             string outputProfileDrugCodes = string.Empty;
             DateTime outputProfileDrugTestDate = default, outputProfileDrugStartDate = default;
             string outputRecordsetName = tableName;
-            modReports.DefineOutputDataFields(ref outputRecordsetName, ref m1_AnalysisLabDataFields, ref m_MainTempFileFields, ref otherInfo, ref m1_SummaryColumnHeadings, ref outputLabDataFieldCount, ref m1_ProfileDrugsTotalCurrent, ref outputProfileDrugs, ref outputProfileDrugCodes, ref outputProfileDrugTestDate, ref outputProfileDrugStartDate, true);
+            modReports.DefineOutputDataFields(ref outputRecordsetName, ref m1_AnalysisLabDataFields, ref fields, ref otherInfo, ref m1_SummaryColumnHeadings, ref outputLabDataFieldCount, ref m1_ProfileDrugsTotalCurrent, ref outputProfileDrugs, ref outputProfileDrugCodes, ref outputProfileDrugTestDate, ref outputProfileDrugStartDate, true);
             string sessionDatabase = Globals.TemporaryFilesPath + Globals.TempFileCalnevioSessionSQLite;
             using (var connection = new SQLiteConnection(SQLite_Database.GetSQLiteConnectionString(sessionDatabase, false)))
             {
                 connection.Open();
                 using (var drop = new SQLiteCommand($"DROP TABLE IF EXISTS [{tableName}]", connection)) drop.ExecuteNonQuery();
             }
-            SQLite_Database.CreateSQLiteTableDef(sessionDatabase, tableName, m_MainTempFileFields);
-            return tableName;
+            SQLite_Database.CreateSQLiteTableDef(sessionDatabase, tableName, fields);
+            return sessionDatabase;
         }
 
         internal partial class AnalysisOutputRoutines
@@ -215,18 +225,7 @@ namespace CALNEVIO
                 ScatterplotAnalysisRoutines.ScattOut();
                 string tableName = ScatterplotTable;
                 DataField[] fields = Array.Empty<DataField>();
-                DataFieldOtherInfo[] otherInfo = Array.Empty<DataFieldOtherInfo>();
-                int outputLabDataFieldCount = 0, outputProfileDrugs = 0;
-                string outputProfileDrugCodes = string.Empty;
-                DateTime outputProfileDrugTestDate = default, outputProfileDrugStartDate = default;
-                modReports.DefineOutputDataFields(ref tableName, ref m1_AnalysisLabDataFields, ref fields, ref otherInfo, ref m1_SummaryColumnHeadings, ref outputLabDataFieldCount, ref m1_ProfileDrugsTotalCurrent, ref outputProfileDrugs, ref outputProfileDrugCodes, ref outputProfileDrugTestDate, ref outputProfileDrugStartDate, true);
-                string sessionDatabase = Globals.TemporaryFilesPath + Globals.TempFileCalnevioSessionSQLite;
-                using (var connection = new SQLiteConnection(SQLite_Database.GetSQLiteConnectionString(sessionDatabase, false)))
-                {
-                    connection.Open();
-                    using (var drop = new SQLiteCommand($"DROP TABLE IF EXISTS [{tableName}]", connection)) drop.ExecuteNonQuery();
-                }
-                SQLite_Database.CreateSQLiteTableDef(sessionDatabase, tableName, fields);
+                string sessionDatabase = CreateSessionOutputTable(tableName, ref fields);
                 using (var connection = new SQLiteConnection(SQLite_Database.GetSQLiteConnectionString(sessionDatabase, false)))
                 {
                     connection.Open();
