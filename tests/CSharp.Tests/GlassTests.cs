@@ -143,7 +143,8 @@ namespace CSharp.Tests
 
         // A laboratory with sex and both specimen fields, and a data file of blood isolates (E. coli
         // of a woman, ampicillin zone 10 = R, and of a man, zone 20 = S; a no-growth culture of a
-        // woman) and a urine E. coli of a woman, run through CommandLineTests.Run.
+        // woman) and a urine E. coli of a woman, run through CommandLineTests.Run. Ciprofloxacin
+        // has no breakpoints in the laboratory (the woman's blood E. coli: zone 10).
         private static (int exitCode, string error, string folder) RunJob(CommandLineTests commandLine, params string[] arguments)
         {
             string folder = Path.Combine(Path.GetTempPath(), "glass_" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
@@ -154,16 +155,16 @@ namespace CSharp.Tests
                 "Laboratory,LABORATORY,10,Text,Hidden", "Country,COUNTRY_A,3,Text,Hidden", "Identification number,PATIENT_ID,12,Text,Origin",
                 "Sex,SEX,1,Text,Origin", "Specimen number,SPEC_NUM,12,Text,Specimen", "Specimen date,SPEC_DATE,8,Date,Specimen",
                 "Specimen type,SPEC_TYPE,15,Text,Specimen", "Specimen type (numeric),SPEC_CODE,3,Text,Hidden", "Organism,ORGANISM,3,Text,Microbiology",
-                "", "[Antibiotics]", "AMP_ND10,Ampicillin_CLSI_Disk_10,13,14-16,17",
+                "", "[Antibiotics]", "AMP_ND10,Ampicillin_CLSI_Disk_10,13,14-16,17", "CIP_ND5,Ciprofloxacin_CLSI_Disk_5,,,",
             });
             using (var connection = new SQLiteConnection($"Data Source={folder}data.sqlite"))
             {
                 connection.Open();
-                new SQLiteCommand("CREATE TABLE Isolates (LABORATORY TEXT, COUNTRY_A TEXT, PATIENT_ID TEXT, SEX TEXT, SPEC_NUM TEXT, SPEC_DATE DATE, SPEC_TYPE TEXT, SPEC_CODE TEXT, ORGANISM TEXT, AMP_ND10 TEXT);" +
-                    "INSERT INTO Isolates VALUES ('TST', 'GBR', 'P1', 'f', 'S1', '2025-02-05', 'bl', '1', 'eco', '10');" +
-                    "INSERT INTO Isolates VALUES ('TST', 'GBR', 'P2', 'm', 'S2', '2025-02-06', 'bl', '1', 'eco', '20');" +
-                    "INSERT INTO Isolates VALUES ('TST', 'GBR', 'P3', 'f', 'S3', '2025-02-07', 'bl', '1', 'xxx', '');" +
-                    "INSERT INTO Isolates VALUES ('TST', 'GBR', 'P4', 'f', 'S4', '2025-02-08', 'ur', '2', 'eco', '10');", connection).ExecuteNonQuery();
+                new SQLiteCommand("CREATE TABLE Isolates (LABORATORY TEXT, COUNTRY_A TEXT, PATIENT_ID TEXT, SEX TEXT, SPEC_NUM TEXT, SPEC_DATE DATE, SPEC_TYPE TEXT, SPEC_CODE TEXT, ORGANISM TEXT, AMP_ND10 TEXT, CIP_ND5 TEXT);" +
+                    "INSERT INTO Isolates VALUES ('TST', 'GBR', 'P1', 'f', 'S1', '2025-02-05', 'bl', '1', 'eco', '10', '10');" +
+                    "INSERT INTO Isolates VALUES ('TST', 'GBR', 'P2', 'm', 'S2', '2025-02-06', 'bl', '1', 'eco', '20', '');" +
+                    "INSERT INTO Isolates VALUES ('TST', 'GBR', 'P3', 'f', 'S3', '2025-02-07', 'bl', '1', 'xxx', '', '');" +
+                    "INSERT INTO Isolates VALUES ('TST', 'GBR', 'P4', 'f', 'S4', '2025-02-08', 'ur', '2', 'eco', '10', '');", connection).ExecuteNonQuery();
             }
             SQLiteConnection.ClearAllPools();
             var (exitCode, error) = commandLine.Run(arguments.Select(a => a.Replace("{folder}", folder)).ToArray());
@@ -194,7 +195,8 @@ namespace CSharp.Tests
 
         // GLASS individual (WHO_INDIVIDUAL): the line listing maps the organism and the numeric
         // specimen type to their GLASS codes (WHO-LineListings ORGANISM_Map, SPEC_CODE_Map), which
-        // pick the isolate's drug restrictions.
+        // pick the isolate's drug restrictions (ciprofloxacin, not ampicillin, for blood E. coli);
+        // the interpretation listing takes the engine's breakpoints: zone 10 mm is R.
         [Fact]
         public void WhoIndividualWritesTheGlassPathogenAndSpecimen()
         {
@@ -209,6 +211,8 @@ namespace CSharp.Tests
                     string[] first = lines[1].Split(',');
                     Assert.Equal("BLOOD", first[Array.IndexOf(header, "SPECIMEN")]);
                     Assert.Equal("ESCCOL", first[Array.IndexOf(header, "PATHOGEN")]);
+                    Assert.Equal("CIP", first[Array.IndexOf(header, "ANTIBIOTIC")]);
+                    Assert.Equal("R", first[Array.IndexOf(header, "RESULTZONESIR")]);
                 }
                 finally { Directory.Delete(folder, true); }
             }

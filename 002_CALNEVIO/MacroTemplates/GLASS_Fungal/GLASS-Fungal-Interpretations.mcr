@@ -2,3 +2,4 @@ Macro name = GLASS-Fungi interpretations
 Study = Isolate listing
 Organisms = ALL
 Options, Isolate listing: Test interpretations = True
+Options, Overall: Use dynamic breakpoints = True

@@ -3,3 +3,4 @@ Study = Isolate listing
 Organisms = ac-, eco, hin, kpn, nme, pae, sau, spn
 Isolates: SPEC_CODE = 3
 Options, Isolate listing: Test interpretations = True
+Options, Overall: Use dynamic breakpoints = True

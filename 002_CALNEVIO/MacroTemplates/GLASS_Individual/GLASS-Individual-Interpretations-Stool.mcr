@@ -3,3 +3,4 @@ Study = Isolate listing
 Organisms = sal, shi
 Isolates: SPEC_CODE = 6
 Options, Isolate listing: Test interpretations = True
+Options, Overall: Use dynamic breakpoints = True

@@ -3,3 +3,4 @@ Study = Isolate listing
 Organisms = eco, kpn
 Isolates: SPEC_CODE = 2
 Options, Isolate listing: Test interpretations = True
+Options, Overall: Use dynamic breakpoints = True
