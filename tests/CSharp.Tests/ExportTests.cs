@@ -486,6 +486,28 @@ namespace CSharp.Tests
             });
         }
 
+        // GLASS-Fungi from the form (the command line writes the isolate file only): the isolate
+        // file, then beside it the sample statistics of the GLASS-Fungi blood samples template,
+        // the woman sampled for blood in the data year.
+        [Fact]
+        public void ExportFormWritesTheGlassFungiIsolatesAndBloodSamples()
+        {
+            WithLaboratoryAndIsolate(dir =>
+            {
+                RunExportFromForm(dir, TorroTec.DataFileFormats.GLASS_Fungi, dir + "fungi.csv", form =>
+                {
+                    form.WelveTecs_DataYearSelection.SelectedItem = 2025;
+                    form.ExportDates_ReportPeriodStartDatePicker.Value = new System.DateTime(2025, 1, 1);
+                    form.ExportDates_ReportPeriodEndDatePicker.Value = new System.DateTime(2025, 12, 31);
+                });
+
+                string[] isolates = File.ReadAllLines(dir + "fungi.csv");
+                Assert.Equal("2025-02-05", isolates[1].Split(',')[System.Array.IndexOf(isolates[0].Split(','), "SAMPLE_DATE")]);
+                Assert.Equal(new[] { "COUNTRY,YEAR,BATCH_ID,SPECIMEN,GENDER,ORIGIN,AGEGROUP,NUMSAMPLEDPATIENTS", "TST,2025,DS1,BLOOD,F,UNK,UNK,1" },
+                    File.ReadAllLines(dir + "fungi_" + TorroTec.TorroTec_Resources.Resources.SampleStatistics + ".csv"));
+            });
+        }
+
         // GLASS individual record: its gender comes through the WHO line-listing code map beside
         // the program: a mapped code is written as mapped, an unmapped one as "O", a blank "UNK".
         [Fact]
