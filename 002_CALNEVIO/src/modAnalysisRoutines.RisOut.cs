@@ -8,6 +8,7 @@
 using System;
 using System.Collections.Generic;
 using System.Data.SQLite;
+using System.Linq;
 using Microsoft.VisualBasic;
 using TorroTec;
 
@@ -86,6 +87,10 @@ namespace CALNEVIO
                                 ["@RES_CI"] = GetResistantConfidenceInterval(ref index),
                                 ["@SUSC_CI"] = GetSusceptibleConfidenceInterval(ref index),
                             };
+                            // In counts mode (NUM_ columns) each rate is the isolates of its category, and NUM_NT the isolates not tested
+                            foreach (string rate in values.Keys.Where(key => key.StartsWith("@PERC_")).ToList())
+                                values["@NUM_" + rate.Substring(6)] = (int)Math.Round(Convert.ToSingle(values[rate]) * tested / 100f);
+                            values["@NUM_NT"] = (int)s_notTested[ab];
                             // The table holds the columns its definition chose (percentages or numbers)
                             foreach (var value in values)
                             {

@@ -207,6 +207,20 @@ namespace CSharp.Tests
             Assert.Equal(50.0, Convert.ToDouble(ampicillin["PERC_SUSC"]), 1);
         }
 
+        // %RIS with the option "Number of isolates" (counts mode): the count columns hold the isolates of
+        // each category, ampicillin R 5, I 1, S 5 of the first isolates of the 11 patients (6 E. coli, 3 S. aureus,
+        // 2 K. pneumoniae); and cefoxitin, tested only in the 3 S. aureus (no breakpoints: ?), was not tested
+        // in the other 8.
+        [Fact]
+        public void RisAnalysisInCountsModeWritesTheNumbersOfIsolates()
+        {
+            var ris = Analyse("RIS", "Study = %RIS", "Organisms = ALL", "One per patient, unit = By patient, First isolate", "Options, %RIS and test measurements: Number of isolates = True");
+            var ampicillin = Row(ris, "DRUG_CODE", "AMP");
+            Assert.Equal((5, 1, 5), (Convert.ToInt32(ampicillin["NUM_RES"]), Convert.ToInt32(ampicillin["NUM_INT"]), Convert.ToInt32(ampicillin["NUM_SUSC"])));
+            var cefoxitin = Row(ris, "DRUG_CODE", "FOX");
+            Assert.Equal((3, 3, 8), (Convert.ToInt32(cefoxitin["NUM_TESTED"]), Convert.ToInt32(cefoxitin["NUM_UNK"]), Convert.ToInt32(cefoxitin["NUM_NT"])));
+        }
+
         // Isolate listing of the E. coli resistant to ampicillin: the patients P1 (first isolate, 6 mm)
         // and P4 (10 mm), one row each.
         [Fact]
