@@ -48,17 +48,19 @@ namespace CSharp.Tests
             });
             // 20 E. coli of 20 patients, ten women (all susceptible to ampicillin, zone 25) and ten
             // men (five resistant, zone 8): 75 %S, 100 %S in women, 50 %S in men; and 5 S. aureus of
-            // women, untested. 15 women of 25 isolates: 60 %; 13 isolates from ward W1.
+            // women, untested. 15 women of 25 isolates: 60 %; 13 isolates from ward W1. The women are
+            // 30 years old, the men 70; all isolates are urine (specimen code 2), all from 2026.
             using (var connection = new SQLiteConnection("Data Source=" + _folder + "data.sqlite"))
             {
                 connection.Open();
                 new SQLiteCommand("CREATE TABLE Isolates (ROW_IDX INTEGER, LABORATORY TEXT, COUNTRY_A TEXT, PATIENT_ID TEXT, SEX TEXT, AGE TEXT, WARD TEXT, WARD_TYPE TEXT, SPEC_NUM TEXT, SPEC_DATE DATE, SPEC_TYPE TEXT, SPEC_CODE TEXT, ORGANISM TEXT, AMP_ND10 TEXT)", connection).ExecuteNonQuery();
                 for (int i = 1; i <= 25; i++)
                 {
-                    var command = new SQLiteCommand("INSERT INTO Isolates VALUES (@i, 'TST', 'XYZ', @p, @sex, '30', @ward, 'in', @n, @d, 'ur', '', @org, @amp)", connection);
+                    var command = new SQLiteCommand("INSERT INTO Isolates VALUES (@i, 'TST', 'XYZ', @p, @sex, @age, @ward, 'in', @n, @d, 'ur', '2', @org, @amp)", connection);
                     command.Parameters.AddWithValue("@i", i);
                     command.Parameters.AddWithValue("@p", "P" + i);
                     command.Parameters.AddWithValue("@sex", i <= 10 || i > 20 ? "f" : "m");
+                    command.Parameters.AddWithValue("@age", i <= 10 || i > 20 ? "30" : "70");
                     command.Parameters.AddWithValue("@ward", i <= 13 ? "W1" : "W2");
                     command.Parameters.AddWithValue("@n", "S" + i);
                     command.Parameters.AddWithValue("@d", new DateTime(2026, 1 + i % 12, 10));
@@ -104,7 +106,10 @@ namespace CSharp.Tests
         // EPI: the human wording, and the location table by sex (the laboratory has location and
         // sex fields) stands in section 2, with its caption; the figures are those the saved
         // report's analyses computed from the data: the share of each sex (from the listing
-        // summary by sex) and the E. coli row of the organism table (isolates, %, patients).
+        // summary by sex) and the E. coli row of the organism table (isolates, %, patients); the
+        // median age group of each sex (from the age group summaries of women and of men); and the
+        // laboratory's row by year (isolates, patients, isolates per patient, none of unknown year,
+        // 25 in 2026).
         [Fact]
         public void EpidemiologyReportWritesTheHumanReport()
         {
@@ -114,16 +119,21 @@ namespace CSharp.Tests
             Assert.Contains("The distribution of isolates and patients by location.", text);
             Assert.Contains("Sex: Male - 40%, Female - 60%", text);
             Assert.Contains("Escherichia coli2080201", text);
+            Assert.Contains("Median Age Group: Male = 65<74, Female = 25<34", text);
+            Assert.Contains("Unknown2026OtherTST2525125", text);
         }
 
         // EPI (the laboratory has a specimen code field, SPEC_CODE): the specimen category pie charts are drawn
-        // (the charts stand-in under Mono) from the category totals file and put in the document.
+        // (the charts stand-in under Mono) from the category totals file and put in the document; the
+        // most frequent organism of the urine category: the 20 E. coli.
         [Fact]
         public void EpidemiologyReportDrawsTheSpecimenCategoryPies()
         {
-            Assert.Contains("The figure shows the percentage of isolates stratified by specimen category.", Run("EPI"));
+            string text = Run("EPI");
+            Assert.Contains("The figure shows the percentage of isolates stratified by specimen category.", text);
             using (WordprocessingDocument written = WordprocessingDocument.Open(_folder + "EPI.docx", false))
                 Assert.NotEmpty(written.MainDocumentPart.ImageParts);
+            Assert.Contains("UrineEscherichia coli (20)", text);
         }
 
         // QUARIVAN: the same sections under its own title, in the wording for animals.
@@ -159,6 +169,8 @@ namespace CSharp.Tests
             Assert.Matches("Table[^:]*3: Gram-negative antibiogram", text);
             // by sex: the ten women all susceptible, five of the ten men resistant
             Assert.Contains("Escherichia colif10100Escherichia colim1050", text);
+            // by age group: the women (30 years) all susceptible, five of the men (70 years) resistant
+            Assert.Contains("Escherichia coli25<3410100Escherichia coli65<741050", text);
         }
 
         // DQ publishes its document only after Microsoft Word has updated its fields
