@@ -131,7 +131,7 @@ namespace CALNEVIO
                     int idx = 0;
                     // read the first line
                     string[] headerNames = { };
-                    TorroTec.Misc.ParseDelimitedLine(sr.ReadLine(), ",", true, ref idx, ref headerNames);
+                    TorroTec.Misc.ParseDelimitedLine(sr.ReadLine(), ",", true, ref idx, ref headerNames, 0, false);
 
                     for (int i = 0; i < headerNames.Length; i++)
                     {
@@ -166,7 +166,7 @@ namespace CALNEVIO
                     {
                         string[] line = { };
                         int lineIdx = 0;
-                        TorroTec.Misc.ParseDelimitedLine(sr.ReadLine(), ",", true, ref lineIdx, ref line);
+                        TorroTec.Misc.ParseDelimitedLine(sr.ReadLine(), ",", true, ref lineIdx, ref line, 0, false);
 
                         // Columns 3 and 4 are read by fixed position as the antibiotic code and
                         // its description, whatever the header says. The header-mapped Code column
