@@ -505,14 +505,14 @@ namespace CALNEVIO
                         bool processInput = true;
                         bool cleanup = true;
                         int numAnalyses = 0;
-                        // Runs the report definition at reportPath and reportName through the
-                        // macro routine, with the input files and the component at index 1. Its
-                        // arguments are passed by ref, so it may replace them, including
-                        // inputDataFiles, which the export below then uses.
                         // the saved report's macros write their tables ({SessionKey}_<table>.txt) to the
                         // temporary files folder, where the sections read them
                         string existingOutputPath = Globals.s_applicationOutputPathCurrent;
                         Globals.s_applicationOutputPathCurrent = Globals.TemporaryFilesPath;
+                        // Runs the report definition at reportPath and reportName through the
+                        // macro routine, with the input files and the component at index 1. Its
+                        // arguments are passed by ref, so it may replace them, including
+                        // inputDataFiles, which the export below then uses.
                         modAnalysisRoutines.MacroAnalyses.ReadRunReport(ref macroName, ref reportPath, reportName, ref reportComponentInfoArray, ref uiReportComponentArray,
                         ref inputDataFiles, ref s_suppliedFilters, ref outputMode, ref workingAnalysisFile, ref processInput, ref cleanup, ref numAnalyses, -1, false,
                         default(DateTime), default(DateTime), -1, true, 20, 20, false, 0);
