@@ -12,7 +12,7 @@ namespace CALNEVIO
     {
         public partial class MIMETIA_EpidemiologyReport
         {
-            public static string ReportFileName { get; private set; } = "MIMETIA epidemiology report (Word).rpt";
+            public static string ReportFileName { get; private set; } = "7. MIMETIA epidemiology report (Word).rpt";
 
             private static void AddOverallContaminationRateChart(WordprocessingDocument wordDoc)
             {

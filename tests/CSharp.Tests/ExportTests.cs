@@ -232,15 +232,9 @@ namespace CSharp.Tests
         }
 
         // Runs a test over a laboratory (ampicillin disk with its CLSI breakpoints) and a data file of
-        // one blood E. coli isolate of Germany (zone 20 mm: S), read as "Open laboratory" leaves them,
-        // with the session database the program makes on start; given the folder. The shared
-        // settings it changes are put back afterwards.
+        // one blood E. coli isolate of Germany (zone 20 mm: S), opened (WithOpenLaboratory); given the folder.
         private static void WithLaboratoryAndIsolate(System.Action<string> test)
         {
-            string savedTemporaryPath = Globals.TemporaryFilesPath, savedConfigPath = Globals.s_applicationConfigPath;
-            string savedDataPath = Globals.s_applicationDataPathCurrent, savedOutputPath = Globals.s_applicationOutputPathCurrent;
-            bool savedBatchMode = Globals.s_batchMode;
-            var savedLaboratory = Globals.Laboratory;
             string dir = Path.Combine(Path.GetTempPath(), "exportform_" + System.Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
             Directory.CreateDirectory(dir);
             File.WriteAllLines(dir + "LABTST.TST", new[]
@@ -258,21 +252,41 @@ namespace CSharp.Tests
                     "INSERT INTO Isolates VALUES ('TST', 'DEU', 'P1', 'f', '45', 'S1', '2025-02-05', 'bl', '1', 'eco', '20');", connection).ExecuteNonQuery();
             }
             SQLiteConnection.ClearAllPools();
+            try
+            {
+                WithOpenLaboratory(dir, "LABTST.TST", dir, () => test(dir));
+            }
+            finally
+            {
+                SQLiteConnection.ClearAllPools();
+                Directory.Delete(dir, true);
+            }
+        }
+
+        // Opens the laboratory configuration file of the given folder as "Open laboratory" does,
+        // data, output and temporary files in dir, with the session database the program makes on
+        // start; runs the test, then puts back the shared settings it changed.
+        internal static void WithOpenLaboratory(string configurationFolder, string configurationFile, string dir, System.Action test)
+        {
+            string savedTemporaryPath = Globals.TemporaryFilesPath, savedConfigPath = Globals.s_applicationConfigPath;
+            string savedDataPath = Globals.s_applicationDataPathCurrent, savedOutputPath = Globals.s_applicationOutputPathCurrent;
+            bool savedBatchMode = Globals.s_batchMode;
+            var savedLaboratory = Globals.Laboratory;
             Globals.s_batchMode = false;
             Globals.Laboratory = new LaboratoryInfo();
             CalnevioCodeTables.Read();
             typeof(CALNEVIO_Main).GetMethod("SetGlobalVariables", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null);
             modConfigurationRoutines.SetGlobalVariablesWithLanguage();
-            Globals.s_applicationConfigPath = dir;
+            Globals.s_applicationConfigPath = configurationFolder;
             Globals.s_applicationDataPathCurrent = dir;
             Globals.s_applicationOutputPathCurrent = dir;
             Globals.SetTemporaryFilesPath(dir);
             TorroTec.SQLite_Database.CreateDatabase(Globals.TemporaryFilesPath + Globals.TempFileCalnevioSessionSQLite);
-            Globals.Laboratory.ConfigurationFile = "LABTST.TST";
+            Globals.Laboratory.ConfigurationFile = configurationFile;
             try
             {
                 Assert.True(modConfigurationRoutines.ReadConfigurationFile());
-                test(dir);
+                test();
             }
             finally
             {
@@ -283,7 +297,6 @@ namespace CSharp.Tests
                 Globals.s_batchMode = savedBatchMode;
                 Globals.Laboratory = savedLaboratory;
                 SQLiteConnection.ClearAllPools();
-                Directory.Delete(dir, true);
             }
         }
 

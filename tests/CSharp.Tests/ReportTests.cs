@@ -1,7 +1,11 @@
 using System;
+using System.Collections.Generic;
 using System.Data.SQLite;
 using System.Diagnostics;
 using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
 using CALNEVIO;
 using DocumentFormat.OpenXml.Packaging;
 using Xunit;
@@ -171,6 +175,71 @@ namespace CSharp.Tests
             Assert.Contains("Escherichia colif10100Escherichia colim1050", text);
             // by age group: the women (30 years) all susceptible, five of the men (70 years) resistant
             Assert.Contains("Escherichia coli25<3410100Escherichia coli65<741050", text);
+        }
+
+        // The quick analysis window's Word tab, as a user runs it on the laboratory opened: the
+        // epidemiology report chosen, the data file, the output file typed, then Begin analysis; the
+        // form runs the same report as EPI, and its one message, "open the file now?", is answered
+        // No. The document holds the share of each sex computed from the data. (The program folder
+        // is the test's build folder, where the standard reports are.)
+        [Fact]
+        public void QuickAnalysisWordTabWritesTheEpidemiologyReport()
+        {
+            var applicationPath = typeof(Globals).GetField("<ApplicationPath>k__BackingField", BindingFlags.Static | BindingFlags.NonPublic);
+            object savedApplicationPath = applicationPath.GetValue(null);
+            string savedMacroPath = Globals.s_applicationMacroPathDefault;
+            bool savedQuickAnalysisRunning = Globals.s_quickAnalysisRunning;
+            applicationPath.SetValue(null, s_programFolder);
+            Globals.s_applicationMacroPathDefault = _folder;
+            var messages = new List<string>();
+            try
+            {
+                ExportTests.WithOpenLaboratory(s_programFolder, _configurationFile, _folder, () =>
+                {
+                    using (var form = new QuickAnalysisSelection())
+                    {
+                        form.Show();
+                        form.MainTabControl.SelectedTab = form.WordAndPdfReportsTab;
+                        form.WordReportsListView.Items[0].Selected = true;
+                        typeof(QuickAnalysisSelection).GetField("_quickAnalysisFiles", BindingFlags.Instance | BindingFlags.NonPublic).SetValue(form, new[] { null, new TorroTec.FileNameInfo("data.sqlite", _folder) });
+                        form.txtOutputFilename.Text = _folder + "quick.docx";
+                        var timer = new Timer { Interval = 100 };
+                        timer.Tick += (s, e) =>
+                        {
+                            var box = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Visible && f.GetType().Name == "MessageBoxForm");
+                            var button = box?.Controls.OfType<Button>().FirstOrDefault(b => new[] { "OK", "No" }.Contains(b.Text.Replace("&", "")));
+                            if (button == null) return;
+                            messages.Add(box.Text);
+                            button.PerformClick();
+                        };
+                        timer.Start();
+                        try
+                        {
+                            typeof(QuickAnalysisSelection).GetMethod("cmdBeginAnalysis_Click", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form, new object[] { form, EventArgs.Empty });
+                            var waited = Stopwatch.StartNew();
+                            while (!form.cmdBeginAnalysis.Visible && waited.Elapsed.TotalSeconds < 60)
+                            {
+                                Application.DoEvents();
+                                System.Threading.Thread.Sleep(20);
+                            }
+                        }
+                        finally
+                        {
+                            timer.Stop();
+                            form.Close();
+                        }
+                    }
+                });
+            }
+            finally
+            {
+                applicationPath.SetValue(null, savedApplicationPath);
+                Globals.s_applicationMacroPathDefault = savedMacroPath;
+                Globals.s_quickAnalysisRunning = savedQuickAnalysisRunning;
+            }
+            Assert.Single(messages);
+            using (WordprocessingDocument written = WordprocessingDocument.Open(_folder + "quick.docx", false))
+                Assert.Contains("Sex: Male - 40%, Female - 60%", written.MainDocumentPart.Document.Body.InnerText);
         }
 
         // DQ publishes its document only after Microsoft Word has updated its fields
