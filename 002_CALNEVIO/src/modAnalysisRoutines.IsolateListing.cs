@@ -153,10 +153,11 @@ namespace CALNEVIO
                 return description;
             }
 
-            /// <summary>The share of each summary row in all isolates and all patients of the listing summary, in percent.</summary>
+            /// <summary>The share of each summary row in all isolates and all patients of the listing summary, in percent
+            /// (of the study that made one: the table of an earlier study may be gone with its session).</summary>
             internal static void CompleteListingSummary()
             {
-                if (string.IsNullOrEmpty(s_lineListingSummaryTableName)) return;
+                if (string.IsNullOrEmpty(s_lineListingSummaryTableName) || Globals.Analysis.Study != AnalysisStudyTypes.IsolateListingSummary && !Globals.Analysis.LineListingAndSummary) return;
                 using (var connection = new SQLiteConnection(SQLite_Database.GetSQLiteConnectionString(Globals.TemporaryFilesPath + Globals.TempFileCalnevioSessionSQLite, false)))
                 {
                     connection.Open();

@@ -86,20 +86,8 @@ namespace CSharp.Tests
         private string Run(string mode, int expectedExitCode = 0, bool documentExpected = true)
         {
             string document = _folder + mode + ".docx";
-            var start = new ProcessStartInfo("mono", string.Format("--debug \"{0}CALNEVIO.exe\" {1} {2} \"{3}\" \"{4}data.sqlite\"", s_programFolder, mode, _configurationFile, document, _folder))
-            {
-                UseShellExecute = false,
-                RedirectStandardError = true,
-                WorkingDirectory = _folder
-            };
-            start.EnvironmentVariables["HOME"] = _folder;
-            start.EnvironmentVariables["MONO_IOMAP"] = "all";
-            using (Process program = Process.Start(start))
-            {
-                string errors = program.StandardError.ReadToEnd();
-                Assert.True(program.WaitForExit(60000), mode + " did not end");
-                Assert.True(expectedExitCode == program.ExitCode, mode + " ended with " + program.ExitCode + ": " + errors);
-            }
+            var (exitCode, errors) = CommandLineTests.RunCalnevio(_folder, mode, _configurationFile, document, _folder + "data.sqlite");
+            Assert.True(expectedExitCode == exitCode, mode + " ended with " + exitCode + ": " + errors);
             Assert.True(documentExpected == File.Exists(document), mode + (documentExpected ? " wrote no document" : " wrote a document"));
             if (!documentExpected)
                 return null;
