@@ -77,8 +77,9 @@ namespace CALNEVIO.GLASS
         /// </summary>
         internal static void WriteGlassFiles(string sqliteDatabase, string countryCode, int year, string dataSet, string risOutputFile, string samplesOutputFile)
         {
-            List<DataTable> risTables = Validation.CommonRoutines.ReadTables(sqliteDatabase, true);
-            List<DataTable> samplesTables = Validation.CommonRoutines.ReadTables(sqliteDatabase, false);
+            List<DataTable> tables = Validation.CommonRoutines.ReadAllTables(sqliteDatabase);
+            List<DataTable> risTables = Validation.CommonRoutines.SelectTables(tables, true);
+            List<DataTable> samplesTables = Validation.CommonRoutines.SelectTables(tables, false);
 
             if (!string.IsNullOrEmpty(risOutputFile)) WriteFile(risOutputFile, risTables, countryCode, year, dataSet);
             if (!string.IsNullOrEmpty(samplesOutputFile)) WriteFile(samplesOutputFile, samplesTables, countryCode, year, dataSet);
@@ -132,44 +133,35 @@ namespace CALNEVIO.GLASS
                 samples.Columns.Add(column);
             samples.Columns.Add(Validation.Samples.PatientsColumn, typeof(int));
 
+            foreach (DataTable table in Validation.CommonRoutines.ReadAllTables(sqliteDatabase))
+            {
+                if (!table.Columns.Contains(CommonFields.AnalysisOutput.MacroName)) continue;
+                foreach (DataRow row in table.Rows)
+                {
+                    string macroName = Convert.ToString(row[CommonFields.AnalysisOutput.MacroName]);
+                    string specimen = macroName.Substring(macroName.LastIndexOf(TextConstants.HyphenSpacer, StringComparison.Ordinal) + TextConstants.HyphenSpacer.Length).Trim();
+                    string gender = LorneRia_DataFields.GENDER.MapToExportCode(Convert.ToString(row["CODE1"]));
+                    string origin = Convert.ToString(row["CODE3"]);
+                    if (string.IsNullOrWhiteSpace(origin)) origin = TorroTec.GLASS.Library.StratifierCodes.UNKNOWN;
+                    if (table.Columns.Contains(CommonFields.RIS.NumberTested))
+                    {
+                        string pathogen = LorneRia_DataFields.PATHOGEN.MapToExportCode(Convert.ToString(row["ORGANISMS"]));
+                        if (string.IsNullOrEmpty(pathogen)) continue;
+                        int tested = Convert.ToInt32(row[CommonFields.RIS.NumberTested]);
+                        int resistant = Count(row["PERC_RES"], tested), intermediate = Count(row["PERC_INT"], tested), susceptible = Count(row["PERC_SUSC"], tested), nonSusceptible = Count(row["PERC_NS"], tested);
+                        ris.Rows.Add(specimen, pathogen, gender, origin, TorroTec.GLASS.Library.StratifierCodes.UNKNOWN, Convert.ToString(row["DRUG_CODE"]),
+                            resistant, intermediate, susceptible, nonSusceptible, tested - resistant - intermediate - susceptible - nonSusceptible, 0);
+                    }
+                    else if (table.Columns.Contains("NUMPATIENT"))
+                    {
+                        samples.Rows.Add(specimen, gender, origin, TorroTec.GLASS.Library.StratifierCodes.UNKNOWN, Convert.ToInt32(row["NUMPATIENT"]));
+                    }
+                }
+            }
+
             using (var connection = new SQLiteConnection(string.Format(SQLite_Database.SQLiteConnectionStringTemplate_NonPooling, sqliteDatabase)))
             {
                 connection.Open();
-                var tableNames = new List<string>();
-                using (var command = new SQLiteCommand("SELECT name FROM sqlite_master WHERE type = 'table'", connection))
-                using (var reader = command.ExecuteReader())
-                {
-                    while (reader.Read()) tableNames.Add(reader.GetString(0));
-                }
-
-                foreach (string tableName in tableNames)
-                {
-                    var table = new DataTable();
-                    using (var adapter = new SQLiteDataAdapter($"SELECT * FROM [{tableName}]", connection)) adapter.Fill(table);
-                    if (!table.Columns.Contains(CommonFields.AnalysisOutput.MacroName)) continue;
-                    foreach (DataRow row in table.Rows)
-                    {
-                        string macroName = Convert.ToString(row[CommonFields.AnalysisOutput.MacroName]);
-                        string specimen = macroName.Substring(macroName.LastIndexOf(TextConstants.HyphenSpacer, StringComparison.Ordinal) + TextConstants.HyphenSpacer.Length).Trim();
-                        string gender = LorneRia_DataFields.GENDER.MapToExportCode(Convert.ToString(row["CODE1"]));
-                        string origin = Convert.ToString(row["CODE3"]);
-                        if (string.IsNullOrWhiteSpace(origin)) origin = TorroTec.GLASS.Library.StratifierCodes.UNKNOWN;
-                        if (table.Columns.Contains(CommonFields.RIS.NumberTested))
-                        {
-                            string pathogen = LorneRia_DataFields.PATHOGEN.MapToExportCode(Convert.ToString(row["ORGANISMS"]));
-                            if (string.IsNullOrEmpty(pathogen)) continue;
-                            int tested = Convert.ToInt32(row[CommonFields.RIS.NumberTested]);
-                            int resistant = Count(row["PERC_RES"], tested), intermediate = Count(row["PERC_INT"], tested), susceptible = Count(row["PERC_SUSC"], tested), nonSusceptible = Count(row["PERC_NS"], tested);
-                            ris.Rows.Add(specimen, pathogen, gender, origin, TorroTec.GLASS.Library.StratifierCodes.UNKNOWN, Convert.ToString(row["DRUG_CODE"]),
-                                resistant, intermediate, susceptible, nonSusceptible, tested - resistant - intermediate - susceptible - nonSusceptible, 0);
-                        }
-                        else if (table.Columns.Contains("NUMPATIENT"))
-                        {
-                            samples.Rows.Add(specimen, gender, origin, TorroTec.GLASS.Library.StratifierCodes.UNKNOWN, Convert.ToInt32(row["NUMPATIENT"]));
-                        }
-                    }
-                }
-
                 foreach (DataTable glassTable in new[] { ris, samples })
                 {
                     string[] columns = glassTable.Columns.Cast<DataColumn>().Select(c => $"[{c.ColumnName}]").ToArray();

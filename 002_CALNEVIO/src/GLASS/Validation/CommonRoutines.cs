@@ -52,12 +52,29 @@ namespace CALNEVIO.GLASS.Validation
         /// </summary>
         internal static List<DataTable> ReadTables(string databaseFile, bool ris)
         {
+            return SelectTables(ReadAllTables(databaseFile), ris);
+        }
+
+        /// <summary>
+        /// The RIS (or sample) tables of the ones given, by name.
+        /// </summary>
+        internal static List<DataTable> SelectTables(List<DataTable> tables, bool ris)
+        {
+            return tables.Where(table => table.Columns.Contains(SpecimenColumn) && table.Columns.Contains(AntibioticColumn) == ris)
+                .OrderBy(table => table.TableName, StringComparer.Ordinal).ToList();
+        }
+
+        /// <summary>
+        /// Every table of the database, in the order they were made.
+        /// </summary>
+        internal static List<DataTable> ReadAllTables(string databaseFile)
+        {
             var tables = new List<DataTable>();
             using (var connection = new SQLiteConnection(string.Format(SQLite_Database.SQLiteConnectionStringTemplate_NonPooling, databaseFile)))
             {
                 connection.Open();
                 var tableNames = new List<string>();
-                using (var command = new SQLiteCommand("SELECT name FROM sqlite_master WHERE type = 'table' ORDER BY name", connection))
+                using (var command = new SQLiteCommand("SELECT name FROM sqlite_master WHERE type = 'table'", connection))
                 using (var reader = command.ExecuteReader())
                 {
                     while (reader.Read()) tableNames.Add(reader.GetString(0));
@@ -70,7 +87,7 @@ namespace CALNEVIO.GLASS.Validation
                     {
                         adapter.Fill(table);
                     }
-                    if (table.Columns.Contains(SpecimenColumn) && table.Columns.Contains(AntibioticColumn) == ris) tables.Add(table);
+                    tables.Add(table);
                 }
             }
             return tables;
