@@ -267,6 +267,8 @@ namespace CSharp.Tests
                 field.SetValue(null, null);
             try
             {
+                // the program runs its windows under Application's context, so a worker reports back on the window thread
+                System.Threading.SynchronizationContext.SetSynchronizationContext(new WindowsFormsSynchronizationContext());
                 using (var main = new BacLinkMainForm())
                 {
                     Assert.NotEqual(IntPtr.Zero, main.BeginConversionButton.Handle);

@@ -314,6 +314,8 @@ namespace CSharp.Tests
             object savedApplicationPath = applicationPath.GetValue(null);
             applicationPath.SetValue(null, Path.GetDirectoryName(typeof(Globals).Assembly.Location) + Path.DirectorySeparatorChar);
             var messages = new List<string>();
+            // the program runs its windows under Application's context, so a worker reports back on the window thread
+            System.Threading.SynchronizationContext.SetSynchronizationContext(new System.Windows.Forms.WindowsFormsSynchronizationContext());
             using (var form = new ExportCALNEVIO_Data())
             {
                 form.Show();

@@ -184,6 +184,8 @@ namespace CSharp.Tests
             {
                 ExportTests.WithOpenLaboratory(s_programFolder, _configurationFile, _folder, () =>
                 {
+                    // the program runs its windows under Application's context, so a worker reports back on the window thread
+                    System.Threading.SynchronizationContext.SetSynchronizationContext(new WindowsFormsSynchronizationContext());
                     using (var form = new QuickAnalysisSelection())
                     {
                         form.Show();
