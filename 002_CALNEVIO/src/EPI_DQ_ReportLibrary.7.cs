@@ -509,6 +509,8 @@ namespace CALNEVIO
                         // temporary files folder, where the sections read them
                         string existingOutputPath = Globals.s_applicationOutputPathCurrent;
                         Globals.s_applicationOutputPathCurrent = Globals.TemporaryFilesPath;
+                        try
+                        {
                         // Runs the report definition at reportPath and reportName through the
                         // macro routine, with the input files and the component at index 1. Its
                         // arguments are passed by ref, so it may replace them, including
@@ -516,7 +518,11 @@ namespace CALNEVIO
                         modAnalysisRoutines.MacroAnalyses.ReadRunReport(ref macroName, ref reportPath, reportName, ref reportComponentInfoArray, ref uiReportComponentArray,
                         ref inputDataFiles, ref s_suppliedFilters, ref outputMode, ref workingAnalysisFile, ref processInput, ref cleanup, ref numAnalyses, -1, false,
                         default(DateTime), default(DateTime), -1, true, 20, 20, false, 0);
-                        Globals.s_applicationOutputPathCurrent = existingOutputPath;
+                        }
+                        finally
+                        {
+                            Globals.s_applicationOutputPathCurrent = existingOutputPath;
+                        }
                     }
 
                     if (!Globals.CancelAnalysis)
