@@ -37,13 +37,7 @@ Friend Module VBFormsDataFileRoutines
     Friend Function CreateDatabaseFile(ByVal FilePath As String, ByVal FileName As String, ByVal FileFormat As String, ByVal TheFields() As DataField, ByVal PromptOverwrite As Boolean) As Boolean
         If IO.File.Exists(FilePath & FileName) AndAlso Not TorroTec.FileHelper.ReplaceFile(FilePath, FileName, PromptOverwrite) Then Return False
         Dim db As DAO.Database = myDAODBEngine_definst.Workspaces(0).CreateDatabase(FilePath & FileName, String.Empty)
-        Dim tbl As DAO.TableDef = db.CreateTableDef(IO.Path.GetFileNameWithoutExtension(FileName))
-        For i As Integer = 1 To UBound(TheFields)
-            Dim fld As DAO.Field = tbl.CreateField(TheFields(i).dbName, DAO.DataTypeEnum.dbText, TheFields(i).dbLength)
-            fld.AllowZeroLength = True
-            tbl.Fields.Append(fld)
-        Next
-        db.TableDefs.Append(tbl)
+        AppendTextTable(db, IO.Path.GetFileNameWithoutExtension(FileName), TheFields)
         db.Close()
         Return True
     End Function

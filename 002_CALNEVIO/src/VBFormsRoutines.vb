@@ -145,6 +145,12 @@ Friend Module VBFormsRoutines
     ''' </summary>
     Friend Sub CreateGridRecordset(ByRef TheDatabase As DAO.Database, ByRef TheRecordset As DAO.Recordset, ByVal TheName As String, ByVal TheFields() As DataField)
         TheDatabase = myDAODBEngine_definst.Workspaces(0).CreateDatabase(Globals.TemporaryFilesPath & g_TempFileCalnevioSession, String.Empty)
+        AppendTextTable(TheDatabase, TheName, TheFields)
+        TheRecordset = TheDatabase.OpenRecordset(TheName, DAO.RecordsetTypeEnum.dbOpenDynaset)
+    End Sub
+
+    ''' <summary>Adds to TheDatabase a table TheName with the text fields TheFields(1 To ..) (name and length).</summary>
+    Friend Sub AppendTextTable(ByVal TheDatabase As DAO.Database, ByVal TheName As String, ByVal TheFields() As DataField)
         Dim tbl As DAO.TableDef = TheDatabase.CreateTableDef(TheName)
         For i As Integer = 1 To UBound(TheFields)
             Dim fld As DAO.Field = tbl.CreateField(TheFields(i).dbName, DAO.DataTypeEnum.dbText, TheFields(i).dbLength)
@@ -152,7 +158,6 @@ Friend Module VBFormsRoutines
             tbl.Fields.Append(fld)
         Next
         TheDatabase.TableDefs.Append(tbl)
-        TheRecordset = TheDatabase.OpenRecordset(TheName, DAO.RecordsetTypeEnum.dbOpenDynaset)
     End Sub
 
     ''' <summary>
