@@ -37,9 +37,40 @@ Partial Friend NotInheritable Class frmAnalysisSelect
         chkIsolateAlertListing.Checked = Globals.Analysis.IsolateAlertListing
         chkIsolateAlertSummary.Checked = Globals.Analysis.IsolateAlertSummary
 
-        ' Isolate listing and summary, both formats.
-        optAnalysisOptions(0).Checked = True
-        optAnalysisFormat(6).Checked = True
+        ' The format panels 1 to 3 stand beside the form in the designer: each takes panel 0's place.
+        For i As Integer = 1 To 3
+            fraAnalysisFormats.Controls.Add(picAnalysisFormats(i))
+            picAnalysisFormats(i).Bounds = picAnalysisFormats(0).Bounds
+        Next
+
+        ' The current analysis and its format, as AnalysisSelection shows them; by default isolate
+        ' listing and summary, both formats.
+        Dim analysisButton As Integer = 0
+        Dim formatButton As Integer = 6
+        With Globals.Analysis
+            Select Case .Study
+                Case AnalysisStudyTypes.IsolateListing : formatButton = If(.LineListingAndSummary, 6, 4)
+                Case AnalysisStudyTypes.IsolateListingSummary : formatButton = 5
+                Case AnalysisStudyTypes.RIS, AnalysisStudyTypes.SusceptibilitySummary
+                    analysisButton = 1 : formatButton = If(.Study = AnalysisStudyTypes.RIS, 7, 8)
+                Case AnalysisStudyTypes.MultiFileRisAndDistributions : analysisButton = 2 : formatButton = 0
+                Case AnalysisStudyTypes.MultiFileSusceptibilitySummary : analysisButton = 2 : formatButton = If(.MultiSuscAndRis, 2, 1)
+                Case AnalysisStudyTypes.ScatterplotSameTestMethod, AnalysisStudyTypes.ScatterplotDifferentTestMethod
+                    analysisButton = 3 : formatButton = If(.ScatterPlotQualitative, 1, 0)
+                Case AnalysisStudyTypes.ResistanceProfiles, AnalysisStudyTypes.ResistanceProfileDistributions
+                    analysisButton = 4 : formatButton = 4 + .ProfileListingAndSummaryOption
+                Case AnalysisStudyTypes.BacTrack : analysisButton = 5 : formatButton = 10
+                Case AnalysisStudyTypes.IsolateAlerts : analysisButton = 5 : formatButton = 11
+                Case AnalysisStudyTypes.ClusterAlerts
+                    analysisButton = 6
+                    With .ClusterAlertsSelectedAnalyses
+                        formatButton = If(.Summary, If(.DailySignals, 9, 8), 7)
+                    End With
+            End Select
+        End With
+        optAnalysisOptions(analysisButton).Checked = True
+        optAnalysisFormat(formatButton).Checked = True
+        If analysisButton = 2 AndAlso Not Globals.Analysis.AllAntibiotics Then optHistogramAntibiotics(1).Checked = True
     End Sub
 
     Private Sub frmAnalysisSelect_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
@@ -49,19 +80,39 @@ Partial Friend NotInheritable Class frmAnalysisSelect
             .ProfileSummaryClusterDetection = chkClusterAlertOptions(1).Checked
             .IsolateAlertListing = chkIsolateAlertListing.Checked
             .IsolateAlertSummary = chkIsolateAlertSummary.Checked
+            ' The chosen analysis and format, stored as AnalysisSelection stores them.
             Select Case m_AnalysisButton
                 Case 0
+                    .Study = If(m_FormatButton = 5, AnalysisStudyTypes.IsolateListingSummary, AnalysisStudyTypes.IsolateListing)
+                    .LineListingAndSummary = m_FormatButton = 6
                     .LineListingSummaryShowTables = chkTablesGraphs(0).Checked
                     .LineListingSummaryShowGraphs = chkTablesGraphs(1).Checked
                 Case 1
+                    .Study = If(m_FormatButton = 8, AnalysisStudyTypes.SusceptibilitySummary, AnalysisStudyTypes.RIS)
+                    .AllAntibiotics = optHistogramAntibiotics(0).Checked
                     .RisShowTables = chkTablesGraphs(2).Checked
                     .RisShowGraphs = chkTablesGraphs(3).Checked
                     .RisSummaryShowTables = chkTablesGraphs(4).Checked
                     .RisSummaryShowGraphs = chkTablesGraphs(5).Checked
+                Case 2
+                    .Study = If(m_FormatButton = 0, AnalysisStudyTypes.MultiFileRisAndDistributions, AnalysisStudyTypes.MultiFileSusceptibilitySummary)
+                    .MultiSuscAndRis = m_FormatButton = 2
+                    .AllAntibiotics = optHistogramAntibiotics(0).Checked
+                Case 3
+                    ' Same or different test method by the scatterplot's antibiotics.
+                    .ScatterPlotQualitative = m_FormatButton = 1
+                    .Study = If(s_labDrugs(.XAxisAntibioticNum).TestMethod = s_labDrugs(.YAxisAntibioticNum).TestMethod, AnalysisStudyTypes.ScatterplotSameTestMethod, AnalysisStudyTypes.ScatterplotDifferentTestMethod)
                 Case 4
+                    .Study = AnalysisStudyTypes.ResistanceProfiles
+                    .ProfileListingAndSummaryOption = CType(m_FormatButton - 4, ResistanceProfileAnalysisOptions)
                     .ProfileSummaryShowTables = chkTablesGraphs(0).Checked
                     .ProfileSummaryShowGraphs = chkTablesGraphs(1).Checked
+                Case 5
+                    .Study = If(m_FormatButton = 11, AnalysisStudyTypes.IsolateAlerts, AnalysisStudyTypes.BacTrack)
                 Case 6
+                    .Study = AnalysisStudyTypes.ClusterAlerts
+                    .ClusterAlertsSelectedAnalyses.DailySignals = m_FormatButton <> 8
+                    .ClusterAlertsSelectedAnalyses.Summary = m_FormatButton <> 7
                     .ClusterAlertsDetailsShowTables = chkTablesGraphs(2).Checked
                     .ClusterAlertsDetailsShowGraphs = chkTablesGraphs(3).Checked
                     .ClusterAlertsSummaryShowTables = chkTablesGraphs(4).Checked

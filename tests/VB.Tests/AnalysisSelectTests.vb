@@ -79,6 +79,22 @@ Public Class AnalysisSelectTests
     End Sub
 
     <Fact>
+    Public Sub Close_StoresTheChosenAnalysisFormatAndAntibioticsAndTheNextLoadShowsThem()
+        m_Form.optAnalysisOptions(1).Checked = True ' %RIS and test measurements
+        m_Form.optAnalysisFormat(8).Checked = True ' Summary
+        m_Form.optHistogramAntibiotics(1).Checked = True ' Select antibiotics
+        m_Form.cmdClose.PerformClick()
+        Assert.Equal(AnalysisStudyTypes.SusceptibilitySummary, Globals.Analysis.Study)
+        Assert.False(Globals.Analysis.AllAntibiotics)
+        Using nextForm As New frmAnalysisSelect()
+            nextForm.Show()
+            Assert.True(nextForm.optAnalysisOptions(1).Checked)
+            Assert.True(nextForm.optAnalysisFormat(8).Checked)
+            Assert.True(nextForm.optHistogramAntibiotics(1).Checked)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ClusterAlertType_ShowsTheMethodChosenInTheClusterOptions()
         Globals.s_clusterDetectionAlgorithms = {"m0", "m1", "m2", "m3", "m4", "m5", "m6", "m7", "m8", "m9"}
         m_Form.chkClusterAlertOptions(0).CheckState = CheckState.Checked
