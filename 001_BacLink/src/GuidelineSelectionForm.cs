@@ -35,7 +35,7 @@ namespace BacLink
             Text = TorroTec_Resources.Resources.Guidelines;
         }
 
-        private static void LoadGuidelines(ComboBox theCombo)
+        internal static void LoadGuidelines(ComboBox theCombo)
         {
             theCombo.Items.AddRange(new object[] { "CLSI", "EUCAST", "SFM", "SRGA", "DIN", "AFA", "BSAC", "NEO", TorroTec_Resources.Resources.Other });
             theCombo.SelectedIndex = 0;
