@@ -33,7 +33,6 @@ namespace AMR_Engine
         public decimal ECV_ECOFF { get; private set; }
         public bool ECV_ECOFF_TENTATIVE { get; private set; }
         public DateTime DATE_ENTERED { get; private set; }
-        public DateTime DATE_MODIFIED { get; private set; }
         public string COMMENTS { get; private set; } = string.Empty;
 
         /// <summary>The sites of infection in SITE_OF_INFECTION (comma-separated); empty when it applies to all.</summary>
@@ -44,6 +43,7 @@ namespace AMR_Engine
         {
         }
 
+        /// <summary>A breakpoint made in the program; the date it was modified is not kept (nothing reads it).</summary>
         public Breakpoint(string guidelines, int year, string testMethod, string potency, string organismCode, string organismCodeType,
                           string breakpointType, string host, string siteOfInfection, string referenceTable, string referenceSequence,
                           string calnevioAbxCode, string calnevioTest, decimal r, string i, string sdd, decimal s, decimal ecvEcoff,
@@ -69,7 +69,6 @@ namespace AMR_Engine
             ECV_ECOFF = ecvEcoff;
             ECV_ECOFF_TENTATIVE = ecvEcoffTentative;
             DATE_ENTERED = dateEntered;
-            DATE_MODIFIED = dateModified;
             COMMENTS = comments ?? string.Empty;
         }
 

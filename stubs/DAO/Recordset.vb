@@ -1,7 +1,7 @@
 ' Stand-in for DAO's Recordset, Fields and Field (DAO, a COM library, is not to be had here): a recordset is a view
 ' of an in-memory DataTable (see Database.vb) with a current record. As in DAO, it opens on the first record, MoveFirst,
 ' MoveLast and reading a field fail with "No current record." where there is none, AddNew starts a record that Update
-' adds, and Sort/Filter take effect on the recordsets opened from it. Only the members the program's VB files call.
+' adds. Only the members the program's VB files call.
 Namespace DAO
 
     Public Enum DataTypeEnum
@@ -34,9 +34,6 @@ Namespace DAO
         Public ReadOnly Property Name As String
 
         Public ReadOnly Property Fields As New Fields
-
-        Public Property Filter() As String
-        Public Property Sort() As String
 
         Public ReadOnly Property RecordCount() As Integer
             Get
@@ -75,13 +72,6 @@ Namespace DAO
             m_Table.Rows.Add(m_NewRow)
             m_NewRow = Nothing
         End Sub
-
-        ''' <summary>A new recordset over the same records with this one's Filter and Sort.</summary>
-        Public Function OpenRecordset() As Recordset
-            Dim rowFilter As String = m_View.RowFilter
-            If Not String.IsNullOrEmpty(Filter) Then rowFilter = If(rowFilter = String.Empty, Filter, "(" & rowFilter & ") AND (" & Filter & ")")
-            Return New Recordset(Name, m_Table, rowFilter, If(String.IsNullOrEmpty(Sort), m_View.Sort, Sort))
-        End Function
 
         Public Sub Close()
             m_NewRow = Nothing

@@ -13,10 +13,10 @@ using System.Linq;
 
 namespace System.Windows.Forms.DataVisualization.Charting
 {
-    public enum ChartImageFormat { Jpeg, Png, Bmp, Tiff, Gif, Emf, EmfDual, EmfPlus }
-    public enum Docking { Top, Right, Bottom, Left }
-    public enum SeriesChartType { Point, FastPoint, Bubble, Line, Spline, StepLine, FastLine, Bar, StackedBar, StackedBar100, Column, StackedColumn, StackedColumn100, Area, SplineArea, StackedArea, StackedArea100, Pie, Doughnut, Stock, Candlestick, Range, SplineRange, RangeBar, RangeColumn, Radar, Polar, ErrorBar, BoxPlot, Renko, ThreeLineBreak, Kagi, PointAndFigure, Funnel, Pyramid }
-    public enum MarkerStyle { None, Square, Circle, Diamond, Triangle, Cross, Star4, Star5, Star6, Star10 }
+    public enum ChartImageFormat { Jpeg, Png, Bmp, Gif, Emf }
+    public enum Docking { Top, Right, Bottom }
+    public enum SeriesChartType { Point, Line, Column, StackedColumn100, Pie, ErrorBar }
+    public enum MarkerStyle { None, Square, Triangle }
 
     /// <summary>An element of a chart that its collection finds by name.</summary>
     public abstract class ChartNamedElement
@@ -124,7 +124,6 @@ namespace System.Windows.Forms.DataVisualization.Charting
         {
             ChartImageFormat.Jpeg => ImageFormat.Jpeg,
             ChartImageFormat.Bmp => ImageFormat.Bmp,
-            ChartImageFormat.Tiff => ImageFormat.Tiff,
             ChartImageFormat.Gif => ImageFormat.Gif,
             _ => ImageFormat.Png,
         };
@@ -234,19 +233,16 @@ namespace System.Windows.Forms.DataVisualization.Charting
 
     public class LegendItem
     {
-        public LegendItem(string name, Color color, string image) { Name = name; Color = color; Image = image; }
-        public string Name { get; set; }
-        public Color Color { get; set; }
-        public string Image { get; set; }
+        /// <summary>Nothing is drawn, so the item keeps neither its name, colour nor image.</summary>
+        public LegendItem(string name, Color color, string image) { }
     }
 
     public class Title : ChartNamedElement
     {
-        public Title() { }
         public Title(string text) { Text = text; }
-        public Title(string text, Docking docking, Font font, Color color) { Text = text; Docking = docking; Font = font; ForeColor = color; }
+        /// <summary>SaveImage writes every title on top, so the docking is not kept.</summary>
+        public Title(string text, Docking docking, Font font, Color color) { Text = text; Font = font; ForeColor = color; }
         public string Text { get; set; } = string.Empty;
-        public Docking Docking { get; set; } = Docking.Top;
         public Font Font { get; set; } = new Font("Microsoft Sans Serif", 8F);
         public Color ForeColor { get; set; } = Color.Black;
     }
@@ -257,9 +253,9 @@ namespace System.Windows.Forms.DataVisualization.Charting
 
         public Series() { }
         public Series(string name) { Name = name; }
-        public Series(string name, int yValues) { Name = name; YValuesPerPoint = yValues; }
+        /// <summary>Nothing is plotted, so the number of Y values per point is not kept.</summary>
+        public Series(string name, int yValues) { Name = name; }
 
-        public int YValuesPerPoint { get; set; } = 1;
         public string ChartArea { get; set; } = string.Empty;
         public string Legend { get; set; } = string.Empty;
         public string LegendText { get; set; } = string.Empty;
@@ -282,9 +278,8 @@ namespace System.Windows.Forms.DataVisualization.Charting
     public class DataPoint
     {
         public DataPoint() { }
-        public DataPoint(double xValue, double yValue) { XValue = xValue; YValues = new[] { yValue }; }
+        public DataPoint(double xValue, double yValue) { XValue = xValue; }
         public double XValue { get; set; }
-        public double[] YValues { get; set; } = new double[1];
         public string AxisLabel { get; set; } = string.Empty;
         public string Label { get; set; } = string.Empty;
         public Color Color { get; set; } = Color.Empty;
@@ -298,12 +293,11 @@ namespace System.Windows.Forms.DataVisualization.Charting
             set => _customProperties[name] = value;
         }
 
-        /// <summary>Sets X and the Y values; a non-numeric X (a category) is kept as the axis label.</summary>
+        /// <summary>Sets X; a non-numeric X (a category) is kept as the axis label. Nothing is plotted, so the Y values are not kept.</summary>
         public void SetValueXY(object xValue, params object[] yValue)
         {
             if (xValue is string text) AxisLabel = text;
             else XValue = Convert.ToDouble(xValue);
-            YValues = yValue.Select(v => Convert.ToDouble(v)).ToArray();
         }
     }
 

@@ -94,7 +94,6 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
 
     Public Class TextBoxArray
         Inherits ControlArray(Of TextBox)
-        Public Event Enter As EventHandler
         Public Event Leave As EventHandler
         Public Event TextChanged As EventHandler
         Public Sub New(ByVal Container As IContainer)
@@ -103,7 +102,6 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
 
         Protected Overrides Sub HookUpControlEvents(ByVal o As Object)
             Dim box As TextBox = CType(o, TextBox)
-            AddHandler box.Enter, Sub(sender, e) RaiseEvent Enter(sender, e)
             AddHandler box.Leave, Sub(sender, e) RaiseEvent Leave(sender, e)
             AddHandler box.TextChanged, Sub(sender, e) RaiseEvent TextChanged(sender, e)
         End Sub
@@ -133,29 +131,10 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
         End Sub
     End Class
 
-    Public Class GroupBoxArray
-        Inherits ControlArray(Of GroupBox)
-        Public Sub New(ByVal Container As IContainer)
-            MyBase.New(Container)
-        End Sub
-    End Class
-
     Public Class PanelArray
         Inherits ControlArray(Of Panel)
         Public Sub New(ByVal Container As IContainer)
             MyBase.New(Container)
-        End Sub
-    End Class
-
-    Public Class ToolStripMenuItemArray
-        Inherits ControlArray(Of ToolStripMenuItem)
-        Public Event Click As EventHandler
-        Public Sub New(ByVal Container As IContainer)
-            MyBase.New(Container)
-        End Sub
-
-        Protected Overrides Sub HookUpControlEvents(ByVal o As Object)
-            AddHandler CType(o, ToolStripItem).Click, Sub(sender, e) RaiseEvent Click(sender, e)
         End Sub
     End Class
 

@@ -62,12 +62,6 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
             End Set
         End Property
 
-        ''' <summary>Reads the list of files again.</summary>
-        Public Shadows Sub Refresh()
-            ReadFiles()
-            MyBase.Refresh()
-        End Sub
-
         Private Sub ReadFiles()
             Items.Clear()
             If Directory.Exists(m_Path) Then

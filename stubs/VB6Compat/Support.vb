@@ -1,24 +1,10 @@
 ' Stand-in for the Support module of Microsoft.VisualBasic.Compatibility.VB6 (the VB6 compatibility library, not on
-' Mono/Linux): VB6.Format with VB6 date formats, the ItemData of list and combo boxes, GetItemString and FontChangeName.
+' Mono/Linux): VB6.Format with VB6 date formats, GetItemString and FontChangeName.
 ' Only the members the forms call.
 
 Namespace Microsoft.VisualBasic.Compatibility.VB6
 
     Public Module Support
-
-        ' The ItemData of each list or combo box, by item index.
-        Private ReadOnly m_ItemData As New System.Runtime.CompilerServices.ConditionalWeakTable(Of Control, Dictionary(Of Integer, Integer))
-
-        Public Sub SetItemData(ByVal Ctl As Control, ByVal Index As Integer, ByVal Data As Integer)
-            m_ItemData.GetOrCreateValue(Ctl)(Index) = Data
-        End Sub
-
-        Public Function GetItemData(ByVal Ctl As Control, ByVal Index As Integer) As Integer
-            Dim data As Dictionary(Of Integer, Integer) = Nothing
-            Dim value As Integer
-            If m_ItemData.TryGetValue(Ctl, data) AndAlso data.TryGetValue(Index, value) Then Return value
-            Return 0
-        End Function
 
         ''' <summary>The text shown for the item at Index of a list or combo box.</summary>
         Public Function GetItemString(ByVal Ctl As Control, ByVal Index As Integer) As String
