@@ -257,7 +257,7 @@ namespace TorroTec.TorroTec_Resources {
         }
         
         /// <summary>
-        ///   Looks up a localized string similar to Click on a WHONET data field and on the corresponding field from your data file.
+        ///   Looks up a localized string similar to Click on a CALNEVIO data field and on the corresponding field from your data file.
         /// </summary>
         public static string ClickOnAWHONETDataFieldAndOnTheCorrespondingFieldFromYourDataFile {
             get {

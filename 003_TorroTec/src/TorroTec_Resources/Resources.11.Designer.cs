@@ -266,7 +266,7 @@ namespace TorroTec.TorroTec_Resources {
         }
         
         /// <summary>
-        ///   Looks up a localized string similar to WHONET dBASE.
+        ///   Looks up a localized string similar to CALNEVIO dBASE.
         /// </summary>
         public static string WHONETdBASE {
             get {
