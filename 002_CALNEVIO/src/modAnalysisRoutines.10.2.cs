@@ -399,12 +399,16 @@ namespace CALNEVIO
                     }
             }
 
-            // Rows by age are rows by age group (GetSummaryRowSortVariable sorts them by AGE_GROUP): the work
-            // table gets that field, which ReadDataRecords fills from each record's age (CalculateAgeGroup)
-            s_calculateAgeGroupRows = new[] { m1_AnalysisSummaryRowVariable1, m1_AnalysisSummaryRowVariable2, m1_AnalysisSummaryRowVariable3 }.Any(row => row > 0 && m1_AnalysisLabDataFields[row].dbName == CommonFields.Origin.Age);
-            if (s_calculateAgeGroupRows && s_labFieldsFieldNumber.AgeGroup <= 0)
+            // Rows by age are rows by age group (GetSummaryRowSortVariable sorts them by AGE_GROUP), rows by date of
+            // admission rows by infection origin (sorted by HOSP_DAY): the work table gets that field, which
+            // ReadDataRecords fills from each record (CalculateAgeGroup, CalculateGLASSInfectionOrigin)
+            int[] summaryRows = { m1_AnalysisSummaryRowVariable1, m1_AnalysisSummaryRowVariable2, m1_AnalysisSummaryRowVariable3 };
+            s_calculateAgeGroupRows = summaryRows.Any(row => row > 0 && m1_AnalysisLabDataFields[row].dbName == CommonFields.Origin.Age);
+            s_calculateHospitalDayRows = summaryRows.Any(row => row > 0 && m1_AnalysisLabDataFields[row].dbName == CommonFields.Location.DateOfAdmission);
+            foreach (var (calculate, fieldNumber, fieldName, description) in new[] { (s_calculateAgeGroupRows, s_labFieldsFieldNumber.AgeGroup, CommonFields.Origin.AgeGroup, Resources.AgeGroup), (s_calculateHospitalDayRows, s_labFieldsFieldNumber.HospitalDay, CommonFields.Specimen.HospitalDay, Resources.HospitalDay) })
             {
-                m1_AnalysisLabDataFields = m1_AnalysisLabDataFields.Append(new DataField { dbName = CommonFields.Origin.AgeGroup, Description = Resources.AgeGroup, dbType = FieldTypes.Text, dbLength = Math.Max(10, Resources.Unknown.Length * (Globals.s_twoByteSystem ? 2 : 1)), IsolateListing = true }).ToArray();
+                if (!calculate || fieldNumber > 0) continue;
+                m1_AnalysisLabDataFields = m1_AnalysisLabDataFields.Append(new DataField { dbName = fieldName, Description = description, dbType = FieldTypes.Text, dbLength = Math.Max(10, Resources.Unknown.Length * (Globals.s_twoByteSystem ? 2 : 1)), IsolateListing = true }).ToArray();
                 Array.Resize(ref m1_AnalysisLabDataFieldsOtherInfo, m1_AnalysisLabDataFields.Length);
                 s_labFieldsFieldNumber.FindStandardFields(m1_AnalysisLabDataFields, 1);
             }

@@ -503,7 +503,7 @@ namespace CSharp.Tests
 
         // GLASS-Fungi from the form (the command line writes the isolate file only): the isolate
         // file, then beside it the sample statistics of the GLASS-Fungi blood samples template,
-        // the woman sampled for blood in the data year.
+        // the woman (45: age group 45<54) sampled for blood in the data year.
         [Fact]
         public void ExportFormWritesTheGlassFungiIsolatesAndBloodSamples()
         {
@@ -518,7 +518,7 @@ namespace CSharp.Tests
 
                 string[] isolates = File.ReadAllLines(dir + "fungi.csv");
                 Assert.Equal("2025-02-05", isolates[1].Split(',')[System.Array.IndexOf(isolates[0].Split(','), "SAMPLE_DATE")]);
-                Assert.Equal(new[] { "COUNTRY,YEAR,BATCH_ID,SPECIMEN,GENDER,ORIGIN,AGEGROUP,NUMSAMPLEDPATIENTS", "TST,2025,DS1,BLOOD,F,UNK,UNK,1" },
+                Assert.Equal(new[] { "COUNTRY,YEAR,BATCH_ID,SPECIMEN,GENDER,ORIGIN,AGEGROUP,NUMSAMPLEDPATIENTS", "TST,2025,DS1,BLOOD,F,UNK,45<54,1" },
                     File.ReadAllLines(dir + "fungi_" + TorroTec.TorroTec_Resources.Resources.SampleStatistics + ".csv"));
             });
         }

@@ -141,10 +141,11 @@ namespace CSharp.Tests
             }
         }
 
-        // A laboratory with sex and both specimen fields, and a data file of blood isolates (E. coli
-        // of a woman, ampicillin zone 10 = R, and of a man, zone 20 = S; a no-growth culture of a
-        // woman) and a urine E. coli of a woman, run through CommandLineTests.Run. Ciprofloxacin
-        // has no breakpoints in the laboratory (the woman's blood E. coli: zone 10).
+        // A laboratory with sex, age, date of admission and both specimen fields, and a data file of
+        // blood isolates (E. coli of a woman, ampicillin zone 10 = R, and of a man, zone 20 = S; a
+        // no-growth culture of a woman) and a urine E. coli of a woman, all patients aged 45 and
+        // admitted on 1 February, run through CommandLineTests.Run. Ciprofloxacin has no
+        // breakpoints in the laboratory (the woman's blood E. coli: zone 10).
         private static (int exitCode, string error, string folder) RunJob(CommandLineTests commandLine, params string[] arguments)
         {
             string folder = Path.Combine(Path.GetTempPath(), "glass_" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
@@ -153,18 +154,18 @@ namespace CSharp.Tests
             {
                 "[CALNEVIO Configuration File]", "Laboratory Name = Test lab", "Laboratory Types = Human", "", "[Data Fields]",
                 "Laboratory,LABORATORY,10,Text,Hidden", "Country,COUNTRY_A,3,Text,Hidden", "Identification number,PATIENT_ID,12,Text,Origin",
-                "Sex,SEX,1,Text,Origin", "Specimen number,SPEC_NUM,12,Text,Specimen", "Specimen date,SPEC_DATE,8,Date,Specimen",
+                "Sex,SEX,1,Text,Origin", "Age,AGE,3,Text,Origin", "Date of admission,DATE_ADMIS,8,Date,Location", "Specimen number,SPEC_NUM,12,Text,Specimen", "Specimen date,SPEC_DATE,8,Date,Specimen",
                 "Specimen type,SPEC_TYPE,15,Text,Specimen", "Specimen type (numeric),SPEC_CODE,3,Text,Hidden", "Organism,ORGANISM,3,Text,Microbiology",
                 "", "[Antibiotics]", "AMP_ND10,Ampicillin_CLSI_Disk_10,13,14-16,17", "CIP_ND5,Ciprofloxacin_CLSI_Disk_5,,,",
             });
             using (var connection = new SQLiteConnection($"Data Source={folder}data.sqlite"))
             {
                 connection.Open();
-                new SQLiteCommand("CREATE TABLE Isolates (LABORATORY TEXT, COUNTRY_A TEXT, PATIENT_ID TEXT, SEX TEXT, SPEC_NUM TEXT, SPEC_DATE DATE, SPEC_TYPE TEXT, SPEC_CODE TEXT, ORGANISM TEXT, AMP_ND10 TEXT, CIP_ND5 TEXT);" +
-                    "INSERT INTO Isolates VALUES ('TST', 'GBR', 'P1', 'f', 'S1', '2025-02-05', 'bl', '1', 'eco', '10', '10');" +
-                    "INSERT INTO Isolates VALUES ('TST', 'GBR', 'P2', 'm', 'S2', '2025-02-06', 'bl', '1', 'eco', '20', '');" +
-                    "INSERT INTO Isolates VALUES ('TST', 'GBR', 'P3', 'f', 'S3', '2025-02-07', 'bl', '1', 'xxx', '', '');" +
-                    "INSERT INTO Isolates VALUES ('TST', 'GBR', 'P4', 'f', 'S4', '2025-02-08', 'ur', '2', 'eco', '10', '');", connection).ExecuteNonQuery();
+                new SQLiteCommand("CREATE TABLE Isolates (LABORATORY TEXT, COUNTRY_A TEXT, PATIENT_ID TEXT, SEX TEXT, AGE TEXT, DATE_ADMIS DATE, SPEC_NUM TEXT, SPEC_DATE DATE, SPEC_TYPE TEXT, SPEC_CODE TEXT, ORGANISM TEXT, AMP_ND10 TEXT, CIP_ND5 TEXT);" +
+                    "INSERT INTO Isolates VALUES ('TST', 'GBR', 'P1', 'f', '45', '2025-02-01', 'S1', '2025-02-05', 'bl', '1', 'eco', '10', '10');" +
+                    "INSERT INTO Isolates VALUES ('TST', 'GBR', 'P2', 'm', '45', '2025-02-01', 'S2', '2025-02-06', 'bl', '1', 'eco', '20', '');" +
+                    "INSERT INTO Isolates VALUES ('TST', 'GBR', 'P3', 'f', '45', '2025-02-01', 'S3', '2025-02-07', 'bl', '1', 'xxx', '', '');" +
+                    "INSERT INTO Isolates VALUES ('TST', 'GBR', 'P4', 'f', '45', '2025-02-01', 'S4', '2025-02-08', 'ur', '2', 'eco', '10', '');", connection).ExecuteNonQuery();
             }
             SQLiteConnection.ClearAllPools();
             var (exitCode, error) = commandLine.Run(arguments.Select(a => a.Replace("{folder}", folder)).ToArray());
@@ -172,9 +173,10 @@ namespace CSharp.Tests
         }
 
         // GLASS-AMR aggregated (GLASS mode): GLASS.rpt runs the RIS and samples macros of each
-        // specimen; the RIS file counts the woman's resistant E. coli from blood, the samples file
-        // (GLASS columns only: the analysis's own tables are not GLASS tables) both women sampled
-        // for blood (the no-growth culture too).
+        // specimen, by sex, age group and origin; the RIS file counts the woman's resistant E. coli
+        // from blood (45-54 years, of hospital origin: sampled on the fifth day in hospital), the
+        // samples file (GLASS columns only: the analysis's own tables are not GLASS tables) both
+        // women sampled for blood (the no-growth culture too).
         [Fact]
         public void GlassExportWritesTheRisAndSampleCounts()
         {
@@ -184,10 +186,10 @@ namespace CSharp.Tests
                 try
                 {
                     Assert.True(exitCode == 0, error);
-                    Assert.Contains("GBR,2025,DS3,BLOOD,ESCCOL,F,UNK,UNK,AMP,1,0,0,0,0,0", File.ReadAllLines(folder + "ris.csv"));
+                    Assert.Contains("GBR,2025,DS3,BLOOD,ESCCOL,F,HO,45<54,AMP,1,0,0,0,0,0", File.ReadAllLines(folder + "ris.csv"));
                     string[] samples = File.ReadAllLines(folder + "samples.csv");
                     Assert.Equal("COUNTRY,YEAR,BATCH_ID,SPECIMEN,GENDER,ORIGIN,AGEGROUP,NUMSAMPLEDPATIENTS", samples[0]);
-                    Assert.Contains("GBR,2025,DS3,BLOOD,F,UNK,UNK,2", samples);
+                    Assert.Contains("GBR,2025,DS3,BLOOD,F,HO,45<54,2", samples);
                 }
                 finally { Directory.Delete(folder, true); }
             }

@@ -118,9 +118,10 @@ namespace CALNEVIO.GLASS
         /// by its macro, "GLASS RIS - BLOOD") into the GLASS tables of the same database: the
         /// specimen is the GLASS code after the macro name's last " - ", the pathogen the
         /// organism's code of the WHO line listings (other organisms are left out), the sex row
-        /// (row 1) the GLASS sex code, the third row the origin where the analysis gave one. The
+        /// (row 1) the GLASS sex code, the age group row (row 2) the analysis's age group, the
+        /// third row the origin where the analysis gave one (UNK where either is missing). The
         /// RIS counts come from the percentages of the number tested; the table holds no count of
-        /// isolates without a test (UNKNOWN_NO_AST 0) and no age groups (UNK).
+        /// isolates without a test (UNKNOWN_NO_AST 0).
         /// </summary>
         internal static void WriteGlassTables(string sqliteDatabase)
         {
@@ -143,18 +144,20 @@ namespace CALNEVIO.GLASS
                     string gender = LorneRia_DataFields.GENDER.MapToExportCode(Convert.ToString(row["CODE1"]));
                     string origin = Convert.ToString(row["CODE3"]);
                     if (string.IsNullOrWhiteSpace(origin)) origin = TorroTec.GLASS.Library.StratifierCodes.UNKNOWN;
+                    string ageGroup = Convert.ToString(row["CODE2"]);
+                    if (AgeGroups.SortOrder(ageGroup) == 0) ageGroup = TorroTec.GLASS.Library.StratifierCodes.UNKNOWN;
                     if (table.Columns.Contains(CommonFields.RIS.NumberTested))
                     {
                         string pathogen = LorneRia_DataFields.PATHOGEN.MapToExportCode(Convert.ToString(row["ORGANISMS"]));
                         if (string.IsNullOrEmpty(pathogen)) continue;
                         int tested = Convert.ToInt32(row[CommonFields.RIS.NumberTested]);
                         int resistant = Count(row["PERC_RES"], tested), intermediate = Count(row["PERC_INT"], tested), susceptible = Count(row["PERC_SUSC"], tested), nonSusceptible = Count(row["PERC_NS"], tested);
-                        ris.Rows.Add(specimen, pathogen, gender, origin, TorroTec.GLASS.Library.StratifierCodes.UNKNOWN, Convert.ToString(row["DRUG_CODE"]),
+                        ris.Rows.Add(specimen, pathogen, gender, origin, ageGroup, Convert.ToString(row["DRUG_CODE"]),
                             resistant, intermediate, susceptible, nonSusceptible, tested - resistant - intermediate - susceptible - nonSusceptible, 0);
                     }
                     else if (table.Columns.Contains("NUMPATIENT"))
                     {
-                        samples.Rows.Add(specimen, gender, origin, TorroTec.GLASS.Library.StratifierCodes.UNKNOWN, Convert.ToInt32(row["NUMPATIENT"]));
+                        samples.Rows.Add(specimen, gender, origin, ageGroup, Convert.ToInt32(row["NUMPATIENT"]));
                     }
                 }
             }
