@@ -162,8 +162,9 @@ namespace CSharp.Tests
         }
 
         // A laboratory with one MIC antibiotic and a data file holding one E. coli isolate
-        // (ampicillin MIC 16) for the exports that run the shipped macro templates.
-        private void WriteIsolate(string origin, string laboratoryType)
+        // (ampicillin MIC 16) for the exports that run the shipped macro templates; for a
+        // programme's export, an isolate of the programme's organism (P1) and an E. coli (P2).
+        private void WriteIsolate(string origin, string laboratoryType, string programmeOrganism = null)
         {
             File.WriteAllLines(_lab, new[]
             {
@@ -177,7 +178,8 @@ namespace CSharp.Tests
             {
                 connection.Open();
                 new SQLiteCommand("CREATE TABLE Isolates (LABORATORY TEXT, COUNTRY_A TEXT, PATIENT_ID TEXT, SEX TEXT, ORIGIN TEXT, AGE TEXT, SPEC_NUM TEXT, SPEC_DATE DATE, SPEC_TYPE TEXT, ORGANISM TEXT, DATA_YEAR TEXT, AMP_NM TEXT);" +
-                    $"INSERT INTO Isolates VALUES ('TST', 'GBR', 'P1', 'm', '{origin}', '45', 'S1', '2025-02-05', 'bl', 'eco', '2025', '16');", connection).ExecuteNonQuery();
+                    $"INSERT INTO Isolates VALUES ('TST', 'GBR', 'P1', 'm', '{origin}', '45', 'S1', '2025-02-05', 'bl', '{programmeOrganism ?? "eco"}', '2025', '16');" +
+                    (programmeOrganism == null ? "" : $"INSERT INTO Isolates VALUES ('TST', 'GBR', 'P2', 'm', '{origin}', '45', 'S2', '2025-02-06', 'bl', 'eco', '2025', '16');"), connection).ExecuteNonQuery();
             }
             SQLiteConnection.ClearAllPools();
         }
@@ -283,13 +285,15 @@ namespace CSharp.Tests
             return template;
         }
 
-        // The isolate's row (row 2) of the template's "Data Entry" sheet holds its patient ID.
+        // The gonococcus's row (row 2) of the template's "Data Entry" sheet holds its patient ID;
+        // the E. coli (P2) is no isolate of the programme and is not written.
         private static void AssertTemplateHoldsTheIsolate(string template)
         {
             using (var document = SpreadsheetDocument.Open(template, false))
             {
-                var row = document.WorkbookPart.WorksheetParts.Single().Worksheet.Descendants<Row>().Single(r => r.RowIndex == 2);
-                Assert.Contains(row.Descendants<Cell>(), c => c.InnerText == "P1");
+                var sheet = document.WorkbookPart.WorksheetParts.Single().Worksheet;
+                Assert.Contains(sheet.Descendants<Row>().Single(r => r.RowIndex == 2).Descendants<Cell>(), c => c.InnerText == "P1");
+                Assert.DoesNotContain(sheet.Descendants<Cell>(), c => c.InnerText == "P2");
             }
         }
 
@@ -299,7 +303,7 @@ namespace CSharp.Tests
         [Fact]
         public void CaltelioAppendsTheIsolateToTheTemplateAndWritesTheReport()
         {
-            WriteIsolate("h", "Human");
+            WriteIsolate("h", "Human", "ngo");
             string template = WriteEgaspTemplate();
 
             var (exitCode, error) = Run("CALTELIO", _lab, template, _dir + "report.xlsx", "20250101", "20251231", _data);
@@ -313,7 +317,7 @@ namespace CSharp.Tests
         [Fact]
         public void CaltelioNoReportFillsTheTemplateOnly()
         {
-            WriteIsolate("h", "Human");
+            WriteIsolate("h", "Human", "ngo");
             string template = WriteEgaspTemplate();
 
             var (exitCode, error) = Run("CALTELIO_NO_REPORT", _lab, template, _dir + "report.xlsx", "20250101", "20251231", _data);
@@ -323,11 +327,12 @@ namespace CSharp.Tests
             AssertTemplateHoldsTheIsolate(template);
         }
 
-        // GLASS-Fungi (WHO_FUNGAL) runs Fungal.rpt and writes a row for the isolate.
+        // GLASS-Fungi (WHO_FUNGAL) runs Fungal.rpt and writes a row for the Candida albicans
+        // isolate only (not for the E. coli).
         [Fact]
         public void WhoFungalWritesTheIsolate()
         {
-            WriteIsolate("h", "Human");
+            WriteIsolate("h", "Human", "cal");
 
             var (exitCode, error) = Run("WHO_FUNGAL", _lab, "false", "2025", "20250101", "20251231", _data, _dir + "out.csv");
 
@@ -335,6 +340,7 @@ namespace CSharp.Tests
             string[] lines = File.ReadAllLines(_dir + "out.csv");
             Assert.Equal("2025-02-05", Column(lines, 1, "SAMPLE_DATE"));
             Assert.Equal("S1", Column(lines, 1, "ISOLATEID"));
+            Assert.Equal(2, lines.Length);
         }
 
         // A known mode with too few arguments is a configuration problem (INFECT-AMR needs 5).

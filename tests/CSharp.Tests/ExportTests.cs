@@ -502,13 +502,19 @@ namespace CSharp.Tests
         }
 
         // GLASS-Fungi from the form (the command line writes the isolate file only): the isolate
-        // file, then beside it the sample statistics of the GLASS-Fungi blood samples template,
-        // the woman (45: age group 45<54) sampled for blood in the data year.
+        // file, of her Candida albicans isolate only (not the E. coli), then beside it the sample
+        // statistics of the GLASS-Fungi blood samples template, the woman (45: age group 45<54)
+        // sampled for blood in the data year.
         [Fact]
         public void ExportFormWritesTheGlassFungiIsolatesAndBloodSamples()
         {
             WithLaboratoryAndIsolate(dir =>
             {
+                using (var connection = new SQLiteConnection($"Data Source={dir}data.sqlite"))
+                {
+                    connection.Open();
+                    new SQLiteCommand("INSERT INTO Isolates VALUES ('TST', 'DEU', 'P1', 'f', '45', 'S2', '2025-02-06', 'bl', '1', 'cal', '');", connection).ExecuteNonQuery();
+                }
                 RunExportFromForm(dir, TorroTec.DataFileFormats.GLASS_Fungi, dir + "fungi.csv", form =>
                 {
                     form.WelveTecs_DataYearSelection.SelectedItem = 2025;
@@ -517,7 +523,8 @@ namespace CSharp.Tests
                 });
 
                 string[] isolates = File.ReadAllLines(dir + "fungi.csv");
-                Assert.Equal("2025-02-05", isolates[1].Split(',')[System.Array.IndexOf(isolates[0].Split(','), "SAMPLE_DATE")]);
+                Assert.Equal(2, isolates.Length);
+                Assert.Equal("2025-02-06", isolates[1].Split(',')[System.Array.IndexOf(isolates[0].Split(','), "SAMPLE_DATE")]);
                 Assert.Equal(new[] { "COUNTRY,YEAR,BATCH_ID,SPECIMEN,GENDER,ORIGIN,AGEGROUP,NUMSAMPLEDPATIENTS", "TST,2025,DS1,BLOOD,F,UNK,45<54,1" },
                     File.ReadAllLines(dir + "fungi_" + TorroTec.TorroTec_Resources.Resources.SampleStatistics + ".csv"));
             });

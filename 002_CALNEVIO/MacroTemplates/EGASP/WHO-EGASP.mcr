@@ -1,3 +1,3 @@
 Macro name = WHO-EGASP
 Study = Isolate listing
-Organisms = ALL
+Organisms = ngo, xgo

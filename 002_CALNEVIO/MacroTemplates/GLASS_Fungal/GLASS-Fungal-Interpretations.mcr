@@ -1,5 +1,5 @@
 Macro name = GLASS-Fungi interpretations
 Study = Isolate listing
-Organisms = ALL
+Organisms = cal, can, cgl, cgu, ckr, cpa, ctr, cdu
 Options, Isolate listing: Test interpretations = True
 Options, Overall: Use dynamic breakpoints = True

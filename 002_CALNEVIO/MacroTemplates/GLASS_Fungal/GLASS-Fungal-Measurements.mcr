@@ -1,3 +1,3 @@
 Macro name = GLASS-Fungi measurements
 Study = Isolate listing
-Organisms = ALL
+Organisms = cal, can, cgl, cgu, ckr, cpa, ctr, cdu
