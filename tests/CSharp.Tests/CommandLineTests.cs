@@ -213,19 +213,27 @@ namespace CSharp.Tests
         }
 
         // AMRIS (human records) fills the templates' origin marker and writes the isolate's
-        // antibiotic result; its field maps read Codes/AMRIS.sqlite.
+        // antibiotic result; its field maps read Codes/AMRIS.sqlite: the sex "u" is "Unknown".
         [Fact]
         public void AmrisWritesTheIsolatesResult()
         {
             WriteIsolate("h", "Human");
+            using (var connection = new SQLiteConnection($"Data Source={_data}"))
+            {
+                connection.Open();
+                new SQLiteCommand("UPDATE Isolates SET SEX = 'u'", connection).ExecuteNonQuery();
+            }
+            SQLiteConnection.ClearAllPools();
 
             var (exitCode, error) = Run("AMRIS", _lab, "HUMAN", "false", "LAB1", _dir + "out.txt", _data);
 
             Assert.True(exitCode == 0, error);
-            string row = File.ReadAllLines(_dir + "out.txt")[1];
+            string[] lines = File.ReadAllLines(_dir + "out.txt");
+            string row = lines[1];
             Assert.StartsWith("LAB1\t", row);
             Assert.Contains("\tEscherichia coli\t", row);
             Assert.Contains("\tAmpicillin\t16\t", row);
+            Assert.Equal("Unknown", row.Split('\t')[Array.IndexOf(lines[0].Split('\t'), "gender")]);
         }
 
         // EARS-VET fills the template's data-year marker and writes the isolate's measurement.

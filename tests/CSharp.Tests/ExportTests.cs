@@ -425,7 +425,8 @@ namespace CSharp.Tests
         // interpretation, the data check report is written, and the isolate, lacking the
         // programme's mandatory data (origin, species...), is suppressed: no sanitized
         // <name>_VALID.csv is written. (The report reads the surveillance-programme columns of the
-        // code maps in Codes/QUARIVAN-PrilaLia.sqlite.)
+        // code maps in Codes/QUARIVAN-PrilaLia.sqlite, whose guideline map holds the CLSI the export
+        // writes: the report names no invalid GUIDELINE.)
         [Fact]
         public void ExportFormSuppressesInvalidPrilaLiaRecords()
         {
@@ -442,7 +443,9 @@ namespace CSharp.Tests
                 string[] header = lines[0].Split(',');
                 Assert.Equal("\"20\"", lines[1].Split(',')[System.Array.IndexOf(header, "\"VALUE_AMP\"")]);
                 Assert.Equal("\"S\"", lines[1].Split(',')[System.Array.IndexOf(header, "\"INT_AMP\"")]);
-                Assert.Single(Directory.GetFiles(dir, "*.xlsx"));
+                string report = Assert.Single(Directory.GetFiles(dir, "*.xlsx"));
+                using (var document = DocumentFormat.OpenXml.Packaging.SpreadsheetDocument.Open(report, false))
+                    Assert.DoesNotContain(document.WorkbookPart.SharedStringTablePart.SharedStringTable.Elements(), s => s.InnerText == "GUIDELINE");
                 Assert.False(File.Exists(dir + "prilalia_VALID.csv"));
             });
         }
