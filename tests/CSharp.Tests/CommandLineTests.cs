@@ -321,6 +321,20 @@ namespace CSharp.Tests
             AssertTemplateHoldsTheIsolate(template);
         }
 
+        // CALTELIO over a data file without a gonococcus: the template stays as it was and no data
+        // check report is written (there is no EGASP table to check).
+        [Fact]
+        public void CaltelioWithoutAGonococcusWritesNoReport()
+        {
+            WriteIsolate("h", "Human");
+            string template = WriteEgaspTemplate();
+
+            var (exitCode, error) = Run("CALTELIO", _lab, template, _dir + "report.xlsx", "20250101", "20251231", _data);
+
+            Assert.True(exitCode == 0, error);
+            Assert.False(File.Exists(_dir + "report.xlsx"));
+        }
+
         // CALTELIO_NO_REPORT fills the template the same way but writes no data check report.
         [Fact]
         public void CaltelioNoReportFillsTheTemplateOnly()

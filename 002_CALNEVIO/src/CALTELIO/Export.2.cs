@@ -174,10 +174,11 @@ namespace CALNEVIO.CALTELIO
 
             #endregion
 
-            // The spreadsheet is only filled when the analysis actually produced its output file.
-            // If it did not, the summary database is never created, but the report step below can
-            // still run.
-            if (RunAnalysis(inputFiles, startDate, endDate, outputFile))
+            // The spreadsheet is only filled, and the report made, when the analysis actually
+            // produced its output file: without it the summary database the report reads is never
+            // created (no isolate of the programme in the period).
+            bool analysisProducedOutput = RunAnalysis(inputFiles, startDate, endDate, outputFile);
+            if (analysisProducedOutput)
             {
                 #region Populate the Egasp excel
 
@@ -302,7 +303,7 @@ namespace CALNEVIO.CALTELIO
 
             // The report is skipped when the analysis was cancelled. It also needs the template
             // file to exist at its path.
-            if (!Globals.CancelAnalysis && generateReport)
+            if (analysisProducedOutput && !Globals.CancelAnalysis && generateReport)
             {
                 if (File.Exists($"{egaspExcelTemplatePath}{egaspExcelTemplateFileName}"))
                 {
