@@ -162,8 +162,9 @@ namespace CSharp.Tests
         }
 
         // A laboratory with one MIC antibiotic and a data file holding one E. coli isolate
-        // (ampicillin MIC 16) for the exports that run the shipped macro templates.
-        private void WriteIsolate(string origin, string laboratoryType)
+        // (ampicillin MIC 16) for the exports that run the shipped macro templates; for a
+        // programme's export, an isolate of the programme's organism (P1) and an E. coli (P2).
+        private void WriteIsolate(string origin, string laboratoryType, string programmeOrganism = null)
         {
             File.WriteAllLines(_lab, new[]
             {
@@ -177,7 +178,8 @@ namespace CSharp.Tests
             {
                 connection.Open();
                 new SQLiteCommand("CREATE TABLE Isolates (LABORATORY TEXT, COUNTRY_A TEXT, PATIENT_ID TEXT, SEX TEXT, ORIGIN TEXT, AGE TEXT, SPEC_NUM TEXT, SPEC_DATE DATE, SPEC_TYPE TEXT, ORGANISM TEXT, DATA_YEAR TEXT, AMP_NM TEXT);" +
-                    $"INSERT INTO Isolates VALUES ('TST', 'GBR', 'P1', 'm', '{origin}', '45', 'S1', '2025-02-05', 'bl', 'eco', '2025', '16');", connection).ExecuteNonQuery();
+                    $"INSERT INTO Isolates VALUES ('TST', 'GBR', 'P1', 'm', '{origin}', '45', 'S1', '2025-02-05', 'bl', '{programmeOrganism ?? "eco"}', '2025', '16');" +
+                    (programmeOrganism == null ? "" : $"INSERT INTO Isolates VALUES ('TST', 'GBR', 'P2', 'm', '{origin}', '45', 'S2', '2025-02-06', 'bl', 'eco', '2025', '16');"), connection).ExecuteNonQuery();
             }
             SQLiteConnection.ClearAllPools();
         }
@@ -211,19 +213,27 @@ namespace CSharp.Tests
         }
 
         // AMRIS (human records) fills the templates' origin marker and writes the isolate's
-        // antibiotic result; its field maps read Codes/AMRIS.sqlite.
+        // antibiotic result; its field maps read Codes/AMRIS.sqlite: the sex "u" is "Unknown".
         [Fact]
         public void AmrisWritesTheIsolatesResult()
         {
             WriteIsolate("h", "Human");
+            using (var connection = new SQLiteConnection($"Data Source={_data}"))
+            {
+                connection.Open();
+                new SQLiteCommand("UPDATE Isolates SET SEX = 'u'", connection).ExecuteNonQuery();
+            }
+            SQLiteConnection.ClearAllPools();
 
             var (exitCode, error) = Run("AMRIS", _lab, "HUMAN", "false", "LAB1", _dir + "out.txt", _data);
 
             Assert.True(exitCode == 0, error);
-            string row = File.ReadAllLines(_dir + "out.txt")[1];
+            string[] lines = File.ReadAllLines(_dir + "out.txt");
+            string row = lines[1];
             Assert.StartsWith("LAB1\t", row);
             Assert.Contains("\tEscherichia coli\t", row);
             Assert.Contains("\tAmpicillin\t16\t", row);
+            Assert.Equal("Unknown", row.Split('\t')[Array.IndexOf(lines[0].Split('\t'), "gender")]);
         }
 
         // EARS-VET fills the template's data-year marker and writes the isolate's measurement.
@@ -283,13 +293,15 @@ namespace CSharp.Tests
             return template;
         }
 
-        // The isolate's row (row 2) of the template's "Data Entry" sheet holds its patient ID.
+        // The gonococcus's row (row 2) of the template's "Data Entry" sheet holds its patient ID;
+        // the E. coli (P2) is no isolate of the programme and is not written.
         private static void AssertTemplateHoldsTheIsolate(string template)
         {
             using (var document = SpreadsheetDocument.Open(template, false))
             {
-                var row = document.WorkbookPart.WorksheetParts.Single().Worksheet.Descendants<Row>().Single(r => r.RowIndex == 2);
-                Assert.Contains(row.Descendants<Cell>(), c => c.InnerText == "P1");
+                var sheet = document.WorkbookPart.WorksheetParts.Single().Worksheet;
+                Assert.Contains(sheet.Descendants<Row>().Single(r => r.RowIndex == 2).Descendants<Cell>(), c => c.InnerText == "P1");
+                Assert.DoesNotContain(sheet.Descendants<Cell>(), c => c.InnerText == "P2");
             }
         }
 
@@ -299,7 +311,7 @@ namespace CSharp.Tests
         [Fact]
         public void CaltelioAppendsTheIsolateToTheTemplateAndWritesTheReport()
         {
-            WriteIsolate("h", "Human");
+            WriteIsolate("h", "Human", "ngo");
             string template = WriteEgaspTemplate();
 
             var (exitCode, error) = Run("CALTELIO", _lab, template, _dir + "report.xlsx", "20250101", "20251231", _data);
@@ -309,11 +321,25 @@ namespace CSharp.Tests
             AssertTemplateHoldsTheIsolate(template);
         }
 
+        // CALTELIO over a data file without a gonococcus: the template stays as it was and no data
+        // check report is written (there is no EGASP table to check).
+        [Fact]
+        public void CaltelioWithoutAGonococcusWritesNoReport()
+        {
+            WriteIsolate("h", "Human");
+            string template = WriteEgaspTemplate();
+
+            var (exitCode, error) = Run("CALTELIO", _lab, template, _dir + "report.xlsx", "20250101", "20251231", _data);
+
+            Assert.True(exitCode == 0, error);
+            Assert.False(File.Exists(_dir + "report.xlsx"));
+        }
+
         // CALTELIO_NO_REPORT fills the template the same way but writes no data check report.
         [Fact]
         public void CaltelioNoReportFillsTheTemplateOnly()
         {
-            WriteIsolate("h", "Human");
+            WriteIsolate("h", "Human", "ngo");
             string template = WriteEgaspTemplate();
 
             var (exitCode, error) = Run("CALTELIO_NO_REPORT", _lab, template, _dir + "report.xlsx", "20250101", "20251231", _data);
@@ -323,11 +349,12 @@ namespace CSharp.Tests
             AssertTemplateHoldsTheIsolate(template);
         }
 
-        // GLASS-Fungi (WHO_FUNGAL) runs Fungal.rpt and writes a row for the isolate.
+        // GLASS-Fungi (WHO_FUNGAL) runs Fungal.rpt and writes a row for the Candida albicans
+        // isolate only (not for the E. coli).
         [Fact]
         public void WhoFungalWritesTheIsolate()
         {
-            WriteIsolate("h", "Human");
+            WriteIsolate("h", "Human", "cal");
 
             var (exitCode, error) = Run("WHO_FUNGAL", _lab, "false", "2025", "20250101", "20251231", _data, _dir + "out.csv");
 
@@ -335,6 +362,7 @@ namespace CSharp.Tests
             string[] lines = File.ReadAllLines(_dir + "out.csv");
             Assert.Equal("2025-02-05", Column(lines, 1, "SAMPLE_DATE"));
             Assert.Equal("S1", Column(lines, 1, "ISOLATEID"));
+            Assert.Equal(2, lines.Length);
         }
 
         // A known mode with too few arguments is a configuration problem (INFECT-AMR needs 5).

@@ -425,7 +425,8 @@ namespace CSharp.Tests
         // interpretation, the data check report is written, and the isolate, lacking the
         // programme's mandatory data (origin, species...), is suppressed: no sanitized
         // <name>_VALID.csv is written. (The report reads the surveillance-programme columns of the
-        // code maps in Codes/QUARIVAN-PrilaLia.sqlite.)
+        // code maps in Codes/QUARIVAN-PrilaLia.sqlite, whose guideline map holds the CLSI the export
+        // writes: the report names no invalid GUIDELINE.)
         [Fact]
         public void ExportFormSuppressesInvalidPrilaLiaRecords()
         {
@@ -442,7 +443,9 @@ namespace CSharp.Tests
                 string[] header = lines[0].Split(',');
                 Assert.Equal("\"20\"", lines[1].Split(',')[System.Array.IndexOf(header, "\"VALUE_AMP\"")]);
                 Assert.Equal("\"S\"", lines[1].Split(',')[System.Array.IndexOf(header, "\"INT_AMP\"")]);
-                Assert.Single(Directory.GetFiles(dir, "*.xlsx"));
+                string report = Assert.Single(Directory.GetFiles(dir, "*.xlsx"));
+                using (var document = DocumentFormat.OpenXml.Packaging.SpreadsheetDocument.Open(report, false))
+                    Assert.DoesNotContain(document.WorkbookPart.SharedStringTablePart.SharedStringTable.Elements(), s => s.InnerText == "GUIDELINE");
                 Assert.False(File.Exists(dir + "prilalia_VALID.csv"));
             });
         }
@@ -502,13 +505,19 @@ namespace CSharp.Tests
         }
 
         // GLASS-Fungi from the form (the command line writes the isolate file only): the isolate
-        // file, then beside it the sample statistics of the GLASS-Fungi blood samples template,
-        // the woman sampled for blood in the data year.
+        // file, of her Candida albicans isolate only (not the E. coli), then beside it the sample
+        // statistics of the GLASS-Fungi blood samples template, the woman (45: age group 45<54)
+        // sampled for blood in the data year.
         [Fact]
         public void ExportFormWritesTheGlassFungiIsolatesAndBloodSamples()
         {
             WithLaboratoryAndIsolate(dir =>
             {
+                using (var connection = new SQLiteConnection($"Data Source={dir}data.sqlite"))
+                {
+                    connection.Open();
+                    new SQLiteCommand("INSERT INTO Isolates VALUES ('TST', 'DEU', 'P1', 'f', '45', 'S2', '2025-02-06', 'bl', '1', 'cal', '');", connection).ExecuteNonQuery();
+                }
                 RunExportFromForm(dir, TorroTec.DataFileFormats.GLASS_Fungi, dir + "fungi.csv", form =>
                 {
                     form.WelveTecs_DataYearSelection.SelectedItem = 2025;
@@ -517,8 +526,9 @@ namespace CSharp.Tests
                 });
 
                 string[] isolates = File.ReadAllLines(dir + "fungi.csv");
-                Assert.Equal("2025-02-05", isolates[1].Split(',')[System.Array.IndexOf(isolates[0].Split(','), "SAMPLE_DATE")]);
-                Assert.Equal(new[] { "COUNTRY,YEAR,BATCH_ID,SPECIMEN,GENDER,ORIGIN,AGEGROUP,NUMSAMPLEDPATIENTS", "TST,2025,DS1,BLOOD,F,UNK,UNK,1" },
+                Assert.Equal(2, isolates.Length);
+                Assert.Equal("2025-02-06", isolates[1].Split(',')[System.Array.IndexOf(isolates[0].Split(','), "SAMPLE_DATE")]);
+                Assert.Equal(new[] { "COUNTRY,YEAR,BATCH_ID,SPECIMEN,GENDER,ORIGIN,AGEGROUP,NUMSAMPLEDPATIENTS", "TST,2025,DS1,BLOOD,F,UNK,45<54,1" },
                     File.ReadAllLines(dir + "fungi_" + TorroTec.TorroTec_Resources.Resources.SampleStatistics + ".csv"));
             });
         }
