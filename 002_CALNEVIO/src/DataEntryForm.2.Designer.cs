@@ -286,11 +286,12 @@ namespace CALNEVIO
 
 
 			var tempFld = new DataField[(DataEntryFieldList.Count - Information.UBound(DataEntryDrugs, 1) + 1)];
-			for (int j = 1, loopTo2 = DataEntryFieldList.Count - 1; j <= loopTo2; j++)
+			// j is the text box number (1-based, as FieldTextBoxNumber); box j is DataEntryFieldList[j - 1]
+			for (int j = 1, loopTo2 = DataEntryFieldList.Count; j <= loopTo2; j++)
 			{
 				var found = false;
 
-				ref var textBoxField = ref DataEntryFields[(int)Math.Round(Conversion.Val(((dynamic)DataEntryFieldList[j]).Tag))];
+				ref var textBoxField = ref DataEntryFields[(int)Math.Round(Conversion.Val(((dynamic)DataEntryFieldList[j - 1]).Tag))];
 
 				if (j >= 1 && j <= FirstAntibioticTextBoxNumber - 1)
 				{

@@ -91,15 +91,21 @@ namespace CSharp.Tests
             grid.Rows[0].Selected = true;
         }
 
-        static void Enter(DataEntryForm form, string field, string text)
+        static TextBox Box(DataEntryForm form, string field)
         {
             var fields = Get<DataField[]>(form, "DataEntryFields");
-            var box = Get<System.Collections.Generic.List<TextBox>>(form, "DataEntryFieldList").First(b => fields[Convert.ToInt32(b.Tag)].dbName == field);
+            return Get<System.Collections.Generic.List<TextBox>>(form, "DataEntryFieldList").First(b => fields[Convert.ToInt32(b.Tag)].dbName == field);
+        }
+
+        static void Enter(DataEntryForm form, string field, string text)
+        {
+            var box = Box(form, field);
             box.Text = text;
             Call(form, "DataEntryTextBox_Leave", box, EventArgs.Empty);
         }
 
-        // Data entry: two isolates saved into a new (dBASE) data file are in the file when it is read back.
+        // Data entry: two isolates saved into a new (dBASE) data file are in the file when it is read back;
+        // the age is worked out from the date of birth and the specimen date as they are entered.
         [Fact]
         public void NewDataFileKeepsTheIsolatesSaved()
         {
@@ -108,6 +114,9 @@ namespace CSharp.Tests
             using (var form = NewDataFile(file))
             {
                 Enter(form, "PATIENT_ID", "P1");
+                Enter(form, "DATE_BIRTH", new DateTime(1960, 2, 1).ToShortDateString());
+                Enter(form, "SPEC_DATE", new DateTime(2026, 3, 10).ToShortDateString());
+                Assert.Equal("66", Box(form, "AGE").Text);
                 Enter(form, "SPEC_NUM", "S1");
                 Enter(form, "ORGANISM", "eco");
                 Assert.True((bool)Call(form, "SaveData", DataEntryInitMode.ClearAll));
@@ -119,13 +128,13 @@ namespace CSharp.Tests
             using (var reader = new dBASE_Library.Reader(file, CALNEVIO_Main.WindowsSystemDefaultOemEncoding("USA")))
             {
                 var rows = new System.Collections.Generic.List<string>();
-                for (var r = reader.GetNextRecord(); r != null; r = reader.GetNextRecord()) rows.Add(r["PATIENT_ID"] + " " + r["SPEC_NUM"] + " " + r["ORGANISM"]);
-                Assert.Equal(new[] { "P1 S1 eco", "P2 S2 sau" }, rows);
+                for (var r = reader.GetNextRecord(); r != null; r = reader.GetNextRecord()) rows.Add(r["PATIENT_ID"] + " " + r["SPEC_NUM"] + " " + r["ORGANISM"] + " " + r["AGE"]);
+                Assert.Equal(new[] { "P1 S1 eco 66", "P2 S2 sau " }, rows);
             }
         }
 
-        // Edit isolate: the isolate selected in the list comes back into the form, and saving it
-        // rewrites that record of the file, not a new one.
+        // Edit isolate: the isolate selected in the list comes back into the form, each value in its own
+        // box, and saving it rewrites that record of the file, not a new one.
         [Fact]
         public void EditedIsolateReplacesItsRecord()
         {
@@ -133,16 +142,20 @@ namespace CSharp.Tests
             string file = dir + "W2026USA.TST";
             using (var form = NewDataFile(file))
             {
+                Enter(form, "SPEC_DATE", new DateTime(2026, 3, 10).ToShortDateString());
+                Enter(form, "SPEC_TYPE", "bl");
                 SaveTwoIsolatesAndSelectTheFirst(form);
                 Call(form, "EditIsolateButton_Click", form, EventArgs.Empty);
+                Assert.Equal("10-Mar-2026", Box(form, "SPEC_DATE").Text);
+                Assert.Equal("bl", Box(form, "SPEC_TYPE").Text);
                 Enter(form, "PATIENT_ID", "P9");
                 Assert.True((bool)Call(form, "SaveData", DataEntryInitMode.Editing));
             }
             using (var reader = new dBASE_Library.Reader(file, CALNEVIO_Main.WindowsSystemDefaultOemEncoding("USA")))
             {
                 var rows = new System.Collections.Generic.List<string>();
-                for (var r = reader.GetNextRecord(); r != null; r = reader.GetNextRecord()) rows.Add(r["PATIENT_ID"] + " " + r["ORGANISM"]);
-                Assert.Equal(new[] { "P9 eco", "P2 sau" }, rows);
+                for (var r = reader.GetNextRecord(); r != null; r = reader.GetNextRecord()) rows.Add(r["PATIENT_ID"] + " " + r["ORGANISM"] + " " + r["SPEC_TYPE"]);
+                Assert.Equal(new[] { "P9 eco bl", "P2 sau " }, rows);
             }
         }
 
