@@ -34,6 +34,7 @@ namespace CALNEVIO
         CurrentDrugLocal[i].CurrentOrganism = TheOrganism.Code;
         CurrentDrugLocal[i].LowBreakPoint = DrugLocal[i].LowBreakpointDefault;
         CurrentDrugLocal[i].HighBreakPoint = DrugLocal[i].HighBreakpointDefault;
+        CurrentDrugLocal[i].BreakpointType = string.Empty;
         CurrentDrugLocal[i].TestResultString = string.Empty;
         CurrentDrugLocal[i].TestInterpretationRaw = string.Empty;
         CurrentDrugLocal[i].TestInterpretationExpert = string.Empty;

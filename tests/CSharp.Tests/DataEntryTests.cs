@@ -77,11 +77,14 @@ namespace CSharp.Tests
         }
 
         // Types into the text box of a field and leaves it, as the user does.
-        // Saves P1 (eco) and P2 (sau) and selects the first in the list.
-        static void SaveTwoIsolatesAndSelectTheFirst(DataEntryForm form)
+        // Saves P1 (eco, with the ciprofloxacin MIC given) and P2 (sau) and selects the first in the list.
+        static void SaveTwoIsolatesAndSelectTheFirst(DataEntryForm form, string ciprofloxacin = "")
         {
             Enter(form, "PATIENT_ID", "P1");
             Enter(form, "ORGANISM", "eco");
+            var antibiotic = Get<System.Collections.Generic.List<TextBox>>(form, "_antibioticTextBoxes")[1];
+            antibiotic.Text = ciprofloxacin;
+            Call(form, "AntibioticsTextBox_Leave", antibiotic, EventArgs.Empty);
             Assert.True((bool)Call(form, "SaveData", DataEntryInitMode.ClearAll));
             Enter(form, "PATIENT_ID", "P2");
             Enter(form, "ORGANISM", "sau");
@@ -133,8 +136,9 @@ namespace CSharp.Tests
             }
         }
 
-        // Edit isolate: the isolate selected in the list comes back into the form, each value in its own
-        // box, and saving it rewrites that record of the file, not a new one.
+        // Edit isolate: the isolate selected in the list (with an MIC result, ciprofloxacin having no
+        // breakpoints of the laboratory's own) comes back into the form with no error, each value in
+        // its own box, and saving it rewrites that record of the file, not a new one.
         [Fact]
         public void EditedIsolateReplacesItsRecord()
         {
@@ -144,8 +148,10 @@ namespace CSharp.Tests
             {
                 Enter(form, "SPEC_DATE", new DateTime(2026, 3, 10).ToShortDateString());
                 Enter(form, "SPEC_TYPE", "bl");
-                SaveTwoIsolatesAndSelectTheFirst(form);
+                var answered = AnswerDialogs(null, "OK"); // the error dialog, if any
+                SaveTwoIsolatesAndSelectTheFirst(form, "1");
                 Call(form, "EditIsolateButton_Click", form, EventArgs.Empty);
+                Assert.Equal(0, answered());
                 Assert.Equal("10-Mar-2026", Box(form, "SPEC_DATE").Text);
                 Assert.Equal("bl", Box(form, "SPEC_TYPE").Text);
                 Enter(form, "PATIENT_ID", "P9");
@@ -154,26 +160,35 @@ namespace CSharp.Tests
             using (var reader = new dBASE_Library.Reader(file, CALNEVIO_Main.WindowsSystemDefaultOemEncoding("USA")))
             {
                 var rows = new System.Collections.Generic.List<string>();
-                for (var r = reader.GetNextRecord(); r != null; r = reader.GetNextRecord()) rows.Add(r["PATIENT_ID"] + " " + r["ORGANISM"] + " " + r["SPEC_TYPE"]);
-                Assert.Equal(new[] { "P9 eco bl", "P2 sau " }, rows);
+                for (var r = reader.GetNextRecord(); r != null; r = reader.GetNextRecord()) rows.Add(r["PATIENT_ID"] + " " + r["ORGANISM"] + " " + r["CIP_NM"] + " " + r["SPEC_TYPE"]);
+                Assert.Equal(new[] { "P9 eco 1 bl", "P2 sau  " }, rows);
             }
         }
 
         // Answers the message boxes that open, in turn, with the given buttons; returns how many were answered.
         static Func<int> AnswerMessageBoxes(params DialogResult[] answers)
         {
+            return AnswerDialogs(null, answers.Select(a => a.ToString()).ToArray());
+        }
+
+        // Answers the modal dialogs that open, in turn, with the buttons of the given texts (prepare may fill a
+        // dialog in first); the function returned stops answering and tells how many were answered.
+        static Func<int> AnswerDialogs(Action<Form> prepare, params string[] buttons)
+        {
             int next = 0;
             var timer = new Timer { Interval = 100 };
+            System.Collections.Generic.IEnumerable<Control> all(Control c) => c.Controls.Cast<Control>().SelectMany(child => new[] { child }.Concat(all(child)));
             timer.Tick += (s, e) =>
             {
-                var box = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Visible && f.GetType().Name == "MessageBoxForm");
-                var button = box?.Controls.OfType<Button>().FirstOrDefault(b => b.Text.Replace("&", "") == answers[next].ToString());
+                var box = Application.OpenForms.Cast<Form>().LastOrDefault(f => f.Visible && f.Modal);
+                var button = box == null ? null : all(box).OfType<Button>().FirstOrDefault(b => b.Visible && b.Text.Replace("&", "") == buttons[next]);
                 if (button == null) return;
+                prepare?.Invoke(box);
                 button.PerformClick();
-                if (++next == answers.Length) timer.Stop();
+                if (++next == buttons.Length) timer.Stop();
             };
             timer.Start();
-            return () => next;
+            return () => { timer.Stop(); return next; };
         }
 
         static string[] ReadDbase(string file)
