@@ -13,15 +13,15 @@ namespace CALNEVIO
     public class PrintDataContainer
     {
         /// <summary>
-        /// Old alignment codes first (0 left, 1 right, 2 centre), as stored for report headings and
-        /// footers; then left-justified text starting at a third, two thirds or three fourths of
-        /// the printable width.
+        /// The alignment codes of report headings and footers first (0 left, 1 centre, 2 right, as
+        /// modCommonRoutines.TextAlignEnum); then left-justified text starting at a third, two
+        /// thirds or three fourths of the printable width.
         /// </summary>
         public enum Justification
         {
             Left = 0,
-            Right = 1,
-            Center = 2,
+            Center = 1,
+            Right = 2,
             OneThird_LeftJustified,
             TwoThirds_LeftJustified,
             ThreeFourths_LeftJustified,

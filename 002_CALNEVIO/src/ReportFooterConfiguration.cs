@@ -7,7 +7,7 @@ namespace CALNEVIO
 {
     /// <summary>
     /// The footer of the clinical report (twin of VB frmDataEntryReportFooter), opened from ModifyClinicalReport: whether it is
-    /// printed, and two footer lines with their alignment (0 left, 1 right, 2 centre). Edits
+    /// printed, and two footer lines with their alignment (0 left, 1 centre, 2 right). Edits
     /// Globals.s_clinicalReportFormatTemporary (arrays 1-based) when closed with OK; the footer fonts are kept as they are.
     /// </summary>
     internal class ReportFooterConfiguration : ReportLinesConfiguration

@@ -7,7 +7,7 @@ namespace CALNEVIO
 {
     /// <summary>
     /// The heading of the clinical report (twin of VB frmDataEntryReportHeader), opened from ModifyClinicalReport: four heading
-    /// lines with their alignment (0 left, 1 right, 2 centre) and the line the report itself begins on. Edits
+    /// lines with their alignment (0 left, 1 centre, 2 right) and the line the report itself begins on. Edits
     /// Globals.s_clinicalReportFormatTemporary (arrays 1-based) when closed with OK; the heading fonts are kept as they are.
     /// </summary>
     internal class ReportHeaderConfiguration : ReportLinesConfiguration
@@ -23,7 +23,7 @@ namespace CALNEVIO
             ref var format = ref Globals.s_clinicalReportFormatTemporary;
             cmbBeginReport.Text = format.BeginReport >= 1 && format.BeginReport <= 10 ? format.BeginReport.ToString() : "2";
             // a new heading starts with the laboratory's name, centred
-            ShowLines(ref format.ReportHeading, ref format.ReportHeadingFont, ref format.ReportHeadingAlignment, (int)HorizontalAlignment.Center,
+            ShowLines(ref format.ReportHeading, ref format.ReportHeadingFont, ref format.ReportHeadingAlignment, (int)modCommonRoutines.TextAlignEnum.Centered,
                 (Globals.Laboratory.LaboratoryName ?? string.Empty).ToUpperInvariant());
         }
 

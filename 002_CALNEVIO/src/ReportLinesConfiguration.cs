@@ -7,7 +7,7 @@ namespace CALNEVIO
 {
     /// <summary>
     /// What the heading and footer dialogs of the clinical report share (ReportHeaderConfiguration, ReportFooterConfiguration):
-    /// N report lines, each with its alignment (0 left, 1 right, 2 centre), kept in 1-based arrays of
+    /// N report lines, each with its alignment (modCommonRoutines.TextAlignEnum: 0 left, 1 centre, 2 right), kept in 1-based arrays of
     /// Globals.s_clinicalReportFormatTemporary; the fonts are kept as they are.
     /// </summary>
     internal class ReportLinesConfiguration : FormTemplate
@@ -23,7 +23,7 @@ namespace CALNEVIO
             {
                 txtReportLine[i] = new TextBox { Name = "txtReportLine_" + i, Location = new Point(12, top + 30 * i), Size = new Size(width, 20) };
                 cmbAlignment[i] = new ComboBox { Name = "cmbAlignment_" + i, DropDownStyle = ComboBoxStyle.DropDownList, Location = new Point(20 + width, top + 30 * i), Size = new Size(100, 21) };
-                cmbAlignment[i].Items.AddRange(new object[] { "Left", "Right", "Center" });
+                cmbAlignment[i].Items.AddRange(new object[] { "Left", "Center", "Right" });
                 cmbAlignment[i].SelectedIndexChanged += cmbAlignment_SelectedIndexChanged;
                 Controls.Add(txtReportLine[i]);
                 Controls.Add(cmbAlignment[i]);
@@ -59,7 +59,7 @@ namespace CALNEVIO
         {
             int line = Array.IndexOf(cmbAlignment, sender);
             if (line >= 0 && cmbAlignment[line].SelectedIndex >= 0)
-                txtReportLine[line].TextAlign = (HorizontalAlignment)cmbAlignment[line].SelectedIndex;
+                txtReportLine[line].TextAlign = new[] { HorizontalAlignment.Left, HorizontalAlignment.Center, HorizontalAlignment.Right }[cmbAlignment[line].SelectedIndex];
         }
 
         /// <summary>Keeps the lines and their alignments, and closes with OK.</summary>

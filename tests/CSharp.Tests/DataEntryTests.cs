@@ -236,8 +236,9 @@ namespace CSharp.Tests
             Assert.Equal(new[] { "P2 sau" }, ReadDbase(file));
         }
 
-        // Data entry > Modify clinical report: a heading line and the reports per page set in the
-        // dialogs are saved in the laboratory's configuration and read back with it.
+        // Data entry > Modify clinical report: a heading line with its alignment and the reports per page set
+        // in the dialogs are saved in the laboratory's configuration and read back with it; the printing
+        // aligns it as saved.
         [Fact]
         public void ClinicalReportLayoutIsSavedInTheConfiguration()
         {
@@ -249,6 +250,7 @@ namespace CSharp.Tests
                 {
                     header.Show();
                     Get<TextBox[]>(header, "txtReportLine")[1].Text = "Microbiology department";
+                    Get<ComboBox[]>(header, "cmbAlignment")[1].SelectedItem = "Right";
                     Call(header, "cmdOK_Click", header, EventArgs.Empty);
                 }
                 Get<ComboBox>(layout, "cmbNumReportsPerPage").Text = "3";
@@ -258,6 +260,8 @@ namespace CSharp.Tests
             Assert.True(modConfigurationRoutines.ReadConfigurationFile());
             Assert.Equal(3, Globals.s_clinicalReportFormat.NumberOfReportsPerPage);
             Assert.Equal("Microbiology department", Globals.s_clinicalReportFormat.ReportHeading[2]);
+            Assert.Equal((int)modCommonRoutines.TextAlignEnum.RightAlign, Globals.s_clinicalReportFormat.ReportHeadingAlignment[2]);
+            Assert.Equal(PrintDataContainer.Justification.Right, (PrintDataContainer.Justification)Globals.s_clinicalReportFormat.ReportHeadingAlignment[2]);
         }
 
         // Data entry > Open data file: a data file made by New data file matches its laboratory and
