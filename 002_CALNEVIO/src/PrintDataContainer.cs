@@ -148,11 +148,12 @@ namespace CALNEVIO
         }
 
         /// <summary>
-        /// Adds a rule across the page under the current line.
+        /// Adds a rule across the page under the current line; what follows starts on the line below the rule.
         /// </summary>
         public void AddPageBreak()
         {
             CurrentPage.Add(new PrintableString(PageBreakIndicator, LeftMargin, _currentY, _defaultFont));
+            NewLine();
         }
 
         public void NewLine()

@@ -264,6 +264,32 @@ namespace CSharp.Tests
             Assert.Equal(PrintDataContainer.Justification.Right, (PrintDataContainer.Justification)Globals.s_clinicalReportFormat.ReportHeadingAlignment[2]);
         }
 
+        // Print on the isolate list, "Isolates with these values" of a dBASE data file, with no printer
+        // installed: the clinical report of the isolate chosen is drawn into the PNG file named in the save dialog.
+        [Fact]
+        public void ClinicalReportOfTheIsolatesChosenIsPrintedToAFile()
+        {
+            string dir = OpenLaboratory();
+            using (var form = NewDataFile(dir + "W2026USA.TST"))
+            {
+                SaveTwoIsolatesAndSelectTheFirst(form);
+                var answered = AnswerDialogs(dialog =>
+                {
+                    if (!(dialog is PrintResultsConfiguration)) return;
+                    Get<RadioButton>(dialog, "optSelectedIsolates").Checked = true;
+                    Get<ComboBox>(dialog, "cmbDataField").SelectedIndex = 0; // identification number
+                    Get<TextBox>(dialog, "txtFieldValues").Text = "P2";
+                }, "Print", "OK", "Save");
+                Call(form, "DataGridPrintButton_Click", form, EventArgs.Empty);
+                Assert.Equal(3, answered());
+            }
+            using (var page = new System.Drawing.Bitmap(dir + "ClinicalReports.png"))
+            {
+                Assert.Equal(1654, page.Width); // A4 at 200 dpi
+                Assert.Contains(Enumerable.Range(0, 100).SelectMany(y => Enumerable.Range(0, 100).Select(x => page.GetPixel(200 + 4 * x, 200 + 4 * y))), p => p.R < 128);
+            }
+        }
+
         // Data entry > Open data file: a data file made by New data file matches its laboratory and
         // opens without the file-structure notice; a file that is no data file is refused.
         [Fact]
