@@ -77,11 +77,14 @@ namespace CSharp.Tests
         }
 
         // Types into the text box of a field and leaves it, as the user does.
-        // Saves P1 (eco) and P2 (sau) and selects the first in the list.
-        static void SaveTwoIsolatesAndSelectTheFirst(DataEntryForm form)
+        // Saves P1 (eco, with the ciprofloxacin MIC given) and P2 (sau) and selects the first in the list.
+        static void SaveTwoIsolatesAndSelectTheFirst(DataEntryForm form, string ciprofloxacin = "")
         {
             Enter(form, "PATIENT_ID", "P1");
             Enter(form, "ORGANISM", "eco");
+            var antibiotic = Get<System.Collections.Generic.List<TextBox>>(form, "_antibioticTextBoxes")[1];
+            antibiotic.Text = ciprofloxacin;
+            Call(form, "AntibioticsTextBox_Leave", antibiotic, EventArgs.Empty);
             Assert.True((bool)Call(form, "SaveData", DataEntryInitMode.ClearAll));
             Enter(form, "PATIENT_ID", "P2");
             Enter(form, "ORGANISM", "sau");
@@ -91,15 +94,21 @@ namespace CSharp.Tests
             grid.Rows[0].Selected = true;
         }
 
-        static void Enter(DataEntryForm form, string field, string text)
+        static TextBox Box(DataEntryForm form, string field)
         {
             var fields = Get<DataField[]>(form, "DataEntryFields");
-            var box = Get<System.Collections.Generic.List<TextBox>>(form, "DataEntryFieldList").First(b => fields[Convert.ToInt32(b.Tag)].dbName == field);
+            return Get<System.Collections.Generic.List<TextBox>>(form, "DataEntryFieldList").First(b => fields[Convert.ToInt32(b.Tag)].dbName == field);
+        }
+
+        static void Enter(DataEntryForm form, string field, string text)
+        {
+            var box = Box(form, field);
             box.Text = text;
             Call(form, "DataEntryTextBox_Leave", box, EventArgs.Empty);
         }
 
-        // Data entry: two isolates saved into a new (dBASE) data file are in the file when it is read back.
+        // Data entry: two isolates saved into a new (dBASE) data file are in the file when it is read back;
+        // the age is worked out from the date of birth and the specimen date as they are entered.
         [Fact]
         public void NewDataFileKeepsTheIsolatesSaved()
         {
@@ -108,6 +117,9 @@ namespace CSharp.Tests
             using (var form = NewDataFile(file))
             {
                 Enter(form, "PATIENT_ID", "P1");
+                Enter(form, "DATE_BIRTH", new DateTime(1960, 2, 1).ToShortDateString());
+                Enter(form, "SPEC_DATE", new DateTime(2026, 3, 10).ToShortDateString());
+                Assert.Equal("66", Box(form, "AGE").Text);
                 Enter(form, "SPEC_NUM", "S1");
                 Enter(form, "ORGANISM", "eco");
                 Assert.True((bool)Call(form, "SaveData", DataEntryInitMode.ClearAll));
@@ -119,13 +131,14 @@ namespace CSharp.Tests
             using (var reader = new dBASE_Library.Reader(file, CALNEVIO_Main.WindowsSystemDefaultOemEncoding("USA")))
             {
                 var rows = new System.Collections.Generic.List<string>();
-                for (var r = reader.GetNextRecord(); r != null; r = reader.GetNextRecord()) rows.Add(r["PATIENT_ID"] + " " + r["SPEC_NUM"] + " " + r["ORGANISM"]);
-                Assert.Equal(new[] { "P1 S1 eco", "P2 S2 sau" }, rows);
+                for (var r = reader.GetNextRecord(); r != null; r = reader.GetNextRecord()) rows.Add(r["PATIENT_ID"] + " " + r["SPEC_NUM"] + " " + r["ORGANISM"] + " " + r["AGE"]);
+                Assert.Equal(new[] { "P1 S1 eco 66", "P2 S2 sau " }, rows);
             }
         }
 
-        // Edit isolate: the isolate selected in the list comes back into the form, and saving it
-        // rewrites that record of the file, not a new one.
+        // Edit isolate: the isolate selected in the list (with an MIC result, ciprofloxacin having no
+        // breakpoints of the laboratory's own) comes back into the form with no error, each value in
+        // its own box, and saving it rewrites that record of the file, not a new one.
         [Fact]
         public void EditedIsolateReplacesItsRecord()
         {
@@ -133,34 +146,49 @@ namespace CSharp.Tests
             string file = dir + "W2026USA.TST";
             using (var form = NewDataFile(file))
             {
-                SaveTwoIsolatesAndSelectTheFirst(form);
+                Enter(form, "SPEC_DATE", new DateTime(2026, 3, 10).ToShortDateString());
+                Enter(form, "SPEC_TYPE", "bl");
+                var answered = AnswerDialogs(null, "OK"); // the error dialog, if any
+                SaveTwoIsolatesAndSelectTheFirst(form, "1");
                 Call(form, "EditIsolateButton_Click", form, EventArgs.Empty);
+                Assert.Equal(0, answered());
+                Assert.Equal("10-Mar-2026", Box(form, "SPEC_DATE").Text);
+                Assert.Equal("bl", Box(form, "SPEC_TYPE").Text);
                 Enter(form, "PATIENT_ID", "P9");
                 Assert.True((bool)Call(form, "SaveData", DataEntryInitMode.Editing));
             }
             using (var reader = new dBASE_Library.Reader(file, CALNEVIO_Main.WindowsSystemDefaultOemEncoding("USA")))
             {
                 var rows = new System.Collections.Generic.List<string>();
-                for (var r = reader.GetNextRecord(); r != null; r = reader.GetNextRecord()) rows.Add(r["PATIENT_ID"] + " " + r["ORGANISM"]);
-                Assert.Equal(new[] { "P9 eco", "P2 sau" }, rows);
+                for (var r = reader.GetNextRecord(); r != null; r = reader.GetNextRecord()) rows.Add(r["PATIENT_ID"] + " " + r["ORGANISM"] + " " + r["CIP_NM"] + " " + r["SPEC_TYPE"]);
+                Assert.Equal(new[] { "P9 eco 1 bl", "P2 sau  " }, rows);
             }
         }
 
         // Answers the message boxes that open, in turn, with the given buttons; returns how many were answered.
         static Func<int> AnswerMessageBoxes(params DialogResult[] answers)
         {
+            return AnswerDialogs(null, answers.Select(a => a.ToString()).ToArray());
+        }
+
+        // Answers the modal dialogs that open, in turn, with the buttons of the given texts (prepare may fill a
+        // dialog in first); the function returned stops answering and tells how many were answered.
+        static Func<int> AnswerDialogs(Action<Form> prepare, params string[] buttons)
+        {
             int next = 0;
             var timer = new Timer { Interval = 100 };
+            System.Collections.Generic.IEnumerable<Control> all(Control c) => c.Controls.Cast<Control>().SelectMany(child => new[] { child }.Concat(all(child)));
             timer.Tick += (s, e) =>
             {
-                var box = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Visible && f.GetType().Name == "MessageBoxForm");
-                var button = box?.Controls.OfType<Button>().FirstOrDefault(b => b.Text.Replace("&", "") == answers[next].ToString());
+                var box = Application.OpenForms.Cast<Form>().LastOrDefault(f => f.Visible && f.Modal);
+                var button = box == null ? null : all(box).OfType<Button>().FirstOrDefault(b => b.Visible && b.Text.Replace("&", "") == buttons[next]);
                 if (button == null) return;
+                prepare?.Invoke(box);
                 button.PerformClick();
-                if (++next == answers.Length) timer.Stop();
+                if (++next == buttons.Length) timer.Stop();
             };
             timer.Start();
-            return () => next;
+            return () => { timer.Stop(); return next; };
         }
 
         static string[] ReadDbase(string file)
@@ -208,8 +236,9 @@ namespace CSharp.Tests
             Assert.Equal(new[] { "P2 sau" }, ReadDbase(file));
         }
 
-        // Data entry > Modify clinical report: a heading line and the reports per page set in the
-        // dialogs are saved in the laboratory's configuration and read back with it.
+        // Data entry > Modify clinical report: a heading line with its alignment and the reports per page set
+        // in the dialogs are saved in the laboratory's configuration and read back with it; the printing
+        // aligns it as saved.
         [Fact]
         public void ClinicalReportLayoutIsSavedInTheConfiguration()
         {
@@ -221,6 +250,7 @@ namespace CSharp.Tests
                 {
                     header.Show();
                     Get<TextBox[]>(header, "txtReportLine")[1].Text = "Microbiology department";
+                    Get<ComboBox[]>(header, "cmbAlignment")[1].SelectedItem = "Right";
                     Call(header, "cmdOK_Click", header, EventArgs.Empty);
                 }
                 Get<ComboBox>(layout, "cmbNumReportsPerPage").Text = "3";
@@ -230,6 +260,34 @@ namespace CSharp.Tests
             Assert.True(modConfigurationRoutines.ReadConfigurationFile());
             Assert.Equal(3, Globals.s_clinicalReportFormat.NumberOfReportsPerPage);
             Assert.Equal("Microbiology department", Globals.s_clinicalReportFormat.ReportHeading[2]);
+            Assert.Equal((int)modCommonRoutines.TextAlignEnum.RightAlign, Globals.s_clinicalReportFormat.ReportHeadingAlignment[2]);
+            Assert.Equal(PrintDataContainer.Justification.Right, (PrintDataContainer.Justification)Globals.s_clinicalReportFormat.ReportHeadingAlignment[2]);
+        }
+
+        // Print on the isolate list, "Isolates with these values" of a dBASE data file, with no printer
+        // installed: the clinical report of the isolate chosen is drawn into the PNG file named in the save dialog.
+        [Fact]
+        public void ClinicalReportOfTheIsolatesChosenIsPrintedToAFile()
+        {
+            string dir = OpenLaboratory();
+            using (var form = NewDataFile(dir + "W2026USA.TST"))
+            {
+                SaveTwoIsolatesAndSelectTheFirst(form);
+                var answered = AnswerDialogs(dialog =>
+                {
+                    if (!(dialog is PrintResultsConfiguration)) return;
+                    Get<RadioButton>(dialog, "optSelectedIsolates").Checked = true;
+                    Get<ComboBox>(dialog, "cmbDataField").SelectedIndex = 0; // identification number
+                    Get<TextBox>(dialog, "txtFieldValues").Text = "P2";
+                }, "Print", "OK", "Save");
+                Call(form, "DataGridPrintButton_Click", form, EventArgs.Empty);
+                Assert.Equal(3, answered());
+            }
+            using (var page = new System.Drawing.Bitmap(dir + "ClinicalReports.png"))
+            {
+                Assert.Equal(1654, page.Width); // A4 at 200 dpi
+                Assert.Contains(Enumerable.Range(0, 100).SelectMany(y => Enumerable.Range(0, 100).Select(x => page.GetPixel(200 + 4 * x, 200 + 4 * y))), p => p.R < 128);
+            }
         }
 
         // Data entry > Open data file: a data file made by New data file matches its laboratory and
