@@ -19,21 +19,23 @@ namespace TorroTec
 
         public static void FinalizeDocument(string filePath, bool matchLegacyTableLayout = false)
         {
-            // A null type means Word is not registered on this machine, so the method fails before
-            // anything is started.
-            Type applicationType = Type.GetTypeFromProgID("Word.Application");
-            if (applicationType == null)
+            // CreateObject fails when Word is not registered on this machine (under Mono: when no class
+            // of the program folder has its ProgId), so the method fails before anything is started.
+            object application;
+            try
+            {
+                application = Microsoft.VisualBasic.Interaction.CreateObject("Word.Application");
+            }
+            catch (Exception)
             {
                 throw new InvalidOperationException(Resources.MicrosoftWordMustBeInstalledOnThisComputerInOrderToUseWordFeatures);
             }
 
-            object application = null;
             object documents = null;
             object document = null;
 
             try
             {
-                application = Activator.CreateInstance(applicationType);
                 dynamic wordApplication = application;
                 // Word runs hidden with alerts off so no dialog can block an unattended run, and
                 // macros in the report are disabled.

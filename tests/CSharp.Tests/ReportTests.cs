@@ -232,14 +232,15 @@ namespace CSharp.Tests
                 Assert.Contains("Sex: Male - 40%, Female - 60%", written.MainDocumentPart.Document.Body.InnerText);
         }
 
-        // DQ publishes its document only after Microsoft Word has updated its fields
-        // (WordFieldFinalizer); where Word cannot be had, as here, the job ends with the error exit
-        // and leaves neither the document nor the temporary one it was built in.
+        // DQ publishes its document once Word (under Mono its stand-in, found beside the program)
+        // has updated its fields; it holds the figures of the data (the share of each sex), and no
+        // temporary document is left beside it.
         [Fact]
-        public void DataQualityReportWithoutWordPublishesNothing()
+        public void DataQualityReportPublishesTheFiguresOfTheData()
         {
-            Assert.Null(Run("DQ", 1, false));
-            Assert.Empty(Directory.GetFiles(_folder, "*.docx"));
+            string text = Run("DQ");
+            Assert.Contains("Sex: Male - 40%, Female - 60%", text);
+            Assert.Single(Directory.GetFiles(_folder, "*.docx"));
         }
     }
 }
