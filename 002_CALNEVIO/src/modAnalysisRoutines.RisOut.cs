@@ -54,7 +54,9 @@ namespace CALNEVIO
                                 // Organisms analysed together (ALL, a group, grouped organisms) are named as the analysis
                                 // names them, not by the organism of the group's last record
                                 ["@ORGANISMS"] = string.IsNullOrEmpty(theOrganism) || s_groupOrganisms || s_groupOrganismCodeIteration ? m1_CurrentAnalysisOrg.Name : theOrganism,
-                                ["@DRUG_CODE"] = drug.DrugCodeDisplay,
+                                // the complete code (test method and potency), which the report sections match; the plain code beside it
+                                ["@DRUG_CODE"] = drug.DrugCodeComplete,
+                                ["@DRUG_CODE1"] = drug.DrugCodeDisplay,
                                 ["@DRUG_NAME"] = drug.DrugName,
                                 ["@CLASS"] = drug.DrugClass,
                                 ["@SUBCLASS"] = drug.DrugSubClass,
@@ -86,6 +88,7 @@ namespace CALNEVIO
                                 ["@PERC_NWTX"] = s_nonWildTypeUnknownRates[ab],
                                 ["@RES_CI"] = GetResistantConfidenceInterval(ref index),
                                 ["@SUSC_CI"] = GetSusceptibleConfidenceInterval(ref index),
+                                ["@NUM_QUANT"] = s_numDrugQuantResults[ab],
                             };
                             // In counts mode (NUM_ columns) each rate is the isolates of its category, and NUM_NT the isolates not tested
                             foreach (string rate in values.Keys.Where(key => key.StartsWith("@PERC_")).ToList())

@@ -200,7 +200,7 @@ namespace CSharp.Tests
         public void RisAnalysisCountsTheFirstIsolateOfEachPatient()
         {
             var ris = Analyse("RIS", "Study = %RIS", "Organisms = eco", "One per patient, unit = By patient, First isolate");
-            var ampicillin = Row(ris, "DRUG_CODE", "AMP");
+            var ampicillin = Row(ris, "DRUG_CODE", "AMP_ND10");
             Assert.Equal(6, Convert.ToInt32(ampicillin["NUM_TESTED"]));
             Assert.Equal(33.3, Convert.ToDouble(ampicillin["PERC_RES"]), 1);
             Assert.Equal(16.7, Convert.ToDouble(ampicillin["PERC_INT"]), 1);
@@ -215,9 +215,9 @@ namespace CSharp.Tests
         public void RisAnalysisInCountsModeWritesTheNumbersOfIsolates()
         {
             var ris = Analyse("RIS", "Study = %RIS", "Organisms = ALL", "One per patient, unit = By patient, First isolate", "Options, %RIS and test measurements: Number of isolates = True");
-            var ampicillin = Row(ris, "DRUG_CODE", "AMP");
+            var ampicillin = Row(ris, "DRUG_CODE", "AMP_ND10");
             Assert.Equal((5, 1, 5), (Convert.ToInt32(ampicillin["NUM_RES"]), Convert.ToInt32(ampicillin["NUM_INT"]), Convert.ToInt32(ampicillin["NUM_SUSC"])));
-            var cefoxitin = Row(ris, "DRUG_CODE", "FOX");
+            var cefoxitin = Row(ris, "DRUG_CODE", "FOX_ND30");
             Assert.Equal((3, 3, 8), (Convert.ToInt32(cefoxitin["NUM_TESTED"]), Convert.ToInt32(cefoxitin["NUM_UNK"]), Convert.ToInt32(cefoxitin["NUM_NT"])));
         }
 
@@ -248,7 +248,7 @@ namespace CSharp.Tests
         {
             var ris = Analyse("RIS", "Study = %RIS", "Organisms = sau", "Options, Overall: Use dynamic breakpoints = True");
             var cefoxitin = Row(ris, "BP_TYPE", "Human");
-            Assert.Equal("FOX", cefoxitin["DRUG_CODE"]);
+            Assert.Equal("FOX_ND30", cefoxitin["DRUG_CODE"]);
             Assert.Equal(3, Convert.ToInt32(cefoxitin["NUM_TESTED"]));
             Assert.Equal(66.7, Convert.ToDouble(cefoxitin["PERC_RES"]), 1);
         }
@@ -314,7 +314,7 @@ namespace CSharp.Tests
             {
                 var result = new System.Data.DataTable();
                 new SQLiteDataAdapter("SELECT * FROM [" + Table("RIS") + "]", connection).Fill(result);
-                var ampicillin = Row(result, "DRUG_CODE", "AMP");
+                var ampicillin = Row(result, "DRUG_CODE", "AMP_ND10");
                 Assert.Equal("Organism and antibiotic statistics", ampicillin["MACRO"]);
                 Assert.Equal("All Organisms", ampicillin["ORGANISMS"]);
                 Assert.Equal("data.sqlite", ampicillin["FILENAME"]);
@@ -352,7 +352,7 @@ namespace CSharp.Tests
             StartProgram();
             File.Copy(Folder + "data.sqlite", Folder + "copy.sqlite", true);
             var ris = Analyse("MRIS", "Data file = " + Folder + "copy.sqlite", "Study = Multi-file %RIS and distributions", "Organisms = eco", "One per patient, unit = By patient, First isolate");
-            var ampicillin = ris.Rows.Cast<System.Data.DataRow>().Where(r => r["DRUG_CODE"].ToString() == "AMP").ToList();
+            var ampicillin = ris.Rows.Cast<System.Data.DataRow>().Where(r => r["DRUG_CODE"].ToString() == "AMP_ND10").ToList();
             Assert.Equal(new[] { "copy.sqlite", "data.sqlite" }, ampicillin.Select(r => r["FILENAME"].ToString()).OrderBy(x => x));
             Assert.All(ampicillin, r => Assert.Equal(6, Convert.ToInt32(r["NUM_TESTED"])));
         }
@@ -401,7 +401,7 @@ namespace CSharp.Tests
             SaveMacro("E. coli %RIS", "saved-cli.mcr");
             File.Delete(Folder + "cli.txt");
             RunFromCommandLine("saved-cli.mcr");
-            var ampicillin = TextRow("cli.txt", "Code", "AMP");
+            var ampicillin = TextRow("cli.txt", "Code", "AMP_ND10");
             Assert.Equal("E. coli %RIS", ampicillin["Macro Name"]);
             Assert.Equal("6", ampicillin["Number"]);
             Assert.Equal(33.3, double.Parse(ampicillin["%R"], System.Globalization.CultureInfo.InvariantCulture), 1);
@@ -416,8 +416,8 @@ namespace CSharp.Tests
             StartProgram();
             WriteReport("serial", new[] { "Report name = Serial" }, "eco", "sau");
             RunFromCommandLine("serial.rpt");
-            Assert.Equal("7", TextRow("serial-eco.txt", "Code", "AMP")["Number"]);
-            Assert.Equal("3", TextRow("serial-sau.txt", "Code", "AMP")["Number"]);
+            Assert.Equal("7", TextRow("serial-eco.txt", "Code", "AMP_ND10")["Number"]);
+            Assert.Equal("3", TextRow("serial-sau.txt", "Code", "AMP_ND10")["Number"]);
         }
 
         // A report declaring parallel processes runs each macro in a worker process of the program
@@ -432,8 +432,8 @@ namespace CSharp.Tests
                 Directory.CreateDirectory(Path.Combine(Path.GetDirectoryName(typeof(Globals).Assembly.Location), folder));
             WriteReport("parallel", new[] { "Report name = Parallel", "Execution mode = Parallel processes", "Maximum workers = 2" }, "eco", "sau");
             RunFromCommandLine("parallel.rpt");
-            Assert.Equal("7", TextRow("parallel-eco.txt", "Code", "AMP")["Number"]);
-            Assert.Equal("3", TextRow("parallel-sau.txt", "Code", "AMP")["Number"]);
+            Assert.Equal("7", TextRow("parallel-eco.txt", "Code", "AMP_ND10")["Number"]);
+            Assert.Equal("3", TextRow("parallel-sau.txt", "Code", "AMP_ND10")["Number"]);
         }
     
 

@@ -233,13 +233,15 @@ namespace CSharp.Tests
         }
 
         // DQ publishes its document once Word (under Mono its stand-in, found beside the program)
-        // has updated its fields; it holds the figures of the data (the share of each sex), and no
-        // temporary document is left beside it.
+        // has updated its fields; it holds the figures of the data (the share of each sex; the
+        // quantitative testing table: the 20 ampicillin zones, disk diffusion), and no temporary
+        // document is left beside it.
         [Fact]
         public void DataQualityReportPublishesTheFiguresOfTheData()
         {
             string text = Run("DQ");
             Assert.Contains("Sex: Male - 40%, Female - 60%", text);
+            Assert.Contains("Disk DiffusionNumber of Test Results20Number of Quantitative Test Results20", text);
             Assert.Single(Directory.GetFiles(_folder, "*.docx"));
         }
     }

@@ -149,7 +149,7 @@ namespace CALNEVIO.GLASS
                         if (string.IsNullOrEmpty(pathogen)) continue;
                         int tested = Convert.ToInt32(row[CommonFields.RIS.NumberTested]);
                         int resistant = Count(row["PERC_RES"], tested), intermediate = Count(row["PERC_INT"], tested), susceptible = Count(row["PERC_SUSC"], tested), nonSusceptible = Count(row["PERC_NS"], tested);
-                        ris.Rows.Add(specimen, pathogen, gender, origin, TorroTec.GLASS.Library.StratifierCodes.UNKNOWN, Convert.ToString(row["DRUG_CODE"]),
+                        ris.Rows.Add(specimen, pathogen, gender, origin, TorroTec.GLASS.Library.StratifierCodes.UNKNOWN, Convert.ToString(row["DRUG_CODE1"]),
                             resistant, intermediate, susceptible, nonSusceptible, tested - resistant - intermediate - susceptible - nonSusceptible, 0);
                     }
                     else if (table.Columns.Contains("NUMPATIENT"))
