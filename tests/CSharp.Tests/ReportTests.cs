@@ -101,7 +101,8 @@ namespace CSharp.Tests
         // summary by sex) and the E. coli row of the organism table (isolates, %, patients); the
         // median age group of each sex (from the age group summaries of women and of men); and the
         // laboratory's row by year (isolates, patients, isolates per patient, none of unknown year,
-        // 25 in 2026).
+        // 25 in 2026); the GLASS table of section 5.2 (the report's GLASS export): urine E. coli
+        // with ampicillin, 20 patients tested, 25 % resistant, 75 % susceptible.
         [Fact]
         public void EpidemiologyReportWritesTheHumanReport()
         {
@@ -113,6 +114,7 @@ namespace CSharp.Tests
             Assert.Contains("Escherichia coli2080201", text);
             Assert.Contains("Median Age Group: Male = 65<74, Female = 25<34", text);
             Assert.Contains("Unknown2026OtherTST2525125", text);
+            Assert.Contains("URINEESCCOLAMP20202575", text);
         }
 
         // EPI (the laboratory has a specimen code field, SPEC_CODE): the specimen category pie charts are drawn
