@@ -165,6 +165,8 @@ namespace CSharp.Tests
             Assert.Contains("Escherichia colif10100Escherichia colim1050", text);
             // by age group: the women (30 years) all susceptible, five of the men (70 years) resistant
             Assert.Contains("Escherichia coli25<3410100Escherichia coli65<741050", text);
+            // table 26, the %RIS of E. coli: ampicillin, 20 tested, 25 % resistant
+            Assert.Matches("AMP_ND10Ampicillin[^T]*AMP2025[^T]*Table[^:]*26: %RIS for E. coli", text);
         }
 
         // The quick analysis window's Word tab, as a user runs it on the laboratory opened: the
