@@ -22,7 +22,8 @@ namespace CALNEVIO
         /// per row with the fields of TheDatabaseFields (1-based), separated by '|' for TEXT-PIPE, by a
         /// comma for TEXT (the Word reports read it so) and by a tab otherwise. The fields are chosen
         /// by their export status (TheDatabaseFieldsOtherInfo, TheColumnHasData) as for the dBASE
-        /// files; the values are written as the analysis stored them (dates as yyyy-MM-dd).
+        /// files; the values are written as the analysis stored them (dates as yyyy-MM-dd, numbers rounded to
+        /// the decimal places of their field).
         /// </summary>
         public static void SaveRecordsetToTextFile(string TheOutputFilePath, string TheOutputFileName, DataField[] TheDatabaseFields,
             DataFieldOtherInfo[] TheDatabaseFieldsOtherInfo, bool[] TheColumnHasData, string TheSaTScanLocationVariable1,
@@ -48,18 +49,24 @@ namespace CALNEVIO
                 // the export status decides the columns, as for the dBASE files: NO_EXPORT is left
                 // out, EXPORTABLE only when its column holds data
                 var fields = new List<DataField>();
+                var decimalPlaces = new List<int>();
                 for (int i = 1; i <= Information.UBound(TheDatabaseFields, 1); i++)
                 {
                     string exportStatus = TheDatabaseFieldsOtherInfo != null && i < TheDatabaseFieldsOtherInfo.Length ? TheDatabaseFieldsOtherInfo[i].ColumnExportStatus : null;
                     if (Globals.Analysis.Study == AnalysisStudyTypes.NosocomialListing || exportStatus != "NO_EXPORT" && (exportStatus != "EXPORTABLE" || TheColumnHasData[i]))
+                    {
                         fields.Add(TheDatabaseFields[i]);
+                        decimalPlaces.Add(TheDatabaseFieldsOtherInfo != null && i < TheDatabaseFieldsOtherInfo.Length ? TheDatabaseFieldsOtherInfo[i].DecimalPoint : 0);
+                    }
                 }
                 var fieldNames = fields.Select(field => field.dbName).ToList();
                 // the TEXT header holds the field descriptions (the report tables show them as
                 // headings), a two-line heading such as "AMP\r%S" on one line
                 writer.WriteLine(DatabaseFormat == DataFileFormats.Text ? fields.Select(field => (field.Description ?? string.Empty).Replace("\r\n", " ").Replace('\r', ' ').Replace('\n', ' ')).ToLine(delimiter) : fieldNames.ToLine(delimiter));
+                // a number with decimal places in its field definition is written rounded to them, as the output screen shows it
                 while (outputReader.Read())
-                    writer.WriteLine(fieldNames.Select(name => outputReader[name] is System.DateTime date ? date.ToString("yyyy-MM-dd", System.Globalization.CultureInfo.InvariantCulture) : System.Convert.ToString(outputReader[name], System.Globalization.CultureInfo.InvariantCulture)).ToLine(delimiter));
+                    writer.WriteLine(fieldNames.Select((name, f) => outputReader[name] is System.DateTime date ? date.ToString("yyyy-MM-dd", System.Globalization.CultureInfo.InvariantCulture)
+                        : System.Convert.ToString(outputReader[name] is double number && decimalPlaces[f] > 0 ? System.Math.Round(number, decimalPlaces[f], System.MidpointRounding.AwayFromZero) : outputReader[name], System.Globalization.CultureInfo.InvariantCulture)).ToLine(delimiter));
             }
         }
     }

@@ -390,7 +390,7 @@ namespace CSharp.Tests
 
         // A macro saved from the macro screen, with a text file output, run as `CALNEVIO.exe
         // <file>.mcr`: the file holds the %RIS of the E. coli, first isolate per patient
-        // (ampicillin: 6 tested, R 33.3 %).
+        // (ampicillin: 6 tested, R 33.3 %, written at the one decimal place of its field).
         [Fact]
         public void SavedMacroRunsFromTheCommandLine()
         {
@@ -404,7 +404,7 @@ namespace CSharp.Tests
             var ampicillin = TextRow("cli.txt", "Code", "AMP_ND10");
             Assert.Equal("E. coli %RIS", ampicillin["Macro Name"]);
             Assert.Equal("6", ampicillin["Number"]);
-            Assert.Equal(33.3, double.Parse(ampicillin["%R"], System.Globalization.CultureInfo.InvariantCulture), 1);
+            Assert.Equal("33.3", ampicillin["%R"]);
         }
 
         // `CALNEVIO.exe <file>.rpt` runs the report's macros one after the other, each on its own
