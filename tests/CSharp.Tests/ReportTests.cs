@@ -195,6 +195,8 @@ namespace CSharp.Tests
                         form.Show();
                         form.MainTabControl.SelectedTab = form.WordAndPdfReportsTab;
                         form.WordReportsListView.Items[0].Selected = true;
+                        // the default output file is named after the report, all its words kept
+                        Assert.Contains("Epidemiology report (Word)-", form.txtOutputFilename.Text);
                         typeof(QuickAnalysisSelection).GetField("_quickAnalysisFiles", BindingFlags.Instance | BindingFlags.NonPublic).SetValue(form, new[] { null, new TorroTec.FileNameInfo("data.sqlite", _folder) });
                         form.txtOutputFilename.Text = _folder + "quick.docx";
                         var timer = new Timer { Interval = 100 };
