@@ -101,7 +101,8 @@ namespace CSharp.Tests
         // summary by sex) and the E. coli row of the organism table (isolates, %, patients); the
         // median age group of each sex (from the age group summaries of women and of men); and the
         // laboratory's row by year (isolates, patients, isolates per patient, none of unknown year,
-        // 25 in 2026).
+        // 25 in 2026); the GLASS table of section 5.2 (the report's GLASS export): urine E. coli
+        // with ampicillin, 20 patients tested, 25 % resistant, 75 % susceptible.
         [Fact]
         public void EpidemiologyReportWritesTheHumanReport()
         {
@@ -113,6 +114,7 @@ namespace CSharp.Tests
             Assert.Contains("Escherichia coli2080201", text);
             Assert.Contains("Median Age Group: Male = 65<74, Female = 25<34", text);
             Assert.Contains("Unknown2026OtherTST2525125", text);
+            Assert.Contains("URINEESCCOLAMP20202575", text);
         }
 
         // EPI (the laboratory has a specimen code field, SPEC_CODE): the specimen category pie charts are drawn
@@ -163,6 +165,8 @@ namespace CSharp.Tests
             Assert.Contains("Escherichia colif10100Escherichia colim1050", text);
             // by age group: the women (30 years) all susceptible, five of the men (70 years) resistant
             Assert.Contains("Escherichia coli25<3410100Escherichia coli65<741050", text);
+            // table 26, the %RIS of E. coli: ampicillin, 20 tested, 25 % resistant
+            Assert.Matches("AMP_ND10Ampicillin[^T]*AMP2025[^T]*Table[^:]*26: %RIS for E. coli", text);
         }
 
         // The quick analysis window's Word tab, as a user runs it on the laboratory opened: the
@@ -191,6 +195,8 @@ namespace CSharp.Tests
                         form.Show();
                         form.MainTabControl.SelectedTab = form.WordAndPdfReportsTab;
                         form.WordReportsListView.Items[0].Selected = true;
+                        // the default output file is named after the report, all its words kept
+                        Assert.Contains("Epidemiology report (Word)-", form.txtOutputFilename.Text);
                         typeof(QuickAnalysisSelection).GetField("_quickAnalysisFiles", BindingFlags.Instance | BindingFlags.NonPublic).SetValue(form, new[] { null, new TorroTec.FileNameInfo("data.sqlite", _folder) });
                         form.txtOutputFilename.Text = _folder + "quick.docx";
                         var timer = new Timer { Interval = 100 };
@@ -232,14 +238,17 @@ namespace CSharp.Tests
                 Assert.Contains("Sex: Male - 40%, Female - 60%", written.MainDocumentPart.Document.Body.InnerText);
         }
 
-        // DQ publishes its document only after Microsoft Word has updated its fields
-        // (WordFieldFinalizer); where Word cannot be had, as here, the job ends with the error exit
-        // and leaves neither the document nor the temporary one it was built in.
+        // DQ publishes its document once Word (under Mono its stand-in, found beside the program)
+        // has updated its fields; it holds the figures of the data (the share of each sex; the
+        // quantitative testing table: the 20 ampicillin zones, disk diffusion), and no temporary
+        // document is left beside it.
         [Fact]
-        public void DataQualityReportWithoutWordPublishesNothing()
+        public void DataQualityReportPublishesTheFiguresOfTheData()
         {
-            Assert.Null(Run("DQ", 1, false));
-            Assert.Empty(Directory.GetFiles(_folder, "*.docx"));
+            string text = Run("DQ");
+            Assert.Contains("Sex: Male - 40%, Female - 60%", text);
+            Assert.Contains("Disk DiffusionNumber of Test Results20Number of Quantitative Test Results20", text);
+            Assert.Single(Directory.GetFiles(_folder, "*.docx"));
         }
     }
 }
