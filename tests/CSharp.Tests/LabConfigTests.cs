@@ -622,8 +622,14 @@ namespace CSharp.Tests
         [Fact]
         public void EarsNetLaboratory() => ProgrammeLaboratoryReadBack(SpecialLabTypes.EARS_Net_CAESAR_Lab);
 
+        // the minimal configuration: the core fields and the GLASS module's
         [Fact]
-        public void GlassLaboratory() => ProgrammeLaboratoryReadBack(SpecialLabTypes.GLASS_AMR);
+        public void GlassLaboratory()
+        {
+            ProgrammeLaboratoryReadBack(SpecialLabTypes.GLASS_AMR, form => { if (form is CALNEVIO.GLASS.Library.GlassConfigurationDialog glass) glass.GlassList.Checked = true; });
+            Assert.True(Globals.Laboratory.GlassMode);
+            Assert.All(new[] { "PATIENT_ID", "SPEC_DATE", "ORGANISM", "INF_ORIGIN" }, field => Assert.Contains(field, LaboratoryFields()));
+        }
 
         // QUARIVAN: the data field modules of healthy and of diseased aquatic animals (OK stays off until one is
         // ticked), every panel offered, the guideline, the short field list

@@ -135,8 +135,7 @@ namespace CALNEVIO.GLASS.Library
             else
             {
                 //Step 1
-                modConfigurationRoutines.CreateNewLabDefault(Globals.Laboratory.GlassMode,
-                    Globals.Laboratory.GlassMode);
+                modConfigurationRoutines.CreateNewLabDefault(Globals.Laboratory.GlassMode);
 
                 //Step 2 - Build the default drug list
                 const int guidelineCount = 31;
