@@ -218,6 +218,7 @@ namespace CALNEVIO
                                 for (int i = 1; i <= codes.Count; i++)
                                 {
                                     codeList[i].DictCalnevioCode = codes[i - 1];
+                                    codeList[i].DictFullText = string.Empty;
                                 }
                             }
                             else if (dfNum > 0 && !string.IsNullOrEmpty(dictionaryFields[dfNum].CodeList.DictFileName))

@@ -518,6 +518,29 @@ namespace CSharp.Tests
             timer.Start();
         }
 
+        // File > Create a laboratory from a data file (CALNEVIO_MainForm.CreateNewLabSpecial): a text field that is not a
+        // standard field is kept with the codes found in the file
+        [Fact]
+        public void LaboratoryFromADataFile()
+        {
+            string data = _dir + "data.sqlite";
+            using (var connection = new System.Data.SQLite.SQLiteConnection($"Data Source={data}"))
+            {
+                connection.Open();
+                new System.Data.SQLite.SQLiteCommand("CREATE TABLE Isolates (COUNTRY_A TEXT, LABORATORY TEXT, SPEC_DATE DATE, ORGANISM TEXT, X_FARM TEXT, AMP_ND10 TEXT);" +
+                    "INSERT INTO Isolates VALUES ('ESP','H1','2024-03-01','eco','FA','12'), ('ESP','H1','2024-03-05','kpn','FB','6');", connection).ExecuteNonQuery();
+            }
+            modConfigurationRoutines.CreateNewLabDefault(false, true);
+            Globals.Laboratory.CountryCode = "ESP";
+            Globals.Laboratory.LaboratoryCode = "H1";
+            Globals.Laboratory.LaboratoryName = "Hospital Uno";
+            Assert.True(CreateLaboratoryFromData.CreateNewLabFromData(new[] { null, new TorroTec.FileNameInfo(data) }));
+            SaveAndReopen();
+            Assert.Contains("X_FARM", LaboratoryFields());
+            var lines = File.ReadAllLines(_dir + "LABESP.H1");
+            Assert.Equal(new[] { "FA,", "FB," }, lines.SkipWhile(l => l != "[Code list: X_FARM]").Skip(2).TakeWhile(l => l != ""));
+        }
+
         [Fact]
         public void UpdateToEucast()
         {
