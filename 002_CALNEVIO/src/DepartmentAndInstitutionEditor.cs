@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using System.Data;
 using System.Drawing;
 using System.Windows.Forms;
 using TorroTec;
@@ -21,7 +20,6 @@ namespace CALNEVIO
         }
 
         private readonly EditorModes EditorMode;
-        private readonly DataTable m_dTable = new DataTable();
 
         public DepartmentAndInstitutionEditor(EditorModes selectedEditorMode)
         {
@@ -70,21 +68,21 @@ namespace CALNEVIO
                 }
             }
 
-            m_dTable.Columns.Add("Text", typeof(string)).MaxLength = 80;
-            m_dTable.Columns.Add("Code", typeof(string)).MaxLength = codeLength;
+            // The grid holds the rows itself: under Mono a grid bound to a table throws when the user types in its new row
+            PrimaryDataGrid.Columns.Add("Text", Text);
+            PrimaryDataGrid.Columns.Add("Code", TorroTec_Resources.Resources.Code);
+            ((DataGridViewTextBoxColumn)PrimaryDataGrid.Columns[0]).MaxInputLength = 80;
+            ((DataGridViewTextBoxColumn)PrimaryDataGrid.Columns[1]).MaxInputLength = codeLength;
             if (theList != null)
             {
                 for (int i = 1; i < theList.Length; i++)
                 {
                     string name = EditorMode == EditorModes.Institution ? theList[i].Text : theList[i].TextDisplay;
                     name = name ?? "";
-                    m_dTable.Rows.Add(name.Substring(0, Math.Min(80, name.Length)), theList[i].Code);
+                    PrimaryDataGrid.Rows.Add(name.Substring(0, Math.Min(80, name.Length)), theList[i].Code);
                 }
             }
 
-            PrimaryDataGrid.DataSource = m_dTable;
-            PrimaryDataGrid.Columns[0].HeaderText = Text;
-            PrimaryDataGrid.Columns[1].HeaderText = TorroTec_Resources.Resources.Code;
             PrimaryDataGrid.Columns[0].DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft;
             PrimaryDataGrid.Columns[1].DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter;
         }
@@ -95,11 +93,11 @@ namespace CALNEVIO
         public CodeText[] RetrieveFormOptions()
         {
             var theList = new List<CodeText> { new CodeText() };
-            foreach (DataRow row in m_dTable.Rows)
+            foreach (DataGridViewRow row in PrimaryDataGrid.Rows)
             {
-                if (row.RowState == DataRowState.Deleted) continue;
-                string sName = string.Format("{0}", row["Text"]).Trim();
-                string sCode = string.Format("{0}", row["Code"]).Trim();
+                if (row.IsNewRow) continue;
+                string sName = string.Format("{0}", row.Cells[0].Value).Trim();
+                string sCode = string.Format("{0}", row.Cells[1].Value).Trim();
                 if (sName != "" || sCode != "")
                 {
                     var entry = new CodeText(sCode, sName);

@@ -106,10 +106,9 @@ namespace CSharp.Tests
                 using (var editor = new CALNEVIO.DepartmentAndInstitutionEditor(CALNEVIO.DepartmentAndInstitutionEditor.EditorModes.Institution))
                 {
                     var grid = (System.Windows.Forms.DataGridView)editor.Controls.Find("PrimaryDataGrid", true)[0];
-                    var table = (System.Data.DataTable)grid.DataSource;
-                    Assert.Equal(5, table.Columns["Code"].MaxLength);
-                    table.Rows.Add("  ", " ");
-                    table.Rows.Add(" Clinic ", "C2");
+                    Assert.Equal(5, ((System.Windows.Forms.DataGridViewTextBoxColumn)grid.Columns["Code"]).MaxInputLength);
+                    grid.Rows.Add("  ", " ");
+                    grid.Rows.Add(" Clinic ", "C2");
                     var institutions = editor.RetrieveFormOptions();
                     Assert.Equal(3, institutions.Length);
                     Assert.Equal("H1", institutions[1].Code);

@@ -486,8 +486,17 @@ namespace CSharp.Tests
                 using (var editor = new DepartmentAndInstitutionEditor(mode))
                 {
                     editor.Show();
-                    var table = (System.Data.DataTable)Find<System.Windows.Forms.DataGridView>(editor, "PrimaryDataGrid").DataSource;
-                    table.Rows.Add("Clinica Sur", "CS");
+                    // typed into the grid's new row, as a user does (a grid bound to a table added a blank row under Mono)
+                    var grid = Find<System.Windows.Forms.DataGridView>(editor, "PrimaryDataGrid");
+                    int rows = grid.Rows.Count;
+                    grid.CurrentCell = grid.Rows[grid.NewRowIndex].Cells[0];
+                    grid.BeginEdit(true);
+                    grid.EditingControl.Text = "Clinica Sur";
+                    grid.CurrentCell = grid.Rows[grid.CurrentCell.RowIndex].Cells[1];
+                    grid.BeginEdit(true);
+                    grid.EditingControl.Text = "CS";
+                    grid.EndEdit();
+                    Assert.Equal(rows + 1, grid.Rows.Count);
                     if (mode == DepartmentAndInstitutionEditor.EditorModes.Institution)
                         Globals.s_institutions = editor.RetrieveFormOptions();
                     else
