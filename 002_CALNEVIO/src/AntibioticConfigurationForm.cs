@@ -2880,9 +2880,12 @@ namespace CALNEVIO
 
 				var dgv = SearchableDataGridView;
 
-				if (dgv.DataSource == null)
+				// The grid is filled from the table, not bound to it: the search hides rows, and a bound grid
+				// refuses to hide the row its currency manager holds
+				if (dgv.Columns.Count == 0)
                 {
-					dgv.DataSource = _abxDataTable;
+					dgv.Columns.Add("code", "code");
+					dgv.Columns.Add("desc", "desc");
 					dgv.RowTemplate.Height = 20;
 					dgv.Visible = true;
 					dgv.Columns[0].Visible = false;
@@ -2899,6 +2902,8 @@ namespace CALNEVIO
 					dgv.MultiSelect = false;
 					SearchableDataGridView.CellBorderStyle = DataGridViewCellBorderStyle.None;
 				}
+				dgv.Rows.Clear();
+				foreach (DataRow row in _abxDataTable.Rows) dgv.Rows.Add(row.ItemArray);
 
 				// No row is current after a rebuild, so AddAntibioticToList returns until the user
 				// picks one. The KeyUp handler ignores its event argument, so null is passed to

@@ -90,7 +90,13 @@ namespace CSharp.Tests
                 var grid = Find<System.Windows.Forms.DataGridView>(form, "SearchableDataGridView");
                 grid.CurrentCell = grid.Rows[1].Cells[1];
                 Find<System.Windows.Forms.RadioButton>(form, "MicOptionRadioButton").Checked = true;
-                grid.CurrentCell = grid.Rows.Cast<System.Windows.Forms.DataGridViewRow>().First(r => (string)r.Cells[1].Value == "Ciprofloxacin ").Cells[1];
+                // found through the search box, which hides the other rows
+                var search = Find<System.Windows.Forms.TextBox>(form, "AntibioticSearchTextBox");
+                search.Text = "cipro";
+                form.GetType().GetMethod("AntibioticSearchTextBox_KeyUp", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, new object[] { search, null });
+                var shown = grid.Rows.Cast<System.Windows.Forms.DataGridViewRow>().Where(r => r.Visible).ToArray();
+                Assert.Equal(new object[] { "Ciprofloxacin " }, shown.Select(r => r.Cells[1].Value));
+                grid.CurrentCell = shown[0].Cells[1];
                 Handler(form, "MoveRightButton_Click");
                 Handler(form, "OkButton_Click");
             }
