@@ -711,9 +711,13 @@ namespace CSharp.Tests
         private static string[] LaboratoryFields() =>
             Globals.s_labDataFields.Skip(1).Take(Globals.s_numLabDataFieldsWithoutAbx).Select(f => f.dbName).ToArray();
 
-        // the fields of the EARS-Net module that the laboratory lacks (it has the carbapenem field)
+        // the fields of the EARS-Net module that the laboratory lacks (here the carbapenem field too, which its prompt names)
         [Fact]
-        public void EarsNetUpdate() => Assert.Equal(new[] { "INF_ORIGIN", "MECA_PCR", "PBP2A_AGGL" }, ProgrammeUpdate(SpecialLabTypes.EARS_Net_CAESAR_Lab));
+        public void EarsNetUpdate() => Assert.Equal(new[] { "INF_ORIGIN", "CARBAPENEM", "MECA_PCR", "PBP2A_AGGL" }, ProgrammeUpdate(SpecialLabTypes.EARS_Net_CAESAR_Lab, null, () =>
+        {
+            File.WriteAllLines(_dir + "LABESP.H1", File.ReadAllLines(_dir + "LABESP.H1").Where(l => !l.Contains(",CARBAPENEM,")));
+            Reopen();
+        }));
 
         [Fact]
         public void ElretiaUpdate()
