@@ -158,7 +158,16 @@ internal partial class BacLinkMainForm : TorroTec.FormTemplate
 			string path = Globals.ApplicationPath + "Documents\\";
 			if (System.IO.Directory.Exists(path))
 			{
-				System.Diagnostics.Process.Start(path);
+				// Mono opens a folder only through a desktop's file opener (xdg-open); without one it throws
+				try
+				{
+					System.Diagnostics.Process.Start(path);
+				}
+				catch (Exception ex)
+				{
+					bool BlankVariable = false;
+					MainModule.SystemErrorHandler(ex, "DocumentationToolStripMenuItem_Click", ModuleName, false, ref BlankVariable);
+				}
 			}
 		}
 		

@@ -706,7 +706,16 @@ namespace CALNEVIO
         {
             if (Directory.Exists(Globals.s_applicationDocumentPath))
             {
-                Process.Start(Globals.s_applicationDocumentPath);
+                // Mono opens a folder only through a desktop's file opener (xdg-open); without one it throws
+                try
+                {
+                    Process.Start(Globals.s_applicationDocumentPath);
+                }
+                catch (Exception ex)
+                {
+                    bool userCancel = false;
+                    modMiscellaneous.SystemErrorHandler(ex, "DocumentationMenuItem_Click", ModuleName, false, ref userCancel);
+                }
             }
             else
             {

@@ -496,6 +496,18 @@ namespace CSharp.Tests
             }
         }
 
+        // Help > Documentation with the Documents folder beside the program opens it or, where nothing opens a folder
+        // (Mono without a desktop), writes why to the error log; the program goes on.
+        [Fact]
+        public void DocumentationOpensTheFolderOrReportsWhyNot()
+        {
+            string dir = NewFolder();
+            Directory.CreateDirectory(dir + "Documents");
+            using (var main = new BacLinkMainForm())
+                AnswerDialogs(() => Call(main, "DocumentationToolStripMenuItem_Click"));
+            Globals.SystemCancelConversion = false;
+        }
+
         // Choosing the input file proposes the output file: country, laboratory and input name.
         [Fact]
         public void ChosenInputFileNamesTheOutputFile()

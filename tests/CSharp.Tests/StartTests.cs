@@ -367,6 +367,22 @@ namespace CSharp.Tests
             }
         }
 
+        // Help > Documentation with its folder in place opens it or, where nothing opens a folder (Mono without a
+        // desktop), reports why through the program's error handling; the program goes on
+        [Fact]
+        public void DocumentationOpensItsFolderOrReportsWhyNot()
+        {
+            using (var main = new CALNEVIO_MainForm())
+            {
+                Drive(() => main.Show());
+                Globals.s_applicationDocumentPath = _configFolder;
+                var seen = Drive(() => main.DocumentationMenuItem.PerformClick());
+                Assert.DoesNotContain("MessageBoxForm", seen);
+                Assert.True(main.Visible);
+            }
+            Globals.CancelAnalysis = Globals.s_errorEncounteredDuringAnalysis = false;
+        }
+
         [Fact]
         public void EveryMenuItemOfTheMainWindowOpensItsScreen()
         {
