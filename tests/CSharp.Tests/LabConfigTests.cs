@@ -90,7 +90,13 @@ namespace CSharp.Tests
                 var grid = Find<System.Windows.Forms.DataGridView>(form, "SearchableDataGridView");
                 grid.CurrentCell = grid.Rows[1].Cells[1];
                 Find<System.Windows.Forms.RadioButton>(form, "MicOptionRadioButton").Checked = true;
-                grid.CurrentCell = grid.Rows.Cast<System.Windows.Forms.DataGridViewRow>().First(r => (string)r.Cells[1].Value == "Ciprofloxacin ").Cells[1];
+                // found through the search box, which hides the other rows
+                var search = Find<System.Windows.Forms.TextBox>(form, "AntibioticSearchTextBox");
+                search.Text = "cipro";
+                form.GetType().GetMethod("AntibioticSearchTextBox_KeyUp", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, new object[] { search, null });
+                var shown = grid.Rows.Cast<System.Windows.Forms.DataGridViewRow>().Where(r => r.Visible).ToArray();
+                Assert.Equal(new object[] { "Ciprofloxacin " }, shown.Select(r => r.Cells[1].Value));
+                grid.CurrentCell = shown[0].Cells[1];
                 Handler(form, "MoveRightButton_Click");
                 Handler(form, "OkButton_Click");
             }
@@ -486,8 +492,17 @@ namespace CSharp.Tests
                 using (var editor = new DepartmentAndInstitutionEditor(mode))
                 {
                     editor.Show();
-                    var table = (System.Data.DataTable)Find<System.Windows.Forms.DataGridView>(editor, "PrimaryDataGrid").DataSource;
-                    table.Rows.Add("Clinica Sur", "CS");
+                    // typed into the grid's new row, as a user does (a grid bound to a table added a blank row under Mono)
+                    var grid = Find<System.Windows.Forms.DataGridView>(editor, "PrimaryDataGrid");
+                    int rows = grid.Rows.Count;
+                    grid.CurrentCell = grid.Rows[grid.NewRowIndex].Cells[0];
+                    grid.BeginEdit(true);
+                    grid.EditingControl.Text = "Clinica Sur";
+                    grid.CurrentCell = grid.Rows[grid.CurrentCell.RowIndex].Cells[1];
+                    grid.BeginEdit(true);
+                    grid.EditingControl.Text = "CS";
+                    grid.EndEdit();
+                    Assert.Equal(rows + 1, grid.Rows.Count);
                     if (mode == DepartmentAndInstitutionEditor.EditorModes.Institution)
                         Globals.s_institutions = editor.RetrieveFormOptions();
                     else
@@ -516,6 +531,29 @@ namespace CSharp.Tests
                 if (++next == answers.Length) timer.Stop();
             };
             timer.Start();
+        }
+
+        // File > Create a laboratory from a data file (CALNEVIO_MainForm.CreateNewLabSpecial): a text field that is not a
+        // standard field is kept with the codes found in the file
+        [Fact]
+        public void LaboratoryFromADataFile()
+        {
+            string data = _dir + "data.sqlite";
+            using (var connection = new System.Data.SQLite.SQLiteConnection($"Data Source={data}"))
+            {
+                connection.Open();
+                new System.Data.SQLite.SQLiteCommand("CREATE TABLE Isolates (COUNTRY_A TEXT, LABORATORY TEXT, SPEC_DATE DATE, ORGANISM TEXT, X_FARM TEXT, AMP_ND10 TEXT);" +
+                    "INSERT INTO Isolates VALUES ('ESP','H1','2024-03-01','eco','FA','12'), ('ESP','H1','2024-03-05','kpn','FB','6');", connection).ExecuteNonQuery();
+            }
+            modConfigurationRoutines.CreateNewLabDefault(false, true);
+            Globals.Laboratory.CountryCode = "ESP";
+            Globals.Laboratory.LaboratoryCode = "H1";
+            Globals.Laboratory.LaboratoryName = "Hospital Uno";
+            Assert.True(CreateLaboratoryFromData.CreateNewLabFromData(new[] { null, new TorroTec.FileNameInfo(data) }));
+            SaveAndReopen();
+            Assert.Contains("X_FARM", LaboratoryFields());
+            var lines = File.ReadAllLines(_dir + "LABESP.H1");
+            Assert.Equal(new[] { "FA,", "FB," }, lines.SkipWhile(l => l != "[Code list: X_FARM]").Skip(2).TakeWhile(l => l != ""));
         }
 
         [Fact]
@@ -622,8 +660,14 @@ namespace CSharp.Tests
         [Fact]
         public void EarsNetLaboratory() => ProgrammeLaboratoryReadBack(SpecialLabTypes.EARS_Net_CAESAR_Lab);
 
+        // the minimal configuration: the core fields and the GLASS module's
         [Fact]
-        public void GlassLaboratory() => ProgrammeLaboratoryReadBack(SpecialLabTypes.GLASS_AMR);
+        public void GlassLaboratory()
+        {
+            ProgrammeLaboratoryReadBack(SpecialLabTypes.GLASS_AMR, form => { if (form is CALNEVIO.GLASS.Library.GlassConfigurationDialog glass) glass.GlassList.Checked = true; });
+            Assert.True(Globals.Laboratory.GlassMode);
+            Assert.All(new[] { "PATIENT_ID", "SPEC_DATE", "ORGANISM", "INF_ORIGIN" }, field => Assert.Contains(field, LaboratoryFields()));
+        }
 
         // QUARIVAN: the data field modules of healthy and of diseased aquatic animals (OK stays off until one is
         // ticked), every panel offered, the guideline, the short field list
@@ -667,9 +711,13 @@ namespace CSharp.Tests
         private static string[] LaboratoryFields() =>
             Globals.s_labDataFields.Skip(1).Take(Globals.s_numLabDataFieldsWithoutAbx).Select(f => f.dbName).ToArray();
 
-        // the fields of the EARS-Net module that the laboratory lacks (it has the carbapenem field)
+        // the fields of the EARS-Net module that the laboratory lacks (here the carbapenem field too, which its prompt names)
         [Fact]
-        public void EarsNetUpdate() => Assert.Equal(new[] { "INF_ORIGIN", "MECA_PCR", "PBP2A_AGGL" }, ProgrammeUpdate(SpecialLabTypes.EARS_Net_CAESAR_Lab));
+        public void EarsNetUpdate() => Assert.Equal(new[] { "INF_ORIGIN", "CARBAPENEM", "MECA_PCR", "PBP2A_AGGL" }, ProgrammeUpdate(SpecialLabTypes.EARS_Net_CAESAR_Lab, null, () =>
+        {
+            File.WriteAllLines(_dir + "LABESP.H1", File.ReadAllLines(_dir + "LABESP.H1").Where(l => !l.Contains(",CARBAPENEM,")));
+            Reopen();
+        }));
 
         [Fact]
         public void ElretiaUpdate()
