@@ -286,12 +286,11 @@ namespace CALNEVIO
 
 
 			var tempFld = new DataField[(DataEntryFieldList.Count - Information.UBound(DataEntryDrugs, 1) + 1)];
-			// j is the text box number (1-based, as FieldTextBoxNumber); box j is DataEntryFieldList[j - 1]
 			for (int j = 1, loopTo2 = DataEntryFieldList.Count; j <= loopTo2; j++)
 			{
 				var found = false;
 
-				ref var textBoxField = ref DataEntryFields[(int)Math.Round(Conversion.Val(((dynamic)DataEntryFieldList[j - 1]).Tag))];
+				ref var textBoxField = ref DataEntryFields[(int)Math.Round(Conversion.Val(((dynamic)DataEntryFieldList[j]).Tag))];
 
 				if (j >= 1 && j <= FirstAntibioticTextBoxNumber - 1)
 				{

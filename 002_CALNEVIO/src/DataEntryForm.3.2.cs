@@ -19,7 +19,14 @@ namespace CALNEVIO
 
         private int[,] _frameFieldNumbers = new int[1, 1]; // holds actual field numbers
 
-        private List<TextBox> DataEntryFieldList { get; set; } = new List<TextBox>(); // for building DataEntry screen
+        private TextBoxList DataEntryFieldList { get; set; } = new TextBoxList(); // for building DataEntry screen
+
+        // The text boxes by their number (FieldTextBoxNumber, CurrentTextBoxNumber), from 1 as in the
+        // Collection of the VB form; a foreach still sees the boxes alone.
+        internal class TextBoxList : List<TextBox>
+        {
+            public new TextBox this[int number] => base[number - 1];
+        }
 
         // pointers to specific field in main data entry screen
         private CoreFieldPositions TextBoxFieldNumber { get; set; } = new CoreFieldPositions();

@@ -241,7 +241,7 @@ namespace CALNEVIO
         }
 
         private static void PrintTopOfReportFromDataReader(ClinicalReportFormat theClinicalReportFormat, PrintDataContainer prn, int theFirstAntibioticTextBoxNumber, Drug[] theClinicalReportDrugs, string[] theTextBoxContents, 
-            IDataReader reader, DataField[] theClinicalReportFields, List<TextBox> textBoxes, bool thePrintFromScreen, string printValue, Organism organism, CurrentDrug[] theClinicalReportCurrentDrugs, SpecialBreakpoint[] theClinicalReportSpeciesBreakpoints, CurrentDrug[] theClinicalReportAdditionalBreakpoints)
+            IDataReader reader, DataField[] theClinicalReportFields, DataEntryForm.TextBoxList textBoxes, bool thePrintFromScreen, string printValue, Organism organism, CurrentDrug[] theClinicalReportCurrentDrugs, SpecialBreakpoint[] theClinicalReportSpeciesBreakpoints, CurrentDrug[] theClinicalReportAdditionalBreakpoints)
         {
             if (!string.IsNullOrWhiteSpace(theClinicalReportFormat.LogoFile) && File.Exists(theClinicalReportFormat.LogoFile))
             {
@@ -387,7 +387,7 @@ namespace CALNEVIO
         /// Converts a report field number into an index in theTextBoxContents, or -1 when no usable
         /// textbox shows that field.
         /// </summary>
-        private static int GetTextBoxNumberFromFieldNumber(int theFieldNumber, List<TextBox> textBoxes, int theFirstAntibioticTextBoxNumber, int theNumAntibiotics)
+        private static int GetTextBoxNumberFromFieldNumber(int theFieldNumber, DataEntryForm.TextBoxList textBoxes, int theFirstAntibioticTextBoxNumber, int theNumAntibiotics)
         {
             int functionReturnValue;
 

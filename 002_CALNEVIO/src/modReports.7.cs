@@ -345,7 +345,7 @@ namespace CALNEVIO
         /// be changed here.
         /// </summary>
         public static void PrintClinicalReportFromReader(ref ClinicalReportFormat TheClinicalReportFormat, ref bool ThePrintFromScreen, IDataReader reader, ref DataField[] TheClinicalReportFields, ref DataFieldOtherInfo[] TheClinicalReportFieldsOtherInfo, 
-                                                         ref Drug[] TheClinicalReportDrugs, ref CurrentDrug[] TheClinicalReportCurrentDrugs, ref SpecialBreakpoint[] TheClinicalReportSpeciesBreakpoints, ref CurrentDrug[] TheClinicalReportAdditionalBreakpoints, ref string[] TheTextBoxContents, ref List<TextBox> textBoxes, 
+                                                         ref Drug[] TheClinicalReportDrugs, ref CurrentDrug[] TheClinicalReportCurrentDrugs, ref SpecialBreakpoint[] TheClinicalReportSpeciesBreakpoints, ref CurrentDrug[] TheClinicalReportAdditionalBreakpoints, ref string[] TheTextBoxContents, ref DataEntryForm.TextBoxList textBoxes, 
                                                          ref int TheFirstAntibioticTextBoxNumber, ref ExpertRule[] TheExpertRulesAlerts, ref ExpertRule[] TheExpertRulesAbxReporting, ref ExpertRule[] TheExpertRulesAbxInterpretation, ref int[,] TheDrugPanelsSelective, ref int TheCurrentPanelNumber, 
                                                          PrintDataContainer printerData)
         {
@@ -777,7 +777,7 @@ namespace CALNEVIO
         /// placed right after the organism field, or at the end if no organism field is listed.
         /// Clinical messages follow when enabled.
         /// </summary>
-        private static void PrintBottomOfReportFromDataReader(PrintDataContainer printerData, ClinicalReportFormat theClinicalReportFormat, bool thePrintFromScreen, List<TextBox> textBoxes,
+        private static void PrintBottomOfReportFromDataReader(PrintDataContainer printerData, ClinicalReportFormat theClinicalReportFormat, bool thePrintFromScreen, DataEntryForm.TextBoxList textBoxes,
                                                              int theFirstAntibioticTextBoxNumber, Drug[] theClinicalReportDrugs, string[] theTextBoxContents, IDataReader reader,
                                                              DataField[] theClinicalReportFields, Organism organism, CurrentDrug[] theClinicalReportCurrentDrugs, SpecialBreakpoint[] theClinicalReportSpeciesBreakpoints,
                                                              CurrentDrug[] theClinicalReportAdditionalBreakpoints, ExpertRule[] theExpertRulesAlerts, int theCurrentPanelNumber, 

@@ -165,6 +165,31 @@ namespace CSharp.Tests
             }
         }
 
+        // The arrow keys move to the next or previous field, from the last (antibiotic) box round to the
+        // first, and a code picked from the field's code list goes into that field.
+        [Fact]
+        public void ArrowKeysMoveFieldToFieldAndAPickedCodeGoesIntoTheField()
+        {
+            string dir = OpenLaboratory();
+            using (var form = NewDataFile(dir + "W2026USA.TST"))
+            {
+                void press(Control from, Keys key) { from.Select(); Application.DoEvents(); Call(form, "DataEntryTextBox_KeyDown", form, new KeyEventArgs(key)); }
+                press(Box(form, "LAST_NAME"), Keys.Down);
+                Assert.Same(Box(form, "FIRST_NAME"), form.ActiveControl);
+                press(Box(form, "LAST_NAME"), Keys.Up);
+                Assert.Same(Box(form, "PATIENT_ID"), form.ActiveControl);
+                press(Get<System.Collections.Generic.List<TextBox>>(form, "_antibioticTextBoxes")[0], Keys.Down);
+                Assert.Same(Box(form, "PATIENT_ID"), form.ActiveControl);
+                Box(form, "SEX").Select();
+                Application.DoEvents();
+                var codes = Get<DataGridView>(form, "CodeDataGridView");
+                codes.ClearSelection();
+                codes.Rows.Cast<DataGridViewRow>().First(r => r.Cells[0].Value.ToString() == "m").Selected = true;
+                Assert.Equal("m", Box(form, "SEX").Text);
+                Assert.Equal("", Box(form, "DATE_BIRTH").Text);
+            }
+        }
+
         // Answers the message boxes that open, in turn, with the given buttons; returns how many were answered.
         static Func<int> AnswerMessageBoxes(params DialogResult[] answers)
         {
