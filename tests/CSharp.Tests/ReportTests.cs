@@ -117,6 +117,15 @@ namespace CSharp.Tests
             Assert.Contains("URINEESCCOLAMP20202575", text);
         }
 
+        // EPI on a laboratory without the age field: the report's GLASS export runs without the
+        // age rows (age group UNK), and section 5.2 holds the same GLASS table.
+        [Fact]
+        public void EpidemiologyReportWithoutAgeFieldWritesTheGlassTable()
+        {
+            File.WriteAllLines(s_programFolder + _configurationFile, File.ReadAllLines(s_programFolder + _configurationFile).Where(line => !line.StartsWith("Age,")));
+            Assert.Contains("URINEESCCOLAMP20202575", Run("EPI"));
+        }
+
         // EPI (the laboratory has a specimen code field, SPEC_CODE): the specimen category pie charts are drawn
         // (the charts stand-in under Mono) from the category totals file and put in the document; the
         // most frequent organism of the urine category: the 20 E. coli.

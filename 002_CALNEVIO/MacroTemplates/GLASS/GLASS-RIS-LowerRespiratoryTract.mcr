@@ -1,6 +1,6 @@
 Macro name = GLASS RIS - LOWRESP
 Laboratory = {GLASS laboratory file}
-Study = RIS and test measurements (Rows = SEX + AGE {GLASS date of admission})
+Study = RIS and test measurements (Rows = SEX {GLASS age} {GLASS date of admission})
 Organisms = ac-, eco, hin, kpn, sau, spn
 One per patient, unit = By patient, First isolate
 Isolates: SPEC_TYPE = sp

@@ -1,6 +1,6 @@
 Macro name = GLASS RIS - UROGENITAL
 Laboratory = {GLASS laboratory file}
-Study = RIS and test measurements (Rows = SEX + AGE {GLASS date of admission})
+Study = RIS and test measurements (Rows = SEX {GLASS age} {GLASS date of admission})
 Organisms = ngo
 One per patient, unit = By patient, First isolate
 Isolates: SPEC_TYPE = ug

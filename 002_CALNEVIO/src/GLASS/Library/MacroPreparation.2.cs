@@ -63,14 +63,14 @@ namespace CALNEVIO.GLASS.Library
                     GenerateNewSQLiteFileName(Globals.TemporaryFilesPath),
                     macroList,
                     remainingDataFiles); 
-            // Slot 0 of s_labDataFields is unused, so it is skipped. The result decides whether
-            // the macros break results down by admission year.
-            GenerateReportAndMacros(analysisFiles, reportTemplate,    Globals.s_labDataFields.Skip(1).Any(df => (df.dbName ?? "") == ( TorroTec.CommonFields.Location.DateOfAdmission ?? "")));
+            // Slot 0 of s_labDataFields is unused, so it is skipped. The results decide whether
+            // the macros break results down by age and by admission year.
+            GenerateReportAndMacros(analysisFiles, reportTemplate,    Globals.s_labDataFields.Skip(1).Any(df => (df.dbName ?? "") == ( TorroTec.CommonFields.Location.DateOfAdmission ?? "")), Globals.s_labDataFields.Skip(1).Any(df => (df.dbName ?? "") == (TorroTec.CommonFields.Origin.Age ?? "")));
 
             return analysisFiles;
         }
 
-        private static void GenerateReportAndMacros(AnalysisFiles analysisFiles, string reportTemplate,  bool dateOfAdmissionFieldPresent)
+        private static void GenerateReportAndMacros(AnalysisFiles analysisFiles, string reportTemplate,  bool dateOfAdmissionFieldPresent, bool ageFieldPresent)
         {
 
             var dataFilesForMacros = GenerateDataFileList(analysisFiles.DataFiles);
@@ -91,7 +91,7 @@ namespace CALNEVIO.GLASS.Library
                             List<string> macroFileList = new List<string>();
                             foreach (var item in analysisFiles.AnalysisMacros)
                             {
-                                PopulateMacro(dataFilesForMacros,  analysisFiles.SQLiteDatabase, item, macroFileList,  dateOfAdmissionFieldPresent);
+                                PopulateMacro(dataFilesForMacros,  analysisFiles.SQLiteDatabase, item, macroFileList,  dateOfAdmissionFieldPresent, ageFieldPresent);
                             }
                             // Aggregate with no seed throws on an empty list. It is safe here
                             // because CreateReportAndMacros rejects an empty macro list before
@@ -108,7 +108,7 @@ namespace CALNEVIO.GLASS.Library
         /// <summary>
         /// newAccessFile receives the SQLite database path, and that path is put into each macro.
         /// </summary>
-        private static void PopulateMacro(string dataFileList,  string newAccessFile, string macroTemplate, List<string> macroFileList, bool dateOfAdmissionFieldPresent)
+        private static void PopulateMacro(string dataFileList,  string newAccessFile, string macroTemplate, List<string> macroFileList, bool dateOfAdmissionFieldPresent, bool ageFieldPresent)
         {
             var macroFile = string.Format("{0}{1}", Globals.ApplicationGLASSMacroTemplatePath, macroTemplate);
             var newMacro = GenerateNewMacroFileName(Globals.TemporaryFilesPath);
@@ -125,8 +125,9 @@ namespace CALNEVIO.GLASS.Library
                         sLine = sLine.Replace(MacroTemplateKeys.LabFile, Globals.Laboratory.ConfigurationFile);
                         sLine = sLine.Replace(MacroTemplateKeys.DataFiles, dataFileList);
                         sLine = sLine.Replace(MacroTemplateKeys.SQLiteFileFullPath, newAccessFile);
-                        // When the field is missing, the key is removed and no year breakdown is
-                        // added.
+                        // When the field is missing, the key is removed and no age or year breakdown
+                        // is added.
+                        sLine = sLine.Replace(MacroTemplateKeys.Age, Microsoft.VisualBasic.Interaction.IIf(ageFieldPresent, "+AGE", string.Empty).ToString());
                         sLine = sLine.Replace(MacroTemplateKeys.DateOfAdmission, Microsoft.VisualBasic.Interaction.IIf(dateOfAdmissionFieldPresent, "+DATE_ADMIS by Year", string.Empty).ToString());
 
                         newMacroStream.WriteLine(sLine);

@@ -57,6 +57,7 @@ namespace CALNEVIO.GLASS.Library
         public const string LabFile = "{GLASS laboratory file}";
         public const string DataFiles = "{GLASS data files}";
         public const string SQLiteFileFullPath = "{GLASS SQLite file}";
+        public const string Age = "{GLASS age}";
         public const string DateOfAdmission = "{GLASS date of admission}";
     }
 }
