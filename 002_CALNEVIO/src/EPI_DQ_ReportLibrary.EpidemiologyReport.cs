@@ -163,9 +163,10 @@ namespace CALNEVIO
                     int analysisSection = 0;
                     modAnalysisRoutines.MacroAnalyses.ReadRunReport(ref macroName, ref reportPath, reportName, ref reportComponents, ref componentSelected, ref inputDataFiles, ref analysisCriteria, ref outputMode, ref analysisOutputFileInfo, ref ignoreQualityControl, ref retainDataFromFilesBeingRun, ref analysisSection, -1, false, new DateTime(), new DateTime(), -1, true, antibiogramMinimumNumberOfIsolates, antibiogramMinimumPercentageOfIsolates, antibiogramUseNonResistantStatistics);
                 }
-                if (!Globals.CancelAnalysis)
+                // the GLASS files that the sections 5.2 (GLASS tables) and 5.3 (SDG) read, made as the MIMETIA report makes them;
+                // the GLASS tables are stratified by sex, so without a SEX field these sections stay empty
+                if (!Globals.CancelAnalysis && Globals.s_labDataFields.Skip(1).Any(df => df.dbName == CommonFields.Origin.Sex))
                 {
-                    // the GLASS files that the sections 5.2 (GLASS tables) and 5.3 (SDG) read, made as the MIMETIA report makes them
                     var glassFiles = GLASS.Library.MacroPreparation.CreateReportAndMacros(inputDataFiles, GLASS.Library.MacroTemplates.AllMacros);
                     GLASS.Output.RunExport(inputDataFiles, glassFiles, DateTime.Now.Year, Globals.TemporaryFilesPath + GLASS_AnalysisOutputFiles.RIS.FileName, Globals.TemporaryFilesPath + GLASS_AnalysisOutputFiles.Samples.FileName, "DS1", false, default, default, -1, true);
                 }

@@ -118,12 +118,16 @@ namespace CSharp.Tests
         }
 
         // EPI on a laboratory without the age field: the report's GLASS export runs without the
-        // age rows (age group UNK), and section 5.2 holds the same GLASS table.
+        // age rows (age group UNK), and section 5.2 holds the same GLASS table; without sex too, the
+        // report is written without its GLASS tables.
         [Fact]
-        public void EpidemiologyReportWithoutAgeFieldWritesTheGlassTable()
+        public void EpidemiologyReportWithoutAgeOrSexFieldIsWritten()
         {
             File.WriteAllLines(s_programFolder + _configurationFile, File.ReadAllLines(s_programFolder + _configurationFile).Where(line => !line.StartsWith("Age,")));
             Assert.Contains("URINEESCCOLAMP20202575", Run("EPI"));
+            // without SEX the GLASS tables (stratified by sex) are left out and the rest of the report is written
+            File.WriteAllLines(s_programFolder + _configurationFile, File.ReadAllLines(s_programFolder + _configurationFile).Where(line => !line.StartsWith("Sex,")));
+            Assert.DoesNotContain("URINEESCCOLAMP", Run("EPI"));
         }
 
         // EPI (the laboratory has a specimen code field, SPEC_CODE): the specimen category pie charts are drawn
