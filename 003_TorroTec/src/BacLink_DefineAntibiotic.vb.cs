@@ -717,9 +717,9 @@ namespace TorroTec
             // assigns it to the local codes, and focus moves to OK so Enter confirms.
             if (visibleRows == 1)
             {
-                // GetFirstRow returns the index of the first displayed row. With one visible row,
-                // that is the match.
-                AntibioticsDataGrid.Rows[AntibioticsDataGrid.Rows.GetFirstRow(DataGridViewElementStates.Displayed)].Selected = true;
+                // GetFirstRow returns the index of the first visible row. With one visible row,
+                // that is the match (no row is displayed yet while the form loads).
+                AntibioticsDataGrid.Rows[AntibioticsDataGrid.Rows.GetFirstRow(DataGridViewElementStates.Visible)].Selected = true;
                 OkButton.Focus();
             }
 
@@ -915,7 +915,7 @@ namespace TorroTec
                 AntibioticsTable.Rows.Add(newRow);
             }
 
-            AntibioticsDataGrid.DataSource = AntibioticsTable;
+            AntibioticsDataGrid.FillRows(AntibioticsTable);
             DoubleBufferedDataGridView dg = AntibioticsDataGrid;
             dg.Columns[ColumnNames.AbxCodeColumnHeader].HeaderText = TorroTec_Resources.Resources.CALNEVIOCode1.Replace("&", string.Empty);
             dg.Columns[ColumnNames.AbxNameColumnHeader].HeaderText = TorroTec_Resources.Resources.Name;

@@ -1,4 +1,5 @@
 using System;
+using System.Data;
 using System.Text;
 using System.Windows.Forms;
 using System.Threading;
@@ -151,6 +152,19 @@ namespace TorroTec
             // The result can be negative when the client area is narrower than the headers, scroll
             // bar and border.
             return this.ClientSize.Width - rowHeaderWidth - verticalScrollBarWidth - borderWidth;
+        }
+
+        /// <summary>
+        /// Fills the grid with the table's rows, one text column per table column (named as it), without binding it:
+        /// under Mono a bound grid cannot hide the row at its binding position, which CurrentCell = null leaves in place,
+        /// so a search that hides rows needs the grid filled this way.
+        /// </summary>
+        public void FillRows(DataTable table)
+        {
+            foreach (DataColumn column in table.Columns)
+                Columns.Add(column.ColumnName, column.ColumnName);
+            foreach (DataRow row in table.Rows)
+                Rows.Add(row.ItemArray);
         }
 
         private void AdjustFillWidth(object s, DataGridViewColumnEventArgs e)

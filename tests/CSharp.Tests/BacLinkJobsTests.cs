@@ -364,13 +364,16 @@ namespace CSharp.Tests
         }
 
         // Data fields: a sample of the laboratory's file is opened and its columns are matched
-        // to the program's fields (patient, a date with its format).
+        // to the program's fields (patient, a date with its format); an antibiotic column named
+        // by its code is defined through the search of the antibiotic list.
         [Fact]
         public void DataFieldsAreMatchedOnASampleFile()
         {
             string dir = NewFolder();
             SaveFormat(dir, "lab.cfg", "Hospital", () => Globals.BaclinkConfig.ImportFile.CodePage = 1252);
-            File.WriteAllBytes(dir + "sample.txt", System.Text.Encoding.GetEncoding(1252).GetBytes("N\u00b0 PATIENT\tDATE\r\nP1\t2024-02-03\r\n"));
+            File.Copy(Path.Combine(Path.GetDirectoryName(typeof(CodeLookup).Assembly.Location), "Codes", "LEGACY_GENERAL_BREAKPOINTS.txt"), dir + "LEGACY_GENERAL_BREAKPOINTS.txt");
+            Assert.True(CodeLookup.LoadAntibiotics(dir, ref Globals.AntibioticsTable));
+            File.WriteAllBytes(dir + "sample.txt", System.Text.Encoding.GetEncoding(1252).GetBytes("N\u00b0 PATIENT\tDATE\tAMP\r\nP1\t2024-02-03\tR\r\n"));
             using (var fields = new MatchDataFieldsType())
             {
                 Call(fields, "frmConfigFields_Load");
@@ -383,11 +386,30 @@ namespace CSharp.Tests
                         AllControls(f).OfType<Button>().Single(b => b.Text == "Open").PerformClick();
                     }
                 });
-                Assert.Equal(new[] { "N\u00b0 PATIENT = P1", "DATE = 2024-02-03" }, fields.lstLocalFields.Items.Cast<object>().Skip(1).Select(i => i.ToString()));
+                Assert.Equal(new[] { "N\u00b0 PATIENT = P1", "DATE = 2024-02-03", "AMP = R" }, fields.lstLocalFields.Items.Cast<object>().Skip(1).Select(i => i.ToString()));
                 Assert.NotEqual(IntPtr.Zero, fields.lvCalnevioFields.Handle);
                 Match(fields, 1, Globals.FieldNumber.PatientNumber);
                 Match(fields, 2, Globals.FieldNumber.SpecimenDate, "YYYY-MM-DD");
+
+                Call(fields, "CmdModifyAntibioticList_0_Click");
+                fields.lstLocalFields.SelectedIndex = 3;
+                Call(fields, "cmdMatchFields_Click");
+                AnswerDialogs(() => Call(fields, "CmdModifyAntibioticList_2_Click"), new Dictionary<string, Action<Form>>
+                {
+                    ["BacLinkDefineAntibiotic"] = f =>
+                    {
+                        // the search starts from the column name and hides the other antibiotics
+                        var grid = ((BacLinkDefineAntibiotic)f).AntibioticsDataGrid;
+                        var shown = grid.Rows.Cast<DataGridViewRow>().Where(r => r.Visible).ToList();
+                        Assert.InRange(shown.Count, 1, grid.Rows.Count - 1);
+                        shown.Single(r => (string)r.Cells[BacLinkDefineAntibiotic.ColumnNames.AbxCodeColumnHeader].Value == "AMP10").Selected = true;
+                        ((BacLinkDefineAntibiotic)f).OkButton.PerformClick();
+                    }
+                });
             }
+            Assert.Equal("AMP", Globals.ImportFileDrugs[1].DrugResultField);
+            Assert.Equal("AMP", Globals.ImportFileDrugs[1].DrugCalnevioCode);
+            Assert.Equal("10", Globals.ImportFileDrugs[1].DrugCalnevioPotency);
             Assert.Equal("N\u00b0 PATIENT", Globals.BacLinkFields[Globals.FieldNumber.PatientNumber].ImportField.LocalFieldName);
             Assert.Equal("DATE", Globals.BacLinkFields[Globals.FieldNumber.SpecimenDate].ImportField.LocalFieldName);
             Assert.Equal("YYYY-MM-DD", Globals.BaclinkConfig.SpecimenDate.DateFormat);
