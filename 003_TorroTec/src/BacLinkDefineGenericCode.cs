@@ -452,7 +452,8 @@ namespace TorroTec
             // codes.
             if (visibleRowCount == 1)
             {
-                grid.Rows[grid.Rows.GetFirstRow(DataGridViewElementStates.Displayed)].Selected = true;
+                // the first visible row: no row is displayed yet while the form loads
+                grid.Rows[grid.Rows.GetFirstRow(DataGridViewElementStates.Visible)].Selected = true;
                 OkButton.Focus();
             }
 
@@ -565,7 +566,7 @@ namespace TorroTec
             AvailableCodesTable.Rows.Add(ignoredCodeRow);
             AvailableCodesTable.AcceptChanges();
 
-            this.AvailableCodesDataGrid.DataSource = this.AvailableCodesTable;
+            this.AvailableCodesDataGrid.FillRows(this.AvailableCodesTable);
             var grid = this.AvailableCodesDataGrid;
             grid.Columns[ColumnNames.CodeColumnHeader].HeaderText = TorroTec_Resources.Resources.CALNEVIOCode1.Replace("&", string.Empty);
             grid.Columns[ColumnNames.DescriptionColumnHeader].HeaderText = TorroTec_Resources.Resources.Name;

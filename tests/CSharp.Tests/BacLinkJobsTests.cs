@@ -244,8 +244,11 @@ namespace CSharp.Tests
         public void ConversionRunsFromTheMainWindow()
         {
             string dir = NewFolder();
-            File.Copy(Path.Combine(Path.GetDirectoryName(typeof(CodeLookup).Assembly.Location), "Codes", "LEGACY_GENERAL_BREAKPOINTS.txt"), dir + "LEGACY_GENERAL_BREAKPOINTS.txt");
-            Assert.True(CodeLookup.LoadAntibiotics(dir, ref Globals.AntibioticsTable));
+            // the organisms and antibiotics the program's start reads from its folder
+            Globals.ApplicationPath = Path.GetDirectoryName(typeof(CodeLookup).Assembly.Location) + Path.DirectorySeparatorChar;
+            Globals.ApplicationCodePath = Globals.ApplicationPath + "Codes" + Path.DirectorySeparatorChar;
+            MainModule.LoadCalnevioCodes();
+            Globals.ApplicationPath = Globals.ApplicationCodePath = dir;
             SaveFormat(dir, "lab.cfg", "Hospital", () =>
             {
                 Globals.BaclinkConfig.ImportFile.MethodTested[0] = true;
@@ -260,7 +263,7 @@ namespace CSharp.Tests
                 Globals.ImportFileDrugs[1] = new Type_ImportAntibioticFields { DrugResultField = "AMP", DrugCalnevioCode = "AMP", DrugCalnevioPotency = "10", DrugTestMethod = 0 };
             });
             File.WriteAllText(dir + "CodeDict_Organism_LAB.txt", "LOCAL ORGANISM CODE\tCALNEVIO ORGANISM CODE\tORGANISM NAME\r\nE.COLI\teco\tEscherichia coli\r\n");
-            File.WriteAllText(dir + "lab.txt", "PATIENT\tDATE\tORG\tAMP\r\nP1\t03/02/2024\tE.COLI\t25\r\nP2\t04/02/2024\tKLEB\t12\r\n");
+            File.WriteAllText(dir + "lab.txt", "PATIENT\tDATE\tORG\tAMP\r\nP1\t03/02/2024\tE.COLI\t25\r\nP2\t04/02/2024\tPSEUDO\t12\r\n");
             Globals.BatchMode = false;
             // the conversion's events are static: windows of the tests before no longer listen
             foreach (var field in typeof(ImportRoutines).GetFields(BindingFlags.Static | BindingFlags.NonPublic).Where(f => typeof(Delegate).IsAssignableFrom(f.FieldType)))
@@ -289,8 +292,7 @@ namespace CSharp.Tests
                             Application.DoEvents();
                         while (!main.Enabled && DateTime.Now < until);
                     };
-                    // The review lists the organism column with its code KLEB. (Defining it goes on in
-                    // TorroTec's BacLinkDefineGenericCode, whose search filter fails under Mono.)
+                    // The review lists the organism column with its code PSEUDO.
                     var seen = AnswerDialogs(convert, new Dictionary<string, Action<Form>>
                     {
                         ["NewCodeSummary"] = summary =>
@@ -300,7 +302,7 @@ namespace CSharp.Tests
                                 ["ChooseNewCodeToDefine"] = choose =>
                                 {
                                     var codes = (ListBox)Get(choose, "CodesListBox");
-                                    Assert.Equal(new[] { "KLEB" }, codes.Items.Cast<string>());
+                                    Assert.Equal(new[] { "PSEUDO" }, codes.Items.Cast<string>());
                                     choose.Close();
                                 }
                             });
@@ -314,9 +316,23 @@ namespace CSharp.Tests
                     Assert.Contains(seen, d => d.StartsWith("NewCodeSummary"));
                     Assert.True(main.Enabled);
 
-                    // The user defines the code; the second conversion recognises it.
-                    var entry = new DictionaryInfoEntry { DictLocalCode = "KLEB", DictCalnevioCode = "kpn", DictFullText = "Klebsiella pneumoniae" };
-                    ImportRoutines.SaveCodeToDictionary(ref Globals.BaclinkConfig.OrganismDictionary, ref entry);
+                    // The user defines the code there: its definition searches the organisms for
+                    // it, finds one and selects it; the second conversion recognises it.
+                    using (var choose = new ChooseNewCodeToDefine("ORG", false, null))
+                    {
+                        var codes = (ListBox)Get(choose, "CodesListBox");
+                        codes.SelectedIndex = 0;
+                        AnswerDialogs(() => Call(choose, "DefineButton_Click"), new Dictionary<string, Action<Form>>
+                        {
+                            ["BacLinkDefineGenericCode"] = define =>
+                            {
+                                var code = (BacLinkDefineGenericCode)define;
+                                Assert.Equal("pae", code.RetrieveResults().Rows[0][BacLinkDefineGenericCode.ColumnNames.CodeColumnHeader]);
+                                code.OkButton.PerformClick();
+                            }
+                        });
+                        Assert.Empty(codes.Items);
+                    }
                     seen = AnswerDialogs(convert);
                     Assert.DoesNotContain(seen, d => d.StartsWith("ErrorDialog") || d.Contains("Define Codes"));
                 }
@@ -328,7 +344,7 @@ namespace CSharp.Tests
             using (var conn = new System.Data.SQLite.SQLiteConnection("Data Source=" + dir + "out.sqlite"))
             {
                 conn.Open();
-                Assert.Equal("kpn", new System.Data.SQLite.SQLiteCommand("SELECT ORGANISM FROM Isolates WHERE PATIENT_ID = 'P2'", conn).ExecuteScalar());
+                Assert.Equal("pae", new System.Data.SQLite.SQLiteCommand("SELECT ORGANISM FROM Isolates WHERE PATIENT_ID = 'P2'", conn).ExecuteScalar());
             }
         }
 
