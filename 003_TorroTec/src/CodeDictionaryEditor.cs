@@ -10,14 +10,15 @@ namespace TorroTec
 {
     /// <summary>
     /// Editor of a code dictionary (a comma- or tab-delimited text file whose first line names the columns), opened from
-    /// the code-list screens of CALNEVIO and BacLink. Codes passed in that the dictionary does not hold yet are added as
-    /// new rows (in the local-code column) for the user to define; Save writes the grid back to the file.
+    /// the code-list screens of CALNEVIO and BacLink. The callers pass the dictionary's field names (the header fields
+    /// BacLink's ImportCodesFromFile reads, CALNEVIO's code and description fields): a dictionary file without a header
+    /// line gets them as its columns. Save writes the grid back to the file.
     /// </summary>
     public class CodeDictionaryEditor : FormTemplate
     {
         private DictionaryInfo m_Dictionary;
         private readonly Encoding m_Encoding;
-        private readonly string[] m_Codes;
+        private readonly string[] m_FieldNames;
         private readonly Dictionary<string, bool> m_TempFiles;
         private readonly string m_TempFolderPath;
         private readonly string m_ApplicationCodePath;
@@ -37,7 +38,7 @@ namespace TorroTec
         public bool RecordsetChanged { get; set; } = false;
 
         public CodeDictionaryEditor(DictionaryInfo dictionaryInformation, Dictionary<string, bool> tempFiles, string tempFolderPath, string applicationCodePath,
-            string[] codes, Encoding fileEncoding, Type_BacLinkConfiguration bacLinkConfig = default, Type_ImportExportFields[] bacLinkFields = null,
+            string[] fieldNames, Encoding fileEncoding, Type_BacLinkConfiguration bacLinkConfig = default, Type_ImportExportFields[] bacLinkFields = null,
             DataTable antibioticsTable = null, Type_StandardFields fieldNumber = default, Type_CalnevioOrganism[] calnevioOrganisms = null,
             Specimen[] calnevioSpecimens = null, Criteria[] criteria = null, Type_ImportAntibioticFields[] importFileDrugs = null)
         {
@@ -46,7 +47,7 @@ namespace TorroTec
             m_TempFiles = tempFiles;
             m_TempFolderPath = tempFolderPath;
             m_ApplicationCodePath = applicationCodePath;
-            m_Codes = codes ?? Array.Empty<string>();
+            m_FieldNames = fieldNames ?? Array.Empty<string>();
             m_BacLinkConfig = bacLinkConfig;
             m_BacLinkFields = bacLinkFields;
             m_AntibioticsTable = antibioticsTable;
@@ -60,7 +61,6 @@ namespace TorroTec
 
             Text = Text + "      " + DictionaryFileName;
             LoadFileToGrid();
-            AddNewCodes();
             DataGridView1.DataSource = m_Table;
             cmdDeleteLine.Enabled = m_Table.Rows.Count > 0;
         }
@@ -74,8 +74,8 @@ namespace TorroTec
         internal DataTable GridTable => m_Table;
 
         /// <summary>
-        /// Reads the dictionary file into the grid table: the first non-blank line names the columns. A missing file
-        /// gives an empty Description/Code table.
+        /// Reads the dictionary file into the grid table: the first non-blank line names the columns. A missing or empty
+        /// file gives an empty table of the passed field names (Description/Code when none is passed).
         /// </summary>
         internal void LoadFileToGrid()
         {
@@ -83,8 +83,7 @@ namespace TorroTec
             string fullPath = (DictionaryFilePath ?? "") + (DictionaryFileName ?? "");
             if (string.IsNullOrEmpty(DictionaryFileName) || !File.Exists(fullPath))
             {
-                m_Table.Columns.Add("Description");
-                m_Table.Columns.Add("Code");
+                AddFieldColumns();
                 return;
             }
 
@@ -114,7 +113,15 @@ namespace TorroTec
                     break;
                 }
             }
+            if (header) AddFieldColumns();
             m_Table.AcceptChanges();
+        }
+
+        private void AddFieldColumns()
+        {
+            string[] names = m_FieldNames.Length > 0 ? m_FieldNames : new[] { "Description", "Code" };
+            for (int i = 0; i < names.Length; i++)
+                m_Table.Columns.Add(UniqueColumnName(names[i], i + 1));
         }
 
         private string UniqueColumnName(string name, int position)
@@ -122,36 +129,6 @@ namespace TorroTec
             string columnName = string.IsNullOrWhiteSpace(name) ? "Field" + position : name;
             while (m_Table.Columns.Contains(columnName)) columnName += "_";
             return columnName;
-        }
-
-        /// <summary>The column that holds the laboratory's own codes (first column when the dictionary names none).</summary>
-        private int LocalCodeColumn()
-        {
-            if (m_Dictionary.DictFieldNumLocalCode > 0 && m_Dictionary.DictFieldNumLocalCode <= m_Table.Columns.Count)
-                return m_Dictionary.DictFieldNumLocalCode - 1;
-            if (!string.IsNullOrEmpty(m_Dictionary.DictFieldNameLocalCode) && m_Table.Columns.Contains(m_Dictionary.DictFieldNameLocalCode))
-                return m_Table.Columns[m_Dictionary.DictFieldNameLocalCode].Ordinal;
-            return 0;
-        }
-
-        /// <summary>Adds a row for each passed code the dictionary does not hold yet.</summary>
-        private void AddNewCodes()
-        {
-            if (m_Table.Columns.Count == 0) return;
-            int codeColumn = LocalCodeColumn();
-            var known = new HashSet<string>(StringComparer.OrdinalIgnoreCase);
-            foreach (DataRow row in m_Table.Rows)
-                known.Add(string.Format("{0}", row[codeColumn]).Trim());
-            foreach (string code in m_Codes)
-            {
-                string theCode = (code ?? "").Trim();
-                if (theCode.Length == 0 || known.Contains(theCode)) continue;
-                var row = m_Table.NewRow();
-                row[codeColumn] = theCode;
-                m_Table.Rows.Add(row);
-                known.Add(theCode);
-                m_Dirty = true;
-            }
         }
 
         /// <summary>Writes the header and every row of the grid back to the dictionary file.</summary>

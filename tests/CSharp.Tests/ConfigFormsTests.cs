@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
+using System.Linq;
 using System.Text;
 using TorroTec;
 using Xunit;
@@ -11,7 +12,7 @@ namespace CSharp.Tests
     public class ConfigFormsTests
     {
         [Fact]
-        public void CodeDictionaryEditorAddsUnknownCodesOnceAndSavesThemBack()
+        public void CodeDictionaryEditorListsTheDictionaryCodesAndSavesThemBack()
         {
             string folder = Path.Combine(Path.GetTempPath(), "cde_" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
             Directory.CreateDirectory(folder);
@@ -24,17 +25,24 @@ namespace CSharp.Tests
                     DictFileFormat = "TEXT-TAB",
                     DictFieldNumLocalCode = 1
                 };
-                // "ec1" is the known code in other case; "KP2" is new and comes twice
-                using (var editor = new CodeDictionaryEditor(dict, new Dictionary<string, bool>(), folder, folder,
-                           new[] { "ec1", "KP2", "KP2", "" }, Encoding.UTF8))
+                // the callers hand over the dictionary's field names (BacLink: the header its dictionary reader found)
+                var fieldNames = new[] { "LOCAL_CODE", "CALNEVIO_CODE", "DESCRIPTION" };
+                using (var editor = new CodeDictionaryEditor(dict, new Dictionary<string, bool>(), folder, folder, fieldNames, Encoding.UTF8))
                 {
-                    Assert.Equal(2, editor.GridTable.Rows.Count);
+                    Assert.Equal("EC1", Assert.Single(editor.GridTable.Rows.Cast<System.Data.DataRow>())[0]);
+                    editor.GridTable.Rows.Add("KP2", "kpn", "Klebsiella pneumoniae");
                     Assert.True(editor.SaveFileFromGrid());
                 }
                 string[] lines = File.ReadAllLines(folder + "org.txt", Encoding.UTF8);
-                Assert.Equal(3, lines.Length);
-                Assert.Equal("EC1\teco\tEscherichia coli", lines[1]);
-                Assert.Equal("KP2\t\t", lines[2]);
+                Assert.Equal(new[] { "LOCAL_CODE\tCALNEVIO_CODE\tDESCRIPTION", "EC1\teco\tEscherichia coli", "KP2\tkpn\tKlebsiella pneumoniae" }, lines);
+
+                // a dictionary file not there yet: its columns are the field names
+                File.Delete(folder + "org.txt");
+                using (var editor = new CodeDictionaryEditor(dict, new Dictionary<string, bool>(), folder, folder, fieldNames, Encoding.UTF8))
+                {
+                    Assert.Equal(fieldNames, editor.GridTable.Columns.Cast<System.Data.DataColumn>().Select(c => c.ColumnName));
+                    Assert.Empty(editor.GridTable.Rows);
+                }
             }
             finally
             {
