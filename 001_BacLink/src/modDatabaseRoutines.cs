@@ -22,7 +22,8 @@ namespace BacLink
             ref Type_ImportExportFields field = ref fields[fieldNum];
             field.ImportField.LocalFieldName = localName;
             field.ImportField.LocalFixedValue = localFixedValue;
-            field.ImportField.CalnevioDescription = calnevioDescription;
+            // the field list shows (and translates) the field's own description unless the caller names another
+            field.ImportField.CalnevioDescription = string.IsNullOrEmpty(calnevioDescription) ? fieldName : calnevioDescription;
             field.ImportField.IncludeInDisplay = includeInDisplay;
             field.ImportField.IncludeInExport = includeInExport;
             field.ImportField.CurrentLocalValue = string.Empty;

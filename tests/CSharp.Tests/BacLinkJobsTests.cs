@@ -406,6 +406,8 @@ namespace CSharp.Tests
                 Assert.NotEqual(IntPtr.Zero, fields.lvCalnevioFields.Handle);
                 Match(fields, 1, Globals.FieldNumber.PatientNumber);
                 Match(fields, 2, Globals.FieldNumber.SpecimenDate, "YYYY-MM-DD");
+                // the program's fields are listed by their names
+                Assert.Equal("Identification number = N\u00b0 PATIENT", fields.lvCalnevioFields.Items.Cast<ListViewItem>().Single(item => Microsoft.VisualBasic.Conversion.Val(item.Tag) == Globals.FieldNumber.PatientNumber).Text);
 
                 Call(fields, "CmdModifyAntibioticList_0_Click");
                 fields.lstLocalFields.SelectedIndex = 3;
