@@ -3,6 +3,7 @@ using System.ComponentModel;
 using System.Data;
 using System.Diagnostics;
 using System.Drawing;
+using System.Linq;
 using System.Text;
 using System.Windows.Forms;
 using Microsoft.VisualBasic;
@@ -664,6 +665,8 @@ namespace BacLink
                 LaboratoryNameTextBox.Text = BaclinkConfig.LaboratoryName;
                 LaboratoryCodeTextBox.Text = BaclinkConfig.LaboratoryCode;
 
+                EnableDataFilter();
+
                 // Must stay last, because setting SelectedItem and the two text boxes above fires
                 // their change handlers, which set the flag even though nothing was edited.
                 _configChanges = false;
@@ -906,10 +909,20 @@ namespace BacLink
             {
                 ShowModalChild(this, form);
             }
+            EnableDataFilter();
 
             // The configuration is marked as changed whenever a sub-screen closes, whether or not
             // anything was edited in it.
             _configChanges = true;
+        }
+
+        /// <summary>
+        /// The data filter's criteria are checked against the values the conversion reads from the file's fields, so
+        /// the Data filter button is on once a field of the format is matched to a column of the file.
+        /// </summary>
+        private void EnableDataFilter()
+        {
+            FilterButton.Enabled = BacLinkFields.Skip(1).Any(f => !string.IsNullOrEmpty(f.ImportField.LocalFieldName));
         }
 
         private void CodesAndDatesButton_Click(object sender, EventArgs e)

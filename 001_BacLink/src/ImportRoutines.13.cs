@@ -643,9 +643,8 @@ namespace BacLink
                 ProcessLocalValues(ref localValue);
                 string[] orgValue;
                 string[] antimicrobial;
-                // checkFilterCriteria is a local passed by value, so it stays true here and the
-                // block below always runs.
-                CheckTextAndDateCriteria(s_importCriteria, Globals.BaclinkConfig.ExportFile.FilterOrCriteria, Globals.BacLinkFields, checkFilterCriteria, s_ageStartValue, s_ageEndValue);
+                // An isolate the criteria leave out is not written.
+                CheckTextAndDateCriteria(s_importCriteria, Globals.BaclinkConfig.ExportFile.FilterOrCriteria, Globals.BacLinkFields, ref checkFilterCriteria, s_ageStartValue, s_ageEndValue);
                 if (checkFilterCriteria)
                 {
                     var loopTo = s_importAntibioticResults.Length - 1;

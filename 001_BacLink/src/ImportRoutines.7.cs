@@ -313,7 +313,7 @@ namespace BacLink
  #region "CheckTextAndDateCriteria"
 
  private static void CheckTextAndDateCriteria(TorroTec.Criteria[] theCriteria, bool theOrCriteria,
- TorroTec.Type_ImportExportFields[] theDataFields, bool ifMeetsTextAndDateCriteria,
+ TorroTec.Type_ImportExportFields[] theDataFields, ref bool ifMeetsTextAndDateCriteria,
  float theAgeStartValue, float theAgeEndValue)
 		{
 			int a, i;
@@ -597,6 +597,7 @@ namespace BacLink
 					break;
 				}
 			}
+			ifMeetsTextAndDateCriteria = ifMeetsCriteria;
 		}
  #endregion
 	/// <summary>

@@ -443,19 +443,22 @@ namespace CSharp.Tests
             Call(fields, "cmdMatchFields_Click");
         }
 
-        // Data filter: user-defined criteria open the criteria list, which offers to leave out
+        // Data filter: the button is on for a format whose fields are read from the file;
+        // user-defined criteria open the criteria list, which offers to leave out
         // the quality-control specimens (found by their type numbers in the specimen list).
         [Fact]
         public void DataFilterOffersToExcludeQualityControl()
         {
             string dir = NewFolder();
-            SaveFormat(dir, "lab.cfg", "Hospital");
+            SaveFormat(dir, "lab.cfg", "Hospital", () => Globals.BacLinkFields[Globals.FieldNumber.Sex].ImportField.LocalFieldName = "SEX");
             Globals.ApplicationPath = Path.GetDirectoryName(typeof(CodeLookup).Assembly.Location) + Path.DirectorySeparatorChar;
             Globals.ApplicationCodePath = Globals.ApplicationPath + "Codes" + Path.DirectorySeparatorChar;
             MainModule.LoadCalnevioSpecimens(); // the organism table can be built once per process, and other tests build it
             Globals.ApplicationPath = Globals.ApplicationCodePath = dir;
             using (var screen = new ConfigurationMainScreen())
             {
+                Call(screen, "ConfigurationMainScreen_Load");
+                Assert.True(screen.FilterButton.Enabled);
                 var seen = AnswerDialogs(() => Call(screen, "FilterButton_Click"), new Dictionary<string, Action<Form>>
                 {
                     ["DataFilterConfiguration"] = f =>

@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using System.Linq;
 using BacLink;
 using TorroTec;
 using Xunit;
@@ -123,6 +124,15 @@ namespace CSharp.Tests
             ImportRoutines.BeginImport(null, args);
             Assert.False(((Tuple<bool, long>)args.Result).Item1, "all codes recognised");
             Assert.Equal("kpn", ReadIsolates(dir + "out.sqlite").Rows[1]["ORGANISM"]);
+
+            // An isolate criterion of the format's data filter leaves the other isolates out.
+            Globals.Criteria = new Criteria[2];
+            Globals.Criteria[1] = new Criteria { VariableFieldNumber = Globals.FieldNumber.Organism, TextValues = "\tkpn\t", DisplayText = "kpn" };
+            Assert.True(BacLinkConfigurationLibrary.SaveConfigurationFile(config, Globals.BacLinkFields, Globals.Criteria, Globals.ImportFileDrugs, dir + Globals.ValidEntriesTempFile));
+            Globals.Criteria = new Criteria[1];
+            args = new System.ComponentModel.DoWorkEventArgs(new AnalysisLaunchOptions(dir + "lab.txt", string.Empty, dir + "out.sqlite", null));
+            ImportRoutines.BeginImport(null, args);
+            Assert.Equal("P2", ReadIsolates(dir + "out.sqlite").Rows.Cast<System.Data.DataRow>().Single()["PATIENT_ID"]);
         }
 
         private static System.Data.DataTable ReadIsolates(string file)
