@@ -244,8 +244,11 @@ namespace CSharp.Tests
         public void ConversionRunsFromTheMainWindow()
         {
             string dir = NewFolder();
-            File.Copy(Path.Combine(Path.GetDirectoryName(typeof(CodeLookup).Assembly.Location), "Codes", "LEGACY_GENERAL_BREAKPOINTS.txt"), dir + "LEGACY_GENERAL_BREAKPOINTS.txt");
-            Assert.True(CodeLookup.LoadAntibiotics(dir, ref Globals.AntibioticsTable));
+            // the organisms and antibiotics the program's start reads from its folder
+            Globals.ApplicationPath = Path.GetDirectoryName(typeof(CodeLookup).Assembly.Location) + Path.DirectorySeparatorChar;
+            Globals.ApplicationCodePath = Globals.ApplicationPath + "Codes" + Path.DirectorySeparatorChar;
+            MainModule.LoadCalnevioCodes();
+            Globals.ApplicationPath = Globals.ApplicationCodePath = dir;
             SaveFormat(dir, "lab.cfg", "Hospital", () =>
             {
                 Globals.BaclinkConfig.ImportFile.MethodTested[0] = true;
@@ -260,7 +263,7 @@ namespace CSharp.Tests
                 Globals.ImportFileDrugs[1] = new Type_ImportAntibioticFields { DrugResultField = "AMP", DrugCalnevioCode = "AMP", DrugCalnevioPotency = "10", DrugTestMethod = 0 };
             });
             File.WriteAllText(dir + "CodeDict_Organism_LAB.txt", "LOCAL ORGANISM CODE\tCALNEVIO ORGANISM CODE\tORGANISM NAME\r\nE.COLI\teco\tEscherichia coli\r\n");
-            File.WriteAllText(dir + "lab.txt", "PATIENT\tDATE\tORG\tAMP\r\nP1\t03/02/2024\tE.COLI\t25\r\nP2\t04/02/2024\tKLEB\t12\r\n");
+            File.WriteAllText(dir + "lab.txt", "PATIENT\tDATE\tORG\tAMP\r\nP1\t03/02/2024\tE.COLI\t25\r\nP2\t04/02/2024\tPSEUDO\t12\r\n");
             Globals.BatchMode = false;
             // the conversion's events are static: windows of the tests before no longer listen
             foreach (var field in typeof(ImportRoutines).GetFields(BindingFlags.Static | BindingFlags.NonPublic).Where(f => typeof(Delegate).IsAssignableFrom(f.FieldType)))
@@ -289,8 +292,7 @@ namespace CSharp.Tests
                             Application.DoEvents();
                         while (!main.Enabled && DateTime.Now < until);
                     };
-                    // The review lists the organism column with its code KLEB. (Defining it goes on in
-                    // TorroTec's BacLinkDefineGenericCode, whose search filter fails under Mono.)
+                    // The review lists the organism column with its code PSEUDO.
                     var seen = AnswerDialogs(convert, new Dictionary<string, Action<Form>>
                     {
                         ["NewCodeSummary"] = summary =>
@@ -300,7 +302,7 @@ namespace CSharp.Tests
                                 ["ChooseNewCodeToDefine"] = choose =>
                                 {
                                     var codes = (ListBox)Get(choose, "CodesListBox");
-                                    Assert.Equal(new[] { "KLEB" }, codes.Items.Cast<string>());
+                                    Assert.Equal(new[] { "PSEUDO" }, codes.Items.Cast<string>());
                                     choose.Close();
                                 }
                             });
@@ -314,9 +316,23 @@ namespace CSharp.Tests
                     Assert.Contains(seen, d => d.StartsWith("NewCodeSummary"));
                     Assert.True(main.Enabled);
 
-                    // The user defines the code; the second conversion recognises it.
-                    var entry = new DictionaryInfoEntry { DictLocalCode = "KLEB", DictCalnevioCode = "kpn", DictFullText = "Klebsiella pneumoniae" };
-                    ImportRoutines.SaveCodeToDictionary(ref Globals.BaclinkConfig.OrganismDictionary, ref entry);
+                    // The user defines the code there: its definition searches the organisms for
+                    // it, finds one and selects it; the second conversion recognises it.
+                    using (var choose = new ChooseNewCodeToDefine("ORG", false, null))
+                    {
+                        var codes = (ListBox)Get(choose, "CodesListBox");
+                        codes.SelectedIndex = 0;
+                        AnswerDialogs(() => Call(choose, "DefineButton_Click"), new Dictionary<string, Action<Form>>
+                        {
+                            ["BacLinkDefineGenericCode"] = define =>
+                            {
+                                var code = (BacLinkDefineGenericCode)define;
+                                Assert.Equal("pae", code.RetrieveResults().Rows[0][BacLinkDefineGenericCode.ColumnNames.CodeColumnHeader]);
+                                code.OkButton.PerformClick();
+                            }
+                        });
+                        Assert.Empty(codes.Items);
+                    }
                     seen = AnswerDialogs(convert);
                     Assert.DoesNotContain(seen, d => d.StartsWith("ErrorDialog") || d.Contains("Define Codes"));
                 }
@@ -328,7 +344,7 @@ namespace CSharp.Tests
             using (var conn = new System.Data.SQLite.SQLiteConnection("Data Source=" + dir + "out.sqlite"))
             {
                 conn.Open();
-                Assert.Equal("kpn", new System.Data.SQLite.SQLiteCommand("SELECT ORGANISM FROM Isolates WHERE PATIENT_ID = 'P2'", conn).ExecuteScalar());
+                Assert.Equal("pae", new System.Data.SQLite.SQLiteCommand("SELECT ORGANISM FROM Isolates WHERE PATIENT_ID = 'P2'", conn).ExecuteScalar());
             }
         }
 
@@ -364,13 +380,16 @@ namespace CSharp.Tests
         }
 
         // Data fields: a sample of the laboratory's file is opened and its columns are matched
-        // to the program's fields (patient, a date with its format).
+        // to the program's fields (patient, a date with its format); an antibiotic column named
+        // by its code is defined through the search of the antibiotic list.
         [Fact]
         public void DataFieldsAreMatchedOnASampleFile()
         {
             string dir = NewFolder();
             SaveFormat(dir, "lab.cfg", "Hospital", () => Globals.BaclinkConfig.ImportFile.CodePage = 1252);
-            File.WriteAllBytes(dir + "sample.txt", System.Text.Encoding.GetEncoding(1252).GetBytes("N\u00b0 PATIENT\tDATE\r\nP1\t2024-02-03\r\n"));
+            File.Copy(Path.Combine(Path.GetDirectoryName(typeof(CodeLookup).Assembly.Location), "Codes", "LEGACY_GENERAL_BREAKPOINTS.txt"), dir + "LEGACY_GENERAL_BREAKPOINTS.txt");
+            Assert.True(CodeLookup.LoadAntibiotics(dir, ref Globals.AntibioticsTable));
+            File.WriteAllBytes(dir + "sample.txt", System.Text.Encoding.GetEncoding(1252).GetBytes("N\u00b0 PATIENT\tDATE\tAMP\r\nP1\t2024-02-03\tR\r\n"));
             using (var fields = new MatchDataFieldsType())
             {
                 Call(fields, "frmConfigFields_Load");
@@ -383,11 +402,32 @@ namespace CSharp.Tests
                         AllControls(f).OfType<Button>().Single(b => b.Text == "Open").PerformClick();
                     }
                 });
-                Assert.Equal(new[] { "N\u00b0 PATIENT = P1", "DATE = 2024-02-03" }, fields.lstLocalFields.Items.Cast<object>().Skip(1).Select(i => i.ToString()));
+                Assert.Equal(new[] { "N\u00b0 PATIENT = P1", "DATE = 2024-02-03", "AMP = R" }, fields.lstLocalFields.Items.Cast<object>().Skip(1).Select(i => i.ToString()));
                 Assert.NotEqual(IntPtr.Zero, fields.lvCalnevioFields.Handle);
                 Match(fields, 1, Globals.FieldNumber.PatientNumber);
                 Match(fields, 2, Globals.FieldNumber.SpecimenDate, "YYYY-MM-DD");
+                // the program's fields are listed by their names
+                Assert.Equal("Identification number = N\u00b0 PATIENT", fields.lvCalnevioFields.Items.Cast<ListViewItem>().Single(item => Microsoft.VisualBasic.Conversion.Val(item.Tag) == Globals.FieldNumber.PatientNumber).Text);
+
+                Call(fields, "CmdModifyAntibioticList_0_Click");
+                fields.lstLocalFields.SelectedIndex = 3;
+                Call(fields, "cmdMatchFields_Click");
+                AnswerDialogs(() => Call(fields, "CmdModifyAntibioticList_2_Click"), new Dictionary<string, Action<Form>>
+                {
+                    ["BacLinkDefineAntibiotic"] = f =>
+                    {
+                        // the search starts from the column name and hides the other antibiotics
+                        var grid = ((BacLinkDefineAntibiotic)f).AntibioticsDataGrid;
+                        var shown = grid.Rows.Cast<DataGridViewRow>().Where(r => r.Visible).ToList();
+                        Assert.InRange(shown.Count, 1, grid.Rows.Count - 1);
+                        shown.Single(r => (string)r.Cells[BacLinkDefineAntibiotic.ColumnNames.AbxCodeColumnHeader].Value == "AMP10").Selected = true;
+                        ((BacLinkDefineAntibiotic)f).OkButton.PerformClick();
+                    }
+                });
             }
+            Assert.Equal("AMP", Globals.ImportFileDrugs[1].DrugResultField);
+            Assert.Equal("AMP", Globals.ImportFileDrugs[1].DrugCalnevioCode);
+            Assert.Equal("10", Globals.ImportFileDrugs[1].DrugCalnevioPotency);
             Assert.Equal("N\u00b0 PATIENT", Globals.BacLinkFields[Globals.FieldNumber.PatientNumber].ImportField.LocalFieldName);
             Assert.Equal("DATE", Globals.BacLinkFields[Globals.FieldNumber.SpecimenDate].ImportField.LocalFieldName);
             Assert.Equal("YYYY-MM-DD", Globals.BaclinkConfig.SpecimenDate.DateFormat);
@@ -403,19 +443,22 @@ namespace CSharp.Tests
             Call(fields, "cmdMatchFields_Click");
         }
 
-        // Data filter: user-defined criteria open the criteria list, which offers to leave out
+        // Data filter: the button is on for a format whose fields are read from the file;
+        // user-defined criteria open the criteria list, which offers to leave out
         // the quality-control specimens (found by their type numbers in the specimen list).
         [Fact]
         public void DataFilterOffersToExcludeQualityControl()
         {
             string dir = NewFolder();
-            SaveFormat(dir, "lab.cfg", "Hospital");
+            SaveFormat(dir, "lab.cfg", "Hospital", () => Globals.BacLinkFields[Globals.FieldNumber.Sex].ImportField.LocalFieldName = "SEX");
             Globals.ApplicationPath = Path.GetDirectoryName(typeof(CodeLookup).Assembly.Location) + Path.DirectorySeparatorChar;
             Globals.ApplicationCodePath = Globals.ApplicationPath + "Codes" + Path.DirectorySeparatorChar;
             MainModule.LoadCalnevioSpecimens(); // the organism table can be built once per process, and other tests build it
             Globals.ApplicationPath = Globals.ApplicationCodePath = dir;
             using (var screen = new ConfigurationMainScreen())
             {
+                Call(screen, "ConfigurationMainScreen_Load");
+                Assert.True(screen.FilterButton.Enabled);
                 var seen = AnswerDialogs(() => Call(screen, "FilterButton_Click"), new Dictionary<string, Action<Form>>
                 {
                     ["DataFilterConfiguration"] = f =>
