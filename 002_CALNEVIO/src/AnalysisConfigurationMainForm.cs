@@ -673,15 +673,15 @@ namespace CALNEVIO
         {
             AnalysisStatusLabel.Text = string.Empty;
 
+            // The analysis settings are reset each time the form loads.
+            modAnalysisRoutines.InitializeAnalysis(ref Globals.Analysis, ref Globals.s_analysisOptions, ref Globals.s_analysisAlerts, ref Globals.s_analysisExportFiles, ref Globals.s_analysisClusterDetectionOptions);
+
             // The combo starts at -1, so this raises SelectedIndexChanged, which sets screen
-            // output and hides the file boxes.
+            // output (of the settings just reset) and hides the file boxes.
             OutputFormatsComboBox.SelectedIndex = 0; //-- select screen
             FirstExportFileTextBox.Text = string.Empty;
             SecondExportFileTextBox.Text = string.Empty;
             _firstAnalysisOfSession = true;
-
-            // The analysis settings are reset each time the form loads.
-            modAnalysisRoutines.InitializeAnalysis(ref Globals.Analysis, ref Globals.s_analysisOptions, ref Globals.s_analysisAlerts, ref Globals.s_analysisExportFiles, ref Globals.s_analysisClusterDetectionOptions);
 
             AnalysisInProgress(false);
 

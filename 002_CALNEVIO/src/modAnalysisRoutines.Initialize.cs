@@ -18,11 +18,23 @@ namespace CALNEVIO
                 Study = AnalysisStudyTypes.NotSet,
                 OutputMode = OutputModes.NotSet,
                 HistogramAntibiotics = new int[1],
+                // no antibiotics chosen: all of them, as a macro naming none
+                AllAntibiotics = true,
                 RisSummaryColumnVariables = new List<SusceptibilitySummaryTypes>(),
                 ExportedGraphs = new List<GraphExportInfo>(),
             };
+            // Time intervals start at month, as the analysis screen's interval lists and a macro naming none do;
+            // the summaries show tables and graphs, as a macro naming neither does
+            analysis.RisShowTables = analysis.RisShowGraphs = analysis.RisSummaryShowTables = analysis.RisSummaryShowGraphs = true;
+            analysis.ProfileSummaryShowTables = analysis.ProfileSummaryShowGraphs = analysis.LineListingSummaryShowTables = analysis.LineListingSummaryShowGraphs = true;
+            analysis.ClusterAlertsDetailsShowTables = analysis.ClusterAlertsDetailsShowGraphs = analysis.ClusterAlertsSummaryShowTables = analysis.ClusterAlertsSummaryShowGraphs = true;
+            analysis.RisRowTimeInterval1 = analysis.RisRowTimeInterval2 = analysis.RisRowTimeInterval3 = "m";
+            analysis.RisSummaryRowTimeInterval1 = analysis.RisSummaryRowTimeInterval2 = analysis.RisSummaryRowTimeInterval3 = "m";
+            analysis.ProfileSummaryRowTimeInterval1 = analysis.ProfileSummaryRowTimeInterval2 = analysis.ProfileSummaryRowTimeInterval3 = "m";
+            analysis.ListingSummaryRowTimeInterval1 = analysis.ListingSummaryRowTimeInterval2 = analysis.ListingSummaryRowTimeInterval3 = "m";
+            analysis.ProfileSummaryColumnTimeInterval = analysis.ListingSummaryColumnTimeInterval = analysis.ClusterAlertsColumnTimeInterval = "m";
 
-            // Disk zones from 6 to 40 mm; MICs over the whole range the option screens offer (0.002
+            // Disk zones from 6 to 41 mm (the option screens offer 7 to 81 mm in odd steps); MICs over the whole range the option screens offer (0.002
             // to 2048, as DefineAcceptableMicValues lays it out). The interpretation engine starts from its default settings.
             analysisOptions = new AnalysisOptions
             {
@@ -30,10 +42,14 @@ namespace CALNEVIO
                 ByPhenotypeAntibiotics = new int[1],
                 NumBarsHistogram = new short[3],
                 LowDiskValue = 6,
-                HighDiskValue = 40,
+                HighDiskValue = 41,
                 LowMicValue = 0.002f,
                 HighMicValue = 2048f,
                 AMR_EngineConfig = AMR_Engine.InterpretationConfiguration.DefaultConfiguration(),
+                // the minimum numbers of the analysis screen
+                RIS_MinimumNumberOfIsolates = 20,
+                RIS_MinimumPercentageOfIsolates = 20,
+                ProfilesOmitNumMissingAbx = 1,
             };
 
             analysisAlerts = new AnalysisAlerts { BacTrackUncommonPerct = new int[4] };

@@ -221,6 +221,28 @@ namespace CSharp.Tests
             Assert.Equal((3, 3, 8), (Convert.ToInt32(cefoxitin["NUM_TESTED"]), Convert.ToInt32(cefoxitin["NUM_UNK"]), Convert.ToInt32(cefoxitin["NUM_NT"])));
         }
 
+        // The analysis-type screen on a fresh analysis (the analysis screen's start): it shows the starting
+        // values (time intervals by month) and OK on the %RIS tab sets the study the analysis runs.
+        [Fact]
+        public void AnalysisTypeScreenOpensOnAFreshAnalysisAndSetsTheStudy()
+        {
+            StartProgram();
+            File.WriteAllLines(Folder + "fresh.mcr", new[] { "Organisms = eco" });
+            LoadMacro("fresh.mcr");
+            modAnalysisRoutines.InitializeAnalysis(ref Globals.Analysis, ref Globals.s_analysisOptions, ref Globals.s_analysisAlerts, ref Globals.s_analysisExportFiles, ref Globals.s_analysisClusterDetectionOptions);
+            using (var form = new AnalysisSelection())
+            {
+                BindingFlags instance = BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public;
+                typeof(AnalysisSelection).GetMethod("LoadFormSettings", instance).Invoke(form, new object[] { form, EventArgs.Empty });
+                Assert.Equal("m", ((System.Windows.Forms.ComboBox)form.Controls.Find("IsolateListing_RF_Row1Date", true).Single()).SelectedValue);
+                var tabs = (System.Windows.Forms.TabControl)form.Controls.Find("TabContainer", true).Single();
+                tabs.SelectedTab = tabs.TabPages.Cast<System.Windows.Forms.TabPage>().Single(tab => tab.Name == "RisTab");
+                typeof(AnalysisSelection).GetMethod("OkButton_Click", instance).Invoke(form, new object[] { form, EventArgs.Empty });
+            }
+            Assert.Equal(AnalysisStudyTypes.RIS, Globals.Analysis.Study);
+            Assert.Equal(41, Globals.s_analysisOptions.HighDiskValue);
+        }
+
         // Isolate listing of the E. coli resistant to ampicillin: the patients P1 (first isolate, 6 mm)
         // and P4 (10 mm), one row each.
         [Fact]
