@@ -164,6 +164,11 @@ namespace CALNEVIO
         }
 
         /// <summary>
+        /// The point counts of the last scatterplot (s_nxy, by the x and y result groups of ScattIn, 1-based).
+        /// </summary>
+        internal static int[,] ScatterplotPointCounts => s_nxy;
+
+        /// <summary>
         /// Creates (empty) the work table of the current file and organism iteration in the session
         /// database, with the fields DefineOutputDataFields gives the "STUDYDAT" table, and returns its
         /// name; ReadDataRecords fills it and AnalyzeTempFile reads it.

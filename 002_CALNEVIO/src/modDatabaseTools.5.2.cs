@@ -232,7 +232,8 @@ namespace CALNEVIO
                         exportFormat == TorroTec.DataFileFormats.Text_CALNEVIO ||
                         exportFormat == TorroTec.DataFileFormats.Text_Pipe)
                     {
-                        using(var outputReader_2 = outputCommand.ExecuteReader())
+                        // (a scatterplot builds no query: its writer is given the caller's table, as Excel is)
+                        using(var outputReader_2 = string.IsNullOrEmpty(outputCommand.CommandText) ? outputReader : outputCommand.ExecuteReader())
                         {
                             SaveRecordsetToTextFile(
                                 TheOutputFilePath,

@@ -45,6 +45,11 @@ namespace CALNEVIO
                 }
 
                 string delimiter = DatabaseFormat == DataFileFormats.Text_Pipe ? "|" : DatabaseFormat == DataFileFormats.Text ? "," : "\t";
+                if (Globals.Analysis.Study == AnalysisStudyTypes.ScatterplotSameTestMethod || Globals.Analysis.Study == AnalysisStudyTypes.ScatterplotDifferentTestMethod)
+                {
+                    WriteScatterplotPoints(writer, delimiter);
+                    return;
+                }
                 // the export status decides the columns, as for the dBASE files: NO_EXPORT is left
                 // out, EXPORTABLE only when its column holds data
                 var fields = new List<DataField>();
@@ -61,6 +66,28 @@ namespace CALNEVIO
                 while (outputReader.Read())
                     writer.WriteLine(fieldNames.Select(name => outputReader[name] is System.DateTime date ? date.ToString("yyyy-MM-dd", System.Globalization.CultureInfo.InvariantCulture) : System.Convert.ToString(outputReader[name], System.Globalization.CultureInfo.InvariantCulture)).ToLine(delimiter));
             }
+        }
+
+        /// <summary>
+        /// A scatterplot's table holds only its totals; its points are the counts of the isolates at each
+        /// pair of results (modAnalysisRoutines.ScatterplotPointCounts): one line per pair that has
+        /// isolates, the x and y results (disk zones, MICs as the analysis groups them, or the
+        /// interpretations) and the number of isolates, under the two antibiotics' codes.
+        /// </summary>
+        static void WriteScatterplotPoints(StreamWriter writer, string delimiter)
+        {
+            Drug xDrug = Globals.s_labDrugs[Globals.Analysis.XAxisAntibioticNum], yDrug = Globals.s_labDrugs[Globals.Analysis.YAxisAntibioticNum];
+            // the result of a point: disk zones from 6 mm on, MICs on the analysis' list (L/G: at most/over),
+            // interpretations R, I, S for disks and S, I, R for MICs (as ScattIn counts them)
+            string Result(int point, Drug drug) => Globals.s_mic[(int)drug.TestMethod] == 0
+                ? (Globals.Analysis.ScatterPlotQualitative ? "RIS".Substring(point - 1, 1) : (point + 5).ToString())
+                : (Globals.Analysis.ScatterPlotQualitative ? "SIR".Substring(point - 1, 1) : Globals.s_micUsualValues[point].Trim().Replace("L", "<=").Replace("G", ">"));
+            int[,] counts = modAnalysisRoutines.ScatterplotPointCounts;
+            writer.WriteLine(new[] { xDrug.DrugCodeDisplay, yDrug.DrugCodeDisplay, TorroTec.TorroTec_Resources.Resources.NumberOfIsolates }.ToLine(delimiter));
+            for (int x = 1; x <= Information.UBound(counts, 1); x++)
+                for (int y = 1; y <= Information.UBound(counts, 2); y++)
+                    if (counts[x, y] > 0)
+                        writer.WriteLine(new[] { Result(x, xDrug), Result(y, yDrug), counts[x, y].ToString() }.ToLine(delimiter));
         }
     }
 }

@@ -399,15 +399,17 @@ namespace CSharp.Tests
         // Scatterplot of the ampicillin zones (x) against the ciprofloxacin MICs (y) of the first
         // E. coli isolate of each patient, with its regression line: the totals its output reads
         // count the 6 isolates, 5 of them in the regression (a 6 mm zone, no inhibition, is left
-        // out of it), and the line falls: the larger zones go with the lower MICs.
+        // out of it), and the line falls: the larger zones go with the lower MICs. Its text file
+        // holds the 6 pairs (zone, MIC as the analysis groups it, number of isolates).
         [Fact]
         public void ScatterplotGivesItsTotalsAndRegressionLine()
         {
             var totals = Analyse(modAnalysisRoutines.ScatterplotTable, "Study = Scatterplot (X = AMP_ND10, Y = CIP_NM)", "Organisms = eco",
-                "One per patient, unit = By patient, First isolate", "Options, Scatterplot: Regression line = True").Rows.Cast<System.Data.DataRow>().Single();
+                "One per patient, unit = By patient, First isolate", "Options, Scatterplot: Regression line = True", "Output = Text File (" + Folder + "scatter.txt)").Rows.Cast<System.Data.DataRow>().Single();
             Assert.Equal(6, Convert.ToInt32(totals["GRAPH_TOT"]));
             Assert.Equal(5, Convert.ToInt32(totals["REG_TOT"]));
             Assert.True(Convert.ToDouble(totals["REG_BETA1"]) < 0);
+            Assert.Equal(new[] { "10,4,1", "15,2,1", "18,.5,1", "20,.125,1", "25,.064,1", "6,.125,1" }, File.ReadAllLines(Folder + "scatter.txt").Skip(1).OrderBy(line => line, StringComparer.Ordinal));
         }
 
         // A macro saved from the macro screen, with a text file output, run as `CALNEVIO.exe
