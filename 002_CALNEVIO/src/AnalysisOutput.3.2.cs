@@ -1087,7 +1087,8 @@ namespace CALNEVIO
                 case AnalysisStudyTypes.IsolateListingSummary:
                 case AnalysisStudyTypes.ClusterAlerts:
                     {
-                        if (determineStudyTimeInterval)
+                        // (a summary without rows, as a cluster study that found no cluster, lists no column)
+                        if (determineStudyTimeInterval && Information.UBound(_lineListSummary, 1) > 0)
                         {
                             // Time columns are 0-based, so a stored index can be 0. Only columns
                             // with a positive count in some row are listed.

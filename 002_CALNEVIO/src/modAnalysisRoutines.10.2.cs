@@ -361,6 +361,9 @@ namespace CALNEVIO
                             Globals.Analysis.ClusterAlertsSelectedAnalyses.Isolates = false;
                         }
 
+                        // No column chosen (a macro naming none) is the specimen date, as on the analysis screens
+                        if (Globals.Analysis.ClusterAlertsColumnVariable == 0)
+                            Globals.Analysis.ClusterAlertsColumnVariable = s_labFieldsFieldNumber.SpecimenDate;
                         {
                             ref var withBlock = ref Globals.Analysis;
                             m1_AnalysisSummaryRowVariable1 = withBlock.ClusterAlertsRowVariable1;

@@ -3,7 +3,7 @@
  * antibiotic results are read (with the expert interpretations when the analysis uses them) and
  * it is counted by the routine of the study: RisIn for %RIS and the susceptibility summaries,
  * ScattIn for the scatterplots, AddIsolateToListing for the isolate listing,
- * ResistanceProfileListing for the resistance profiles.
+ * ResistanceProfileListing for the resistance profiles, either for the cluster alerts.
  */
 using System.Data.SQLite;
 using TorroTec;
@@ -38,6 +38,14 @@ namespace CALNEVIO
                     break;
                 case AnalysisStudyTypes.ResistanceProfiles:
                     ResistanceProfileRoutines.ResistanceProfileListing(connection, inputReader, newPatient, currentRecordOrg);
+                    break;
+                // A cluster study lists its isolates (with their profiles where it needs them), the listing the cluster
+                // detection reads; its second pass (FinishClusterAlerts) makes only the summary
+                case AnalysisStudyTypes.ClusterAlerts when !m1_AnalyzingPartTwo:
+                    if (m1_ClusterAlertsNeedsProfiles)
+                        ResistanceProfileRoutines.ResistanceProfileListing(connection, inputReader, newPatient, currentRecordOrg);
+                    else
+                        IsolateListingRoutines.AddIsolateToListing(connection, inputReader);
                     break;
             }
         }

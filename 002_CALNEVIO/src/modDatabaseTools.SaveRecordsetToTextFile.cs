@@ -39,7 +39,7 @@ namespace CALNEVIO
                     {
                         string location = string.Join(":", Enumerable.Range(0, countColumn).Select(i => DatabaseHelper.NullSafeString(outputReader[i])));
                         string date = DatabaseHelper.NullSafeSQLiteDate(outputReader[TheSaTScanTimeVariable]).ToInvarientString("yyyy/M/d");
-                        writer.WriteLine(string.Join("\t", modSatScanRoutines.FormatSaTScanLocation(location, locationVariables), DatabaseHelper.NullSafeString(outputReader[countColumn]), date));
+                        writer.WriteLine(string.Join("\t", modSatScanRoutines.FormatSaTScanLocation(location, locationVariables), System.Convert.ToString(outputReader[countColumn], System.Globalization.CultureInfo.InvariantCulture), date));
                     }
                     return;
                 }

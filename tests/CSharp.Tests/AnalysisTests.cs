@@ -412,6 +412,33 @@ namespace CSharp.Tests
             Assert.Equal(new[] { "10,4,1", "15,2,1", "18,.5,1", "20,.125,1", "25,.064,1", "6,.125,1" }, File.ReadAllLines(Folder + "scatter.txt").Skip(1).OrderBy(line => line, StringComparer.Ordinal));
         }
 
+        // Cluster alerts of all organisms (rows by organism, no column named: by specimen date) with the
+        // space-time permutation method: the study reaches SaTScan (here its stand-in, which finds no cluster)
+        // and ends with its cluster list written to the text file, headings only.
+        [Fact]
+        public void SpaceTimePermutationClusterStudyRunsSaTScan()
+        {
+            var progress = new List<string>();
+            modAnalysisRoutines.ReportProgressEventHandler saTScanRun = (analyzing, message, count) => progress.Add(message);
+            modAnalysisRoutines.ReportProgress += saTScanRun;
+            // SaTScan is run from the program's folder
+            var applicationPath = typeof(Globals).GetField("<ApplicationPath>k__BackingField", BindingFlags.Static | BindingFlags.NonPublic);
+            object savedApplicationPath = applicationPath.GetValue(null);
+            applicationPath.SetValue(null, Path.GetDirectoryName(typeof(Globals).Assembly.Location) + Path.DirectorySeparatorChar);
+            try
+            {
+                Analyse("ClusterAlertDetails", "Study = Cluster alerts (Rows = ORGANISM)", "Organisms = ALL", "Cluster alerts: Analysis method = Space-Time Permutation",
+                    "Output = Text File (" + Folder + "cluster.txt)");
+            }
+            finally
+            {
+                modAnalysisRoutines.ReportProgress -= saTScanRun;
+                applicationPath.SetValue(null, savedApplicationPath);
+            }
+            Assert.Contains(TorroTec.Properties.Resources.NonTranslatedResources.SaTScan, progress);
+            Assert.StartsWith("Report Name,Macro Name", File.ReadAllLines(Folder + "cluster.txt").Single());
+        }
+
         // A macro saved from the macro screen, with a text file output, run as `CALNEVIO.exe
         // <file>.mcr`: the file holds the %RIS of the E. coli, first isolate per patient
         // (ampicillin: 6 tested, R 33.3 %).
