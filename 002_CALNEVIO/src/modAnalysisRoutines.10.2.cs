@@ -404,13 +404,20 @@ namespace CALNEVIO
 
             // Rows by age are rows by age group (GetSummaryRowSortVariable sorts them by AGE_GROUP): the work
             // table gets that field, which ReadDataRecords fills from each record's age (CalculateAgeGroup)
-            s_calculateAgeGroupRows = new[] { m1_AnalysisSummaryRowVariable1, m1_AnalysisSummaryRowVariable2, m1_AnalysisSummaryRowVariable3 }.Any(row => row > 0 && m1_AnalysisLabDataFields[row].dbName == CommonFields.Origin.Age);
-            if (s_calculateAgeGroupRows && s_labFieldsFieldNumber.AgeGroup <= 0)
+            bool RowsBy(string field) => new[] { m1_AnalysisSummaryRowVariable1, m1_AnalysisSummaryRowVariable2, m1_AnalysisSummaryRowVariable3 }.Any(row => row > 0 && m1_AnalysisLabDataFields[row].dbName == field);
+            void AddWorkTableField(DataField field)
             {
-                m1_AnalysisLabDataFields = m1_AnalysisLabDataFields.Append(new DataField { dbName = CommonFields.Origin.AgeGroup, Description = Resources.AgeGroup, dbType = FieldTypes.Text, dbLength = Math.Max(10, Resources.Unknown.Length * (Globals.s_twoByteSystem ? 2 : 1)), IsolateListing = true }).ToArray();
+                m1_AnalysisLabDataFields = m1_AnalysisLabDataFields.Append(field).ToArray();
                 Array.Resize(ref m1_AnalysisLabDataFieldsOtherInfo, m1_AnalysisLabDataFields.Length);
                 s_labFieldsFieldNumber.FindStandardFields(m1_AnalysisLabDataFields, 1);
             }
+            s_calculateAgeGroupRows = RowsBy(CommonFields.Origin.Age);
+            if (s_calculateAgeGroupRows && s_labFieldsFieldNumber.AgeGroup <= 0)
+                AddWorkTableField(new DataField { dbName = CommonFields.Origin.AgeGroup, Description = Resources.AgeGroup, dbType = FieldTypes.Text, dbLength = Math.Max(10, Resources.Unknown.Length * (Globals.s_twoByteSystem ? 2 : 1)), IsolateListing = true });
+            // Rows by specimen type read the hidden numeric specimen code (GetAnalysisSummaryValue), found
+            // from the specimen type where the data file has none: the work table gets that field
+            if (RowsBy(CommonFields.Specimen.SpecimenType) && s_labFieldsFieldNumber.SpecimenTypeNumber <= 0)
+                AddWorkTableField(new DataField { dbName = CommonFields.Hidden.SpecimenTypeNumeric, Description = "Specimen type (Numeric)", dbType = FieldTypes.Text, dbLength = 3, Category = DataFieldSections.Hidden });
 
             retval = true;
 

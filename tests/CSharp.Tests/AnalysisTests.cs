@@ -313,6 +313,22 @@ namespace CSharp.Tests
             }
         }
 
+        // The quick analysis window's standard report (as shipped beside the program) over the data file chosen on
+        // the screen, for the laboratory opened, to the output files given
+        static void RunStandardReport(string report, AnalysisExportFiles outputFiles)
+        {
+            StartProgram();
+            Globals.s_applicationConfigPath = Folder;
+            Globals.Laboratory.ConfigurationFile = "labTST.T1";
+            Assert.True(modConfigurationRoutines.ReadConfigurationFile());
+            string reports = Path.Combine(Root, "002_CALNEVIO", "MacroTemplates", "StandardReports") + Path.DirectorySeparatorChar;
+            var output = OutputModes.File;
+            int rowHeight = 10;
+            FileNameInfo[] files = { null, new FileNameInfo(Folder + "data.sqlite") };
+            Criteria[] criteria = new Criteria[1];
+            modAnalysisRoutines.QuickAnalysis.QuickAnalysisReport(ref output, ref outputFiles, ref rowHeight, ref files, ref criteria, ref reports, ref report, 20, 20, false);
+        }
+
         // Quick analysis, standard report "Organism and antibiotic statistics" (as shipped beside the
         // program) over the data file chosen on the screen: the %RIS of all organisms together, first
         // isolate of each of the 11 patients: ampicillin R 5 of 11, its row named for all organisms
@@ -321,17 +337,7 @@ namespace CSharp.Tests
         [Fact]
         public void QuickAnalysisRunsTheStandardReportOverTheChosenFile()
         {
-            StartProgram();
-            Globals.s_applicationConfigPath = Folder;
-            Globals.Laboratory.ConfigurationFile = "labTST.T1";
-            Assert.True(modConfigurationRoutines.ReadConfigurationFile());
-            string reports = Path.Combine(Root, "002_CALNEVIO", "MacroTemplates", "StandardReports") + Path.DirectorySeparatorChar, report = "2. Organism and antibiotic statistics (Excel).rpt";
-            var output = OutputModes.File;
-            var outputFiles = new AnalysisExportFiles { OutputFileFormat = DataFileFormats.Text, NumExportFiles = 1, FirstExportFilePath = Folder, FirstExportFileName = "quick.txt" };
-            int rowHeight = 10;
-            FileNameInfo[] files = { null, new FileNameInfo(Folder + "data.sqlite") };
-            Criteria[] criteria = new Criteria[1];
-            modAnalysisRoutines.QuickAnalysis.QuickAnalysisReport(ref output, ref outputFiles, ref rowHeight, ref files, ref criteria, ref reports, ref report, 20, 20, false);
+            RunStandardReport("2. Organism and antibiotic statistics (Excel).rpt", new AnalysisExportFiles { OutputFileFormat = DataFileFormats.Text, NumExportFiles = 1, FirstExportFilePath = Folder, FirstExportFileName = "quick.txt" });
             using (var connection = new SQLiteConnection("Data Source=" + Globals.TemporaryFilesPath + Globals.TempFileCalnevioSessionSQLite))
             {
                 var result = new System.Data.DataTable();
@@ -518,6 +524,17 @@ namespace CSharp.Tests
             {
                 CALNEVIO.Properties.Settings.Default.AMASS_3_1_Path = savedAmassFolder;
             }
+        }
+
+        // Quick analysis, "Patient and sample statistics" (Excel) of the standard reports: the patients by
+        // specimen type (rows read through the hidden numeric specimen code, which this data file lacks):
+        // the 11 patients' first isolates, all blood.
+        [Fact]
+        public void QuickAnalysisPatientAndSampleStatisticsCountsThePatientsBySpecimenType()
+        {
+            File.Delete(Folder + "pss.xlsx");
+            RunStandardReport("1. Patient and sample statistics (Excel).rpt", new AnalysisExportFiles { OutputFileFormat = DataFileFormats.Excel, NumExportFiles = 1, FirstExportFilePath = Folder, FirstExportFileName = "pss.xlsx" });
+            Assert.Equal(11, Convert.ToInt32(SheetRow(ExcelLibrary.GetDataTable(Folder, "pss.xlsx"), "Specimen type", "Blood")["Number of Patients"]));
         }
 
         // Resistance profiles summary of the E. coli (first isolate per patient), by ward: one row per
