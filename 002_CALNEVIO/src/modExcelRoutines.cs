@@ -696,17 +696,18 @@ namespace CALNEVIO
                 worksheet.Cells[row, 1, lastDataRow, 1].Value = null;
 
                 // (A reader without rows leaves no cells to move.)
-                if (!formatForAMASS && lastDataRow >= row)
+                if (lastDataRow >= row)
                 { 
                     // Deletes run from the right-most column leftwards, so each shift-left does
                     // not move columns still waiting to be checked. The reader's first column
                     // (the row index, which the field list leaves out) lands in the cleared
-                    // column 1, so with col = 2 field dataFieldCounter is column dataFieldCounter + 1.
-                    for (int dataFieldCounter = includeFields.Length - 1; dataFieldCounter >= 1; dataFieldCounter--)
+                    // column 1, so field dataFieldCounter is column dataFieldCounter + 1; the AMASS
+                    // sheet, whose headings start in column 1, loses that column too.
+                    for (int dataFieldCounter = includeFields.Length - 1; dataFieldCounter >= (formatForAMASS ? 0 : 1); dataFieldCounter--)
                     {
                         if (!includeFields[dataFieldCounter])
                         {
-                            int columnFirstRow = col + (dataFieldCounter - 1);
+                            int columnFirstRow = outputFirstColumn + dataFieldCounter;
                             // EPPlus 4.5 has no range delete with shift-left: the cells to the right move one column left and the last column is cleared.
                             int lastDataColumn = dataRange.End.Column;
                             if (columnFirstRow < lastDataColumn)

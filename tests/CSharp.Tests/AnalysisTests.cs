@@ -495,30 +495,29 @@ namespace CSharp.Tests
     
 
         // Quick analysis, AMASS report (PDF) of the standard reports beside the program: the isolate
-        // listing of all organisms goes to the AMASS folder (found beside the program) as
-        // microbiology_data.xlsx with the dictionary of the code tables, AMASS runs there (here its
-        // stand-in, stubs/AMASS) and its report becomes the chosen PDF file; the folder is left as it was.
+        // listing of all organisms goes to the AMASS folder as microbiology_data.xlsx with the
+        // dictionary of the code tables, AMASS runs there (here its stand-in, stubs/AMASS, which a
+        // script keeps the data sheet of) and its report becomes the chosen PDF file; the folder is left
+        // as it was. Each row of the data sheet carries the fields of its heading.
         [Fact]
         public void QuickAnalysisAmassReportRunsAmassAndTakesItsReport()
         {
-            StartProgram();
-            Globals.s_applicationConfigPath = Folder;
-            Globals.Laboratory.ConfigurationFile = "labTST.T1";
-            Assert.True(modConfigurationRoutines.ReadConfigurationFile());
-            string amassFolder = Path.Combine(Path.GetDirectoryName(typeof(Globals).Assembly.Location), "AMASS3.1") + Path.DirectorySeparatorChar;
+            string amassFolder = Folder + "AMASS3.1" + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(amassFolder);
+            File.Copy(Path.Combine(Path.GetDirectoryName(typeof(Globals).Assembly.Location), "AMASS3.1", "AMASS.bat"), amassFolder + "AMASS.sh", true);
+            File.WriteAllText(amassFolder + "AMASS.bat", "#!/bin/sh\ncd \"$(dirname \"$0\")\" && cp microbiology_data.xlsx ../amass-data.xlsx && exec sh AMASS.sh\n");
+            System.Diagnostics.Process.Start("chmod", "+x " + amassFolder + "AMASS.bat").WaitForExit();
             string savedAmassFolder = CALNEVIO.Properties.Settings.Default.AMASS_3_1_Path;
             CALNEVIO.Properties.Settings.Default.AMASS_3_1_Path = amassFolder;
             try
             {
-                string reports = Path.Combine(Root, "002_CALNEVIO", "MacroTemplates", "StandardReports") + Path.DirectorySeparatorChar, report = "5. AMASS report (PDF).rpt";
-                var output = OutputModes.File;
-                var outputFiles = new AnalysisExportFiles { OutputFileFormat = DataFileFormats.PDF, NumExportFiles = 1, FirstExportFilePath = Folder, FirstExportFileName = "amass.pdf", AMASS_Export = true };
-                int rowHeight = 10;
-                FileNameInfo[] files = { null, new FileNameInfo(Folder + "data.sqlite") };
-                Criteria[] criteria = new Criteria[1];
-                modAnalysisRoutines.QuickAnalysis.QuickAnalysisReport(ref output, ref outputFiles, ref rowHeight, ref files, ref criteria, ref reports, ref report, 20, 20, false);
+                RunStandardReport("5. AMASS report (PDF).rpt", new AnalysisExportFiles { OutputFileFormat = DataFileFormats.PDF, NumExportFiles = 1, FirstExportFilePath = Folder, FirstExportFileName = "amass.pdf", AMASS_Export = true });
                 Assert.StartsWith("%PDF", File.ReadAllText(Folder + "amass.pdf"));
-                Assert.Equal(new[] { "AMASS.bat" }, Directory.GetFiles(amassFolder).Select(Path.GetFileName));
+                Assert.Equal(new[] { "AMASS.bat", "AMASS.sh" }, Directory.GetFiles(amassFolder).Select(Path.GetFileName).OrderBy(name => name));
+                var sheet = ExcelLibrary.GetDataTable(Folder, "amass-data.xlsx");
+                Assert.Equal(new[] { "PATIENT_ID", "SPEC_DATE", "ORGANISM", "AMP_N", "CIP_N", "FOX_N" }, sheet.Columns.Cast<System.Data.DataColumn>().Select(c => c.ColumnName));
+                var patient = Row(sheet, "PATIENT_ID", "P10");
+                Assert.Equal(("kpn", "6", "0.12"), (patient["ORGANISM"].ToString(), patient["AMP_N"].ToString(), patient["CIP_N"].ToString()));
             }
             finally
             {
