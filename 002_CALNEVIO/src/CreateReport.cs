@@ -734,6 +734,7 @@ namespace CALNEVIO
 											bool labReportingChanged = false;
 											OutputModes theOutputMode = OutputModes.NotSet;
 											loadListItem = MacroAnalyses.ReadRunMacro(ref theMode, ref _currentReportComponentPath, ref pathName, ref ForReportGeneration, ref comment, ref labReportingMode, ref labReportingChanged, ref space2, ref theCriteriaValues, ref theOutputMode, ref skippedFiles);
+											macroNameDescription = comment;
 											break;
 										}
 									case 1:

@@ -296,7 +296,8 @@ namespace CSharp.Tests
         }
 
         // Edit report (CreateReport): the report's components are listed with the names read from
-        // them: its macro's name, its sub-report's name, and a macro that is not there.
+        // them: its macro's name, its sub-report's name, and a macro that is not there; the macros
+        // of its folder it may add are listed by their names too.
         [Fact]
         public void ReportEditorListsTheComponentsByTheirNames()
         {
@@ -310,6 +311,7 @@ namespace CSharp.Tests
                 editor.Show();
                 Assert.Equal(new[] { "Macro: Resistant E. coli", "Report: Monthly", "(missing.mcr) - " + TorroTec.TorroTec_Resources.Resources.ThisIsNotAValidMacroFile },
                     editor.lstReportComponentsSelected.Items.Cast<object>().Select(item => item.ToString()));
+                Assert.Contains("Resistant E. coli", editor.lstReportComponents.Items.Cast<object>().Select(item => item.ToString()));
             }
         }
 
