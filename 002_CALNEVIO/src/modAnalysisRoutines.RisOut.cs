@@ -40,6 +40,10 @@ namespace CALNEVIO
                         {
                             int tested = Globals.s_numTestedByDrug[ab];
                             if (tested == 0) continue;
+                            // With dynamic breakpoints the engine's breakpoints (the additional ones) interpret an antibiotic in
+                            // place of the laboratory's own: its own row is left out where the engine gave it breakpoints
+                            if (Globals.s_analysisOptions.UseDynamicBreakpoints && ab <= Information.UBound(Globals.s_analysisCurrentLabDrugs, 1)
+                                && Globals.s_analysisCurrentDrugAdditionalBreakpoints.Skip(1).Any(breakpoint => breakpoint.DrugNumber == ab)) continue;
 
                             CurrentDrug currentDrug = ab <= Information.UBound(Globals.s_analysisCurrentLabDrugs, 1)
                                 ? Globals.s_analysisCurrentLabDrugs[ab]

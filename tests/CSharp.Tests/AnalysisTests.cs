@@ -264,13 +264,14 @@ namespace CSharp.Tests
         }
 
         // Cefoxitin has no breakpoints in the laboratory: with dynamic breakpoints the engine's CLSI
-        // S. aureus breakpoints (R <= 21, S >= 22) interpret the zones 12, 22 and 17 mm: 2 of 3 resistant.
+        // S. aureus breakpoints (R <= 21, S >= 22) interpret the zones 12, 22 and 17 mm: 2 of 3 resistant,
+        // in the one cefoxitin row (the engine's, in place of the laboratory's own).
         [Fact]
         public void DynamicBreakpointsInterpretThroughTheEngine()
         {
             var ris = Analyse("RIS", "Study = %RIS", "Organisms = sau", "Options, Overall: Use dynamic breakpoints = True");
-            var cefoxitin = Row(ris, "BP_TYPE", "Human");
-            Assert.Equal("FOX", cefoxitin["DRUG_CODE"]);
+            var cefoxitin = Row(ris, "DRUG_CODE", "FOX");
+            Assert.Equal("Human", cefoxitin["BP_TYPE"]);
             Assert.Equal(3, Convert.ToInt32(cefoxitin["NUM_TESTED"]));
             Assert.Equal(66.7, Convert.ToDouble(cefoxitin["PERC_RES"]), 1);
         }
