@@ -46,6 +46,8 @@ namespace CALNEVIO
                 LowMicValue = 0.002f,
                 HighMicValue = 2048f,
                 AMR_EngineConfig = AMR_Engine.InterpretationConfiguration.DefaultConfiguration(),
+                // antibiotic results in columns, as the export forms start
+                HorizontalAntimicrobialResults = true,
                 // the minimum numbers of the analysis screen
                 RIS_MinimumNumberOfIsolates = 20,
                 RIS_MinimumPercentageOfIsolates = 20,

@@ -59,12 +59,27 @@ namespace CALNEVIO
                     if (Globals.Analysis.Study == AnalysisStudyTypes.NosocomialListing || exportStatus != "NO_EXPORT" && (exportStatus != "EXPORTABLE" || TheColumnHasData[i]))
                         fields.Add(TheDatabaseFields[i]);
                 }
+                // Vertical antimicrobial results (the export option): an isolate listing has one line per isolate and
+                // antibiotic tested, the antibiotic and its result in two columns after the other fields
+                var antibiotics = new List<DataField>();
+                if (!Globals.s_analysisOptions.HorizontalAntimicrobialResults && Globals.Analysis.Study == AnalysisStudyTypes.IsolateListing)
+                {
+                    antibiotics = fields.Where(field => field.dbType == FieldTypes.Antibiotic).ToList();
+                    fields = fields.Except(antibiotics).ToList();
+                }
                 var fieldNames = fields.Select(field => field.dbName).ToList();
+                var headings = antibiotics.Count == 0 ? fields : fields.Concat(new[] { new DataField { dbName = "ANTIBIOTIC", Description = TorroTec.TorroTec_Resources.Resources.Antibiotic }, new DataField { dbName = "RESULT", Description = TorroTec.TorroTec_Resources.Resources.Results } });
                 // the TEXT header holds the field descriptions (the report tables show them as
                 // headings), a two-line heading such as "AMP\r%S" on one line
-                writer.WriteLine(DatabaseFormat == DataFileFormats.Text ? fields.Select(field => (field.Description ?? string.Empty).Replace("\r\n", " ").Replace('\r', ' ').Replace('\n', ' ')).ToLine(delimiter) : fieldNames.ToLine(delimiter));
+                writer.WriteLine(DatabaseFormat == DataFileFormats.Text ? headings.Select(field => (field.Description ?? string.Empty).Replace("\r\n", " ").Replace('\r', ' ').Replace('\n', ' ')).ToLine(delimiter) : headings.Select(field => field.dbName).ToLine(delimiter));
+                string Value(string name) => outputReader[name] is System.DateTime date ? date.ToString("yyyy-MM-dd", System.Globalization.CultureInfo.InvariantCulture) : System.Convert.ToString(outputReader[name], System.Globalization.CultureInfo.InvariantCulture);
                 while (outputReader.Read())
-                    writer.WriteLine(fieldNames.Select(name => outputReader[name] is System.DateTime date ? date.ToString("yyyy-MM-dd", System.Globalization.CultureInfo.InvariantCulture) : System.Convert.ToString(outputReader[name], System.Globalization.CultureInfo.InvariantCulture)).ToLine(delimiter));
+                {
+                    if (antibiotics.Count == 0)
+                        writer.WriteLine(fieldNames.Select(Value).ToLine(delimiter));
+                    foreach (DataField antibiotic in antibiotics.Where(antibiotic => Value(antibiotic.dbName) != string.Empty))
+                        writer.WriteLine(fieldNames.Select(Value).Concat(new[] { antibiotic.Description, Value(antibiotic.dbName) }).ToLine(delimiter));
+                }
             }
         }
 

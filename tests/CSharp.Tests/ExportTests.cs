@@ -367,7 +367,8 @@ namespace CSharp.Tests
 
         // Plain text export (form only), with test interpretations: the isolate listing is written
         // as a comma-separated file headed by the field descriptions, the ampicillin column holding
-        // the interpretation of the zone.
+        // the interpretation of the zone; with vertical antimicrobial results, one line per isolate
+        // and antibiotic, the antibiotic and its interpretation in the last two columns.
         [Fact]
         public void ExportFormWritesTheTextExportWithInterpretations()
         {
@@ -379,6 +380,16 @@ namespace CSharp.Tests
                 Assert.Equal(2, lines.Length);
                 string[] header = lines[0].Split(',');
                 Assert.Equal("S", lines[1].Split(',')[System.Array.FindIndex(header, h => h == "AMP")]);
+
+                RunExportFromForm(dir, TorroTec.DataFileFormats.Text, dir + "vertical.txt", form =>
+                {
+                    form.ExportOptions_TestInterpretationsRadioButton.Checked = true;
+                    form.ExportOptions_VerticalAntimicrobialsRadioButton.Checked = true;
+                });
+                lines = File.ReadAllLines(dir + "vertical.txt");
+                Assert.Equal(2, lines.Length);
+                Assert.EndsWith(",Antibiotic,Results", lines[0]);
+                Assert.EndsWith(",AMP,S", lines[1]);
             });
         }
 
