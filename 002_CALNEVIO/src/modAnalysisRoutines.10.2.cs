@@ -361,6 +361,9 @@ namespace CALNEVIO
                             Globals.Analysis.ClusterAlertsSelectedAnalyses.Isolates = false;
                         }
 
+                        // No column chosen (a macro naming none) is the specimen date, as on the analysis screens
+                        if (Globals.Analysis.ClusterAlertsColumnVariable == 0)
+                            Globals.Analysis.ClusterAlertsColumnVariable = s_labFieldsFieldNumber.SpecimenDate;
                         {
                             ref var withBlock = ref Globals.Analysis;
                             m1_AnalysisSummaryRowVariable1 = withBlock.ClusterAlertsRowVariable1;
@@ -402,16 +405,23 @@ namespace CALNEVIO
             // Rows by age are rows by age group (GetSummaryRowSortVariable sorts them by AGE_GROUP), rows by date of
             // admission rows by infection origin (sorted by HOSP_DAY): the work table gets that field, which
             // ReadDataRecords fills from each record (CalculateAgeGroup, CalculateGLASSInfectionOrigin)
-            int[] summaryRows = { m1_AnalysisSummaryRowVariable1, m1_AnalysisSummaryRowVariable2, m1_AnalysisSummaryRowVariable3 };
-            s_calculateAgeGroupRows = summaryRows.Any(row => row > 0 && m1_AnalysisLabDataFields[row].dbName == CommonFields.Origin.Age);
-            s_calculateHospitalDayRows = summaryRows.Any(row => row > 0 && m1_AnalysisLabDataFields[row].dbName == CommonFields.Location.DateOfAdmission);
-            foreach (var (calculate, fieldNumber, fieldName, description) in new[] { (s_calculateAgeGroupRows, s_labFieldsFieldNumber.AgeGroup, CommonFields.Origin.AgeGroup, Resources.AgeGroup), (s_calculateHospitalDayRows, s_labFieldsFieldNumber.HospitalDay, CommonFields.Specimen.HospitalDay, Resources.HospitalDay) })
+            bool RowsBy(string field) => new[] { m1_AnalysisSummaryRowVariable1, m1_AnalysisSummaryRowVariable2, m1_AnalysisSummaryRowVariable3 }.Any(row => row > 0 && m1_AnalysisLabDataFields[row].dbName == field);
+            void AddWorkTableField(DataField field)
             {
-                if (!calculate || fieldNumber > 0) continue;
-                m1_AnalysisLabDataFields = m1_AnalysisLabDataFields.Append(new DataField { dbName = fieldName, Description = description, dbType = FieldTypes.Text, dbLength = Math.Max(10, Resources.Unknown.Length * (Globals.s_twoByteSystem ? 2 : 1)), IsolateListing = true }).ToArray();
+                m1_AnalysisLabDataFields = m1_AnalysisLabDataFields.Append(field).ToArray();
                 Array.Resize(ref m1_AnalysisLabDataFieldsOtherInfo, m1_AnalysisLabDataFields.Length);
                 s_labFieldsFieldNumber.FindStandardFields(m1_AnalysisLabDataFields, 1);
             }
+            s_calculateAgeGroupRows = RowsBy(CommonFields.Origin.Age);
+            if (s_calculateAgeGroupRows && s_labFieldsFieldNumber.AgeGroup <= 0)
+                AddWorkTableField(new DataField { dbName = CommonFields.Origin.AgeGroup, Description = Resources.AgeGroup, dbType = FieldTypes.Text, dbLength = Math.Max(10, Resources.Unknown.Length * (Globals.s_twoByteSystem ? 2 : 1)), IsolateListing = true });
+            s_calculateHospitalDayRows = RowsBy(CommonFields.Location.DateOfAdmission);
+            if (s_calculateHospitalDayRows && s_labFieldsFieldNumber.HospitalDay <= 0)
+                AddWorkTableField(new DataField { dbName = CommonFields.Specimen.HospitalDay, Description = Resources.HospitalDay, dbType = FieldTypes.Text, dbLength = Math.Max(10, Resources.Unknown.Length * (Globals.s_twoByteSystem ? 2 : 1)), IsolateListing = true });
+            // Rows by specimen type read the hidden numeric specimen code (GetAnalysisSummaryValue), found
+            // from the specimen type where the data file has none: the work table gets that field
+            if (RowsBy(CommonFields.Specimen.SpecimenType) && s_labFieldsFieldNumber.SpecimenTypeNumber <= 0)
+                AddWorkTableField(new DataField { dbName = CommonFields.Hidden.SpecimenTypeNumeric, Description = "Specimen type (Numeric)", dbType = FieldTypes.Text, dbLength = 3, Category = DataFieldSections.Hidden });
 
             retval = true;
 

@@ -40,34 +40,76 @@ namespace CALNEVIO
                     {
                         string location = string.Join(":", Enumerable.Range(0, countColumn).Select(i => DatabaseHelper.NullSafeString(outputReader[i])));
                         string date = DatabaseHelper.NullSafeSQLiteDate(outputReader[TheSaTScanTimeVariable]).ToInvarientString("yyyy/M/d");
-                        writer.WriteLine(string.Join("\t", modSatScanRoutines.FormatSaTScanLocation(location, locationVariables), DatabaseHelper.NullSafeString(outputReader[countColumn]), date));
+                        writer.WriteLine(string.Join("\t", modSatScanRoutines.FormatSaTScanLocation(location, locationVariables), System.Convert.ToString(outputReader[countColumn], System.Globalization.CultureInfo.InvariantCulture), date));
                     }
                     return;
                 }
 
                 string delimiter = DatabaseFormat == DataFileFormats.Text_Pipe ? "|" : DatabaseFormat == DataFileFormats.Text ? "," : "\t";
+                if (Globals.Analysis.Study == AnalysisStudyTypes.ScatterplotSameTestMethod || Globals.Analysis.Study == AnalysisStudyTypes.ScatterplotDifferentTestMethod)
+                {
+                    WriteScatterplotPoints(writer, delimiter);
+                    return;
+                }
                 // the export status decides the columns, as for the dBASE files: NO_EXPORT is left
                 // out, EXPORTABLE only when its column holds data
                 var fields = new List<DataField>();
-                var decimalPlaces = new List<int>();
+                var decimalPlaces = new Dictionary<string, int>();
                 for (int i = 1; i <= Information.UBound(TheDatabaseFields, 1); i++)
                 {
                     string exportStatus = TheDatabaseFieldsOtherInfo != null && i < TheDatabaseFieldsOtherInfo.Length ? TheDatabaseFieldsOtherInfo[i].ColumnExportStatus : null;
                     if (Globals.Analysis.Study == AnalysisStudyTypes.NosocomialListing || exportStatus != "NO_EXPORT" && (exportStatus != "EXPORTABLE" || TheColumnHasData[i]))
                     {
                         fields.Add(TheDatabaseFields[i]);
-                        decimalPlaces.Add(TheDatabaseFieldsOtherInfo != null && i < TheDatabaseFieldsOtherInfo.Length ? TheDatabaseFieldsOtherInfo[i].DecimalPoint : 0);
+                        decimalPlaces[TheDatabaseFields[i].dbName] = TheDatabaseFieldsOtherInfo != null && i < TheDatabaseFieldsOtherInfo.Length ? TheDatabaseFieldsOtherInfo[i].DecimalPoint : 0;
                     }
                 }
+                // Vertical antimicrobial results (the export option): an isolate listing has one line per isolate and
+                // antibiotic tested, the antibiotic and its result in two columns after the other fields
+                var antibiotics = new List<DataField>();
+                if (!Globals.s_analysisOptions.HorizontalAntimicrobialResults && Globals.Analysis.Study == AnalysisStudyTypes.IsolateListing)
+                {
+                    antibiotics = fields.Where(field => field.dbType == FieldTypes.Antibiotic).ToList();
+                    fields = fields.Except(antibiotics).ToList();
+                }
                 var fieldNames = fields.Select(field => field.dbName).ToList();
+                var headings = antibiotics.Count == 0 ? fields : fields.Concat(new[] { new DataField { dbName = "ANTIBIOTIC", Description = TorroTec.TorroTec_Resources.Resources.Antibiotic }, new DataField { dbName = "RESULT", Description = TorroTec.TorroTec_Resources.Resources.Results } });
                 // the TEXT header holds the field descriptions (the report tables show them as
                 // headings), a two-line heading such as "AMP\r%S" on one line
-                writer.WriteLine(DatabaseFormat == DataFileFormats.Text ? fields.Select(field => (field.Description ?? string.Empty).Replace("\r\n", " ").Replace('\r', ' ').Replace('\n', ' ')).ToLine(delimiter) : fieldNames.ToLine(delimiter));
+                writer.WriteLine(DatabaseFormat == DataFileFormats.Text ? headings.Select(field => (field.Description ?? string.Empty).Replace("\r\n", " ").Replace('\r', ' ').Replace('\n', ' ')).ToLine(delimiter) : headings.Select(field => field.dbName).ToLine(delimiter));
                 // a number with decimal places in its field definition is written rounded to them, as the output screen shows it
+                string Value(string name) => outputReader[name] is System.DateTime date ? date.ToString("yyyy-MM-dd", System.Globalization.CultureInfo.InvariantCulture)
+                    : System.Convert.ToString(outputReader[name] is double number && decimalPlaces.TryGetValue(name, out int places) && places > 0 ? System.Math.Round(number, places, System.MidpointRounding.AwayFromZero) : outputReader[name], System.Globalization.CultureInfo.InvariantCulture);
                 while (outputReader.Read())
-                    writer.WriteLine(fieldNames.Select((name, f) => outputReader[name] is System.DateTime date ? date.ToString("yyyy-MM-dd", System.Globalization.CultureInfo.InvariantCulture)
-                        : System.Convert.ToString(outputReader[name] is double number && decimalPlaces[f] > 0 ? System.Math.Round(number, decimalPlaces[f], System.MidpointRounding.AwayFromZero) : outputReader[name], System.Globalization.CultureInfo.InvariantCulture)).ToLine(delimiter));
+                {
+                    if (antibiotics.Count == 0)
+                        writer.WriteLine(fieldNames.Select(Value).ToLine(delimiter));
+                    foreach (DataField antibiotic in antibiotics.Where(antibiotic => Value(antibiotic.dbName) != string.Empty))
+                        writer.WriteLine(fieldNames.Select(Value).Concat(new[] { antibiotic.Description, Value(antibiotic.dbName) }).ToLine(delimiter));
+                }
             }
+        }
+
+        /// <summary>
+        /// A scatterplot's table holds only its totals; its points are the counts of the isolates at each
+        /// pair of results (modAnalysisRoutines.ScatterplotPointCounts): one line per pair that has
+        /// isolates, the x and y results (disk zones, MICs as the analysis groups them, or the
+        /// interpretations) and the number of isolates, under the two antibiotics' codes.
+        /// </summary>
+        static void WriteScatterplotPoints(StreamWriter writer, string delimiter)
+        {
+            Drug xDrug = Globals.s_labDrugs[Globals.Analysis.XAxisAntibioticNum], yDrug = Globals.s_labDrugs[Globals.Analysis.YAxisAntibioticNum];
+            // the result of a point: disk zones from 6 mm on, MICs on the analysis' list (L/G: at most/over),
+            // interpretations R, I, S for disks and S, I, R for MICs (as ScattIn counts them)
+            string Result(int point, Drug drug) => Globals.s_mic[(int)drug.TestMethod] == 0
+                ? (Globals.Analysis.ScatterPlotQualitative ? "RIS".Substring(point - 1, 1) : (point + 5).ToString())
+                : (Globals.Analysis.ScatterPlotQualitative ? "SIR".Substring(point - 1, 1) : Globals.s_micUsualValues[point].Trim().Replace("L", "<=").Replace("G", ">"));
+            int[,] counts = modAnalysisRoutines.ScatterplotPointCounts;
+            writer.WriteLine(new[] { xDrug.DrugCodeDisplay, yDrug.DrugCodeDisplay, TorroTec.TorroTec_Resources.Resources.NumberOfIsolates }.ToLine(delimiter));
+            for (int x = 1; x <= Information.UBound(counts, 1); x++)
+                for (int y = 1; y <= Information.UBound(counts, 2); y++)
+                    if (counts[x, y] > 0)
+                        writer.WriteLine(new[] { Result(x, xDrug), Result(y, yDrug), counts[x, y].ToString() }.ToLine(delimiter));
         }
     }
 }

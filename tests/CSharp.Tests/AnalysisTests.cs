@@ -221,6 +221,28 @@ namespace CSharp.Tests
             Assert.Equal((3, 3, 8), (Convert.ToInt32(cefoxitin["NUM_TESTED"]), Convert.ToInt32(cefoxitin["NUM_UNK"]), Convert.ToInt32(cefoxitin["NUM_NT"])));
         }
 
+        // The analysis-type screen on a fresh analysis (the analysis screen's start): it shows the starting
+        // values (time intervals by month) and OK on the %RIS tab sets the study the analysis runs.
+        [Fact]
+        public void AnalysisTypeScreenOpensOnAFreshAnalysisAndSetsTheStudy()
+        {
+            StartProgram();
+            File.WriteAllLines(Folder + "fresh.mcr", new[] { "Organisms = eco" });
+            LoadMacro("fresh.mcr");
+            modAnalysisRoutines.InitializeAnalysis(ref Globals.Analysis, ref Globals.s_analysisOptions, ref Globals.s_analysisAlerts, ref Globals.s_analysisExportFiles, ref Globals.s_analysisClusterDetectionOptions);
+            using (var form = new AnalysisSelection())
+            {
+                BindingFlags instance = BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public;
+                typeof(AnalysisSelection).GetMethod("LoadFormSettings", instance).Invoke(form, new object[] { form, EventArgs.Empty });
+                Assert.Equal("m", ((System.Windows.Forms.ComboBox)form.Controls.Find("IsolateListing_RF_Row1Date", true).Single()).SelectedValue);
+                var tabs = (System.Windows.Forms.TabControl)form.Controls.Find("TabContainer", true).Single();
+                tabs.SelectedTab = tabs.TabPages.Cast<System.Windows.Forms.TabPage>().Single(tab => tab.Name == "RisTab");
+                typeof(AnalysisSelection).GetMethod("OkButton_Click", instance).Invoke(form, new object[] { form, EventArgs.Empty });
+            }
+            Assert.Equal(AnalysisStudyTypes.RIS, Globals.Analysis.Study);
+            Assert.Equal(41, Globals.s_analysisOptions.HighDiskValue);
+        }
+
         // Isolate listing of the E. coli resistant to ampicillin: the patients P1 (first isolate, 6 mm)
         // and P4 (10 mm), one row each.
         [Fact]
@@ -242,13 +264,14 @@ namespace CSharp.Tests
         }
 
         // Cefoxitin has no breakpoints in the laboratory: with dynamic breakpoints the engine's CLSI
-        // S. aureus breakpoints (R <= 21, S >= 22) interpret the zones 12, 22 and 17 mm: 2 of 3 resistant.
+        // S. aureus breakpoints (R <= 21, S >= 22) interpret the zones 12, 22 and 17 mm: 2 of 3 resistant,
+        // in the one cefoxitin row (the engine's, in place of the laboratory's own).
         [Fact]
         public void DynamicBreakpointsInterpretThroughTheEngine()
         {
             var ris = Analyse("RIS", "Study = %RIS", "Organisms = sau", "Options, Overall: Use dynamic breakpoints = True");
-            var cefoxitin = Row(ris, "BP_TYPE", "Human");
-            Assert.Equal("FOX_ND30", cefoxitin["DRUG_CODE"]);
+            var cefoxitin = Row(ris, "DRUG_CODE", "FOX_ND30");
+            Assert.Equal("Human", cefoxitin["BP_TYPE"]);
             Assert.Equal(3, Convert.ToInt32(cefoxitin["NUM_TESTED"]));
             Assert.Equal(66.7, Convert.ToDouble(cefoxitin["PERC_RES"]), 1);
         }
@@ -274,7 +297,8 @@ namespace CSharp.Tests
         }
 
         // Edit report (CreateReport): the report's components are listed with the names read from
-        // them: its macro's name, its sub-report's name, and a macro that is not there.
+        // them: its macro's name, its sub-report's name, and a macro that is not there; the macros
+        // of its folder it may add are listed by their names too.
         [Fact]
         public void ReportEditorListsTheComponentsByTheirNames()
         {
@@ -288,7 +312,24 @@ namespace CSharp.Tests
                 editor.Show();
                 Assert.Equal(new[] { "Macro: Resistant E. coli", "Report: Monthly", "(missing.mcr) - " + TorroTec.TorroTec_Resources.Resources.ThisIsNotAValidMacroFile },
                     editor.lstReportComponentsSelected.Items.Cast<object>().Select(item => item.ToString()));
+                Assert.Contains("Resistant E. coli", editor.lstReportComponents.Items.Cast<object>().Select(item => item.ToString()));
             }
+        }
+
+        // The quick analysis window's standard report (as shipped beside the program) over the data file chosen on
+        // the screen, for the laboratory opened, to the output files given
+        static void RunStandardReport(string report, AnalysisExportFiles outputFiles)
+        {
+            StartProgram();
+            Globals.s_applicationConfigPath = Folder;
+            Globals.Laboratory.ConfigurationFile = "labTST.T1";
+            Assert.True(modConfigurationRoutines.ReadConfigurationFile());
+            string reports = Path.Combine(Root, "002_CALNEVIO", "MacroTemplates", "StandardReports") + Path.DirectorySeparatorChar;
+            var output = OutputModes.File;
+            int rowHeight = 10;
+            FileNameInfo[] files = { null, new FileNameInfo(Folder + "data.sqlite") };
+            Criteria[] criteria = new Criteria[1];
+            modAnalysisRoutines.QuickAnalysis.QuickAnalysisReport(ref output, ref outputFiles, ref rowHeight, ref files, ref criteria, ref reports, ref report, 20, 20, false);
         }
 
         // Quick analysis, standard report "Organism and antibiotic statistics" (as shipped beside the
@@ -299,17 +340,7 @@ namespace CSharp.Tests
         [Fact]
         public void QuickAnalysisRunsTheStandardReportOverTheChosenFile()
         {
-            StartProgram();
-            Globals.s_applicationConfigPath = Folder;
-            Globals.Laboratory.ConfigurationFile = "labTST.T1";
-            Assert.True(modConfigurationRoutines.ReadConfigurationFile());
-            string reports = Path.Combine(Root, "002_CALNEVIO", "MacroTemplates", "StandardReports") + Path.DirectorySeparatorChar, report = "2. Organism and antibiotic statistics (Excel).rpt";
-            var output = OutputModes.File;
-            var outputFiles = new AnalysisExportFiles { OutputFileFormat = DataFileFormats.Text, NumExportFiles = 1, FirstExportFilePath = Folder, FirstExportFileName = "quick.txt" };
-            int rowHeight = 10;
-            FileNameInfo[] files = { null, new FileNameInfo(Folder + "data.sqlite") };
-            Criteria[] criteria = new Criteria[1];
-            modAnalysisRoutines.QuickAnalysis.QuickAnalysisReport(ref output, ref outputFiles, ref rowHeight, ref files, ref criteria, ref reports, ref report, 20, 20, false);
+            RunStandardReport("2. Organism and antibiotic statistics (Excel).rpt", new AnalysisExportFiles { OutputFileFormat = DataFileFormats.Text, NumExportFiles = 1, FirstExportFilePath = Folder, FirstExportFileName = "quick.txt" });
             using (var connection = new SQLiteConnection("Data Source=" + Globals.TemporaryFilesPath + Globals.TempFileCalnevioSessionSQLite))
             {
                 var result = new System.Data.DataTable();
@@ -377,15 +408,44 @@ namespace CSharp.Tests
         // Scatterplot of the ampicillin zones (x) against the ciprofloxacin MICs (y) of the first
         // E. coli isolate of each patient, with its regression line: the totals its output reads
         // count the 6 isolates, 5 of them in the regression (a 6 mm zone, no inhibition, is left
-        // out of it), and the line falls: the larger zones go with the lower MICs.
+        // out of it), and the line falls: the larger zones go with the lower MICs. Its text file
+        // holds the 6 pairs (zone, MIC as the analysis groups it, number of isolates).
         [Fact]
         public void ScatterplotGivesItsTotalsAndRegressionLine()
         {
             var totals = Analyse(modAnalysisRoutines.ScatterplotTable, "Study = Scatterplot (X = AMP_ND10, Y = CIP_NM)", "Organisms = eco",
-                "One per patient, unit = By patient, First isolate", "Options, Scatterplot: Regression line = True").Rows.Cast<System.Data.DataRow>().Single();
+                "One per patient, unit = By patient, First isolate", "Options, Scatterplot: Regression line = True", "Output = Text File (" + Folder + "scatter.txt)").Rows.Cast<System.Data.DataRow>().Single();
             Assert.Equal(6, Convert.ToInt32(totals["GRAPH_TOT"]));
             Assert.Equal(5, Convert.ToInt32(totals["REG_TOT"]));
             Assert.True(Convert.ToDouble(totals["REG_BETA1"]) < 0);
+            Assert.Equal(new[] { "10,4,1", "15,2,1", "18,.5,1", "20,.125,1", "25,.064,1", "6,.125,1" }, File.ReadAllLines(Folder + "scatter.txt").Skip(1).OrderBy(line => line, StringComparer.Ordinal));
+        }
+
+        // Cluster alerts of all organisms (rows by organism, no column named: by specimen date) with the
+        // space-time permutation method: the study reaches SaTScan (here its stand-in, which finds no cluster)
+        // and ends with its cluster list written to the text file, headings only.
+        [Fact]
+        public void SpaceTimePermutationClusterStudyRunsSaTScan()
+        {
+            var progress = new List<string>();
+            modAnalysisRoutines.ReportProgressEventHandler saTScanRun = (analyzing, message, count) => progress.Add(message);
+            modAnalysisRoutines.ReportProgress += saTScanRun;
+            // SaTScan is run from the program's folder
+            var applicationPath = typeof(Globals).GetField("<ApplicationPath>k__BackingField", BindingFlags.Static | BindingFlags.NonPublic);
+            object savedApplicationPath = applicationPath.GetValue(null);
+            applicationPath.SetValue(null, Path.GetDirectoryName(typeof(Globals).Assembly.Location) + Path.DirectorySeparatorChar);
+            try
+            {
+                Analyse("ClusterAlertDetails", "Study = Cluster alerts (Rows = ORGANISM)", "Organisms = ALL", "Cluster alerts: Analysis method = Space-Time Permutation",
+                    "Output = Text File (" + Folder + "cluster.txt)");
+            }
+            finally
+            {
+                modAnalysisRoutines.ReportProgress -= saTScanRun;
+                applicationPath.SetValue(null, savedApplicationPath);
+            }
+            Assert.Contains(TorroTec.Properties.Resources.NonTranslatedResources.SaTScan, progress);
+            Assert.StartsWith("Report Name,Macro Name", File.ReadAllLines(Folder + "cluster.txt").Single());
         }
 
         // A macro saved from the macro screen, with a text file output, run as `CALNEVIO.exe
@@ -438,35 +498,45 @@ namespace CSharp.Tests
     
 
         // Quick analysis, AMASS report (PDF) of the standard reports beside the program: the isolate
-        // listing of all organisms goes to the AMASS folder (found beside the program) as
-        // microbiology_data.xlsx with the dictionary of the code tables, AMASS runs there (here its
-        // stand-in, stubs/AMASS) and its report becomes the chosen PDF file; the folder is left as it was.
+        // listing of all organisms goes to the AMASS folder as microbiology_data.xlsx with the
+        // dictionary of the code tables, AMASS runs there (here its stand-in, stubs/AMASS, which a
+        // script keeps the data sheet of) and its report becomes the chosen PDF file; the folder is left
+        // as it was. Each row of the data sheet carries the fields of its heading.
         [Fact]
         public void QuickAnalysisAmassReportRunsAmassAndTakesItsReport()
         {
-            StartProgram();
-            Globals.s_applicationConfigPath = Folder;
-            Globals.Laboratory.ConfigurationFile = "labTST.T1";
-            Assert.True(modConfigurationRoutines.ReadConfigurationFile());
-            string amassFolder = Path.Combine(Path.GetDirectoryName(typeof(Globals).Assembly.Location), "AMASS3.1") + Path.DirectorySeparatorChar;
+            string amassFolder = Folder + "AMASS3.1" + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(amassFolder);
+            File.Copy(Path.Combine(Path.GetDirectoryName(typeof(Globals).Assembly.Location), "AMASS3.1", "AMASS.bat"), amassFolder + "AMASS.sh", true);
+            File.WriteAllText(amassFolder + "AMASS.bat", "#!/bin/sh\ncd \"$(dirname \"$0\")\" && cp microbiology_data.xlsx ../amass-data.xlsx && exec sh AMASS.sh\n");
+            System.Diagnostics.Process.Start("chmod", "+x " + amassFolder + "AMASS.bat").WaitForExit();
             string savedAmassFolder = CALNEVIO.Properties.Settings.Default.AMASS_3_1_Path;
             CALNEVIO.Properties.Settings.Default.AMASS_3_1_Path = amassFolder;
             try
             {
-                string reports = Path.Combine(Root, "002_CALNEVIO", "MacroTemplates", "StandardReports") + Path.DirectorySeparatorChar, report = "5. AMASS report (PDF).rpt";
-                var output = OutputModes.File;
-                var outputFiles = new AnalysisExportFiles { OutputFileFormat = DataFileFormats.PDF, NumExportFiles = 1, FirstExportFilePath = Folder, FirstExportFileName = "amass.pdf", AMASS_Export = true };
-                int rowHeight = 10;
-                FileNameInfo[] files = { null, new FileNameInfo(Folder + "data.sqlite") };
-                Criteria[] criteria = new Criteria[1];
-                modAnalysisRoutines.QuickAnalysis.QuickAnalysisReport(ref output, ref outputFiles, ref rowHeight, ref files, ref criteria, ref reports, ref report, 20, 20, false);
+                RunStandardReport("5. AMASS report (PDF).rpt", new AnalysisExportFiles { OutputFileFormat = DataFileFormats.PDF, NumExportFiles = 1, FirstExportFilePath = Folder, FirstExportFileName = "amass.pdf", AMASS_Export = true });
                 Assert.StartsWith("%PDF", File.ReadAllText(Folder + "amass.pdf"));
-                Assert.Equal(new[] { "AMASS.bat" }, Directory.GetFiles(amassFolder).Select(Path.GetFileName));
+                Assert.Equal(new[] { "AMASS.bat", "AMASS.sh" }, Directory.GetFiles(amassFolder).Select(Path.GetFileName).OrderBy(name => name));
+                var sheet = ExcelLibrary.GetDataTable(Folder, "amass-data.xlsx");
+                Assert.Equal(new[] { "PATIENT_ID", "SPEC_DATE", "ORGANISM", "AMP_N", "CIP_N", "FOX_N" }, sheet.Columns.Cast<System.Data.DataColumn>().Select(c => c.ColumnName));
+                var patient = Row(sheet, "PATIENT_ID", "P10");
+                Assert.Equal(("kpn", "6", "0.12"), (patient["ORGANISM"].ToString(), patient["AMP_N"].ToString(), patient["CIP_N"].ToString()));
             }
             finally
             {
                 CALNEVIO.Properties.Settings.Default.AMASS_3_1_Path = savedAmassFolder;
             }
+        }
+
+        // Quick analysis, "Patient and sample statistics" (Excel) of the standard reports: the patients by
+        // specimen type (rows read through the hidden numeric specimen code, which this data file lacks):
+        // the 11 patients' first isolates, all blood.
+        [Fact]
+        public void QuickAnalysisPatientAndSampleStatisticsCountsThePatientsBySpecimenType()
+        {
+            File.Delete(Folder + "pss.xlsx");
+            RunStandardReport("1. Patient and sample statistics (Excel).rpt", new AnalysisExportFiles { OutputFileFormat = DataFileFormats.Excel, NumExportFiles = 1, FirstExportFilePath = Folder, FirstExportFileName = "pss.xlsx" });
+            Assert.Equal(11, Convert.ToInt32(SheetRow(ExcelLibrary.GetDataTable(Folder, "pss.xlsx"), "Specimen type", "Blood")["Number of Patients"]));
         }
 
         // Resistance profiles summary of the E. coli (first isolate per patient), by ward: one row per
