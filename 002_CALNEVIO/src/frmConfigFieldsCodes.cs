@@ -483,7 +483,10 @@ namespace CALNEVIO
 			// the description and column 1 as the code.
 			this._codeDataTable.Columns.Add(new DataColumn("DESCRIPT", typeof(string)));
 			this._codeDataTable.Columns.Add(new DataColumn("CODE", typeof(string)));
-			this.CodeGridView.DataSource = this._codeDataTable;
+			// The grid holds the rows itself: under Mono a grid bound to the table showed only the first code loaded
+			// and wrote what was typed in its new row over another code.
+			this.CodeGridView.Columns.Add("DESCRIPT", string.Empty);
+			this.CodeGridView.Columns.Add("CODE", string.Empty);
 			this.CodeGridView.Visible = true;
 			int gridWidth = this.CodeGridView.GetUsableGridWidth();
 			int descriptionColumnWidth = gridWidth * 2 / 3;
@@ -524,8 +527,10 @@ namespace CALNEVIO
 				// holds more than the user could type.
 				thisRow["DESCRIPT"] = String_Ext.Truncate(thisEntry.DictFullText, 100);
 				thisRow["CODE"] = String_Ext.Truncate(thisEntry.DictCalnevioCode, Globals.s_labDataFields[this._currentFieldNumber].dbLength);
-				this._codeDataTable.Rows.Add(thisRow);
+				this.CodeGridView.Rows.Add(thisRow.ItemArray);
 			}
+			// Mono starts editing the first cell before the row gets its values; the edit box takes them now.
+			this.CodeGridView.RefreshEdit();
 			if (this._codeFileInfo.DictListType == "FILE")
 			{
 				this.CheckCodeFile();
@@ -714,6 +719,13 @@ namespace CALNEVIO
 				}
 			}
 			this._codeFileInfo.DictListType = TheList;
+			foreach (DataGridViewRow gridRow in this.CodeGridView.Rows)
+			{
+				if (!gridRow.IsNewRow)
+				{
+					this._codeDataTable.Rows.Add(gridRow.Cells[0].Value, gridRow.Cells[1].Value);
+				}
+			}
 			DataView FormViewData = new DataView(this._codeDataTable);
 			// Rows are dropped only when both cells are null or empty. A row with only a
 			// description is still saved, with an empty code.

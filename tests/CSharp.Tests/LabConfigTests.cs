@@ -426,8 +426,17 @@ namespace CSharp.Tests
             Assert.False(Globals.Laboratory.AMR_EngineConfig.UseIntrinsicResistanceRules);
         }
 
-        private static System.Data.DataTable CodeTable(frmConfigFieldsCodes form) =>
-            (System.Data.DataTable)typeof(frmConfigFieldsCodes).GetField("_codeDataTable", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form);
+        // Types a row into the grid's new row, as a user does
+        private static void TypeInNewRow(System.Windows.Forms.DataGridView grid, string text, string code)
+        {
+            grid.CurrentCell = grid.Rows[grid.NewRowIndex].Cells[0];
+            grid.BeginEdit(true);
+            grid.EditingControl.Text = text;
+            grid.CurrentCell = grid.Rows[grid.CurrentCell.RowIndex].Cells[1];
+            grid.BeginEdit(true);
+            grid.EditingControl.Text = code;
+            grid.EndEdit();
+        }
 
         [Fact]
         public void CodeListOfADataField()
@@ -440,21 +449,27 @@ namespace CSharp.Tests
                 form.LoadFormDataFieldCodes(ref field);
                 form.Show();
                 form.UseCodesFromTheTableOption.Checked = true;
-                CodeTable(form).Rows.Add("Ward seven", "w7");
-                CodeTable(form).Rows.Add("", "");
-                CodeTable(form).Rows.Add("Emergency room", "er");
+                TypeInNewRow(form.CodeGridView, "Ward seven", "w7");
+                form.CodeGridView.Rows.Add("", "");
+                TypeInNewRow(form.CodeGridView, "Emergency room", "er");
                 Handler(form, "OkButton_Click");
             }
             SaveAndReopen();
             Assert.Contains("w7,Ward seven", File.ReadAllLines(_dir + "LABESP.H1"));
             Assert.Equal("TABLE", Globals.s_labDataFields[field].CodeList.DictListType);
+            // reopened, the screen shows every code (under Mono a bound grid showed the first alone), and OK keeps them with the one added
             using (var form = new frmConfigFieldsCodes())
             {
                 form.LoadFormDataFieldCodes(ref field);
                 form.Show();
                 Assert.True(form.UseCodesFromTheTableOption.Checked);
-                Assert.Equal(new[] { "w7", "er" }, CodeTable(form).Rows.Cast<System.Data.DataRow>().Select(r => (string)r["CODE"]));
+                Assert.Equal(new[] { "w7", "er", null }, form.CodeGridView.Rows.Cast<System.Windows.Forms.DataGridViewRow>().Select(r => (string)r.Cells[1].Value));
+                TypeInNewRow(form.CodeGridView, "Intensive care", "ic");
+                Handler(form, "OkButton_Click");
             }
+            SaveAndReopen();
+            Assert.Equal(new[] { "w7,Ward seven", "er,Emergency room", "ic,Intensive care" },
+                File.ReadAllLines(_dir + "LABESP.H1").SkipWhile(l => l != "[Code list: WARD]").Skip(2).TakeWhile(l => l != ""));
         }
 
         [Fact]
@@ -495,13 +510,7 @@ namespace CSharp.Tests
                     // typed into the grid's new row, as a user does (a grid bound to a table added a blank row under Mono)
                     var grid = Find<System.Windows.Forms.DataGridView>(editor, "PrimaryDataGrid");
                     int rows = grid.Rows.Count;
-                    grid.CurrentCell = grid.Rows[grid.NewRowIndex].Cells[0];
-                    grid.BeginEdit(true);
-                    grid.EditingControl.Text = "Clinica Sur";
-                    grid.CurrentCell = grid.Rows[grid.CurrentCell.RowIndex].Cells[1];
-                    grid.BeginEdit(true);
-                    grid.EditingControl.Text = "CS";
-                    grid.EndEdit();
+                    TypeInNewRow(grid, "Clinica Sur", "CS");
                     Assert.Equal(rows + 1, grid.Rows.Count);
                     if (mode == DepartmentAndInstitutionEditor.EditorModes.Institution)
                         Globals.s_institutions = editor.RetrieveFormOptions();
