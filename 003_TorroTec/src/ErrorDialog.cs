@@ -76,7 +76,15 @@ namespace TorroTec
 
         private void OpenSystemFolderButton_Click(object sender, EventArgs e)
         {
-            Process.Start(Path.GetDirectoryName(Assembly.GetEntryAssembly().Location));
+            // Mono opens a folder only through a desktop's file opener (xdg-open); without one it throws
+            try
+            {
+                Process.Start(Path.GetDirectoryName(Assembly.GetEntryAssembly().Location));
+            }
+            catch (Exception ex)
+            {
+                MessageBox.Show(ex.Message, Text);
+            }
         }
         #endregion
     }

@@ -383,6 +383,19 @@ namespace CSharp.Tests
             Globals.CancelAnalysis = Globals.s_errorEncounteredDuringAnalysis = false;
         }
 
+        // The error dialog's Open the system folder button opens the program's folder or, where nothing opens a folder
+        // (Mono without a desktop), says why; the dialog stays and the program goes on
+        [Fact]
+        public void ErrorDialogOpensTheSystemFolderOrSaysWhyNot()
+        {
+            using (var dialog = new TorroTec.ErrorDialog("Error description", "ErrorLog.txt", _configFolder, false))
+            {
+                dialog.Show();
+                Drive(() => Assert.True(PressButton(dialog, "Open the system folder")));
+                Assert.True(dialog.Visible);
+            }
+        }
+
         [Fact]
         public void EveryMenuItemOfTheMainWindowOpensItsScreen()
         {
