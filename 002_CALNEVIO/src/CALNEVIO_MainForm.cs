@@ -186,6 +186,8 @@ namespace CALNEVIO
 
         private void ModifyLaboratoryMenuItem_Click(object sender, EventArgs e)
         {
+            // The configuration window deletes the session's code lists when it closes: read again, as the VB twin's did
+            modConfigurationRoutines.ReadConfigurationFile();
             ShowModifyLaboratory();
         }
 

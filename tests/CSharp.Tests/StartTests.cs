@@ -396,6 +396,36 @@ namespace CSharp.Tests
             }
         }
 
+        // File > Modify laboratory, twice: the configuration window deletes the session's code lists when it closes, so
+        // the laboratory is read again and the code list screen shows the saved codes each time
+        [Fact]
+        public void ModifyLaboratoryAgainShowsTheSavedCodeLists()
+        {
+            CreateLaboratoryThroughTheSelection("France", "Hopital Test", "HT1");
+            File.AppendAllLines(_configFolder + "LABFRA.HT1", new[] { "", "[Code list: WARD]", "List type = TABLE", "w7,Ward seven" });
+            modConfigurationRoutines.ReadConfigurationFile();
+            int field = Array.FindIndex(Globals.s_labDataFields, f => f.dbName == "WARD");
+            var codes = new List<int>();
+            using (var main = new CALNEVIO_MainForm())
+            {
+                Drive(() => main.Show());
+                for (int i = 0; i < 2; i++)
+                    Drive(() => main.ModifyLaboratoryMenuItem.PerformClick(), form =>
+                    {
+                        if (!(form is ModifyLaboratory)) return false;
+                        // DataFieldConfiguration.cmdDataCodes_Click for the ward field
+                        using (var list = new frmConfigFieldsCodes())
+                        {
+                            list.LoadFormDataFieldCodes(ref field);
+                            list.Show();
+                            codes.Add(list.CodeGridView.Rows.Count - 1);
+                        }
+                        return false;
+                    });
+            }
+            Assert.Equal(new[] { 1, 1 }, codes);
+        }
+
         [Fact]
         public void EveryMenuItemOfTheMainWindowOpensItsScreen()
         {
