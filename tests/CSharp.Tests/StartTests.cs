@@ -383,6 +383,49 @@ namespace CSharp.Tests
             Globals.CancelAnalysis = Globals.s_errorEncounteredDuringAnalysis = false;
         }
 
+        // The error dialog's Open the system folder button opens the program's folder or, where nothing opens a folder
+        // (Mono without a desktop), says why; the dialog stays and the program goes on
+        [Fact]
+        public void ErrorDialogOpensTheSystemFolderOrSaysWhyNot()
+        {
+            using (var dialog = new TorroTec.ErrorDialog("Error description", "ErrorLog.txt", _configFolder, false))
+            {
+                dialog.Show();
+                Drive(() => Assert.True(PressButton(dialog, "Open the system folder")));
+                Assert.True(dialog.Visible);
+            }
+        }
+
+        // File > Modify laboratory, twice: the configuration window deletes the session's code lists when it closes, so
+        // the laboratory is read again and the code list screen shows the saved codes each time
+        [Fact]
+        public void ModifyLaboratoryAgainShowsTheSavedCodeLists()
+        {
+            CreateLaboratoryThroughTheSelection("France", "Hopital Test", "HT1");
+            File.AppendAllLines(_configFolder + "LABFRA.HT1", new[] { "", "[Code list: WARD]", "List type = TABLE", "w7,Ward seven" });
+            modConfigurationRoutines.ReadConfigurationFile();
+            int field = Array.FindIndex(Globals.s_labDataFields, f => f.dbName == "WARD");
+            var codes = new List<int>();
+            using (var main = new CALNEVIO_MainForm())
+            {
+                Drive(() => main.Show());
+                for (int i = 0; i < 2; i++)
+                    Drive(() => main.ModifyLaboratoryMenuItem.PerformClick(), form =>
+                    {
+                        if (!(form is ModifyLaboratory)) return false;
+                        // DataFieldConfiguration.cmdDataCodes_Click for the ward field
+                        using (var list = new frmConfigFieldsCodes())
+                        {
+                            list.LoadFormDataFieldCodes(ref field);
+                            list.Show();
+                            codes.Add(list.CodeGridView.Rows.Count - 1);
+                        }
+                        return false;
+                    });
+            }
+            Assert.Equal(new[] { 1, 1 }, codes);
+        }
+
         [Fact]
         public void EveryMenuItemOfTheMainWindowOpensItsScreen()
         {
