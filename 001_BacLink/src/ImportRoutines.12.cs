@@ -267,11 +267,14 @@ namespace BacLink
                 s_masterSpecimenDictionaryEntries = new DictionaryInfoEntry[1];
                 s_masterOrganismDictionaryEntries = new DictionaryInfoEntry[1];
                 s_masterAntibioticDictionaryEntries = new DictionaryInfoEntry[1];
-                MasterAntibioticLookup?.Clear();
+                // The master lookups are built again from this conversion's master dictionaries
+                // (a cleared lookup was never built again).
+                MasterAntibioticLookup = MasterOrganismLookup = MasterSpecimenTypeLookup = null;
 
                 if (File.Exists(Globals.ApplicationMachinePath + "CodeDict_Specimen_Master.txt"))
                 {
                     if (!Globals.BatchMode) ConversionMessage?.Invoke("CodeDict_Specimen_Master.txt");
+                    Globals.MasterSpecimenDictionary = new DictionaryInfo { DictFieldName = CommonFields.Specimen.SpecimenType, DictFilePath = Globals.ApplicationMachinePath, DictFileName = "CodeDict_Specimen_Master.txt" };
 
                     //One FormMode is used here - Conversion
                     MaxDictionaryEntries = 100000;
@@ -287,6 +290,7 @@ namespace BacLink
                 if (File.Exists(Globals.ApplicationMachinePath + "CodeDict_Organism_Master.txt"))
                 {
                     if (!Globals.BatchMode) ConversionMessage?.Invoke("CodeDict_Organism_Master.txt");
+                    Globals.MasterOrganismDictionary = new DictionaryInfo { DictFieldName = CommonFields.Microbiology.Organism, DictFilePath = Globals.ApplicationMachinePath, DictFileName = "CodeDict_Organism_Master.txt" };
 
                     //One FormMode is used here - Conversion
                     MaxDictionaryEntries = g_NumOrgMax;

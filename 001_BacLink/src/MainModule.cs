@@ -30,7 +30,9 @@ namespace BacLink
             Globals.ApplicationPath = FixPath(AppDomain.CurrentDomain.BaseDirectory);
             Globals.ApplicationCodePath = FixPath(Globals.ApplicationPath + "Codes");
             Globals.ApplicationDataPath = FixPath(Globals.ApplicationPath + "Data");
-            Globals.ApplicationMachinePath = FixPath(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "BacLink"));
+            // The machine's BacLink files (the master code dictionaries, the format presets' code
+            // files) ship with the code tables
+            Globals.ApplicationMachinePath = Globals.ApplicationCodePath;
             Globals.TemporaryFilesPath = FixPath(Path.GetTempPath());
             Globals.BaclinkConfig.ConfigurationFilePath = Globals.ApplicationPath;
             CodeLookup.LoadCountryTable(Globals.ApplicationCodePath, ref Globals.CountriesTable);

@@ -62,9 +62,10 @@ namespace CSharp.Tests
         }
 
         // Converting a small tab-delimited file gives an output SQLite file with one isolate per
-        // line, the organism translated through the laboratory's dictionary, the disk result kept
-        // and the laboratory's resistant code written as R; a code the dictionary lacks is listed
-        // as unrecognised, and once the user defines it the next conversion recognises it.
+        // line, the organism translated through the laboratory's dictionary (or, for CALNEVIO's
+        // own code, the shipped master dictionary), the disk result kept and the laboratory's
+        // resistant code written as R; a code no dictionary holds is listed as unrecognised, and
+        // once the user defines it the next conversion recognises it.
         [Fact]
         public void DelimitedFileIsConvertedToSQLite()
         {
@@ -73,7 +74,9 @@ namespace CSharp.Tests
             Globals.ApplicationPath = Globals.ApplicationDataPath = Globals.ApplicationCodePath = Globals.TemporaryFilesPath = dir;
             Globals.BatchMode = true;
             UseNoCountryTable();
-            File.Copy(Path.Combine(Path.GetDirectoryName(typeof(CodeLookup).Assembly.Location), "Codes", "LEGACY_GENERAL_BREAKPOINTS.txt"), dir + "LEGACY_GENERAL_BREAKPOINTS.txt");
+            // the program's code folder, where the master dictionaries ship (MainModule.SetupDefaults)
+            Globals.ApplicationMachinePath = Path.Combine(Path.GetDirectoryName(typeof(CodeLookup).Assembly.Location), "Codes") + Path.DirectorySeparatorChar;
+            File.Copy(Globals.ApplicationMachinePath + "LEGACY_GENERAL_BREAKPOINTS.txt", dir + "LEGACY_GENERAL_BREAKPOINTS.txt");
             Assert.True(CodeLookup.LoadAntibiotics(dir, ref Globals.AntibioticsTable));
 
             ImportRoutines.InitializeConfiguration();
@@ -101,19 +104,20 @@ namespace CSharp.Tests
             config.OrganismDictionary.DictFileName = "CodeDict_Organism_LAB.txt";
             File.WriteAllText(dir + "CodeDict_Organism_LAB.txt", "LOCAL ORGANISM CODE\tCALNEVIO ORGANISM CODE\tORGANISM NAME\r\nE.COLI\teco\tEscherichia coli\r\n");
             Assert.True(BacLinkConfigurationLibrary.SaveConfigurationFile(config, Globals.BacLinkFields, Globals.Criteria, Globals.ImportFileDrugs, dir + Globals.ValidEntriesTempFile), "saved");
-            File.WriteAllText(dir + "lab.txt", "PATIENT\tDATE\tORG\tAMP\r\nP1\t03/02/2024\tE.COLI\t25\r\nP2\t04/02/2024\tKLEB\t12\r\nP3\t05/02/2024\tE.COLI\tRES\r\n");
+            File.WriteAllText(dir + "lab.txt", "PATIENT\tDATE\tORG\tAMP\r\nP1\t03/02/2024\tE.COLI\t25\r\nP2\t04/02/2024\tKLEB\t12\r\nP3\t05/02/2024\tE.COLI\tRES\r\nP4\t06/02/2024\tsau\t25\r\n");
 
             var args = new System.ComponentModel.DoWorkEventArgs(new AnalysisLaunchOptions(dir + "lab.txt", string.Empty, dir + "out.sqlite", null));
             ImportRoutines.BeginImport(null, args);
 
             Assert.True(((Tuple<bool, long>)args.Result).Item1, "unrecognised codes");
-            Assert.Equal(3L, ((Tuple<bool, long>)args.Result).Item2);
+            Assert.Equal(4L, ((Tuple<bool, long>)args.Result).Item2);
             var isolates = ReadIsolates(dir + "out.sqlite");
             Assert.Equal("eco", isolates.Rows[0]["ORGANISM"]);
             Assert.Equal("25", isolates.Rows[0]["AMP_ND10"]);
             Assert.Equal("P2", isolates.Rows[1]["PATIENT_ID"]);
             Assert.Equal("KLEB", isolates.Rows[1]["LOCAL_ORG"]);
             Assert.Equal("R", isolates.Rows[2]["AMP_ND10"]);
+            Assert.Equal("sau", isolates.Rows[3]["ORGANISM"]);
             Assert.Equal("Organism\tKLEB\t1\tP2\t", File.ReadAllText(dir + "out_" + Globals.BaclinkNewCodeFile).Trim('\r', '\n'));
 
             // The user defines the new code; the next conversion recognises it.
