@@ -224,22 +224,28 @@ namespace BacLink
         }
 
         /// <summary>
-        /// Shows the table (sheet) list of an Excel input file and hides it for other formats.
-        /// The callers pass the file's folder and name in either order; the one that is a folder
-        /// is taken as the folder. With updateTables the list is read from the file.
+        /// Shows the table list for the formats read by table: the sheets of an Excel input file,
+        /// the table of an Access file (the callers type the configured one in), the year of a
+        /// NARMS file and the date range of a MIKRA file (the Dates button fills it); it is hidden
+        /// for other formats. The callers pass the file's folder and name in either order; the one
+        /// that is a folder is taken as the folder. With updateTables an Excel file's sheets are read.
         /// </summary>
         internal static void EnableTableName(ref bool resetRows, ref ComboBox tableNameComboBox, ref Label tableNameLabel, ref string first, ref string second, ref bool updateTables)
         {
             bool firstIsFolder = !string.IsNullOrEmpty(first) && (first.EndsWith("\\") || first.EndsWith("/") || Directory.Exists(first));
             string filePath = firstIsFolder ? first : second;
             string fileName = firstIsFolder ? second : first;
-            bool hasTables = BacLinkInputFileFormats.ExcelFormats.Contains(Globals.BaclinkConfig.ImportFile.FileFormat ?? string.Empty)
-                && !string.IsNullOrEmpty(fileName) && File.Exists(FixPath(filePath) + fileName);
+            string format = Globals.BaclinkConfig.ImportFile.FileFormat ?? string.Empty;
+            bool isExcel = BacLinkInputFileFormats.ExcelFormats.Contains(format);
+            bool hasTables = isExcel ? !string.IsNullOrEmpty(fileName) && File.Exists(FixPath(filePath) + fileName)
+                : format == BacLinkInputFileFormats.Access || format == BacLinkInputFileFormats.NARMS || format == BacLinkInputFileFormats.MIKRA_Croatia;
             tableNameComboBox.Visible = hasTables;
             tableNameLabel.Visible = hasTables;
             if (!hasTables || !updateTables)
                 return;
             tableNameComboBox.Items.Clear();
+            if (!isExcel)
+                return;
             foreach (string table in ExcelLibrary.GetTableNames(FixPath(filePath), fileName))
                 tableNameComboBox.Items.Add(table);
             if (tableNameComboBox.Items.Count > 0)

@@ -363,6 +363,36 @@ namespace CSharp.Tests
             Assert.Equal(dir, Globals.BaclinkConfig.OrganismDictionary.DictFilePath);
         }
 
+        // Dates: a format read by dates (CROATIA-MIKRA) shows the Dates button; the range chosen
+        // there is what the main window hands the conversion as its table.
+        [Fact]
+        public void DatesAreChosenForTheFormatReadByDates()
+        {
+            string dir = NewFolder();
+            SaveFormat(dir, "lab.cfg", "Hospital", () => Globals.BaclinkConfig.ImportFile.FileFormat = BacLinkInputFileFormats.MIKRA_Croatia);
+            using (var main = new BacLinkMainForm())
+            {
+                Assert.NotEqual(IntPtr.Zero, main.ConfigurationsListView.Handle);
+                // the window is not shown (its start reads the program's folder): the table list and
+                // the Dates button are taken out of it, so that they report their own visibility
+                main.SelectDatesButton.Parent.Controls.Remove(main.SelectDatesButton);
+                main.cmbTableName.Parent.Controls.Remove(main.cmbTableName);
+                Call(main, "UpdateConfigList");
+                Call(main, "OnChange");
+                Assert.True(main.SelectDatesButton.Visible);
+                AnswerDialogs(() => Call(main, "SelectDatesButton_Click"), new Dictionary<string, Action<Form>>
+                {
+                    ["SelectDatesForm"] = f =>
+                    {
+                        ((SelectDatesForm)f).DateRangeRadioButton.Checked = true;
+                        ((SelectDatesForm)f).OkButton.PerformClick();
+                    }
+                });
+                Assert.True(Globals.InputDatesDefineRange);
+                Assert.Equal(Globals.InputDatesRangeDisplay, main.cmbTableName.SelectedItem);
+            }
+        }
+
         // Data fields: a sample of the laboratory's file is opened and its columns are matched
         // to the program's fields (patient, a date with its format).
         [Fact]
