@@ -120,10 +120,12 @@ namespace BacLink
         {
             if (FileFormatComboBox.SelectedIndex < 0)
                 return;
+            // A format the user picks brings its preset (fields, dates and codes); the format read
+            // with the configuration keeps the configuration's, taking only its fixed properties
+            // (proprietary layout, dictionary names), as when a configuration is read.
+            bool picked = (string)FileFormatComboBox.SelectedItem != Globals.BaclinkConfig.ImportFile.FileFormat;
             Globals.BaclinkConfig.ImportFile.FileFormat = (string)FileFormatComboBox.SelectedItem;
-            // The format's fixed properties (proprietary layout, dictionary names), as when a
-            // configuration is read.
-            ImportRoutines.GetImportFileFormatProperties(ref Globals.BaclinkConfig, false);
+            ImportRoutines.GetImportFileFormatProperties(ref Globals.BaclinkConfig, picked);
             FieldDelimiterComboBox.Enabled = BacLinkInputFileFormats.DelimitedFormats.Contains(Globals.BaclinkConfig.ImportFile.FileFormat);
         }
 

@@ -363,6 +363,24 @@ namespace CSharp.Tests
             Assert.Equal(dir, Globals.BaclinkConfig.OrganismDictionary.DictFilePath);
         }
 
+        // File structure: the format the user picks brings its preset (VITEK (COMPACT): its data
+        // fields and codes); the format read with the configuration keeps the configuration's codes.
+        [Fact]
+        public void PickedFormatBringsItsPreset()
+        {
+            string dir = NewFolder();
+            SaveFormat(dir, "lab.cfg", "Hospital", () => Globals.BaclinkConfig.ResistantCodes = "RES");
+            using (var structure = new SourceFileStructure())
+            {
+                Call(structure, "SourceFileStructure_Load");
+                Assert.Equal("RES", Globals.BaclinkConfig.ResistantCodes);
+                structure.FileFormatComboBox.SelectedItem = BacLinkInputFileFormats.Vitek_Compact_Vitek2;
+            }
+            Assert.Equal("Patient ID", Globals.BacLinkFields[Globals.FieldNumber.PatientNumber].ImportField.LocalFieldName);
+            Assert.Equal("Organism Name", Globals.BacLinkFields[Globals.FieldNumber.Organism].ImportField.LocalFieldName);
+            Assert.Equal("R,POS,SYN-R", Globals.BaclinkConfig.ResistantCodes);
+        }
+
         // Dates: a format read by dates (CROATIA-MIKRA) shows the Dates button; the range chosen
         // there is what the main window hands the conversion as its table.
         [Fact]
