@@ -237,11 +237,9 @@ namespace CSharp.Tests
             }
         }
 
-        // Convert: Begin conversion runs the selected format on the input file in the background,
-        // shows the progress, the first isolate and the completion, then offers the codes it did
-        // not understand for review; the output data file holds every isolate.
-        [Fact]
-        public void ConversionRunsFromTheMainWindow()
+        // A format of tab-delimited files (patient, date, organism, ampicillin disk zone) whose
+        // organism E.COLI the laboratory's dictionary names.
+        private static string SaveConversionFormat()
         {
             string dir = NewFolder();
             File.Copy(Path.Combine(Path.GetDirectoryName(typeof(CodeLookup).Assembly.Location), "Codes", "LEGACY_GENERAL_BREAKPOINTS.txt"), dir + "LEGACY_GENERAL_BREAKPOINTS.txt");
@@ -260,7 +258,14 @@ namespace CSharp.Tests
                 Globals.ImportFileDrugs[1] = new Type_ImportAntibioticFields { DrugResultField = "AMP", DrugCalnevioCode = "AMP", DrugCalnevioPotency = "10", DrugTestMethod = 0 };
             });
             File.WriteAllText(dir + "CodeDict_Organism_LAB.txt", "LOCAL ORGANISM CODE\tCALNEVIO ORGANISM CODE\tORGANISM NAME\r\nE.COLI\teco\tEscherichia coli\r\n");
-            File.WriteAllText(dir + "lab.txt", "PATIENT\tDATE\tORG\tAMP\r\nP1\t03/02/2024\tE.COLI\t25\r\nP2\t04/02/2024\tKLEB\t12\r\n");
+            return dir;
+        }
+
+        // Runs the job with the main window open on the format of the folder, lab.txt as input and
+        // out.sqlite as output; the job gets the window and its Begin conversion (which returns
+        // when the window is enabled again).
+        private static void WithMainWindow(string dir, Action<BacLinkMainForm, Action> job)
+        {
             Globals.BatchMode = false;
             // the conversion's events are static: windows of the tests before no longer listen
             foreach (var field in typeof(ImportRoutines).GetFields(BindingFlags.Static | BindingFlags.NonPublic).Where(f => typeof(Delegate).IsAssignableFrom(f.FieldType)))
@@ -280,55 +285,104 @@ namespace CSharp.Tests
                     Call(main, "OnChange");
                     main.InputFileNameTextBox.Text = dir + "lab.txt";
                     main.OutputFileNameTextBox.Text = dir + "out.sqlite";
-
-                    Action convert = () =>
+                    job(main, () =>
                     {
                         Call(main, "BeginConversionButton_Click");
                         var until = DateTime.Now.AddSeconds(60);
                         do
                             Application.DoEvents();
                         while (!main.Enabled && DateTime.Now < until);
-                    };
-                    // The review lists the organism column with its code KLEB. (Defining it goes on in
-                    // TorroTec's BacLinkDefineGenericCode, whose search filter fails under Mono.)
-                    var seen = AnswerDialogs(convert, new Dictionary<string, Action<Form>>
-                    {
-                        ["NewCodeSummary"] = summary =>
-                        {
-                            var chosen = AnswerDialogs(() => Call(summary, "DefineThisCode"), new Dictionary<string, Action<Form>>
-                            {
-                                ["ChooseNewCodeToDefine"] = choose =>
-                                {
-                                    var codes = (ListBox)Get(choose, "CodesListBox");
-                                    Assert.Equal(new[] { "KLEB" }, codes.Items.Cast<string>());
-                                    choose.Close();
-                                }
-                            });
-                            Assert.Single(chosen);
-                            summary.Close();
-                        }
                     });
-
-                    Assert.DoesNotContain(seen, d => d.StartsWith("ErrorDialog"));
-                    Assert.Contains(seen, d => d.StartsWith("ConversionCompletedForm"));
-                    Assert.Contains(seen, d => d.StartsWith("NewCodeSummary"));
-                    Assert.True(main.Enabled);
-
-                    // The user defines the code; the second conversion recognises it.
-                    var entry = new DictionaryInfoEntry { DictLocalCode = "KLEB", DictCalnevioCode = "kpn", DictFullText = "Klebsiella pneumoniae" };
-                    ImportRoutines.SaveCodeToDictionary(ref Globals.BaclinkConfig.OrganismDictionary, ref entry);
-                    seen = AnswerDialogs(convert);
-                    Assert.DoesNotContain(seen, d => d.StartsWith("ErrorDialog") || d.Contains("Define Codes"));
                 }
             }
             finally
             {
                 Globals.BatchMode = true;
             }
+        }
+
+        // Convert: Begin conversion runs the selected format on the input file in the background,
+        // shows the progress, the first isolate and the completion, then offers the codes it did
+        // not understand for review; the output data file holds every isolate.
+        [Fact]
+        public void ConversionRunsFromTheMainWindow()
+        {
+            string dir = SaveConversionFormat();
+            File.WriteAllText(dir + "lab.txt", "PATIENT\tDATE\tORG\tAMP\r\nP1\t03/02/2024\tE.COLI\t25\r\nP2\t04/02/2024\tKLEB\t12\r\n");
+            WithMainWindow(dir, (main, convert) =>
+            {
+                // The review lists the organism column with its code KLEB. (Defining it goes on in
+                // TorroTec's BacLinkDefineGenericCode, whose search filter fails under Mono.)
+                var seen = AnswerDialogs(convert, new Dictionary<string, Action<Form>>
+                {
+                    ["NewCodeSummary"] = summary =>
+                    {
+                        var chosen = AnswerDialogs(() => Call(summary, "DefineThisCode"), new Dictionary<string, Action<Form>>
+                        {
+                            ["ChooseNewCodeToDefine"] = choose =>
+                            {
+                                var codes = (ListBox)Get(choose, "CodesListBox");
+                                Assert.Equal(new[] { "KLEB" }, codes.Items.Cast<string>());
+                                choose.Close();
+                            }
+                        });
+                        Assert.Single(chosen);
+                        summary.Close();
+                    }
+                });
+
+                Assert.DoesNotContain(seen, d => d.StartsWith("ErrorDialog"));
+                Assert.Contains(seen, d => d.StartsWith("ConversionCompletedForm"));
+                Assert.Contains(seen, d => d.StartsWith("NewCodeSummary"));
+                Assert.True(main.Enabled);
+
+                // The user defines the code; the second conversion recognises it.
+                var entry = new DictionaryInfoEntry { DictLocalCode = "KLEB", DictCalnevioCode = "kpn", DictFullText = "Klebsiella pneumoniae" };
+                ImportRoutines.SaveCodeToDictionary(ref Globals.BaclinkConfig.OrganismDictionary, ref entry);
+                seen = AnswerDialogs(convert);
+                Assert.DoesNotContain(seen, d => d.StartsWith("ErrorDialog") || d.Contains("Define Codes"));
+            });
             using (var conn = new System.Data.SQLite.SQLiteConnection("Data Source=" + dir + "out.sqlite"))
             {
                 conn.Open();
                 Assert.Equal("kpn", new System.Data.SQLite.SQLiteCommand("SELECT ORGANISM FROM Isolates WHERE PATIENT_ID = 'P2'", conn).ExecuteScalar());
+            }
+        }
+
+        // Cancel: on a large file whose organisms are all unknown (a message each), the progress
+        // window still answers its Cancel button, the conversion stops and asks whether to keep
+        // the isolates converted so far.
+        [Fact]
+        public void CancelStopsALargeConversion()
+        {
+            string dir = SaveConversionFormat();
+            File.WriteAllText(dir + "lab.txt", "PATIENT\tDATE\tORG\tAMP\r\n" + string.Concat(Enumerable.Range(1, 20000).Select(i => $"P{i}\t03/02/2024\tX{i}\t25\r\n")));
+            WithMainWindow(dir, (main, convert) =>
+            {
+                // Cancel once the window has shown the fifth unknown code
+                using (var timer = new Timer { Interval = 200 })
+                {
+                    var seen = AnswerDialogs(convert, new Dictionary<string, Action<Form>>
+                    {
+                        ["ConversionProgress"] = progress =>
+                        {
+                            timer.Tick += (s, e) =>
+                            {
+                                if (!Globals.UserCancelConversion && ((ListBox)Get(progress, "MessagesListBox")).Items.Cast<string>().Any(m => m.Contains("X5")))
+                                    ((Button)Get(progress, "Cancel_Button")).PerformClick();
+                            };
+                            timer.Start();
+                        }
+                    });
+                    Assert.Contains(seen, d => d.StartsWith("GeneratePartialOutputOnCancel"));
+                    Assert.DoesNotContain(seen, d => d.StartsWith("ConversionCompletedForm"));
+                }
+            });
+            string output = Directory.GetFiles(dir, "out_*.sqlite").Single();
+            using (var conn = new System.Data.SQLite.SQLiteConnection("Data Source=" + output))
+            {
+                conn.Open();
+                Assert.InRange((long)new System.Data.SQLite.SQLiteCommand("SELECT COUNT(*) FROM Isolates", conn).ExecuteScalar(), 5L, 19999L);
             }
         }
 
