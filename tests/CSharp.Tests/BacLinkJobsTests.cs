@@ -237,11 +237,9 @@ namespace CSharp.Tests
             }
         }
 
-        // Convert: Begin conversion runs the selected format on the input file in the background,
-        // shows the progress, the first isolate and the completion, then offers the codes it did
-        // not understand for review; the output data file holds every isolate.
-        [Fact]
-        public void ConversionRunsFromTheMainWindow()
+        // A format of tab-delimited files (patient, date, organism, ampicillin disk zone) whose
+        // organism E.COLI the laboratory's dictionary names.
+        private static string SaveConversionFormat()
         {
             string dir = NewFolder();
             // the organisms and antibiotics the program's start reads from its folder
@@ -263,7 +261,14 @@ namespace CSharp.Tests
                 Globals.ImportFileDrugs[1] = new Type_ImportAntibioticFields { DrugResultField = "AMP", DrugCalnevioCode = "AMP", DrugCalnevioPotency = "10", DrugTestMethod = 0 };
             });
             File.WriteAllText(dir + "CodeDict_Organism_LAB.txt", "LOCAL ORGANISM CODE\tCALNEVIO ORGANISM CODE\tORGANISM NAME\r\nE.COLI\teco\tEscherichia coli\r\n");
-            File.WriteAllText(dir + "lab.txt", "PATIENT\tDATE\tORG\tAMP\r\nP1\t03/02/2024\tE.COLI\t25\r\nP2\t04/02/2024\tPSEUDO\t12\r\n");
+            return dir;
+        }
+
+        // Runs the job with the main window open on the format of the folder, lab.txt as input and
+        // out.sqlite as output; the job gets the window and its Begin conversion (which returns
+        // when the window is enabled again).
+        private static void WithMainWindow(string dir, Action<BacLinkMainForm, Action> job)
+        {
             Globals.BatchMode = false;
             // the conversion's events are static: windows of the tests before no longer listen
             foreach (var field in typeof(ImportRoutines).GetFields(BindingFlags.Static | BindingFlags.NonPublic).Where(f => typeof(Delegate).IsAssignableFrom(f.FieldType)))
@@ -283,68 +288,117 @@ namespace CSharp.Tests
                     Call(main, "OnChange");
                     main.InputFileNameTextBox.Text = dir + "lab.txt";
                     main.OutputFileNameTextBox.Text = dir + "out.sqlite";
-
-                    Action convert = () =>
+                    job(main, () =>
                     {
                         Call(main, "BeginConversionButton_Click");
                         var until = DateTime.Now.AddSeconds(60);
                         do
                             Application.DoEvents();
                         while (!main.Enabled && DateTime.Now < until);
-                    };
-                    // The review lists the organism column with its code PSEUDO.
-                    var seen = AnswerDialogs(convert, new Dictionary<string, Action<Form>>
-                    {
-                        ["NewCodeSummary"] = summary =>
-                        {
-                            var chosen = AnswerDialogs(() => Call(summary, "DefineThisCode"), new Dictionary<string, Action<Form>>
-                            {
-                                ["ChooseNewCodeToDefine"] = choose =>
-                                {
-                                    var codes = (ListBox)Get(choose, "CodesListBox");
-                                    Assert.Equal(new[] { "PSEUDO" }, codes.Items.Cast<string>());
-                                    choose.Close();
-                                }
-                            });
-                            Assert.Single(chosen);
-                            summary.Close();
-                        }
                     });
-
-                    Assert.DoesNotContain(seen, d => d.StartsWith("ErrorDialog"));
-                    Assert.Contains(seen, d => d.StartsWith("ConversionCompletedForm"));
-                    Assert.Contains(seen, d => d.StartsWith("NewCodeSummary"));
-                    Assert.True(main.Enabled);
-
-                    // The user defines the code there: its definition searches the organisms for
-                    // it, finds one and selects it; the second conversion recognises it.
-                    using (var choose = new ChooseNewCodeToDefine("ORG", false, null))
-                    {
-                        var codes = (ListBox)Get(choose, "CodesListBox");
-                        codes.SelectedIndex = 0;
-                        AnswerDialogs(() => Call(choose, "DefineButton_Click"), new Dictionary<string, Action<Form>>
-                        {
-                            ["BacLinkDefineGenericCode"] = define =>
-                            {
-                                var code = (BacLinkDefineGenericCode)define;
-                                Assert.Equal("pae", code.RetrieveResults().Rows[0][BacLinkDefineGenericCode.ColumnNames.CodeColumnHeader]);
-                                code.OkButton.PerformClick();
-                            }
-                        });
-                        Assert.Empty(codes.Items);
-                    }
-                    seen = AnswerDialogs(convert);
-                    Assert.DoesNotContain(seen, d => d.StartsWith("ErrorDialog") || d.Contains("Define Codes"));
                 }
             }
             finally
             {
                 Globals.BatchMode = true;
             }
+        }
+
+        // Convert: Begin conversion runs the selected format on the input file in the background,
+        // shows the progress, the first isolate and the completion, then offers the codes it did
+        // not understand for review; the output data file holds every isolate.
+        [Fact]
+        public void ConversionRunsFromTheMainWindow()
+        {
+            string dir = SaveConversionFormat();
+            File.WriteAllText(dir + "lab.txt", "PATIENT\tDATE\tORG\tAMP\r\nP1\t03/02/2024\tE.COLI\t25\r\nP2\t04/02/2024\tPSEUDO\t12\r\n");
+            WithMainWindow(dir, (main, convert) =>
+            {
+                // The review lists the organism column with its code PSEUDO.
+                var seen = AnswerDialogs(convert, new Dictionary<string, Action<Form>>
+                {
+                    ["NewCodeSummary"] = summary =>
+                    {
+                        var chosen = AnswerDialogs(() => Call(summary, "DefineThisCode"), new Dictionary<string, Action<Form>>
+                        {
+                            ["ChooseNewCodeToDefine"] = choose =>
+                            {
+                                var codes = (ListBox)Get(choose, "CodesListBox");
+                                Assert.Equal(new[] { "PSEUDO" }, codes.Items.Cast<string>());
+                                choose.Close();
+                            }
+                        });
+                        Assert.Single(chosen);
+                        summary.Close();
+                    }
+                });
+
+                Assert.DoesNotContain(seen, d => d.StartsWith("ErrorDialog"));
+                Assert.Contains(seen, d => d.StartsWith("ConversionCompletedForm"));
+                Assert.Contains(seen, d => d.StartsWith("NewCodeSummary"));
+                Assert.True(main.Enabled);
+
+                // The user defines the code there: its definition searches the organisms for
+                // it, finds one and selects it; the second conversion recognises it.
+                using (var choose = new ChooseNewCodeToDefine("ORG", false, null))
+                {
+                    var codes = (ListBox)Get(choose, "CodesListBox");
+                    codes.SelectedIndex = 0;
+                    AnswerDialogs(() => Call(choose, "DefineButton_Click"), new Dictionary<string, Action<Form>>
+                    {
+                        ["BacLinkDefineGenericCode"] = define =>
+                        {
+                            var code = (BacLinkDefineGenericCode)define;
+                            Assert.Equal("pae", code.RetrieveResults().Rows[0][BacLinkDefineGenericCode.ColumnNames.CodeColumnHeader]);
+                            code.OkButton.PerformClick();
+                        }
+                    });
+                    Assert.Empty(codes.Items);
+                }
+                seen = AnswerDialogs(convert);
+                Assert.DoesNotContain(seen, d => d.StartsWith("ErrorDialog") || d.Contains("Define Codes"));
+            });
             using (var conn = new System.Data.SQLite.SQLiteConnection("Data Source=" + dir + "out.sqlite"))
             {
                 conn.Open();
                 Assert.Equal("pae", new System.Data.SQLite.SQLiteCommand("SELECT ORGANISM FROM Isolates WHERE PATIENT_ID = 'P2'", conn).ExecuteScalar());
+            }
+        }
+
+        // Cancel: on a large file whose organisms are all unknown (a message each), the progress
+        // window still answers its Cancel button, the conversion stops and asks whether to keep
+        // the isolates converted so far.
+        [Fact]
+        public void CancelStopsALargeConversion()
+        {
+            string dir = SaveConversionFormat();
+            File.WriteAllText(dir + "lab.txt", "PATIENT\tDATE\tORG\tAMP\r\n" + string.Concat(Enumerable.Range(1, 20000).Select(i => $"P{i}\t03/02/2024\tX{i}\t25\r\n")));
+            WithMainWindow(dir, (main, convert) =>
+            {
+                // Cancel once the window has shown the fifth unknown code
+                using (var timer = new Timer { Interval = 200 })
+                {
+                    var seen = AnswerDialogs(convert, new Dictionary<string, Action<Form>>
+                    {
+                        ["ConversionProgress"] = progress =>
+                        {
+                            timer.Tick += (s, e) =>
+                            {
+                                if (!Globals.UserCancelConversion && ((ListBox)Get(progress, "MessagesListBox")).Items.Cast<string>().Any(m => m.Contains("X5")))
+                                    ((Button)Get(progress, "Cancel_Button")).PerformClick();
+                            };
+                            timer.Start();
+                        }
+                    });
+                    Assert.Contains(seen, d => d.StartsWith("GeneratePartialOutputOnCancel"));
+                    Assert.DoesNotContain(seen, d => d.StartsWith("ConversionCompletedForm"));
+                }
+            });
+            string output = Directory.GetFiles(dir, "out_*.sqlite").Single();
+            using (var conn = new System.Data.SQLite.SQLiteConnection("Data Source=" + output))
+            {
+                conn.Open();
+                Assert.InRange((long)new System.Data.SQLite.SQLiteCommand("SELECT COUNT(*) FROM Isolates", conn).ExecuteScalar(), 5L, 19999L);
             }
         }
 
@@ -377,6 +431,54 @@ namespace CSharp.Tests
             Assert.Equal("YYYY-MM-DD", Globals.BacLinkFields[Globals.FieldNumber.SpecimenDate].ImportField.DateField.DateFormat);
             Assert.Equal("R,RES", Globals.BaclinkConfig.ResistantCodes);
             Assert.Equal(dir, Globals.BaclinkConfig.OrganismDictionary.DictFilePath);
+        }
+
+        // File structure: the format the user picks brings its preset (VITEK (COMPACT): its data
+        // fields and codes); the format read with the configuration keeps the configuration's codes.
+        [Fact]
+        public void PickedFormatBringsItsPreset()
+        {
+            string dir = NewFolder();
+            SaveFormat(dir, "lab.cfg", "Hospital", () => Globals.BaclinkConfig.ResistantCodes = "RES");
+            using (var structure = new SourceFileStructure())
+            {
+                Call(structure, "SourceFileStructure_Load");
+                Assert.Equal("RES", Globals.BaclinkConfig.ResistantCodes);
+                structure.FileFormatComboBox.SelectedItem = BacLinkInputFileFormats.Vitek_Compact_Vitek2;
+            }
+            Assert.Equal("Patient ID", Globals.BacLinkFields[Globals.FieldNumber.PatientNumber].ImportField.LocalFieldName);
+            Assert.Equal("Organism Name", Globals.BacLinkFields[Globals.FieldNumber.Organism].ImportField.LocalFieldName);
+            Assert.Equal("R,POS,SYN-R", Globals.BaclinkConfig.ResistantCodes);
+        }
+
+        // Dates: a format read by dates (CROATIA-MIKRA) shows the Dates button; the range chosen
+        // there is what the main window hands the conversion as its table.
+        [Fact]
+        public void DatesAreChosenForTheFormatReadByDates()
+        {
+            string dir = NewFolder();
+            SaveFormat(dir, "lab.cfg", "Hospital", () => Globals.BaclinkConfig.ImportFile.FileFormat = BacLinkInputFileFormats.MIKRA_Croatia);
+            using (var main = new BacLinkMainForm())
+            {
+                Assert.NotEqual(IntPtr.Zero, main.ConfigurationsListView.Handle);
+                // the window is not shown (its start reads the program's folder): the table list and
+                // the Dates button are taken out of it, so that they report their own visibility
+                main.SelectDatesButton.Parent.Controls.Remove(main.SelectDatesButton);
+                main.cmbTableName.Parent.Controls.Remove(main.cmbTableName);
+                Call(main, "UpdateConfigList");
+                Call(main, "OnChange");
+                Assert.True(main.SelectDatesButton.Visible);
+                AnswerDialogs(() => Call(main, "SelectDatesButton_Click"), new Dictionary<string, Action<Form>>
+                {
+                    ["SelectDatesForm"] = f =>
+                    {
+                        ((SelectDatesForm)f).DateRangeRadioButton.Checked = true;
+                        ((SelectDatesForm)f).OkButton.PerformClick();
+                    }
+                });
+                Assert.True(Globals.InputDatesDefineRange);
+                Assert.Equal(Globals.InputDatesRangeDisplay, main.cmbTableName.SelectedItem);
+            }
         }
 
         // Data fields: a sample of the laboratory's file is opened and its columns are matched
