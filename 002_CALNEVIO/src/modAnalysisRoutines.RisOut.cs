@@ -74,6 +74,7 @@ namespace CALNEVIO
                                 ["@BP_TYPE"] = currentDrug.BreakpointType,
                                 ["@HOST"] = currentDrug.Host,
                                 ["@SITE_INF"] = currentDrug.SiteOfInfection,
+                                ["@BREAKPOINT"] = BreakpointText(currentDrug, drug),
                                 ["@" + CommonFields.RIS.NumberTested] = tested,
                                 ["@PERC_RES"] = s_resistantRates[ab],
                                 ["@PERC_RESX"] = s_resistantUnknownRates[ab],
@@ -118,6 +119,22 @@ namespace CALNEVIO
                 // The next organism or summary row starts from zero
                 bool preserveValues = false;
                 InitializeRisStats(ref preserveValues, ref numDrugs);
+            }
+
+            /// <summary>
+            /// The breakpoints that interpreted the row, as the output screen colours the zone and MIC columns
+            /// by them and the data quality report lists the antibiotics without them: disk the intermediate
+            /// zones ("14 - 16", "SDD = 14 - 16") or "S >= 17" where there are none; MIC "S <= 0.25 R >= 1"
+            /// (R where set); "(None)" without breakpoints; empty for ECOFF and intrinsic rows (the screen reads ECOFF, BP_TYPE).
+            /// </summary>
+            private static string BreakpointText(CurrentDrug breakpoint, Drug drug)
+            {
+                bool disk = Globals.s_mic[(int)drug.TestMethod] == 0;
+                string sdd = string.IsNullOrEmpty(breakpoint.SDD_Range) ? "" : disk ? "SDD = " : "(SDD) ";
+                if (breakpoint.BreakpointType == "ECOFF" || breakpoint.BreakpointType == "Intrinsic") return string.Empty;
+                if ((disk ? breakpoint.HighBreakPoint : breakpoint.LowBreakPoint) == 0f) return $"({TorroTec.TorroTec_Resources.Resources.None})";
+                if (disk) return breakpoint.LowBreakPoint != 0f && breakpoint.LowBreakPoint <= breakpoint.HighBreakPoint ? $"{sdd}{breakpoint.LowBreakPoint} - {breakpoint.HighBreakPoint}" : $"S >= {breakpoint.HighBreakPoint + 1}";
+                return $"S <= {breakpoint.LowBreakPoint}" + (breakpoint.HighBreakPoint > 0f ? $" {sdd}R >= {breakpoint.HighBreakPoint}" : "");
             }
 
             /// <summary>

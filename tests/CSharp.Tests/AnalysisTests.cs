@@ -195,12 +195,14 @@ namespace CSharp.Tests
         static System.Data.DataRow Row(System.Data.DataTable table, string column, string value) => table.Rows.Cast<System.Data.DataRow>().Single(r => r[column].ToString() == value);
 
         // %RIS of the E. coli, first isolate per patient: ampicillin (disk, the laboratory's breakpoints
-        // S >= 17, R <= 13) R 2, I 1, S 3 of 6 patients; P1's second isolate (S) is not counted.
+        // S >= 17, R <= 13) R 2, I 1, S 3 of 6 patients; P1's second isolate (S) is not counted. The
+        // breakpoints column: ampicillin's intermediate zones, ciprofloxacin's MIC breakpoints.
         [Fact]
         public void RisAnalysisCountsTheFirstIsolateOfEachPatient()
         {
             var ris = Analyse("RIS", "Study = %RIS", "Organisms = eco", "One per patient, unit = By patient, First isolate");
             var ampicillin = Row(ris, "DRUG_CODE", "AMP_ND10");
+            Assert.Equal(("14 - 16", "S <= 0.25 R >= 1"), (ampicillin["BREAKPOINT"].ToString(), Row(ris, "DRUG_CODE", "CIP_NM")["BREAKPOINT"].ToString()));
             Assert.Equal(6, Convert.ToInt32(ampicillin["NUM_TESTED"]));
             Assert.Equal(33.3, Convert.ToDouble(ampicillin["PERC_RES"]), 1);
             Assert.Equal(16.7, Convert.ToDouble(ampicillin["PERC_INT"]), 1);
@@ -265,13 +267,13 @@ namespace CSharp.Tests
 
         // Cefoxitin has no breakpoints in the laboratory: with dynamic breakpoints the engine's CLSI
         // S. aureus breakpoints (R <= 21, S >= 22) interpret the zones 12, 22 and 17 mm: 2 of 3 resistant,
-        // in the one cefoxitin row (the engine's, in place of the laboratory's own).
+        // in the one cefoxitin row (the engine's, in place of the laboratory's own, with its breakpoints).
         [Fact]
         public void DynamicBreakpointsInterpretThroughTheEngine()
         {
             var ris = Analyse("RIS", "Study = %RIS", "Organisms = sau", "Options, Overall: Use dynamic breakpoints = True");
             var cefoxitin = Row(ris, "DRUG_CODE", "FOX_ND30");
-            Assert.Equal("Human", cefoxitin["BP_TYPE"]);
+            Assert.Equal(("Human", "S >= 22"), (cefoxitin["BP_TYPE"].ToString(), cefoxitin["BREAKPOINT"].ToString()));
             Assert.Equal(3, Convert.ToInt32(cefoxitin["NUM_TESTED"]));
             Assert.Equal(66.7, Convert.ToDouble(cefoxitin["PERC_RES"]), 1);
         }

@@ -178,8 +178,8 @@ namespace CSharp.Tests
             Assert.Contains("Escherichia colif10100Escherichia colim1050", text);
             // by age group: the women (30 years) all susceptible, five of the men (70 years) resistant
             Assert.Contains("Escherichia coli25<3410100Escherichia coli65<741050", text);
-            // table 26, the %RIS of E. coli: ampicillin, 20 tested, 25 % resistant
-            Assert.Matches("AMP_ND10Ampicillin[^T]*AMP2025[^T]*Table[^:]*26: %RIS for E. coli", text);
+            // table 26, the %RIS of E. coli: ampicillin, its breakpoints (intermediate zones), 20 tested, 25 % resistant
+            Assert.Matches("AMP_ND10Ampicillin[^T]*AMP14 - 162025[^T]*Table[^:]*26: %RIS for E. coli", text);
         }
 
         // The quick analysis window's Word tab, as a user runs it on the laboratory opened: the
@@ -253,14 +253,23 @@ namespace CSharp.Tests
 
         // DQ publishes its document once Word (under Mono its stand-in, found beside the program)
         // has updated its fields; it holds the figures of the data (the share of each sex; the
-        // quantitative testing table: the 20 ampicillin zones, disk diffusion), and no temporary
-        // document is left beside it.
+        // quantitative testing table: the 20 ampicillin and 5 cefoxitin zones, disk diffusion; table 8:
+        // cefoxitin, which the laboratory gave no breakpoints, tested in the 5 S. aureus), and no
+        // temporary document is left beside it.
         [Fact]
         public void DataQualityReportPublishesTheFiguresOfTheData()
         {
+            File.AppendAllLines(s_programFolder + _configurationFile, new[] { "FOX_ND30,Cefoxitin_CLSI_Disk_30,,," });
+            using (var connection = new SQLiteConnection("Data Source=" + _folder + "data.sqlite"))
+            {
+                connection.Open();
+                new SQLiteCommand("ALTER TABLE Isolates ADD COLUMN FOX_ND30 TEXT; UPDATE Isolates SET FOX_ND30 = '20' WHERE ORGANISM = 'sau'", connection).ExecuteNonQuery();
+            }
+            SQLiteConnection.ClearAllPools();
             string text = Run("DQ");
             Assert.Contains("Sex: Male - 40%, Female - 60%", text);
-            Assert.Contains("Disk DiffusionNumber of Test Results20Number of Quantitative Test Results20", text);
+            Assert.Contains("Disk DiffusionNumber of Test Results25Number of Quantitative Test Results25", text);
+            Assert.Matches("Disk DiffusionCefoxitin5[^:]*8: Staphylococcus aureus: antibiotics tested that have no breakpoints", text);
             Assert.Single(Directory.GetFiles(_folder, "*.docx"));
         }
     }
