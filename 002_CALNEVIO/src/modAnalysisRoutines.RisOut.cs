@@ -75,6 +75,8 @@ namespace CALNEVIO
                                 ["@HOST"] = currentDrug.Host,
                                 ["@SITE_INF"] = currentDrug.SiteOfInfection,
                                 ["@BREAKPOINT"] = BreakpointText(currentDrug, drug),
+                                // The wild-type limit of an ECOFF row, "WT <= 4" (MIC) or "WT >= 20" (disk), whose third word the screen colours by
+                                ["@ECOFF"] = currentDrug.BreakpointType != "ECOFF" ? null : Globals.s_mic[(int)drug.TestMethod] == 0 ? $"WT >= {currentDrug.HighBreakPoint + 1}" : $"WT <= {currentDrug.LowBreakPoint}",
                                 ["@" + CommonFields.RIS.NumberTested] = tested,
                                 ["@PERC_RES"] = s_resistantRates[ab],
                                 ["@PERC_RESX"] = s_resistantUnknownRates[ab],
@@ -99,6 +101,7 @@ namespace CALNEVIO
                             foreach (string rate in values.Keys.Where(key => key.StartsWith("@PERC_")).ToList())
                                 values["@NUM_" + rate.Substring(6)] = (int)Math.Round(Convert.ToSingle(values[rate]) * tested / 100f);
                             values["@NUM_NT"] = (int)s_notTested[ab];
+                            AddTestMeasurements(values, ab, drug);
                             // The table holds the columns its definition chose (percentages or numbers)
                             foreach (var value in values)
                             {
@@ -135,6 +138,38 @@ namespace CALNEVIO
                 if ((disk ? breakpoint.HighBreakPoint : breakpoint.LowBreakPoint) == 0f) return $"({TorroTec.TorroTec_Resources.Resources.None})";
                 if (disk) return breakpoint.LowBreakPoint != 0f && breakpoint.LowBreakPoint <= breakpoint.HighBreakPoint ? $"{sdd}{breakpoint.LowBreakPoint} - {breakpoint.HighBreakPoint}" : $"S >= {breakpoint.HighBreakPoint + 1}";
                 return $"S <= {breakpoint.LowBreakPoint}" + (breakpoint.HighBreakPoint > 0f ? $" {sdd}R >= {breakpoint.HighBreakPoint}" : "");
+            }
+
+            /// <summary>
+            /// The test measurements of the row from the histogram RisIn keeps (bar 1 the 6 mm zones or the first MIC of
+            /// s_micUsualValues): each ZONE_ or MIC_ column the share of the quantitative results (their number in counts
+            /// mode), named as the output screen and its graphs read them; for MIC the bars that reach half and nine tenths
+            /// of the results (MIC50, MIC90, as the columns are headed), the dilutions from the first to the last bar with
+            /// results ("0.064-4", which the screen colours within), the geometric mean and the range of the MICs read.
+            /// </summary>
+            private static void AddTestMeasurements(Dictionary<string, object> values, int ab, Drug drug)
+            {
+                int quantitative = s_numDrugQuantResults[ab];
+                bool disk = Globals.s_mic[(int)drug.TestMethod] == 0;
+                int bars = Globals.s_analysisOptions.NumBarsHistogram[disk ? 0 : 1];
+                float cumulative = 0f, lowest = 0f, highest = 0f;
+                for (int bar = 1; bar <= bars && quantitative > 0; bar++)
+                {
+                    float count = s_drugQuantResults[bar, ab];
+                    string field = disk ? "ZONE_" + (bar != bars ? (5 + bar).ToString() : ">" + (bars + 4)) : "MIC_" + Globals.s_micUsualValues[bar].Trim();
+                    values[modDatabaseTools.ValidateDBaseFieldName(field).ToParameterName()] = Globals.s_analysisOptions.RISCounts ? count : 100f * count / quantitative;
+                    if (disk || count == 0f) continue;
+                    string heading = Globals.s_micUsualValues[bar].Replace("L", "<=").Replace("G", ">").Trim();
+                    if (cumulative * 2f < quantitative && (cumulative + count) * 2f >= quantitative) values["@MIC50"] = heading;
+                    if (cumulative * 10f < quantitative * 9f && (cumulative + count) * 10f >= quantitative * 9f) values["@MIC90"] = heading;
+                    cumulative += count;
+                    highest = float.Parse(Globals.s_micUsualValues[bar].Trim().TrimStart('L', 'G'), System.Globalization.CultureInfo.InvariantCulture);
+                    if (lowest == 0f) lowest = highest;
+                }
+                if (disk || quantitative == 0) return;
+                values["@DILUTIONS"] = lowest == highest ? $"{lowest}" : $"{lowest}-{highest}";
+                values["@GEOM_MEAN"] = Math.Pow(2.0, s_logmicsum[ab] / quantitative);
+                values["@MIC_RANGE"] = s_micRange[0, ab] == s_micRange[1, ab] ? $"{s_micRange[0, ab]}" : $"{s_micRange[0, ab]}-{s_micRange[1, ab]}";
             }
 
             /// <summary>

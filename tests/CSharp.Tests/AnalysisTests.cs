@@ -196,13 +196,15 @@ namespace CSharp.Tests
 
         // %RIS of the E. coli, first isolate per patient: ampicillin (disk, the laboratory's breakpoints
         // S >= 17, R <= 13) R 2, I 1, S 3 of 6 patients; P1's second isolate (S) is not counted. The
-        // breakpoints column: ampicillin's intermediate zones, ciprofloxacin's MIC breakpoints.
+        // breakpoints column: ampicillin's intermediate zones, ciprofloxacin's MIC breakpoints. The test
+        // measurements: one of the 6 zones is 6 mm; the MICs 0.06, 0.12, 0.12, 0.5, 2, 4 reach half at .125.
         [Fact]
         public void RisAnalysisCountsTheFirstIsolateOfEachPatient()
         {
             var ris = Analyse("RIS", "Study = %RIS", "Organisms = eco", "One per patient, unit = By patient, First isolate");
             var ampicillin = Row(ris, "DRUG_CODE", "AMP_ND10");
             Assert.Equal(("14 - 16", "S <= 0.25 R >= 1"), (ampicillin["BREAKPOINT"].ToString(), Row(ris, "DRUG_CODE", "CIP_NM")["BREAKPOINT"].ToString()));
+            Assert.Equal((16.7, ".125"), (Math.Round(Convert.ToDouble(ampicillin["ZONE_6"]), 1), Row(ris, "DRUG_CODE", "CIP_NM")["MIC50"].ToString()));
             Assert.Equal(6, Convert.ToInt32(ampicillin["NUM_TESTED"]));
             Assert.Equal(33.3, Convert.ToDouble(ampicillin["PERC_RES"]), 1);
             Assert.Equal(16.7, Convert.ToDouble(ampicillin["PERC_INT"]), 1);
