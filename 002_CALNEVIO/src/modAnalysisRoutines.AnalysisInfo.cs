@@ -1,7 +1,8 @@
 /*
  * What the output to a file needs to know of the analysis: its name (the worksheet caption and
- * the base name of a table) and whether charts go with it. The data-found flags start false;
- * writing the rows sets them from the disk and MIC columns met.
+ * the base name of a table) and whether charts go with it. The data-found flags start false and
+ * are set from the disk and MIC columns that hold data (the %RIS zone and MIC columns are exported
+ * by them).
  */
 using TorroTec;
 
@@ -15,6 +16,7 @@ namespace CALNEVIO
             diskDataFound = false;
             micDataFound = false;
             micHalfDilutionsFound = false;
+            modDatabaseTools.LookForDiskMicData(ref theDatabaseFields, ref theColumnHasData, ref diskDataFound, ref micDataFound, ref micHalfDilutionsFound);
             makeCharts = Globals.Analysis.Study == AnalysisStudyTypes.RIS || Globals.Analysis.Study == AnalysisStudyTypes.MRIS
                 || Globals.Analysis.Study == AnalysisStudyTypes.ScatterplotSameTestMethod || Globals.Analysis.Study == AnalysisStudyTypes.ScatterplotDifferentTestMethod;
             return GetAnalysisDescription(false);

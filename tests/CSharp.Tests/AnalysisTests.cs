@@ -394,8 +394,8 @@ namespace CSharp.Tests
 
         // %RIS of the E. coli written to an Excel file (the macro's Output line): the ampicillin row
         // under the sheet's headings holds the counts of the analysis (6 patients, R 33.3 %, I 16.7 %,
-        // S 50 %) and the drug's WHO AWaRe group in its own column (the hidden antibiotic numbers
-        // are left out of the sheet).
+        // S 50 %, the zones of 6 mm 16.7 %) and the drug's WHO AWaRe group in its own column (the hidden
+        // antibiotic numbers are left out of the sheet).
         [Fact]
         public void RisAnalysisWritesItsCountsAndPercentagesToExcel()
         {
@@ -407,6 +407,7 @@ namespace CSharp.Tests
             Assert.Equal(33.3, Convert.ToDouble(ampicillin["%R"]), 1);
             Assert.Equal(16.7, Convert.ToDouble(ampicillin["%I"]), 1);
             Assert.Equal(50.0, Convert.ToDouble(ampicillin["%S-"]), 1);
+            Assert.Equal(16.7, Convert.ToDouble(ampicillin["6"]), 1);
         }
 
         // Scatterplot of the ampicillin zones (x) against the ciprofloxacin MICs (y) of the first
