@@ -862,6 +862,9 @@ namespace CALNEVIO
                     dataGrid1.ReadOnly = true;
                     dataGrid1.AllowUserToDeleteRows = false;     // can't delete rows directly in the dbase.
                     ResetDatabaseFieldsDisplay(false);
+                    // Under Mono the grid makes its columns anew when the window is shown (its binding context
+                    // changes), with the field names as headings and every column shown: they are laid out again
+                    dataGrid1.DataBindingComplete += (s, e) => ResetDatabaseFieldsDisplay(chkShowHiddenColumns.Checked);
                 }
 
                 bool highlightRows = false;

@@ -410,6 +410,32 @@ namespace CSharp.Tests
             Assert.Equal(16.7, Convert.ToDouble(ampicillin["6"]), 1);
         }
 
+        // %RIS to the screen: the output window, once shown, has its columns under their descriptions and
+        // hides those the study hides (the macro name)
+        [Fact]
+        public void RisAnalysisOnTheScreenShowsItsColumnsUnderTheirHeadings()
+        {
+            var shown = new List<string>();
+            var mode = Globals.Analysis.OutputMode;
+            using (var timer = new System.Windows.Forms.Timer { Interval = 200 })
+            {
+                timer.Tick += (s, e) =>
+                {
+                    var output = System.Windows.Forms.Application.OpenForms.OfType<AnalysisOutput>().FirstOrDefault();
+                    if (output == null) return;
+                    timer.Stop();
+                    var grid = (System.Windows.Forms.DataGridView)output.Controls.Find("dataGrid", true).Single();
+                    shown.AddRange(grid.Columns.Cast<System.Windows.Forms.DataGridViewColumn>().Where(c => c.Visible).Select(c => c.HeaderText));
+                    output.Close();
+                };
+                timer.Start();
+                try { Analyse("RIS", "Study = %RIS", "Organisms = eco", "Output = Screen"); }
+                finally { Globals.Analysis.OutputMode = mode; }
+            }
+            Assert.Contains("Antibiotic Name", shown);
+            Assert.DoesNotContain("MACRO", shown);
+        }
+
         // Scatterplot of the ampicillin zones (x) against the ciprofloxacin MICs (y) of the first
         // E. coli isolate of each patient, with its regression line: the totals its output reads
         // count the 6 isolates, 5 of them in the regression (a 6 mm zone, no inhibition, is left
