@@ -29,6 +29,14 @@ internal static partial class modAnalysisRoutines
         //Load the Output Details Form
         public static void LoadOutputFormRoutine(int ThePrintSection, string TheExportFilePath, string TheExportFileName, string EARSNet_CAESAR_DataSource, bool EARSNet_CAESAR_EncryptSpecimenNumber, string ClusterAnalysis = "", bool EnforceCodeLists = false, DateTime DalmeRix_Month = default, DateTime whoCandidaReportingPeriodStartDate = default, DateTime whoCandidaReportingPeriodEndDate = default)
         {
+            // The analysis runs on a worker, and under Mono one thread serves the windows (one shown on another
+            // thread hung at its first scroll): the output window is made and shown on the main window's thread, the worker waiting
+            var mainForm = Application.OpenForms.OfType<CALNEVIO_MainForm>().FirstOrDefault();
+            if (Globals.Analysis.OutputMode == OutputModes.Screen && mainForm != null && mainForm.InvokeRequired)
+            {
+                mainForm.Invoke((Action)(() => LoadOutputFormRoutine(ThePrintSection, TheExportFilePath, TheExportFileName, EARSNet_CAESAR_DataSource, EARSNet_CAESAR_EncryptSpecimenNumber, ClusterAnalysis, EnforceCodeLists, DalmeRix_Month, whoCandidaReportingPeriodStartDate, whoCandidaReportingPeriodEndDate)));
+                return;
+            }
             // Stays empty for any study type that no case below handles, so such a study is
             // queried against an empty table name.
             string currentResultsTable = string.Empty;

@@ -410,28 +410,38 @@ namespace CSharp.Tests
             Assert.Equal(16.7, Convert.ToDouble(ampicillin["6"]), 1);
         }
 
-        // %RIS to the screen: the output window, once shown, has its columns under their descriptions and
-        // hides those the study hides (the macro name)
+        // %RIS to the screen, begun as Begin Analysis begins it, on a worker beside the open main window: the
+        // output window is shown on the main window's thread (under Mono one shown on the worker hung at its
+        // first scroll), has its columns under their descriptions and hides those the study hides (the macro name)
         [Fact]
         public void RisAnalysisOnTheScreenShowsItsColumnsUnderTheirHeadings()
         {
             var shown = new List<string>();
+            bool onMainThread = false;
             var mode = Globals.Analysis.OutputMode;
+            StartProgram();
+            using (var main = new CALNEVIO_MainForm())
             using (var timer = new System.Windows.Forms.Timer { Interval = 200 })
             {
                 timer.Tick += (s, e) =>
                 {
+                    // the main window opens the laboratory selection first
+                    System.Windows.Forms.Application.OpenForms.OfType<SelectLaboratory>().FirstOrDefault()?.Close();
                     var output = System.Windows.Forms.Application.OpenForms.OfType<AnalysisOutput>().FirstOrDefault();
                     if (output == null) return;
                     timer.Stop();
+                    onMainThread = !output.InvokeRequired;
                     var grid = (System.Windows.Forms.DataGridView)output.Controls.Find("dataGrid", true).Single();
                     shown.AddRange(grid.Columns.Cast<System.Windows.Forms.DataGridViewColumn>().Where(c => c.Visible).Select(c => c.HeaderText));
-                    output.Close();
+                    output.BeginInvoke((Action)output.Close);
                 };
                 timer.Start();
-                try { Analyse("RIS", "Study = %RIS", "Organisms = eco", "Output = Screen"); }
+                main.Show();
+                var worker = System.Threading.Tasks.Task.Run(() => Analyse("RIS", "Study = %RIS", "Organisms = eco", "Output = Screen"));
+                try { while (!worker.Wait(50)) System.Windows.Forms.Application.DoEvents(); }
                 finally { Globals.Analysis.OutputMode = mode; }
             }
+            Assert.True(onMainThread);
             Assert.Contains("Antibiotic Name", shown);
             Assert.DoesNotContain("MACRO", shown);
         }
