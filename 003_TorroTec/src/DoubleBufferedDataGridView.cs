@@ -1,5 +1,6 @@
 using System;
 using System.Data;
+using System.Linq;
 using System.Text;
 using System.Windows.Forms;
 using System.Threading;
@@ -45,12 +46,12 @@ namespace TorroTec
             StringBuilder outputString = new StringBuilder();
             // Assumes at least one visible column; with none, dc is null and the header loop
             // throws.
-            DataGridViewColumn dc = this.Columns.GetFirstColumn(DataGridViewElementStates.Visible);
+            DataGridViewColumn dc = NextVisibleColumn(null);
 
             do
             {
                 outputString.AppendFormat("{0}{1}", dc.HeaderText.Replace("\r", " ").Replace("\n", " "), "\t");
-                dc = this.Columns.GetNextColumn(dc, DataGridViewElementStates.Visible, DataGridViewElementStates.None);
+                dc = NextVisibleColumn(dc);
             } while (dc != null);
 
             // Drops the trailing tab after the last header cell.
@@ -60,13 +61,13 @@ namespace TorroTec
             // The new-row placeholder, if shown, is included and copies as an empty line of tabs.
             foreach (DataGridViewRow dr in this.Rows)
             {
-                dc = Columns.GetFirstColumn(DataGridViewElementStates.Visible);
+                dc = NextVisibleColumn(null);
                 do
                 {
                     // Null cells copy as empty text so column alignment is kept.
                     if (dr.Cells[dc.Index].Value != null) outputString.Append(dr.Cells[dc.Index].Value.ToString());
                     outputString.Append("\t");
-                    dc = Columns.GetNextColumn(dc, DataGridViewElementStates.Visible, DataGridViewElementStates.None);
+                    dc = NextVisibleColumn(dc);
                 } while (dc != null);
 
                 outputString = outputString.Remove(outputString.Length - 1, 1);
@@ -82,12 +83,12 @@ namespace TorroTec
             // Copy selected rows from the table to the clipboard
 
             StringBuilder outputString = new StringBuilder();
-            DataGridViewColumn dc = Columns.GetFirstColumn(DataGridViewElementStates.Visible);
+            DataGridViewColumn dc = NextVisibleColumn(null);
 
             do
             {
                 outputString.AppendFormat("{0}{1}", dc.HeaderText.Replace("\r", " ").Replace("\n", " "), "\t");
-                dc = Columns.GetNextColumn(dc, DataGridViewElementStates.Visible, DataGridViewElementStates.None);
+                dc = NextVisibleColumn(dc);
             } while (dc != null);
 
             outputString = outputString.Remove(outputString.Length - 1, 1);
@@ -97,12 +98,12 @@ namespace TorroTec
             // grid order.
             foreach (DataGridViewRow dr in this.SelectedRows)
             {
-                dc = Columns.GetFirstColumn(DataGridViewElementStates.Visible);
+                dc = NextVisibleColumn(null);
                 do
                 {
                     if (dr.Cells[dc.Index].Value != null) outputString.Append(dr.Cells[dc.Index].Value.ToString());
                     outputString.Append("\t");
-                    dc = Columns.GetNextColumn(dc, DataGridViewElementStates.Visible, DataGridViewElementStates.None);
+                    dc = NextVisibleColumn(dc);
                 } while (dc != null);
 
                 outputString = outputString.Remove(outputString.Length - 1, 1);
@@ -113,6 +114,11 @@ namespace TorroTec
             
             CopyDataObjectToClipboard(outputDataObject);
         }
+
+        // The visible column after the given one (the first for null) in display order: under Mono the columns'
+        // GetFirstColumn and GetNextColumn give null, so Copy table threw
+        private DataGridViewColumn NextVisibleColumn(DataGridViewColumn previous) =>
+            Columns.Cast<DataGridViewColumn>().Where(c => c.Visible && (previous == null || c.DisplayIndex > previous.DisplayIndex)).OrderBy(c => c.DisplayIndex).FirstOrDefault();
 
         private static void CopyDataObjectToClipboard(DataObject outputDataObject)
         {

@@ -418,6 +418,7 @@ namespace CSharp.Tests
         {
             var shown = new List<string>();
             bool onMainThread = false;
+            string copied = null;
             var mode = Globals.Analysis.OutputMode;
             StartProgram();
             using (var main = new CALNEVIO_MainForm())
@@ -433,6 +434,8 @@ namespace CSharp.Tests
                     onMainThread = !output.InvokeRequired;
                     var grid = (System.Windows.Forms.DataGridView)output.Controls.Find("dataGrid", true).Single();
                     shown.AddRange(grid.Columns.Cast<System.Windows.Forms.DataGridViewColumn>().Where(c => c.Visible).Select(c => c.HeaderText));
+                    output.CopyTableMenuItem.PerformClick();
+                    copied = System.Windows.Forms.Clipboard.GetText();
                     output.BeginInvoke((Action)output.Close);
                 };
                 timer.Start();
@@ -444,6 +447,9 @@ namespace CSharp.Tests
             Assert.True(onMainThread);
             Assert.Contains("Antibiotic Name", shown);
             Assert.DoesNotContain("MACRO", shown);
+            // Edit > Copy table: the headings and rows shown, tab-separated
+            Assert.StartsWith(string.Join("\t", shown), copied);
+            Assert.Contains("\tAmpicillin\t", copied);
         }
 
         // Scatterplot of the ampicillin zones (x) against the ciprofloxacin MICs (y) of the first
