@@ -412,12 +412,13 @@ namespace CALNEVIO
                 Array.Resize(ref m1_AnalysisLabDataFieldsOtherInfo, m1_AnalysisLabDataFields.Length);
                 s_labFieldsFieldNumber.FindStandardFields(m1_AnalysisLabDataFields, 1);
             }
+            DataField CalculatedField(string name, string description) => new DataField { dbName = name, Description = description, dbType = FieldTypes.Text, dbLength = Math.Max(10, Resources.Unknown.Length * (Globals.s_twoByteSystem ? 2 : 1)), IsolateListing = true };
             s_calculateAgeGroupRows = RowsBy(CommonFields.Origin.Age);
             if (s_calculateAgeGroupRows && s_labFieldsFieldNumber.AgeGroup <= 0)
-                AddWorkTableField(new DataField { dbName = CommonFields.Origin.AgeGroup, Description = Resources.AgeGroup, dbType = FieldTypes.Text, dbLength = Math.Max(10, Resources.Unknown.Length * (Globals.s_twoByteSystem ? 2 : 1)), IsolateListing = true });
+                AddWorkTableField(CalculatedField(CommonFields.Origin.AgeGroup, Resources.AgeGroup));
             s_calculateHospitalDayRows = RowsBy(CommonFields.Location.DateOfAdmission);
             if (s_calculateHospitalDayRows && s_labFieldsFieldNumber.HospitalDay <= 0)
-                AddWorkTableField(new DataField { dbName = CommonFields.Specimen.HospitalDay, Description = Resources.HospitalDay, dbType = FieldTypes.Text, dbLength = Math.Max(10, Resources.Unknown.Length * (Globals.s_twoByteSystem ? 2 : 1)), IsolateListing = true });
+                AddWorkTableField(CalculatedField(CommonFields.Specimen.HospitalDay, Resources.HospitalDay));
             // Rows by specimen type read the hidden numeric specimen code (GetAnalysisSummaryValue), found
             // from the specimen type where the data file has none: the work table gets that field
             if (RowsBy(CommonFields.Specimen.SpecimenType) && s_labFieldsFieldNumber.SpecimenTypeNumber <= 0)

@@ -82,10 +82,15 @@ namespace CALNEVIO
                     : System.Convert.ToString(outputReader[name] is double number && decimalPlaces.TryGetValue(name, out int places) && places > 0 ? System.Math.Round(number, places, System.MidpointRounding.AwayFromZero) : outputReader[name], System.Globalization.CultureInfo.InvariantCulture);
                 while (outputReader.Read())
                 {
+                    var values = fieldNames.Select(Value).ToList();
                     if (antibiotics.Count == 0)
-                        writer.WriteLine(fieldNames.Select(Value).ToLine(delimiter));
-                    foreach (DataField antibiotic in antibiotics.Where(antibiotic => Value(antibiotic.dbName) != string.Empty))
-                        writer.WriteLine(fieldNames.Select(Value).Concat(new[] { antibiotic.Description, Value(antibiotic.dbName) }).ToLine(delimiter));
+                        writer.WriteLine(values.ToLine(delimiter));
+                    foreach (DataField antibiotic in antibiotics)
+                    {
+                        string result = Value(antibiotic.dbName);
+                        if (result != string.Empty)
+                            writer.WriteLine(values.Concat(new[] { antibiotic.Description, result }).ToLine(delimiter));
+                    }
                 }
             }
         }
