@@ -42,6 +42,21 @@ Partial Friend NotInheritable Class frmAnalysisSelect
             fraAnalysisFormats.Controls.Add(picAnalysisFormats(i))
             picAnalysisFormats(i).Bounds = picAnalysisFormats(0).Bounds
         Next
+        ' So do the listing and cluster alert options frames: they take turns with the antibiotic parameters frame, in its place.
+        ' That frame's panel 1 (the scatterplot's lists) reaches past its right edge, hiding the lists' buttons: it starts where panel 0 does.
+        fraListingSummaryOptions.Location = fraAntibioticParameters.Location
+        fraClusterAlertOptions.Location = fraAntibioticParameters.Location
+        picAntibioticParameters(1).Left = picAntibioticParameters(0).Left
+
+        ' The scatterplot's antibiotics, the lab's from 1, as AnalysisSelection lists them; the stored pair shows (else the first).
+        For i As Integer = 1 To UBound(s_labDrugs)
+            cmbXAxisAntibiotic.Items.Add(s_labDrugs(i).DrugNameComplete)
+            cmbYAxisAntibiotic.Items.Add(s_labDrugs(i).DrugNameComplete)
+        Next
+        If cmbXAxisAntibiotic.Items.Count > 0 Then
+            cmbXAxisAntibiotic.SelectedIndex = If(Globals.Analysis.XAxisAntibioticNum > 0 AndAlso Globals.Analysis.XAxisAntibioticNum <= cmbXAxisAntibiotic.Items.Count, Globals.Analysis.XAxisAntibioticNum - 1, 0)
+            cmbYAxisAntibiotic.SelectedIndex = If(Globals.Analysis.YAxisAntibioticNum > 0 AndAlso Globals.Analysis.YAxisAntibioticNum <= cmbYAxisAntibiotic.Items.Count, Globals.Analysis.YAxisAntibioticNum - 1, 0)
+        End If
 
         ' The current analysis and its format, as AnalysisSelection shows them; by default isolate
         ' listing and summary, both formats.
@@ -99,8 +114,10 @@ Partial Friend NotInheritable Class frmAnalysisSelect
                     .MultiSuscAndRis = m_FormatButton = 2
                     .AllAntibiotics = optHistogramAntibiotics(0).Checked
                 Case 3
-                    ' Same or different test method by the scatterplot's antibiotics.
+                    ' The chosen antibiotics (stored from 1); same or different test method by them.
                     .ScatterPlotQualitative = m_FormatButton = 1
+                    .XAxisAntibioticNum = cmbXAxisAntibiotic.SelectedIndex + 1
+                    .YAxisAntibioticNum = cmbYAxisAntibiotic.SelectedIndex + 1
                     .Study = If(s_labDrugs(.XAxisAntibioticNum).TestMethod = s_labDrugs(.YAxisAntibioticNum).TestMethod, AnalysisStudyTypes.ScatterplotSameTestMethod, AnalysisStudyTypes.ScatterplotDifferentTestMethod)
                 Case 4
                     .Study = AnalysisStudyTypes.ResistanceProfiles

@@ -39,7 +39,8 @@ namespace CALNEVIO
                         for (int ab = 1; ab <= numDrugs; ab++)
                         {
                             int tested = Globals.s_numTestedByDrug[ab];
-                            if (tested == 0) continue;
+                            // only the study antibiotics the user chose (all where none were chosen)
+                            if (tested == 0 || !IfAntibioticSelectedByUser(ref ab)) continue;
                             // With dynamic breakpoints the engine's breakpoints (the additional ones) interpret an antibiotic in
                             // place of the laboratory's own: its own row is left out where the engine gave it breakpoints
                             if (Globals.s_analysisOptions.UseDynamicBreakpoints && ab <= Information.UBound(Globals.s_analysisCurrentLabDrugs, 1)

@@ -514,6 +514,19 @@ namespace CSharp.Tests
             Assert.Equal("33.3", ampicillin["%R"]);
         }
 
+        // A %RIS macro with study antibiotics run as `CALNEVIO.exe <file>.mcr`: the file holds the rows of the
+        // chosen antibiotic only (ciprofloxacin; not ampicillin, which the E. coli were tested with too)
+        [Fact]
+        public void RisMacroFromTheCommandLineWritesOnlyItsStudyAntibiotics()
+        {
+            StartProgram();
+            File.WriteAllLines(Folder + "cip.mcr", new[] { "Macro name = Ciprofloxacin", "Laboratory = " + Folder + "labTST.T1", "Data file = " + Folder + "data.sqlite",
+                "Study = %RIS", "Organisms = eco", "Study antibiotics = CIP_NM", "Output = Text File (" + Folder + "cip.txt)" });
+            RunFromCommandLine("cip.mcr");
+            string[][] lines = File.ReadAllLines(Folder + "cip.txt").Select(line => line.Split(',')).ToArray();
+            Assert.Equal(new[] { "CIP_NM" }, lines.Skip(1).Select(line => line[Array.IndexOf(lines[0], "Code")]));
+        }
+
         // `CALNEVIO.exe <file>.rpt` runs the report's macros one after the other, each on its own
         // data file list: 7 E. coli, then 3 S. aureus isolates tested with ampicillin (not the
         // first macro's file counted again).

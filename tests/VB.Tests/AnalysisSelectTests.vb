@@ -8,9 +8,10 @@ Public Class AnalysisSelectTests
     Private ReadOnly m_Form As frmAnalysisSelect
 
     Public Sub New()
-        ' Lab fields 1 to 3: organism, specimen date, ward; no antibiotics.
+        ' Lab fields 1 to 3: organism, specimen date, ward; antibiotics 1 and 2: ampicillin (disk), ciprofloxacin (MIC).
         Globals.s_labDataFields = {New DataField(), Field("ORGANISM", "Organism", FieldTypes.Text), Field("SPEC_DATE", "Specimen date", FieldTypes.Date_), Field("WARD", "Location", FieldTypes.Text)}
         Globals.s_numLabDataFieldsWithoutAbx = 3
+        Globals.s_labDrugs = {New Drug(), New Drug With {.DrugNameComplete = "Ampicillin", .TestMethod = Drug.TestCodes.Zone}, New Drug With {.DrugNameComplete = "Ciprofloxacin", .TestMethod = Drug.TestCodes.MIC}}
         Globals.s_clusterDetectionAlgorithms = {"", "", "", "", "", "", "", "", "", ""}
         Globals.Analysis = New Analysis()
         m_Form = New frmAnalysisSelect()
@@ -92,6 +93,20 @@ Public Class AnalysisSelectTests
             Assert.True(nextForm.optAnalysisFormat(8).Checked)
             Assert.True(nextForm.optHistogramAntibiotics(1).Checked)
         End Using
+    End Sub
+
+    ' The listing (the start) and cluster alert options frames show inside the form; the scatterplot's lists hold the
+    ' lab's antibiotics and Close stores the chosen pair (ampicillin disk, ciprofloxacin MIC: different test methods).
+    <Fact>
+    Public Sub OptionFramesShowInsideTheFormAndCloseStoresTheScatterplotPair()
+        Assert.True(m_Form.fraListingSummaryOptions.Visible AndAlso m_Form.ClientRectangle.Contains(m_Form.fraListingSummaryOptions.Bounds))
+        m_Form.optAnalysisOptions(6).Checked = True ' Cluster alerts
+        Assert.True(m_Form.fraClusterAlertOptions.Visible AndAlso m_Form.ClientRectangle.Contains(m_Form.fraClusterAlertOptions.Bounds))
+        m_Form.optAnalysisOptions(3).Checked = True ' Scatterplot
+        m_Form.cmbYAxisAntibiotic.SelectedIndex = 1
+        m_Form.cmdClose.PerformClick()
+        Assert.Equal((1, 2), (Globals.Analysis.XAxisAntibioticNum, Globals.Analysis.YAxisAntibioticNum))
+        Assert.Equal(AnalysisStudyTypes.ScatterplotDifferentTestMethod, Globals.Analysis.Study)
     End Sub
 
     <Fact>
