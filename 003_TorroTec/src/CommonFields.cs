@@ -128,9 +128,10 @@ namespace TorroTec
 
 			public static class WHO_BloodCultureStudy
 			{
-				public const string FungalIdentificationMethod = "FUN_IDMETH";
-				public const string FungalIdentificationSoftwareVersion = "FUN_IDSOFT";
-				public const string FungalGeneForIdentification = "FUN_IDGENE";
+				// not FUN_ID...: a name like FUN_IDMETH (3 characters, _, a letter, D) reads as an antibiotic's (Misc.IsAntibioticField)
+				public const string FungalIdentificationMethod = "FUN_METHID";
+				public const string FungalIdentificationSoftwareVersion = "FUN_SOFTID";
+				public const string FungalGeneForIdentification = "FUN_GENEID";
 				public const string FungalSusceptibilityTestMethod = "FUN_ASTMET";
 			}
 		}

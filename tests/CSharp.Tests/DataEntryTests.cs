@@ -343,6 +343,23 @@ namespace CSharp.Tests
             }
         }
 
+        // Data entry on a laboratory updated for GLASS-Fungi opens with no message: its fungal
+        // identification fields are data fields with a box of their own, not antibiotics without a code.
+        [Fact]
+        public void DataEntryOfAGlassFungiLaboratoryOpensWithoutMessage()
+        {
+            string dir = OpenLaboratory();
+            Assert.True(CALNEVIO.WelveTecExports.WHO_BloodCultureConfiguration.CreateUpdateLabWhoBloodCulture());
+            modConfigurationRoutines.SaveConfigurationFile();
+            Assert.True(modConfigurationRoutines.ReadConfigurationFile());
+            var answered = AnswerMessageBoxes(DialogResult.OK);
+            using (var form = NewDataFile(dir + "W2026USA.TST"))
+            {
+                Assert.Equal(0, answered());
+                Assert.NotNull(Box(form, CommonFields.Other.WHO_BloodCultureStudy.FungalIdentificationMethod));
+            }
+        }
+
         // An antibiotic result entered for an isolate is interpreted as the user leaves its box:
         // ampicillin 10 mm for E. coli is resistant under CLSI (R <= 13), 20 mm susceptible (the
         // engine's breakpoints come as additional ones, shown after the primary interpretation).

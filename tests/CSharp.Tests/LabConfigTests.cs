@@ -807,6 +807,14 @@ namespace CSharp.Tests
             Assert.Contains(TorroTec.CommonFields.PrilaLia.StrainCode, fields);
             Assert.Contains(TorroTec.VetFields.SurveillanceProgram, fields);
             Assert.Equal(fields.Distinct(), fields);
+            // a new data file of the laboratory matches it: its notes fields fit a dBASE field
+            CALNEVIO_MainForm.CreateDataEntryFile(_dir + "W2025ESP.H1");
+            string path = _dir, file = "W2025ESP.H1";
+            var fileFields = new TorroTec.DataField[1];
+            int[] missingLab = new int[1], missingFile = new int[1];
+            int[,] lengths = new int[1, 1];
+            bool sameSequence = true;
+            Assert.False(modDatabaseTools.FindFileDifferences(ref Globals.s_labDataFields, ref path, ref file, ref fileFields, ref missingLab, ref missingFile, ref lengths, ref sameSequence));
             // the PrilaLia export (model A) runs on it, once the user has added an antibiotic
             AddAntibiotics("Ampicillin (10)");
             modConfigurationRoutines.SaveConfigurationFile();
