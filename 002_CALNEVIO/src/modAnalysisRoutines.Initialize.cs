@@ -59,7 +59,19 @@ namespace CALNEVIO
             analysisExportFiles = new AnalysisExportFiles();
             TorroTec.DHIS2.Options.Initailize(ref analysisExportFiles.DHIS2_Options);
 
-            clusterAlertOptions = new ClusterAlertOptions();
+            // The cluster alert screen's and the macro reader's fallbacks (p-value 0.05, recurrence interval 365 days,
+            // 365 baseline days, clusters of at most 7 days, 9999 Monte Carlo replications, at least 2 cases) and
+            // the largest spatial window the parameter file allows (50% of the population at risk)
+            clusterAlertOptions = new ClusterAlertOptions
+            {
+                ThresholdPvalue = 0.05f,
+                ThresholdRecurrenceInterval = 365,
+                NumberOfBaselineDays = 365,
+                MaxClusterLength = 7,
+                NumMonteCarloSimulations = 9999,
+                MinimumNumberOfCases = 2,
+                MaxSpatialSizeInPopulationAtRisk = 50,
+            };
         }
 
         /// <summary>

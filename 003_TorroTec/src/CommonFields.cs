@@ -166,7 +166,7 @@ namespace TorroTec
 		/// </summary>
 		public static class AnalysisOutput
 		{
-			public const string MacroName = "MACRO";
+			public const string MacroName = "MACRONAME";
 			public const string IsolatesPerPatient = "ISOLPERPAT";
 		}
 

@@ -350,7 +350,7 @@ namespace CSharp.Tests
                 var result = new System.Data.DataTable();
                 new SQLiteDataAdapter("SELECT * FROM [" + Table("RIS") + "]", connection).Fill(result);
                 var ampicillin = Row(result, "DRUG_CODE", "AMP_ND10");
-                Assert.Equal("Organism and antibiotic statistics", ampicillin["MACRO"]);
+                Assert.Equal("Organism and antibiotic statistics", ampicillin["MACRONAME"]);
                 Assert.Equal("All Organisms", ampicillin["ORGANISMS"]);
                 Assert.Equal("data.sqlite", ampicillin["FILENAME"]);
                 Assert.Equal(11, Convert.ToInt32(ampicillin["NUM_TESTED"]));
@@ -446,7 +446,7 @@ namespace CSharp.Tests
             }
             Assert.True(onMainThread);
             Assert.Contains("Antibiotic Name", shown);
-            Assert.DoesNotContain("MACRO", shown);
+            Assert.DoesNotContain("MACRONAME", shown);
             // Edit > Copy table: the headings and rows shown, tab-separated
             Assert.StartsWith(string.Join("\t", shown), copied);
             Assert.Contains("\tAmpicillin\t", copied);
@@ -469,8 +469,8 @@ namespace CSharp.Tests
         }
 
         // Cluster alerts of all organisms (rows by organism, no column named: by specimen date) with the
-        // space-time permutation method: the study reaches SaTScan (here its stand-in, which finds no cluster)
-        // and ends with its cluster list written to the text file, headings only.
+        // space-time permutation method: the study reaches SaTScan (here its stand-in) and ends with its cluster
+        // list written to the text file, headings first.
         [Fact]
         public void SpaceTimePermutationClusterStudyRunsSaTScan()
         {
@@ -492,7 +492,7 @@ namespace CSharp.Tests
                 applicationPath.SetValue(null, savedApplicationPath);
             }
             Assert.Contains(TorroTec.Properties.Resources.NonTranslatedResources.SaTScan, progress);
-            Assert.StartsWith("Report Name,Macro Name", File.ReadAllLines(Folder + "cluster.txt").Single());
+            Assert.StartsWith("Report Name,Macro Name", File.ReadAllLines(Folder + "cluster.txt")[0]);
         }
 
         // A macro saved from the macro screen, with a text file output, run as `CALNEVIO.exe

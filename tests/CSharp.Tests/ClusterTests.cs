@@ -1,6 +1,7 @@
 using System;
 using System.Data.SQLite;
 using System.IO;
+using System.Linq;
 using System.Windows.Forms;
 using CALNEVIO;
 using Xunit;
@@ -65,6 +66,45 @@ namespace CSharp.Tests
             Assert.Equal(3, Scalar(output, "SELECT COUNT(*) FROM [Signals]"));
             Assert.Equal(3, Scalar(output, "SELECT COUNT(*) FROM [Isolates]"));
             Assert.Equal(2, Scalar(output, "SELECT COUNT(*) FROM [SignalSeries]"));
+        }
+
+        // A "Cluster alerts" macro (space-time permutation, locations by ward) run as `CALNEVIO.exe <file>.mcr` over
+        // 80 E. coli isolates, one a day from 1 January 2024 in wards W1-W5 in turn, and ten more in W1 on the last two
+        // days (19 and 20 March): SaTScan (its stand-in) finds that burst, and the text output lists it with its dates,
+        // its 10 cases and the 3.47 expected (W1's 26 of 90 cases times the 12 of those two days, over 90).
+        [Fact]
+        public void ClusterAlertsFindABurstAtOneWard()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "clu-" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(folder + "home");
+            File.WriteAllLines(folder + "LABTST.T1", new[] { "[CALNEVIO Configuration File]", "Laboratory Name = Test lab", "", "[Data Fields]",
+                "Country,COUNTRY_A,3,TEXT,HIDDEN", "Laboratory,LABORATORY,10,TEXT,HIDDEN", "Identification number,PATIENT_ID,12,TEXT,ORIGIN", "Location,WARD,20,TEXT,LOCATION", "Specimen number,SPEC_NUM,12,TEXT,SPECIMEN",
+                "Specimen date,SPEC_DATE,8,DATE,SPECIMEN", "Organism,ORGANISM,3,TEXT,MICROBIOLOGY", "", "[Antibiotics]", "AMP_ND10,Ampicillin_CLSI_Disk_10,13,14-16,17" });
+            using (var connection = new SQLiteConnection("Data Source=" + folder + "data.sqlite"))
+            {
+                connection.Open();
+                Execute(connection, "CREATE TABLE Isolates (COUNTRY_A TEXT, LABORATORY TEXT, PATIENT_ID TEXT, WARD TEXT, SPEC_NUM TEXT, SPEC_DATE DATE, ORGANISM TEXT, AMP_ND10 TEXT)");
+                for (int i = 0; i < 90; i++)
+                    Execute(connection, "INSERT INTO Isolates VALUES ('TST', 'T1', @n, @ward, @n, @date, 'eco', '20')", ("@n", "P" + i),
+                        ("@ward", i < 80 ? "W" + (1 + i % 5) : "W1"), ("@date", new DateTime(2024, 1, 1).AddDays(i < 80 ? i : 78 + i % 2)));
+            }
+            SQLiteConnection.ClearAllPools();
+            File.WriteAllLines(folder + "burst.mcr", new[] { "Macro name = Burst", "Laboratory = " + folder + "LABTST.T1", "Data file = " + folder + "data.sqlite",
+                "Study = Cluster alerts (Rows = WARD)", "Organisms = eco", "Cluster alerts:  Analysis method = Space-Time Permutation (Retrospective)",
+                "Output = Text File (" + folder + "burst.txt)" });
+
+            var (exitCode, error) = CommandLineTests.RunCalnevio(folder + "home", folder + "burst.mcr");
+
+            Assert.True(exitCode == 0, error);
+            string[][] lines = File.ReadAllLines(folder + "burst.txt").Select(line => line.Split(',')).ToArray();
+            string Value(string heading) => lines[1][Array.IndexOf(lines[0], heading)];
+            Assert.Equal(2, lines.Length);
+            Assert.Equal("W1", Value("Cluster Code"));
+            Assert.Equal("2024-03-19", Value("Start Date"));
+            Assert.Equal("2024-03-20", Value("Signal Date"));
+            Assert.Equal("10", Value("Number Observed"));
+            Assert.Equal("3.47", Value("Number Expected"));
+            Assert.True(double.Parse(Value("P Value"), System.Globalization.CultureInfo.InvariantCulture) <= 0.05, Value("P Value"));
         }
 
         // The EARS-Net report counts each pathogen and agent and gives the resistant, intermediate and
