@@ -115,16 +115,17 @@ namespace CALNEVIO
 
         /// <summary>
         /// GLASS origin of an infection: an origin given in the record (HO or CO) is kept;
-        /// outpatients are of community origin; otherwise a specimen taken on the third day in
-        /// hospital or later (the day of admission is day 1) is of hospital origin, an earlier one
-        /// of community origin. Without both dates the origin is unknown.
+        /// outpatients (location types out, com, eme, nur and o) are of community origin;
+        /// otherwise a specimen taken on the third day in hospital or later (the day of admission
+        /// is day 1) is of hospital origin, an earlier one of community origin. Without both dates
+        /// the origin is unknown.
         /// </summary>
         internal static string CalculateGLASSInfectionOrigin(DateTime theDateOfAdmission, DateTime theSpecimenDate, string theWardType, string theInfectionOrigin)
         {
             string origin = (theInfectionOrigin ?? string.Empty).Trim().ToUpperInvariant();
             if (origin == TorroTec.GLASS.Library.StratifierCodes.Origin.Hospital || origin == TorroTec.GLASS.Library.StratifierCodes.Origin.Community)
                 return origin;
-            if (string.Equals((theWardType ?? string.Empty).Trim(), "out", StringComparison.OrdinalIgnoreCase))
+            if (s_outpatientLocationTypes.Contains((theWardType ?? string.Empty).Trim().ToLowerInvariant()))
                 return TorroTec.GLASS.Library.StratifierCodes.Origin.Community;
             if (theDateOfAdmission == default || theSpecimenDate == default)
                 return TorroTec.GLASS.Library.StratifierCodes.UNKNOWN;

@@ -141,12 +141,16 @@ namespace CSharp.Tests
             }
         }
 
-        // A laboratory with sex, age, date of admission and both specimen fields, and a data file of
-        // blood isolates (E. coli of a woman, ampicillin zone 10 = R, and of a man, zone 20 = S; a
-        // no-growth culture of a woman) and a urine E. coli of a woman, all patients aged 45 and
-        // admitted on 1 February, run through CommandLineTests.Run. Ciprofloxacin has no
-        // breakpoints in the laboratory (the woman's blood E. coli: zone 10).
-        private static (int exitCode, string error, string folder) RunJob(CommandLineTests commandLine, params string[] arguments)
+        // A laboratory with sex, age (unless left out), location type, date of admission and both
+        // specimen fields, and a data file of blood isolates (E. coli of a woman, ampicillin zone
+        // 10 = R, and of a man, zone 20 = S, sampled on his second day in hospital; a no-growth
+        // culture of a woman; an E. coli, zone 20, of a man at the emergency department, without
+        // a date of admission) and a urine E. coli of a woman, all patients aged 45 and the
+        // inpatients admitted on 1 February, run through CommandLineTests.Run. Ciprofloxacin has
+        // no breakpoints by disk in the laboratory (the woman's blood E. coli: zone 10; by MIC 2 = R).
+        private static (int exitCode, string error, string folder) RunJob(CommandLineTests commandLine, params string[] arguments) => RunJob(commandLine, true, arguments);
+
+        private static (int exitCode, string error, string folder) RunJob(CommandLineTests commandLine, bool age, params string[] arguments)
         {
             string folder = Path.Combine(Path.GetTempPath(), "glass_" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
             Directory.CreateDirectory(folder);
@@ -154,18 +158,19 @@ namespace CSharp.Tests
             {
                 "[CALNEVIO Configuration File]", "Laboratory Name = Test lab", "Laboratory Types = Human", "", "[Data Fields]",
                 "Laboratory,LABORATORY,10,Text,Hidden", "Country,COUNTRY_A,3,Text,Hidden", "Identification number,PATIENT_ID,12,Text,Origin",
-                "Sex,SEX,1,Text,Origin", "Age,AGE,3,Text,Origin", "Date of admission,DATE_ADMIS,8,Date,Location", "Specimen number,SPEC_NUM,12,Text,Specimen", "Specimen date,SPEC_DATE,8,Date,Specimen",
+                "Sex,SEX,1,Text,Origin", age ? "Age,AGE,3,Text,Origin" : null, "Location type,WARD_TYPE,3,Text,Location", "Date of admission,DATE_ADMIS,8,Date,Location", "Specimen number,SPEC_NUM,12,Text,Specimen", "Specimen date,SPEC_DATE,8,Date,Specimen",
                 "Specimen type,SPEC_TYPE,15,Text,Specimen", "Specimen type (numeric),SPEC_CODE,3,Text,Hidden", "Organism,ORGANISM,3,Text,Microbiology",
-                "", "[Antibiotics]", "AMP_ND10,Ampicillin_CLSI_Disk_10,13,14-16,17", "CIP_ND5,Ciprofloxacin_CLSI_Disk_5,,,",
-            });
+                "", "[Antibiotics]", "AMP_ND10,Ampicillin_CLSI_Disk_10,13,14-16,17", "CIP_ND5,Ciprofloxacin_CLSI_Disk_5,,,", "CIP_NM,Ciprofloxacin_CLSI_MIC,0.25,1",
+            }.Where(line => line != null));
             using (var connection = new SQLiteConnection($"Data Source={folder}data.sqlite"))
             {
                 connection.Open();
-                new SQLiteCommand("CREATE TABLE Isolates (LABORATORY TEXT, COUNTRY_A TEXT, PATIENT_ID TEXT, SEX TEXT, AGE TEXT, DATE_ADMIS DATE, SPEC_NUM TEXT, SPEC_DATE DATE, SPEC_TYPE TEXT, SPEC_CODE TEXT, ORGANISM TEXT, AMP_ND10 TEXT, CIP_ND5 TEXT);" +
-                    "INSERT INTO Isolates VALUES ('TST', 'GBR', 'P1', 'f', '45', '2025-02-01', 'S1', '2025-02-05', 'bl', '1', 'eco', '10', '10');" +
-                    "INSERT INTO Isolates VALUES ('TST', 'GBR', 'P2', 'm', '45', '2025-02-01', 'S2', '2025-02-06', 'bl', '1', 'eco', '20', '');" +
-                    "INSERT INTO Isolates VALUES ('TST', 'GBR', 'P3', 'f', '45', '2025-02-01', 'S3', '2025-02-07', 'bl', '1', 'xxx', '', '');" +
-                    "INSERT INTO Isolates VALUES ('TST', 'GBR', 'P4', 'f', '45', '2025-02-01', 'S4', '2025-02-08', 'ur', '2', 'eco', '10', '');", connection).ExecuteNonQuery();
+                new SQLiteCommand("CREATE TABLE Isolates (LABORATORY TEXT, COUNTRY_A TEXT, PATIENT_ID TEXT, SEX TEXT, AGE TEXT, WARD_TYPE TEXT, DATE_ADMIS DATE, SPEC_NUM TEXT, SPEC_DATE DATE, SPEC_TYPE TEXT, SPEC_CODE TEXT, ORGANISM TEXT, AMP_ND10 TEXT, CIP_ND5 TEXT, CIP_NM TEXT);" +
+                    "INSERT INTO Isolates VALUES ('TST', 'GBR', 'P1', 'f', '45', 'in', '2025-02-01', 'S1', '2025-02-05', 'bl', '1', 'eco', '10', '10', '2');" +
+                    "INSERT INTO Isolates VALUES ('TST', 'GBR', 'P2', 'm', '45', 'in', '2025-02-01', 'S2', '2025-02-02', 'bl', '1', 'eco', '20', '', '');" +
+                    "INSERT INTO Isolates VALUES ('TST', 'GBR', 'P3', 'f', '45', 'in', '2025-02-01', 'S3', '2025-02-07', 'bl', '1', 'xxx', '', '', '');" +
+                    "INSERT INTO Isolates VALUES ('TST', 'GBR', 'P4', 'f', '45', 'in', '2025-02-01', 'S4', '2025-02-08', 'ur', '2', 'eco', '10', '', '');" +
+                    "INSERT INTO Isolates VALUES ('TST', 'GBR', 'P5', 'm', '45', 'eme', NULL, 'S5', '2025-02-09', 'bl', '1', 'eco', '20', '', '');", connection).ExecuteNonQuery();
             }
             SQLiteConnection.ClearAllPools();
             var (exitCode, error) = commandLine.Run(arguments.Select(a => a.Replace("{folder}", folder)).ToArray());
@@ -186,10 +191,37 @@ namespace CSharp.Tests
                 try
                 {
                     Assert.True(exitCode == 0, error);
-                    Assert.Contains("GBR,2025,DS3,BLOOD,ESCCOL,F,HO,45<54,AMP,1,0,0,0,0,0", File.ReadAllLines(folder + "ris.csv"));
+                    string[] ris = File.ReadAllLines(folder + "ris.csv");
+                    Assert.Contains("GBR,2025,DS3,BLOOD,ESCCOL,F,HO,45<54,AMP,1,0,0,0,0,0", ris);
+                    // ciprofloxacin by disk and by MIC: one row, the woman counted once (R by MIC)
+                    Assert.Contains("GBR,2025,DS3,BLOOD,ESCCOL,F,HO,45<54,CIP,1,0,0,0,0,0", ris);
+                    // the man at the emergency department without a date of admission is of community origin, as is the man on his second day
+                    Assert.Contains("GBR,2025,DS3,BLOOD,ESCCOL,M,CO,45<54,AMP,0,0,2,0,0,0", ris);
                     string[] samples = File.ReadAllLines(folder + "samples.csv");
                     Assert.Equal("COUNTRY,YEAR,BATCH_ID,SPECIMEN,GENDER,ORIGIN,AGEGROUP,NUMSAMPLEDPATIENTS", samples[0]);
                     Assert.Contains("GBR,2025,DS3,BLOOD,F,HO,45<54,2", samples);
+                }
+                finally { Directory.Delete(folder, true); }
+            }
+        }
+
+        // GLASS on a laboratory without AGE (rows by sex and origin): each row has the origin of
+        // its patients and the age group UNK, the two men of community origin (one an
+        // outpatient) in one row.
+        [Fact]
+        public void GlassExportWithoutAgeGivesEachRowItsOrigin()
+        {
+            using (var commandLine = new CommandLineTests())
+            {
+                var (exitCode, error, folder) = RunJob(commandLine, false, "GLASS", "{folder}LABGBR.TST", "2025", "3", "true", "{folder}data.sqlite", "{folder}ris.csv", "{folder}samples.csv");
+                try
+                {
+                    Assert.True(exitCode == 0, error);
+                    string[] ris = File.ReadAllLines(folder + "ris.csv");
+                    Assert.Contains("GBR,2025,DS3,BLOOD,ESCCOL,F,HO,UNK,AMP,1,0,0,0,0,0", ris);
+                    Assert.Single(ris, line => line.StartsWith("GBR,2025,DS3,BLOOD,ESCCOL,M,"));
+                    Assert.Contains("GBR,2025,DS3,BLOOD,ESCCOL,M,CO,UNK,AMP,0,0,2,0,0,0", ris);
+                    Assert.Contains("GBR,2025,DS3,BLOOD,M,CO,UNK,2", File.ReadAllLines(folder + "samples.csv"));
                 }
                 finally { Directory.Delete(folder, true); }
             }
@@ -221,7 +253,7 @@ namespace CSharp.Tests
         }
 
         // PNG (MIMETIA): with the laboratory given by full path the report runs the GLASS export and
-        // its GLASS table counts the 3 patients sampled for blood.
+        // its GLASS table counts the 4 patients sampled for blood.
         [Fact]
         public void MimetiaReportHoldsTheGlassPatientCount()
         {
@@ -235,7 +267,7 @@ namespace CSharp.Tests
                     {
                         var table = document.MainDocumentPart.Document.Body.Descendants<DocumentFormat.OpenXml.Wordprocessing.Table>()
                             .First(t => t.InnerText.StartsWith("Specimen typeNumber of patients"));
-                        Assert.Contains("BLOOD3", table.InnerText);
+                        Assert.Contains("BLOOD4", table.InnerText);
                     }
                 }
                 finally { Directory.Delete(folder, true); }

@@ -166,12 +166,21 @@ namespace CSharp.Tests
             Assert.Contains("Escherichia coli2075", text);
         }
 
-        // ANTIBIOGRAM: one numbered table per Gram group and stratification, each with its legend.
+        // ANTIBIOGRAM: one numbered table per Gram group and stratification, each with its legend;
+        // the five S. aureus here S. pneumoniae, susceptible to ampicillin (zone 25).
         [Fact]
         public void AntibiogramReportNumbersItsTables()
         {
+            using (var connection = new SQLiteConnection("Data Source=" + _folder + "data.sqlite"))
+            {
+                connection.Open();
+                new SQLiteCommand("UPDATE Isolates SET ORGANISM = 'spn', AMP_ND10 = '25' WHERE ORGANISM = 'sau'", connection).ExecuteNonQuery();
+            }
+            SQLiteConnection.ClearAllPools();
             string text = Run("ANTIBIOGRAM");
             Assert.Contains("Antibiogram Report", text);
+            // the Gram-positive antibiogram names S. pneumoniae: 5 patients, 100 % susceptible
+            Assert.Matches("Streptococcus pneumoniae5100Table[^:]*1: Gram-positive antibiogram", text);
             // the caption number is a sequence field; its shown value is the table's place
             Assert.Matches("Table[^:]*3: Gram-negative antibiogram", text);
             // by sex: the ten women all susceptible, five of the ten men resistant

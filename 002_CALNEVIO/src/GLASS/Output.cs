@@ -118,8 +118,8 @@ namespace CALNEVIO.GLASS
         /// by its macro, "GLASS RIS - BLOOD") into the GLASS tables of the same database: the
         /// specimen is the GLASS code after the macro name's last " - ", the pathogen the
         /// organism's code of the WHO line listings (other organisms are left out), the sex row
-        /// (row 1) the GLASS sex code, the age group row (row 2) the analysis's age group, the
-        /// third row the origin where the analysis gave one (UNK where either is missing). The
+        /// (row 1) the GLASS sex code, the age group row the analysis's age group, the origin row
+        /// the origin where the analysis gave one (UNK where either is missing). The
         /// RIS counts come from the percentages of the number tested; the table holds no count of
         /// isolates without a test (UNKNOWN_NO_AST 0).
         /// </summary>
@@ -134,6 +134,13 @@ namespace CALNEVIO.GLASS
                 samples.Columns.Add(column);
             samples.Columns.Add(Validation.Samples.PatientsColumn, typeof(int));
 
+            // The rows are by SEX, then AGE and DATE_ADMIS where the laboratory has them (as
+            // MacroPreparation made the macros), each in the next code: the age group is CODE2
+            // behind AGE only, the origin CODE2 where DATE_ADMIS follows SEX directly, else CODE3
+            // (without DATE_ADMIS the analysis puts the outpatients' community origin there).
+            bool agePresent = Globals.s_labDataFields.Skip(1).Any(df => (df.dbName ?? "") == TorroTec.CommonFields.Origin.Age);
+            bool admissionPresent = Globals.s_labDataFields.Skip(1).Any(df => (df.dbName ?? "") == TorroTec.CommonFields.Location.DateOfAdmission);
+            string originCode = !agePresent && admissionPresent ? "CODE2" : "CODE3";
             foreach (DataTable table in Validation.CommonRoutines.ReadAllTables(sqliteDatabase))
             {
                 if (!table.Columns.Contains(CommonFields.AnalysisOutput.MacroName)) continue;
@@ -142,9 +149,9 @@ namespace CALNEVIO.GLASS
                     string macroName = Convert.ToString(row[CommonFields.AnalysisOutput.MacroName]);
                     string specimen = macroName.Substring(macroName.LastIndexOf(TextConstants.HyphenSpacer, StringComparison.Ordinal) + TextConstants.HyphenSpacer.Length).Trim();
                     string gender = LorneRia_DataFields.GENDER.MapToExportCode(Convert.ToString(row["CODE1"]));
-                    string origin = Convert.ToString(row["CODE3"]);
+                    string origin = Convert.ToString(row[originCode]);
                     if (string.IsNullOrWhiteSpace(origin)) origin = TorroTec.GLASS.Library.StratifierCodes.UNKNOWN;
-                    string ageGroup = Convert.ToString(row["CODE2"]);
+                    string ageGroup = agePresent ? Convert.ToString(row["CODE2"]) : string.Empty;
                     if (AgeGroups.SortOrder(ageGroup) == 0) ageGroup = TorroTec.GLASS.Library.StratifierCodes.UNKNOWN;
                     if (table.Columns.Contains(CommonFields.RIS.NumberTested))
                     {
@@ -152,12 +159,12 @@ namespace CALNEVIO.GLASS
                         if (string.IsNullOrEmpty(pathogen)) continue;
                         int tested = Convert.ToInt32(row[CommonFields.RIS.NumberTested]);
                         int resistant = Count(row["PERC_RES"], tested), intermediate = Count(row["PERC_INT"], tested), susceptible = Count(row["PERC_SUSC"], tested), nonSusceptible = Count(row["PERC_NS"], tested);
-                        ris.Rows.Add(specimen, pathogen, gender, origin, ageGroup, Convert.ToString(row["DRUG_CODE1"]),
+                        AddCounts(ris, 6, specimen, pathogen, gender, origin, ageGroup, Convert.ToString(row["DRUG_CODE1"]),
                             resistant, intermediate, susceptible, nonSusceptible, tested - resistant - intermediate - susceptible - nonSusceptible, 0);
                     }
                     else if (table.Columns.Contains("NUMPATIENT"))
                     {
-                        samples.Rows.Add(specimen, gender, origin, ageGroup, Convert.ToInt32(row["NUMPATIENT"]));
+                        AddCounts(samples, 4, specimen, gender, origin, ageGroup, Convert.ToInt32(row["NUMPATIENT"]));
                     }
                 }
             }
@@ -179,6 +186,16 @@ namespace CALNEVIO.GLASS
                     }
                 }
             }
+        }
+
+        // Adds the counts to the table's row of the same key (its first keyColumns values), or adds
+        // a row: the analysis may give one GLASS key in two rows (outpatients and inpatients both
+        // of community origin).
+        private static void AddCounts(DataTable table, int keyColumns, params object[] values)
+        {
+            DataRow same = table.Rows.Cast<DataRow>().FirstOrDefault(r => Enumerable.Range(0, keyColumns).All(i => Equals(r[i], values[i])));
+            if (same == null) table.Rows.Add(values);
+            else for (int i = keyColumns; i < values.Length; i++) same[i] = (int)same[i] + (int)values[i];
         }
 
         // The number of isolates a percentage of the tested ones stands for.
