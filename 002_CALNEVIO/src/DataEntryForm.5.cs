@@ -517,7 +517,7 @@ namespace CALNEVIO
 								cmd.Parameters.Clear();
 								cmd.Parameters.AddWithValue("?", selRow.Cells[DatabaseHelper.RowIndexColumnName].Value);
 								cmd.ExecuteNonQuery();
-								IsolateDisplayGrid.Rows.Remove(selRow);
+								((DataRowView)selRow.DataBoundItem).Delete();
 							}
 						}
 					}
@@ -532,7 +532,7 @@ namespace CALNEVIO
 								cmd.Parameters.Clear();
 								cmd.Parameters.AddWithValue("?", selRow.Cells[DatabaseHelper.RowIndexColumnName].Value);
 								cmd.ExecuteNonQuery();
-								IsolateDisplayGrid.Rows.Remove(selRow);
+								((DataRowView)selRow.DataBoundItem).Delete();
 							}
 						}
 					}
@@ -560,7 +560,7 @@ namespace CALNEVIO
 							{
 								using (var writer = new TorroTec.dBASE_Library.Writer(Globals.s_dataEntryFileInfo.FullPath, dbFields, CALNEVIO_Main.WindowsSystemDefaultOemEncoding(Globals.Laboratory.CountryCode)))
 									writer.DeleteRecord(targetRecOffset);
-								IsolateDisplayGrid.Rows.Remove(selRow);
+								((DataRowView)selRow.DataBoundItem).Delete();
 							}
 						}
 					}

@@ -360,8 +360,8 @@ namespace CALNEVIO
         #region Major Form Events
 
         /// <summary>
-        /// Order matters here: build, fill and bind the table (Mono's grid shows no row added to
-        /// a table after binding), then set up the code lists or disable the missing fields.
+        /// Order matters here: build and fill the table, fill the grid from it, then set up the
+        /// code lists or disable the missing fields.
         /// </summary>
         private void FormLoadHandler(object eventSender, EventArgs eventArgs)
         {                                 //Loads form controls and enables/disables them as appropriate. 
@@ -436,8 +436,8 @@ namespace CALNEVIO
             {
                 if (!r.IsNewRow)
                 {
-                    string name = r.Cells[(int)ColumnIndicies.LocationName].Value.ToString().Trim();
-                    string code = r.Cells[(int)ColumnIndicies.LocationCode].Value.ToString().Trim();
+                    string name = string.Format("{0}", r.Cells[(int)ColumnIndicies.LocationName].Value).Trim();
+                    string code = string.Format("{0}", r.Cells[(int)ColumnIndicies.LocationCode].Value).Trim();
 
                     // Rows whose name and code are both blank after trimming are dropped rather
                     // than saved.
@@ -456,9 +456,9 @@ namespace CALNEVIO
 
                         loc.LocationName = name;
                         loc.LocationCode = code;
-                        loc.LocationInstitution = r.Cells[(int)ColumnIndicies.Institution].Value.ToString().Trim();
-                        loc.PatientDepartment = r.Cells[(int)ColumnIndicies.Department].Value.ToString().Trim();
-                        loc.LocationType = r.Cells[(int)ColumnIndicies.LocationType].Value.ToString().Trim();
+                        loc.LocationInstitution = string.Format("{0}", r.Cells[(int)ColumnIndicies.Institution].Value).Trim();
+                        loc.PatientDepartment = string.Format("{0}", r.Cells[(int)ColumnIndicies.Department].Value).Trim();
+                        loc.LocationType = string.Format("{0}", r.Cells[(int)ColumnIndicies.LocationType].Value).Trim();
                     }
                 }
             }
@@ -499,6 +499,9 @@ namespace CALNEVIO
                 // changed.
                 LocationDataGrid.CurrentCell = LocationDataGrid.CurrentRow.Cells[(int)ColumnIndicies.Institution];
                 LocationDataGrid.CurrentRow.Cells[(int)ColumnIndicies.Institution].Value = code;
+                // Under Mono the cell is being edited already: its edit box must show the code, or ending the edit
+                // writes the old value back.
+                LocationDataGrid.RefreshEdit();
             }
         }
 
@@ -527,6 +530,7 @@ namespace CALNEVIO
             {
                 LocationDataGrid.CurrentCell = LocationDataGrid.CurrentRow.Cells[(int)ColumnIndicies.Department];
                 LocationDataGrid.CurrentRow.Cells[(int)ColumnIndicies.Department].Value = code;
+                LocationDataGrid.RefreshEdit();
             }
         }
 
@@ -579,6 +583,7 @@ namespace CALNEVIO
             {
                 LocationDataGrid.CurrentCell = LocationDataGrid.CurrentRow.Cells[(int)ColumnIndicies.LocationType];
                 LocationDataGrid.CurrentRow.Cells[(int)ColumnIndicies.LocationType].Value = code;
+                LocationDataGrid.RefreshEdit();
             }
         }
 
@@ -657,7 +662,7 @@ namespace CALNEVIO
         {
             // An empty value counts as "no code selected", not as an unknown code, and stays
             // white.
-            if(string.IsNullOrEmpty(cell.Value.ToString()))
+            if(string.IsNullOrEmpty(cell.Value?.ToString()))
             {
                     
                 // Style and tooltip are assigned only when they differ, so repeated painting does
@@ -715,7 +720,13 @@ namespace CALNEVIO
 
         private void BindGridData(DataTable LocationData)
         {
-            LocationDataGrid.DataSource = LocationData;
+            // The grid holds the rows itself: under Mono a grid bound to a table ends the program when the
+            // user types in its new row.
+            LocationDataGrid.FillRows(LocationData);
+            // Mono starts editing the first cell before the row gets its values; the edit box takes them now.
+            LocationDataGrid.RefreshEdit();
+            // With no row added, Mono leaves the columns but the last at their least width until the grid is laid out.
+            LocationDataGrid.PerformLayout();
 
             for (int i = 0; i <= LocationDataGrid.Columns.Count - 1; i++)
             {
@@ -814,7 +825,7 @@ namespace CALNEVIO
                     if (dr.Cells[(int)ColumnIndicies.LocationName].Value is not null && !string.IsNullOrEmpty(dr.Cells[(int)ColumnIndicies.LocationName].Value.ToString()))
                     {
                         for (int ii = 0; ii <= datagrid.Columns.Count - 1; ii++)
-                            sb.Append(dr.Cells[ii].Value.ToString() + "\t");
+                            sb.Append(dr.Cells[ii].Value + "\t");
 
                         sb.AppendLine();
                     }

@@ -244,8 +244,8 @@ namespace CSharp.Tests
         }
 
         // Delete isolate: the isolate selected in the list, once confirmed, is marked deleted in the
-        // dBASE file; the other stays. (The list is not checked: under Mono, DataGridView's
-        // Rows.Remove does not reach the bound table, so the row stays on screen there.)
+        // dBASE file and leaves the list at once; the other stays. (Under Mono, DataGridView's
+        // Rows.Remove did not reach the bound table, so the row stayed on screen.)
         [Fact]
         public void DeleteIsolateMarksItDeletedInTheFile()
         {
@@ -257,6 +257,7 @@ namespace CSharp.Tests
                 var answered = AnswerMessageBoxes(DialogResult.Yes);
                 Call(form, "DeleteIsolateButton_Click", form, EventArgs.Empty);
                 Assert.Equal(1, answered());
+                Assert.Equal(new object[] { "P2" }, Get<DataGridView>(form, "IsolateDisplayGrid").Rows.Cast<DataGridViewRow>().Select(r => r.Cells["PATIENT_ID"].Value));
             }
             Assert.Equal(new[] { "P2 sau" }, ReadDbase(file));
         }

@@ -218,9 +218,14 @@ namespace CSharp.Tests
             using (var form = new LocationEditor())
             {
                 form.Show();
-                var table = (System.Data.DataTable)Find<System.Windows.Forms.DataGridView>(form, "LocationDataGrid").DataSource;
-                table.Rows.Add("Ward 7", "w7", "", "med", "");
-                table.Rows.Add(" ", "", "", "", "");
+                // typed into the grid's new row and the department picked from the list while the code cell is current,
+                // as a user does (a grid bound to a table ended the program under Mono, and the picked value was lost)
+                var grid = Find<System.Windows.Forms.DataGridView>(form, "LocationDataGrid");
+                TypeInNewRow(grid, "Ward 7", "w7");
+                var departments = Find<System.Windows.Forms.ListBox>(form, "DepartmentDescriptors");
+                departments.SelectedIndex = departments.Items.Cast<string>().ToList().FindIndex(i => i.StartsWith("med\t"));
+                grid.CurrentCell = grid.Rows[0].Cells[0];
+                grid.Rows.Add(" ", "", "", "", "");
                 Handler(form, "OkButton_Click");
             }
             SaveAndReopen();
