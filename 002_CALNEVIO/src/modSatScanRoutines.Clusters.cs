@@ -222,9 +222,11 @@ namespace CALNEVIO
 
         /// <summary>
         /// Adds to each row of a cluster table (the signals of the details table, or the events of
-        /// the summary table) the number of its isolates per summary column: COLUMN1 the interval
-        /// (the analysis column time interval) of the row's start date, the next columns the
-        /// intervals after it, COLUMN200 those beyond, COLUMN0 isolates without a date.
+        /// the summary table) the number of its isolates per summary column: as the headings of
+        /// these columns and AnalyzeTempFile's summary counts, COLUMN1 the interval (the analysis
+        /// column time interval) of s_lowestDate (the data's first date rounded down: to 1 January
+        /// for months and quarters), the next columns the intervals after it, COLUMN200 those
+        /// beyond, COLUMN0 isolates without a date.
         /// </summary>
         private static void AddSummaryToClusters(SQLiteConnection connection, string theTableName)
         {
@@ -248,7 +250,7 @@ namespace CALNEVIO
                     foreach (DataRow isolate in SignalIsolates(isolates, locationFields, dateField, locations, startDate, endDate))
                     {
                         DateTime date = DatabaseHelper.NullSafeSQLiteDate(isolate[dateField]);
-                        int column = date == DateTime.MinValue ? 0 : (int)DateAndTime.DateDiff(interval, startDate, date, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1;
+                        int column = date == DateTime.MinValue ? 0 : (int)DateAndTime.DateDiff(interval, s_lowestDate, date, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1;
                         if (column > lastColumn || column < 0) column = lastColumn;
                         columnCounts[column] = columnCounts.TryGetValue(column, out int count) ? count + 1 : 1;
                     }

@@ -71,7 +71,8 @@ namespace CSharp.Tests
         // A "Cluster alerts" macro (space-time permutation, locations by ward) run as `CALNEVIO.exe <file>.mcr` over
         // 80 E. coli isolates, one a day from 1 January 2024 in wards W1-W5 in turn, and ten more in W1 on the last two
         // days (19 and 20 March): SaTScan (its stand-in) finds that burst, and the text output lists it with its dates,
-        // its 10 cases and the 3.47 expected (W1's 26 of 90 cases times the 12 of those two days, over 90).
+        // its 10 cases and the 3.47 expected (W1's 26 of 90 cases times the 12 of those two days, over 90), its
+        // isolates under the monthly column headed Mar (the columns count months from January, as their headings).
         [Fact]
         public void ClusterAlertsFindABurstAtOneWard()
         {
@@ -104,6 +105,7 @@ namespace CSharp.Tests
             Assert.Equal("2024-03-20", Value("Signal Date"));
             Assert.Equal("10", Value("Number Observed"));
             Assert.Equal("3.47", Value("Number Expected"));
+            Assert.Equal("10", Value("Mar"));
             Assert.True(double.Parse(Value("P Value"), System.Globalization.CultureInfo.InvariantCulture) <= 0.05, Value("P Value"));
         }
 
