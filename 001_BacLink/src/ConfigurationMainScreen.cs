@@ -949,10 +949,9 @@ namespace BacLink
         {
             using (var form = new DataFilterConfiguration())
             {
-                ShowModalChild(this, form);
+                // Cancel leaves the filter as it was
+                _configChanges |= ShowModalChild(this, form) == DialogResult.OK;
             }
-
-            _configChanges = true;
         }
 
         protected override void ApplyTranslations()

@@ -261,6 +261,8 @@ namespace BacLink
 				comboBox.Items.Add(TorroTec.TorroTec_Resources.Resources.CDCMPSCMRSAPreventionInitiative);
 				comboBox.Items.Add(TorroTec.TorroTec_Resources.Resources.UserDefinedCriteria);
 				comboBox.SelectedIndex = Globals.BaclinkConfig.ExportFile.DataFilter;
+				// the format's own criteria are shown and kept, not the ones the handler made for the selection
+				Globals.Criteria = (Criteria[])_criteriaOriginal.Clone();
 				FillIsolateCriteria();
 			}
 			catch (Exception ex)
@@ -275,6 +277,7 @@ namespace BacLink
 		{
 			// Only the preset choice is saved here; the criteria already live in Globals.Criteria.
 			Globals.BaclinkConfig.ExportFile.DataFilter = cboIsolateFilter.SelectedIndex;
+			DialogResult = DialogResult.OK;
 			Close();
 		}
 

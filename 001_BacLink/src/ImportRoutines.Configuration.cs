@@ -440,6 +440,8 @@ namespace BacLink
                     if (name != Globals.BacLinkFields[i].ExportField.dbName)
                         continue;
                     Array.Resize(ref Globals.Criteria, Globals.Criteria.Length + 1);
+                    // the format's criteria are its user-defined data filter (the Data Filter screen shows them so)
+                    Globals.BaclinkConfig.ExportFile.DataFilter = 2;
                     ref Criteria criteria = ref Globals.Criteria[Globals.Criteria.Length - 1];
                     int hyphen = Strings.InStr(value, "-");
                     criteria.VariableFieldNumber = i;

@@ -61,7 +61,12 @@ namespace TorroTec
 
             Text = Text + "      " + DictionaryFileName;
             LoadFileToGrid();
-            DataGridView1.DataSource = m_Table;
+            // The grid holds the rows itself: under Mono a grid bound to a table throws when the user types in its new row
+            foreach (DataColumn column in m_Table.Columns)
+                DataGridView1.Columns.Add(column.ColumnName, column.ColumnName);
+            foreach (DataRow row in m_Table.Rows)
+                DataGridView1.Rows.Add(row.ItemArray);
+            m_Dirty = false; // Mono tells the filled cells as changed
             cmdDeleteLine.Enabled = m_Table.Rows.Count > 0;
         }
 
@@ -70,7 +75,7 @@ namespace TorroTec
 
         private string Delimiter => m_Dictionary.DictFileFormat == "TEXT-TAB" ? "\t" : ",";
 
-        /// <summary>The dictionary rows as the grid shows them (columns named by the file's header line).</summary>
+        /// <summary>The dictionary rows as read from the file (columns named by the file's header line).</summary>
         internal DataTable GridTable => m_Table;
 
         /// <summary>
@@ -146,12 +151,12 @@ namespace TorroTec
                     if (i != m_Table.Columns.Count - 1) text.Append(delimiter);
                 }
                 text.AppendLine();
-                foreach (DataRow row in m_Table.Rows)
+                foreach (DataGridViewRow row in DataGridView1.Rows)
                 {
-                    if (row.RowState == DataRowState.Deleted) continue;
+                    if (row.IsNewRow) continue;
                     for (int i = 0; i < m_Table.Columns.Count; i++)
                     {
-                        text.Append(string.Format("{0}", row[i]).Quote(","));
+                        text.Append(string.Format("{0}", row.Cells[i].Value).Quote(","));
                         if (i != m_Table.Columns.Count - 1) text.Append(delimiter);
                     }
                     text.AppendLine();

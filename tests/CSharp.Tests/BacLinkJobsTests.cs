@@ -584,6 +584,89 @@ namespace CSharp.Tests
             Assert.Equal(2, Globals.BaclinkConfig.ExportFile.DataFilter);
         }
 
+        // Data filter of a reopened format: the screen shows the format's criteria as user-defined
+        // and Cancel keeps them: closing the configuration asks nothing.
+        [Fact]
+        public void SavedDataFilterReopensWithItsCriteria()
+        {
+            string dir = NewFolder();
+            SaveFormat(dir, "lab.cfg", "Hospital", () =>
+            {
+                Globals.BacLinkFields[Globals.FieldNumber.Organism].ImportField.LocalFieldName = "ORG";
+                Globals.Criteria = new Criteria[2];
+                Globals.Criteria[1] = new Criteria { VariableFieldNumber = Globals.FieldNumber.Organism, TextValues = "\teco\t" };
+            });
+            ImportRoutines.InitializeConfiguration();
+            string shown = null;
+            List<string> asked = null;
+            using (var main = new BacLinkMainForm())
+            {
+                Assert.NotEqual(IntPtr.Zero, main.ConfigurationsListView.Handle);
+                Call(main, "UpdateConfigList");
+                AnswerDialogs(() => Call(main, "EditFormatButton_Click"), new Dictionary<string, Action<Form>>
+                {
+                    ["ConfigurationMainScreen"] = f =>
+                    {
+                        AnswerDialogs(() => Call(f, "FilterButton_Click"), new Dictionary<string, Action<Form>>
+                        {
+                            ["DataFilterConfiguration"] = d =>
+                            {
+                                var filter = (DataFilterConfiguration)d;
+                                shown = filter.cboIsolateFilter.Text + ": " + string.Join(", ", filter.lstIsolates.Items.Cast<string>());
+                                Call(filter, "CmdAction_1_Click");
+                            }
+                        });
+                        asked = AnswerDialogs(() => f.Close());
+                    }
+                });
+            }
+            Assert.Equal(TorroTec.TorroTec_Resources.Resources.UserDefinedCriteria + ": Organism = eco", shown);
+            Assert.Empty(asked);
+            Assert.Equal("\teco\t", Globals.Criteria.Skip(1).Single().TextValues);
+        }
+
+        // Code dictionary: View Dictionary of the codes screen opens the format's organism
+        // dictionary; a code typed into the grid's new row is saved to the file.
+        [Fact]
+        public void CodeTypedIntoTheDictionaryIsSaved()
+        {
+            string dir = NewFolder();
+            SaveFormat(dir, "lab.cfg", "Hospital", () =>
+            {
+                Globals.BaclinkConfig.DictionaryFileCodePage = 65001;
+                Globals.BaclinkConfig.OrganismDictionary.DictFilePath = dir;
+                Globals.BaclinkConfig.OrganismDictionary.DictFileName = "orgs.txt";
+            });
+            File.WriteAllText(dir + "orgs.txt", "LOCAL ORGANISM CODE\tCALNEVIO ORGANISM CODE\tORGANISM NAME\r\nE.COLI\teco\tEscherichia coli\r\n");
+            using (var screen = new ConfigurationMainScreen())
+            {
+                AnswerDialogs(() => Call(screen, "CodesAndDatesButton_Click"), new Dictionary<string, Action<Form>>
+                {
+                    ["ConfigureLaboratoryCodesForm"] = f =>
+                    {
+                        AnswerDialogs(() => Call(f, "ViewOrganismDictionaryButton_Click"), new Dictionary<string, Action<Form>>
+                        {
+                            ["CodeDictionaryEditor"] = editor =>
+                            {
+                                var grid = (DataGridView)editor.Controls.Find("DataGridView1", true)[0];
+                                grid.CurrentCell = grid.Rows[grid.NewRowIndex].Cells[0];
+                                grid.BeginEdit(true);
+                                grid.EditingControl.Text = "K.PNEU";
+                                grid.CurrentCell = grid.Rows[grid.CurrentCell.RowIndex].Cells[1];
+                                grid.BeginEdit(true);
+                                grid.EditingControl.Text = "kpn";
+                                grid.EndEdit();
+                                Call(editor, "cmdSave_Click");
+                                editor.Close();
+                            }
+                        });
+                        ((ConfigureLaboratoryCodesForm)f).OkButton.PerformClick();
+                    }
+                });
+            }
+            Assert.Contains("K.PNEU\tkpn\t", File.ReadAllLines(dir + "orgs.txt"));
+        }
+
         // New data file: the output name and folder set in the editor are what the main window
         // proposes as the output file of the format.
         [Fact]

@@ -30,7 +30,7 @@ namespace CSharp.Tests
                 using (var editor = new CodeDictionaryEditor(dict, new Dictionary<string, bool>(), folder, folder, fieldNames, Encoding.UTF8))
                 {
                     Assert.Equal("EC1", Assert.Single(editor.GridTable.Rows.Cast<System.Data.DataRow>())[0]);
-                    editor.GridTable.Rows.Add("KP2", "kpn", "Klebsiella pneumoniae");
+                    ((System.Windows.Forms.DataGridView)editor.Controls.Find("DataGridView1", true)[0]).Rows.Add("KP2", "kpn", "Klebsiella pneumoniae");
                     Assert.True(editor.SaveFileFromGrid());
                 }
                 string[] lines = File.ReadAllLines(folder + "org.txt", Encoding.UTF8);
