@@ -47,6 +47,9 @@ Partial Friend NotInheritable Class frmAnalysisSelect
         fraListingSummaryOptions.Location = fraAntibioticParameters.Location
         fraClusterAlertOptions.Location = fraAntibioticParameters.Location
         picAntibioticParameters(1).Left = picAntibioticParameters(0).Left
+        ' Panel 2 (resistance profiles) stands below that frame, past the form's bottom and under OK: the form grows to hold it, OK below it.
+        cmdClose.Top = picAntibioticParameters(2).Bottom + 6
+        ClientSize = New Size(ClientSize.Width, cmdClose.Bottom + 8)
 
         ' The scatterplot's antibiotics, the lab's from 1, as AnalysisSelection lists them; the stored pair shows (else the first).
         For i As Integer = 1 To UBound(s_labDrugs)

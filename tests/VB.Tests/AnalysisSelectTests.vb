@@ -102,6 +102,8 @@ Public Class AnalysisSelectTests
         Assert.True(m_Form.fraListingSummaryOptions.Visible AndAlso m_Form.ClientRectangle.Contains(m_Form.fraListingSummaryOptions.Bounds))
         m_Form.optAnalysisOptions(6).Checked = True ' Cluster alerts
         Assert.True(m_Form.fraClusterAlertOptions.Visible AndAlso m_Form.ClientRectangle.Contains(m_Form.fraClusterAlertOptions.Bounds))
+        m_Form.optAnalysisOptions(4).Checked = True ' Resistance profiles
+        Assert.True(m_Form.ClientRectangle.Contains(m_Form.picAntibioticParameters(2).Bounds))
         m_Form.optAnalysisOptions(3).Checked = True ' Scatterplot
         m_Form.cmbYAxisAntibiotic.SelectedIndex = 1
         m_Form.cmdClose.PerformClick()
