@@ -62,10 +62,7 @@ namespace TorroTec
             Text = Text + "      " + DictionaryFileName;
             LoadFileToGrid();
             // The grid holds the rows itself: under Mono a grid bound to a table throws when the user types in its new row
-            foreach (DataColumn column in m_Table.Columns)
-                DataGridView1.Columns.Add(column.ColumnName, column.ColumnName);
-            foreach (DataRow row in m_Table.Rows)
-                DataGridView1.Rows.Add(row.ItemArray);
+            DataGridView1.FillRows(m_Table);
             m_Dirty = false; // Mono tells the filled cells as changed
             cmdDeleteLine.Enabled = m_Table.Rows.Count > 0;
         }

@@ -160,23 +160,27 @@ namespace TorroTec
             return this.ClientSize.Width - rowHeaderWidth - verticalScrollBarWidth - borderWidth;
         }
 
-        /// <summary>
-        /// Fills the grid with the table's rows, one text column per table column (named as it), without binding it:
-        /// under Mono a bound grid cannot hide the row at its binding position, which CurrentCell = null leaves in place,
-        /// so a search that hides rows needs the grid filled this way.
-        /// </summary>
-        public void FillRows(DataTable table)
-        {
-            foreach (DataColumn column in table.Columns)
-                Columns.Add(column.ColumnName, column.ColumnName);
-            foreach (DataRow row in table.Rows)
-                Rows.Add(row.ItemArray);
-        }
-
         private void AdjustFillWidth(object s, DataGridViewColumnEventArgs e)
         {
             // Every new column gets equal fill weight so fill-mode columns share width evenly.
             e.Column.FillWeight = 1;
+        }
+    }
+
+    public static class DataGridViewExtensions
+    {
+        /// <summary>
+        /// Fills the grid with the table's rows, one text column per table column (named as it), without binding it:
+        /// under Mono a bound grid cannot hide the row at its binding position, which CurrentCell = null leaves in place,
+        /// so a search that hides rows needs the grid filled this way, and a bound grid throws when the user types in its
+        /// new row.
+        /// </summary>
+        public static void FillRows(this DataGridView grid, DataTable table)
+        {
+            foreach (DataColumn column in table.Columns)
+                grid.Columns.Add(column.ColumnName, column.ColumnName);
+            foreach (DataRow row in table.Rows)
+                grid.Rows.Add(row.ItemArray);
         }
     }
 }

@@ -81,7 +81,7 @@ namespace SaTScanBatch
                 DateTime d = Date(f[2]);
                 if (d < start || d > end) continue;
                 if (!locations.Contains(f[0])) locations.Add(f[0]);
-                for (int k = 0; k < Int(f[1]); k++) cases.Add((locations.IndexOf(f[0]), starts.FindLastIndex(s => s <= d)));
+                cases.AddRange(Enumerable.Repeat((locations.IndexOf(f[0]), starts.FindLastIndex(s => s <= d)), Int(f[1])));
             }
             int L = locations.Count, C = cases.Count;
             int[,] observed = Count(cases, L, n);
