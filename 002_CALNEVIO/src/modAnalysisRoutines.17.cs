@@ -1,7 +1,7 @@
 /*
  * Tallies one isolate's susceptibility results into shared per-drug counters, selected by global
- * analysis options. RisIn walks the lab drugs and then, unless the export is running, the
- * additional-breakpoint entries. For each one it sorts the interpretation into a category counter
+ * analysis options. RisIn walks the lab drugs and then, unless the export is running or the
+ * results go under the lab drugs (ResultsUnderLabDrugs), the additional-breakpoint entries. For each one it sorts the interpretation into a category counter
  * and adds any measured value to a histogram. It then records the isolate's beta-lactamase, ESBL
  * and specimen-month data. During the export, for pneumococci with no penicillin result, oxacillin
  * categories are copied into the penicillin column. All results go into static arrays indexed by
@@ -88,22 +88,23 @@ namespace CALNEVIO
                     // Additional-breakpoint entries get loop positions after the lab drugs. For
                     // example, 10 lab drugs and 3 additional entries give positions 1 to 13.
                     int drugCount = Information.UBound(Globals.s_analysisCurrentLabDrugs, 1);
-                    // During the export the additional breakpoints are left out, so the loop
-                    // covers lab drugs only.
-                    if (!Globals.s_glassExportRunning)
+                    // During the export, and where each antibiotic's results go under its lab
+                    // position (ResultsUnderLabDrugs), the additional breakpoints are left out, so
+                    // the loop covers lab drugs only.
+                    if (!Globals.s_glassExportRunning && !ResultsUnderLabDrugs)
                     {
                         drugCount += Information.UBound(Globals.s_analysisCurrentDrugAdditionalBreakpoints, 1);
                     }
                     for (int l = 1; l <= drugCount; l++)
                     {
-                        // Positions up to the lab drug count read the lab drug entry. Later
+                        // Positions up to the lab drug count read the lab drug (LabDrugResult). Later
                         // positions read the matching additional-breakpoint entry. Both branches
                         // fill the same five locals, so the rest of the loop body does not care
                         // which source was used.
                         if (l <= Information.UBound(Globals.s_analysisCurrentLabDrugs, 1))
                         {
                             additionalIndex = 0;
-                            ref CurrentDrug reference = ref Globals.s_analysisCurrentLabDrugs[l];
+                            CurrentDrug reference = LabDrugResult(l);
                             testResultValue = reference.TestResultValue;
                             // The UseExpertInterpretations option chooses between the raw
                             // interpretation and the expert interpretation for every drug.

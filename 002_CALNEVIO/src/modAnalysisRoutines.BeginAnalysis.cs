@@ -37,6 +37,7 @@ namespace CALNEVIO
             m1_DisplayMessageBoxes = ifDisplayMessages && !Globals.s_batchMode;
             m1_AnalyzingPartTwo = false;
             theIsolateCount = 0;
+            s_textFileOfRun = default;
             temporaryFilesGenerated = false;
 
             // Criteria, options, drug labels, profiles: once for the whole analysis

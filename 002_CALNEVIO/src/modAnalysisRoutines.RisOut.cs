@@ -43,7 +43,8 @@ namespace CALNEVIO
                             if (tested == 0 || !IfAntibioticSelectedByUser(ref ab)) continue;
                             // With dynamic breakpoints the engine's breakpoints (the additional ones) interpret an antibiotic in
                             // place of the laboratory's own: its own row is left out where the engine gave it breakpoints
-                            if (Globals.s_analysisOptions.UseDynamicBreakpoints && ab <= Information.UBound(Globals.s_analysisCurrentLabDrugs, 1)
+                            // (unless the engine's results are counted under it, ResultsUnderLabDrugs)
+                            if (Globals.s_analysisOptions.UseDynamicBreakpoints && !ResultsUnderLabDrugs && ab <= Information.UBound(Globals.s_analysisCurrentLabDrugs, 1)
                                 && Globals.s_analysisCurrentDrugAdditionalBreakpoints.Skip(1).Any(breakpoint => breakpoint.DrugNumber == ab)) continue;
 
                             CurrentDrug currentDrug = ab <= Information.UBound(Globals.s_analysisCurrentLabDrugs, 1)
@@ -123,6 +124,28 @@ namespace CALNEVIO
                 // The next organism or summary row starts from zero
                 bool preserveValues = false;
                 InitializeRisStats(ref preserveValues, ref numDrugs);
+            }
+
+            /// <summary>
+            /// Organisms analysed together (ALL, a group, grouped organisms), or test methods combined with the engine's
+            /// breakpoints, count each antibiotic's results under its laboratory position, the same for every organism
+            /// (one for a drug code's test methods): the engine's additional breakpoints stand at positions of their own
+            /// organism's list, which stand for other antibiotics for other organisms, and one per test method.
+            /// </summary>
+            internal static bool ResultsUnderLabDrugs => s_groupOrganisms || s_groupOrganismCodeIteration || Globals.s_analysisOptions.CombineTestMethods && Globals.s_analysisOptions.UseDynamicBreakpoints;
+
+            /// <summary>
+            /// The laboratory antibiotic at position l as RisIn counts it: under ResultsUnderLabDrugs with dynamic
+            /// breakpoints, the first of the engine's breakpoints of its drug (of the drug code's test methods in their
+            /// order of priority, where combined) that interprets the isolate's result; else the laboratory's own.
+            /// </summary>
+            internal static CurrentDrug LabDrugResult(int l)
+            {
+                if (!ResultsUnderLabDrugs || !Globals.s_analysisOptions.UseDynamicBreakpoints) return Globals.s_analysisCurrentLabDrugs[l];
+                int[] drugs = Globals.s_analysisOptions.CombineTestMethods ? (s_analysisLabDrugs[l].ProxyDrugNumbers ?? "").Split(new[] { '^' }, StringSplitOptions.RemoveEmptyEntries).Select(int.Parse).ToArray() : new[] { l };
+                CurrentDrug engine = drugs.SelectMany(drug => Globals.s_analysisCurrentDrugAdditionalBreakpoints.Skip(1).Where(breakpoint => breakpoint.DrugNumber == drug))
+                    .FirstOrDefault(breakpoint => !string.IsNullOrEmpty(breakpoint.TestInterpretationRaw) && breakpoint.TestInterpretationRaw != "-");
+                return engine.DrugNumber != 0 ? engine : Globals.s_analysisCurrentLabDrugs[l];
             }
 
             /// <summary>

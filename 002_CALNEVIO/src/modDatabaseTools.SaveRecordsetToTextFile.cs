@@ -30,7 +30,12 @@ namespace CALNEVIO
             string TheSaTScanLocationVariable2, string TheSaTScanLocationVariable3, string TheSaTScanTimeVariable, string DatabaseFormat,
             SQLiteDataReader outputReader, bool EnforceCodeLists)
         {
-            using (var writer = new StreamWriter(TheOutputFilePath + TheOutputFileName, false))
+            // A file output's later organisms (BeginAnalysis' iterations) add their rows to the file an earlier organism of
+            // the run wrote, under its heading line and in its columns
+            string file = TheOutputFilePath + TheOutputFileName;
+            var earlier = modAnalysisRoutines.s_textFileOfRun;
+            bool append = earlier.File == file && earlier.Iteration != modAnalysisRoutines.m1_OrganismIterationNumber;
+            using (var writer = new StreamWriter(file, append))
             {
                 if (DatabaseFormat == DataFileFormats.SaTScan)
                 {
@@ -76,7 +81,9 @@ namespace CALNEVIO
                 var headings = antibiotics.Count == 0 ? fields : fields.Concat(new[] { new DataField { dbName = "ANTIBIOTIC", Description = TorroTec.TorroTec_Resources.Resources.Antibiotic }, new DataField { dbName = "RESULT", Description = TorroTec.TorroTec_Resources.Resources.Results } });
                 // the TEXT header holds the field descriptions (the report tables show them as
                 // headings), a two-line heading such as "AMP\r%S" on one line
-                writer.WriteLine(DatabaseFormat == DataFileFormats.Text ? headings.Select(field => (field.Description ?? string.Empty).Replace("\r\n", " ").Replace('\r', ' ').Replace('\n', ' ')).ToLine(delimiter) : headings.Select(field => field.dbName).ToLine(delimiter));
+                if (append) fieldNames = earlier.Columns;
+                else writer.WriteLine(DatabaseFormat == DataFileFormats.Text ? headings.Select(field => (field.Description ?? string.Empty).Replace("\r\n", " ").Replace('\r', ' ').Replace('\n', ' ')).ToLine(delimiter) : headings.Select(field => field.dbName).ToLine(delimiter));
+                if (Globals.Analysis.OutputMode == OutputModes.File) modAnalysisRoutines.s_textFileOfRun = (file, modAnalysisRoutines.m1_OrganismIterationNumber, fieldNames);
                 // a number with decimal places in its field definition is written rounded to them, as the output screen shows it
                 string Value(string name) => outputReader[name] is System.DateTime date ? date.ToString("yyyy-MM-dd", System.Globalization.CultureInfo.InvariantCulture)
                     : System.Convert.ToString(outputReader[name] is double number && decimalPlaces.TryGetValue(name, out int places) && places > 0 ? System.Math.Round(number, places, System.MidpointRounding.AwayFromZero) : outputReader[name], System.Globalization.CultureInfo.InvariantCulture);

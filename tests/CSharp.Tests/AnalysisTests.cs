@@ -527,6 +527,35 @@ namespace CSharp.Tests
             Assert.Equal(new[] { "CIP_NM" }, lines.Skip(1).Select(line => line[Array.IndexOf(lines[0], "Code")]));
         }
 
+        // %RIS over several organisms, macros run as `CALNEVIO.exe <file>.rpt`, with the engine's breakpoints: all
+        // organisms together keep each antibiotic under its own row (cefoxitin: the 3 S. aureus, 2 resistant, not the
+        // other organisms' drugs at the positions of the engine's breakpoints), ciprofloxacin by MIC and (the K.
+        // pneumoniae) by disk combined in one row of 12; S. aureus and K. pneumoniae one by one to one text file: the
+        // rows of both under the one heading line.
+        [Fact]
+        public void RisOfSeveralOrganismsKeepsEachAntibioticAndOrganismInItsRows()
+        {
+            StartProgram();
+            File.WriteAllLines(Folder + "labCIP.T1", File.ReadAllLines(Folder + "labTST.T1").Select(line => line.StartsWith("CIP_NM") ? line + "\nCIP_ND5,Ciprofloxacin_CLSI_Disk_5,21,22-25,26" : line));
+            File.Copy(Folder + "data.sqlite", Folder + "cip.sqlite", true);
+            using (var connection = new SQLiteConnection("Data Source=" + Folder + "cip.sqlite"))
+            {
+                connection.Open();
+                new SQLiteCommand("ALTER TABLE Isolates ADD CIP_ND5 TEXT; UPDATE Isolates SET CIP_ND5 = CASE CIP_NM WHEN '2' THEN '18' ELSE '30' END, CIP_NM = NULL WHERE ORGANISM = 'kpn'", connection).ExecuteNonQuery();
+            }
+            string[] macro = { "Laboratory = " + Folder + "labCIP.T1", "Data file = " + Folder + "cip.sqlite", "Study = %RIS", "Options, Overall: Use dynamic breakpoints = True" };
+            File.WriteAllLines(Folder + "all.mcr", macro.Concat(new[] { "Organisms = ALL", "Options, %RIS and test measurements: Combine test methods = True", "Output = Text File (" + Folder + "all.txt)" }));
+            File.WriteAllLines(Folder + "each.mcr", macro.Concat(new[] { "Organisms = sau, kpn", "Output = Text File (" + Folder + "each.txt)" }));
+            File.WriteAllLines(Folder + "several.rpt", new[] { "Report name = Several", "all.mcr", "each.mcr" });
+            RunFromCommandLine("several.rpt");
+            var cefoxitin = TextRow("all.txt", "Code", "FOX_ND30");
+            Assert.Equal(("3", "66.7"), (cefoxitin["Number"], cefoxitin["%R"]));
+            string[][] all = File.ReadAllLines(Folder + "all.txt").Select(line => line.Split(',')).ToArray(), each = File.ReadAllLines(Folder + "each.txt").Select(line => line.Split(',')).ToArray();
+            Assert.Equal(new[] { "12" }, all.Where(line => line[Array.IndexOf(all[0], "Code")].StartsWith("CIP")).Select(line => line[Array.IndexOf(all[0], "Number")]));
+            Assert.Equal(new[] { "Organisms", "sau", "kpn" }, each.Select(line => line[Array.IndexOf(each[0], "Organisms")]).Distinct());
+            Assert.Single(each, line => line[0] == each[0][0]);
+        }
+
         // `CALNEVIO.exe <file>.rpt` runs the report's macros one after the other, each on its own
         // data file list: 7 E. coli, then 3 S. aureus isolates tested with ampicillin (not the
         // first macro's file counted again).
