@@ -218,8 +218,8 @@ namespace CALNEVIO
                 {
                     if (Path.IsPathRooted(baseDataFilePath))
                     {
-                        // Only the file name is stored. ReadConfigurationFile is then expected to
-                        // locate it by that name.
+                        // ReadConfigurationFile reads from the configuration folder: a full path names its own folder
+                        Globals.s_applicationConfigPath = Path.GetDirectoryName(Path.GetFullPath(baseDataFilePath)) + Path.DirectorySeparatorChar;
                         Globals.Laboratory.ConfigurationFile = Path.GetFileName(Path.GetFullPath(baseDataFilePath));
                     }
                     else

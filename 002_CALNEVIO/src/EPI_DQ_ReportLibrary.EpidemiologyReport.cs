@@ -84,6 +84,8 @@ namespace CALNEVIO
                 configurationFile = Globals.s_applicationConfigPath + configurationFile;
             if (!File.Exists(configurationFile))
                 return;
+            // ReadConfigurationFile reads from the configuration folder: a full path names its own folder
+            Globals.s_applicationConfigPath = Path.GetDirectoryName(Path.GetFullPath(configurationFile)) + Path.DirectorySeparatorChar;
             Globals.Laboratory.ConfigurationFile = Path.GetFileName(Path.GetFullPath(configurationFile));
             if (!modConfigurationRoutines.ReadConfigurationFile(false, false))
                 return;

@@ -83,10 +83,10 @@ namespace CSharp.Tests
         }
 
         // Runs the job, asserts its exit code and returns the text of the document it wrote.
-        private string Run(string mode, int expectedExitCode = 0, bool documentExpected = true)
+        private string Run(string mode, int expectedExitCode = 0, bool documentExpected = true, string laboratory = null)
         {
             string document = _folder + mode + ".docx";
-            var (exitCode, errors) = CommandLineTests.RunCalnevio(_folder, mode, _configurationFile, document, _folder + "data.sqlite");
+            var (exitCode, errors) = CommandLineTests.RunCalnevio(_folder, mode, laboratory ?? _configurationFile, document, _folder + "data.sqlite");
             Assert.True(expectedExitCode == exitCode, mode + " ended with " + exitCode + ": " + errors);
             Assert.True(documentExpected == File.Exists(document), mode + (documentExpected ? " wrote no document" : " wrote a document"));
             if (!documentExpected)
@@ -115,6 +115,16 @@ namespace CSharp.Tests
             Assert.Contains("Median Age Group: Male = 65<74, Female = 25<34", text);
             Assert.Contains("Unknown2026OtherTST2525125", text);
             Assert.Contains("URINEESCCOLAMP20202575", text);
+        }
+
+        // The laboratory given by its full path, in a folder that is not the configuration folder:
+        // EPI and ANTIBIOGRAM read it from there (the E. coli of the organism table, the antibiogram)
+        [Fact]
+        public void ReportsTakeTheLaboratoryByItsFullPath()
+        {
+            File.Move(s_programFolder + _configurationFile, _folder + _configurationFile);
+            Assert.Contains("Escherichia coli2080201", Run("EPI", laboratory: _folder + _configurationFile));
+            Assert.Contains("Escherichia coli2075", Run("ANTIBIOGRAM", laboratory: _folder + _configurationFile));
         }
 
         // EPI on a laboratory without the age field: the report's GLASS export runs without the
