@@ -206,12 +206,12 @@ namespace CALNEVIO
                     using (var reader = new StreamReader(inputFile))
                     {
                         int length = 0;
-                        Misc.ParseDelimitedLine(reader.ReadLine(), ','.ToString(), true, ref length, ref headerFields);
+                        Misc.ParseDelimitedLine(reader.ReadLine(), ','.ToString(), true, ref length, ref headerFields, 0, false);
                         while (!reader.EndOfStream == true)
                         {
                             string[] fields = Array.Empty<string>();
                             int lineLength = 0;
-                            Misc.ParseDelimitedLine(reader.ReadLine(), ','.ToString(), true, ref lineLength, ref fields);
+                            Misc.ParseDelimitedLine(reader.ReadLine(), ','.ToString(), true, ref lineLength, ref fields, 0, false);
                             rows.Add(fields);
                         }
                     }
@@ -295,12 +295,12 @@ namespace CALNEVIO
                     using (var reader = new StreamReader(inputFile))
                     {
                         int length = 0;
-                        Misc.ParseDelimitedLine(reader.ReadLine(), ','.ToString(), true, ref length, ref headerFields);
+                        Misc.ParseDelimitedLine(reader.ReadLine(), ','.ToString(), true, ref length, ref headerFields, 0, false);
                         while (!reader.EndOfStream == true)
                         {
                             var fields = Array.Empty<string>();
                             int lineLength = 0;
-                            Misc.ParseDelimitedLine(reader.ReadLine(), ','.ToString(), true, ref lineLength, ref fields);
+                            Misc.ParseDelimitedLine(reader.ReadLine(), ','.ToString(), true, ref lineLength, ref fields, 0, false);
                             rows.Add(fields);
                         }
                     }

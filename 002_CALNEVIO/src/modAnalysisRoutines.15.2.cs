@@ -194,18 +194,6 @@ namespace CALNEVIO
                             string xdrValue = DatabaseHelper.NullSafeString(reader[CommonFields.ResistanceProfiles.XDR]);
                             string pdrValue = DatabaseHelper.NullSafeString(reader[CommonFields.ResistanceProfiles.PDR]);
 
-                            // A flag column counts toward MDR only when its value equals the
-                            // column's own name constant.
-                            if ((mdrValue ?? "") == (CommonFields.ResistanceProfiles.MDR ?? ""))
-                                numMDR++;
-                            // XDR also counts possible and true XDR markers. Contains is called on
-                            // xdrValue directly, so this relies on NullSafeString never returning
-                            // null.
-                            if ((xdrValue ?? "") == (CommonFields.ResistanceProfiles.XDR ?? "") || xdrValue.Contains(Resources.PossibleXdr) || (xdrValue ?? "") == (Resources.TrueXDR ?? ""))
-                                numXDR++;
-                            if ((pdrValue ?? "") == (CommonFields.ResistanceProfiles.PDR ?? "") || (pdrValue ?? "") == (Resources.PossiblePdr ?? ""))
-                                numPDR++;
-
                             // Chooses the grouping key for the current and previous row. For 4 and
                             // 5 neither value is set, so grouping then depends only on the row
                             // fields and organism.
@@ -314,10 +302,8 @@ namespace CALNEVIO
                             {
                                 SummarizeResistanceProfile(connection, previousRowsOrganism, lastProfileValue, lastField1, lastField2, lastProfileDescription, lastField1Description, lastField2Description, lastResistanceClasses, numMDR, numXDR, numPDR, numMissingLast, numNonsusceptibleLast, numResistantLast, numIsolatesLine, numPatientsLine, topColumn1, topColumn2, topColumn3, rowCountByOrganism, rowCountByColumn);
 
-                                // The MDR, XDR and PDR counts for the current row were already
-                                // added above, before this reset. The new group therefore starts
-                                // at zero and loses that row's flags, while the closed group has
-                                // already been summarised without them.
+                                // The current row's MDR, XDR and PDR flags are counted below,
+                                // in the new group.
                                 numMDR = 0;
                                 numXDR = 0;
                                 numPDR = 0;
@@ -326,6 +312,18 @@ namespace CALNEVIO
                                 // passed in to seed the fresh state.
                                 InitializeResistanceProfileSummary(ref numIsolatesLine, ref numPatientsLine, ref rowCountByOrganism, ref rowCountByColumn, ref columnChecked, ref lastPatientId, ref lastResistanceProfile, ref lastProfileValue, ref lastField1, ref lastField2, ref lastProfileDescription, ref lastField1Description, ref lastField2Description, ref numResistantLast, ref numMissingLast, ref numClassesTestedLast, ref numNonsusceptibleLast, resistanceCount, missingCount, resistanceClassesTotalCount, resistanceClassesNonsusceptibleCount);
                             }
+
+                            // A flag column counts toward MDR only when its value equals the
+                            // column's own name constant.
+                            if ((mdrValue ?? "") == (CommonFields.ResistanceProfiles.MDR ?? ""))
+                                numMDR++;
+                            // XDR also counts possible and true XDR markers. Contains is called on
+                            // xdrValue directly, so this relies on NullSafeString never returning
+                            // null.
+                            if ((xdrValue ?? "") == (CommonFields.ResistanceProfiles.XDR ?? "") || xdrValue.Contains(Resources.PossibleXdr) || (xdrValue ?? "") == (Resources.TrueXDR ?? ""))
+                                numXDR++;
+                            if ((pdrValue ?? "") == (CommonFields.ResistanceProfiles.PDR ?? "") || (pdrValue ?? "") == (Resources.PossiblePdr ?? ""))
+                                numPDR++;
 
                             // This runs once per organism, the first time it appears in the sorted
                             // input, and loads that organism's isolate and patient totals.

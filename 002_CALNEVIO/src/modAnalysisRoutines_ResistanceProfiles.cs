@@ -438,13 +438,12 @@ namespace CALNEVIO
                                                 || (!Globals.s_analysisOptions.UseExpertInterpretations && resistanceCodesToExclude.Contains(labDrug.TestInterpretationRaw)))))); // E.O. Where Func
 
 
-                        // For "sau", hasDone becomes true when an OXA or FOX result has any
-                        // interpretation other than empty or the question mark, and that alone is
-                        // enough for the MDR label below.
+                        // For "sau", hasDone becomes true when an OXA or FOX result is
+                        // nonsusceptible (presumptive MRSA), and that alone is enough for the MDR
+                        // label below.
                         if (presumptiveMrsa) {
                             hasDone = Globals.s_analysisCurrentLabDrugs.Skip(1).Where(labDrug => new string[] { "OXA", "FOX" }.Contains(s_analysisLabDrugs[labDrug.DrugNumber].DrugCode))
-                                                                               .Any(labDrug => (Globals.s_analysisOptions.UseExpertInterpretations && !string.IsNullOrEmpty(labDrug.TestInterpretationExpert) && labDrug.TestInterpretationExpert != InterpretationCodes.QuestionMark)
-                                                                                || (!Globals.s_analysisOptions.UseExpertInterpretations && !string.IsNullOrEmpty(labDrug.TestInterpretationRaw) && labDrug.TestInterpretationRaw != InterpretationCodes.QuestionMark));
+                                                                               .Any(labDrug => nonSusceptibleInterpretationCodes.Contains(Globals.s_analysisOptions.UseExpertInterpretations ? labDrug.TestInterpretationExpert : labDrug.TestInterpretationRaw));
                         }
 
                         // Holds the number of categories that are not excepted, e.g. 17 required
@@ -486,11 +485,9 @@ namespace CALNEVIO
                                             xdr = Resources.PossibleXdr;
 
                                             // Possible PDR
-                                            if (catWithNoResistanceTesting.Count() == respectedCategories.Count()) {
-                                                // Possible PDR is given when the number of
-                                                // categories holding a code outside the
-                                                // nonsusceptible set equals the number of tested
-                                                // categories.
+                                            if (catWithNoResistanceTesting.Count() == 0) {
+                                                // Possible PDR is given when no tested category
+                                                // holds a code outside the nonsusceptible set.
                                                 pdr = Resources.PossiblePdr;
                                             }
                                         }
@@ -528,6 +525,22 @@ namespace CALNEVIO
                 /// </summary>
                 private class ResistanceDefinitions
                 {
+                    /// <summary>
+                    /// The antimicrobial categories of the ECDC definitions (Magiorakos et al. 2012), by the
+                    /// program's antibiotic codes, and the intrinsic resistances left out of them.
+                    /// </summary>
+                    static ResistanceDefinitions()
+                    {
+                        StaphylococcusAureus = [["GEN"], ["RIF"], ["CPT", "BPR"], ["OXA", "FOX"], ["CIP", "MFX"], ["SXT"], ["FUS"], ["VAN", "TEC", "TLV"], ["TGC"], ["CLI"], ["DAP"], ["ERY"], ["LNZ"], ["CHL"], ["FOS"], ["QDA"], ["TCY", "DOX", "MNO"]];
+                        EnterococcusSpp = [["GEH"], ["STH"], ["IPM", "MEM", "DOR"], ["CIP", "LVX", "MFX"], ["VAN", "TEC"], ["TGC"], ["DAP"], ["LNZ"], ["AMP"], ["QDA"], ["DOX", "MNO"]];
+                        EnterococcusSpp_Exceptions = new Dictionary<string, HashSet<string>> { ["efa"] = ["QDA"] };
+                        Enterobacteriaceae = [["GEN", "TOB", "AMK", "NET"], ["CPT"], ["TZP", "TCC"], ["ETP", "IPM", "MEM", "DOR"], ["CZO", "CXM"], ["CTX", "CRO", "CAZ", "FEP"], ["FOX", "CTT"], ["CIP"], ["SXT"], ["TGC"], ["ATM"], ["AMP"], ["AMC", "SAM"], ["CHL"], ["FOS"], ["COL", "POL"], ["TCY", "DOX", "MNO"]];
+                        ECO_kpn_kox = Enterobacteriaceae;
+                        Enterobacteriaceae_Exceptions = new Dictionary<string, HashSet<string>> { ["kpn"] = ["AMP", "TCC"], ["kox"] = ["AMP", "TCC"], ["pmi"] = ["COL", "POL", "TCY", "DOX", "MNO", "TGC"] };
+                        PseudomonasAeruginosa = [["GEN", "TOB", "AMK", "NET"], ["IPM", "MEM", "DOR"], ["CAZ", "FEP"], ["CIP", "LVX"], ["TZP", "TCC"], ["ATM"], ["FOS"], ["COL", "POL"]];
+                        AcinetobacterSpp = [["GEN", "TOB", "AMK", "NET"], ["IPM", "MEM", "DOR"], ["CIP", "LVX"], ["TZP", "TCC"], ["CTX", "CRO", "CAZ", "FEP"], ["SXT"], ["SAM"], ["COL", "POL"], ["TCY", "DOX", "MNO"]];
+                    }
+
                     #region Antimicrobial Subslasses
 
                     /// <summary>

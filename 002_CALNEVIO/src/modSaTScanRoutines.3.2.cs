@@ -222,6 +222,8 @@ namespace CALNEVIO
 
                     return true;
                 }
+                // No signal: the cluster list and summary are made empty, for the output to read
+                ConsolidateClusterSignals(connection, ClusterAlertsListingTableName, ClusterAlertsListingTableNameTemp, isSummaryOutput, ProfileListingTableName);
             }
             catch (Exception ex)
             {
