@@ -143,6 +143,34 @@ namespace CSharp.Tests
             Assert.Contains("UrineEscherichia coli (20)", text);
         }
 
+        // EPI, sections 4.3 and 6 from the saved report's resistance profile and cluster alert macros: with
+        // ciprofloxacin and gentamicin beside ampicillin, ten more E. coli of ward W3 on the last three
+        // days, each resistant to all three (three classes: MDR), make 10 of the 30 E. coli MDR (33 %),
+        // and the space-time permutation scan finds them as a cluster of their resistance profile.
+        [Fact]
+        public void EpidemiologyReportCountsMultidrugResistanceAndFindsTheBurst()
+        {
+            File.AppendAllLines(s_programFolder + _configurationFile, new[] { "CIP_ND5,Ciprofloxacin_CLSI_Disk_5,21,22-25,26", "GEN_ND10,Gentamicin_CLSI_Disk_10,12,13-14,15" });
+            using (var connection = new SQLiteConnection("Data Source=" + _folder + "data.sqlite"))
+            {
+                connection.Open();
+                new SQLiteCommand("ALTER TABLE Isolates ADD COLUMN CIP_ND5 TEXT; ALTER TABLE Isolates ADD COLUMN GEN_ND10 TEXT", connection).ExecuteNonQuery();
+                for (int i = 26; i <= 35; i++)
+                {
+                    var command = new SQLiteCommand("INSERT INTO Isolates VALUES (@i, 'TST', 'XYZ', @p, 'f', '30', 'W3', 'in', @n, @d, 'ur', '2', 'eco', '8', '10', '8')", connection);
+                    command.Parameters.AddWithValue("@i", i);
+                    command.Parameters.AddWithValue("@p", "P" + i);
+                    command.Parameters.AddWithValue("@n", "S" + i);
+                    command.Parameters.AddWithValue("@d", new DateTime(2026, 12, 28 + i % 3));
+                    command.ExecuteNonQuery();
+                }
+            }
+            SQLiteConnection.ClearAllPools();
+            string text = Run("EPI");
+            Assert.Contains("Escherichia coli3010 (33 %)", text);
+            Assert.Matches("28-Dec-2026:30-Dec-20262026-12-280\\.0\\d+102Table[^:]*: Cluster detection by resistance profile: Escherichia coli", text);
+        }
+
         // QUARIVAN: the same sections under its own title, in the wording for animals.
         [Fact]
         public void QuarivanReportWritesTheAnimalWording()
