@@ -351,11 +351,10 @@ namespace CALNEVIO
 
                 case AnalysisStudyTypes.ClusterAlerts:
                     {
-                        // Cluster methods other than the SaTScan scans (whose signals FinishClusterAlerts
-                        // consolidates into the cluster alert summary), CUSUM, EWMA, FARRINGTON and TwoLevel
-                        // support only daily signals, so the user's summary and isolate choices are
-                        // overwritten.
-                        if ((Globals.s_analysisClusterDetectionOptions.AnalysisMethod > ClusterAnalysisMethod.SpaceTimeMultinomial || Globals.s_analysisClusterDetectionOptions.AnalysisMethod == ClusterAnalysisMethod.SpatialMultinomial) && Globals.s_analysisClusterDetectionOptions.AnalysisMethod != ClusterAnalysisMethod.CUSUM && Globals.s_analysisClusterDetectionOptions.AnalysisMethod != ClusterAnalysisMethod.EWMA && Globals.s_analysisClusterDetectionOptions.AnalysisMethod != ClusterAnalysisMethod.FARRINGTON && Globals.s_analysisClusterDetectionOptions.AnalysisMethod != ClusterAnalysisMethod.TwoLevel)
+                        // Cluster methods other than CUSUM, EWMA, FARRINGTON and TwoLevel support only
+                        // daily signals, so the user's summary and isolate choices are overwritten; a
+                        // SaTScan scan keeps a summary asked for (FinishClusterAlerts consolidates its signals).
+                        if ((Globals.s_analysisClusterDetectionOptions.AnalysisMethod > ClusterAnalysisMethod.SpaceTimeMultinomial || Globals.s_analysisClusterDetectionOptions.AnalysisMethod == ClusterAnalysisMethod.SpatialMultinomial || !Globals.Analysis.ClusterAlertsSelectedAnalyses.Summary) && Globals.s_analysisClusterDetectionOptions.AnalysisMethod != ClusterAnalysisMethod.CUSUM && Globals.s_analysisClusterDetectionOptions.AnalysisMethod != ClusterAnalysisMethod.EWMA && Globals.s_analysisClusterDetectionOptions.AnalysisMethod != ClusterAnalysisMethod.FARRINGTON && Globals.s_analysisClusterDetectionOptions.AnalysisMethod != ClusterAnalysisMethod.TwoLevel)
                         {
                             Globals.Analysis.ClusterAlertsSelectedAnalyses.DailySignals = true;
                             Globals.Analysis.ClusterAlertsSelectedAnalyses.Summary = false;
