@@ -293,8 +293,9 @@ namespace CALNEVIO
 
                     // Now check the criteria & antibiotics (order in which they're checked doesn't matter)
 
-                    // Skip text and date criteria check if it doesn't need to be checked
-                    if (Information.UBound(theExpertRules[theRuleNumber].Criteria, 1) == 0 && Information.UBound(theExpertRules[theRuleNumber].DrugCriteriaSets, 1) == 0)
+                    // Skip text and date criteria check if it doesn't need to be checked (a rule
+                    // starts with one empty antibiotic statement, so an organism-only rule applies here)
+                    if (Information.UBound(theExpertRules[theRuleNumber].Criteria, 1) == 0 && theExpertRules[theRuleNumber].DrugCriteriaSets.Skip(1).All(set => Information.UBound(set.DrugCriteria, 1) == 0))
                         return true;
                     // With AND logic a failed text and date check ends the rule here. With OR
                     // logic, evaluation continues so that an antibiotic statement can still

@@ -3,9 +3,12 @@
  * antibiotic results are read (with the expert interpretations when the analysis uses them) and
  * it is counted by the routine of the study: RisIn for %RIS and the susceptibility summaries,
  * ScattIn for the scatterplots, AddIsolateToListing for the isolate listing,
- * ResistanceProfileListing for the resistance profiles, either for the cluster alerts.
+ * ResistanceProfileListing for the resistance profiles, either for the cluster alerts,
+ * CountIsolateAlerts for the isolate alerts.
  */
+using System;
 using System.Data.SQLite;
+using System.Linq;
 using TorroTec;
 
 namespace CALNEVIO
@@ -47,7 +50,28 @@ namespace CALNEVIO
                     else
                         IsolateListingRoutines.AddIsolateToListing(connection, inputReader);
                     break;
+                case AnalysisStudyTypes.IsolateAlerts:
+                    CountIsolateAlerts(inputReader, theExpertRulesThisOrganism, currentRecordOrg);
+                    break;
             }
+        }
+
+        /// <summary>
+        /// Each alert rule of the analysis that applies to the isolate counts it once, at the rule's place in the
+        /// combined alert rules, whose counts ExpertRules.ExpertRuleSummary writes as the rows of the alert summary.
+        /// </summary>
+        static void CountIsolateAlerts(SQLiteDataReader inputReader, ExpertRule[] rules, Organism currentRecordOrg)
+        {
+            string section = "DATA ANALYSIS";
+            int[] applicable = new int[1];
+            ExpertRule merged = default;
+            bool printFromScreen = false;
+            int panel = 0;
+            bool[] implicated = null;
+            ExpertRules.GetApplicableExpertRules(ref section, ref rules, ref applicable, ref merged, ref printFromScreen, ref Globals.s_labDataFields, ref m1_AnalysisLabDataFieldsOtherInfo,
+                inputReader, null, currentRecordOrg, ref panel, ref Globals.s_labDrugs, ref Globals.s_analysisCurrentLabDrugs, ref s_retrieveImplicatedAntibiotics, ref implicated);
+            foreach (ExpertRule rule in applicable.Skip(1).Select(n => rules[n]))
+                s_expertRuleCount[Array.FindIndex(Globals.s_expertRulesAlertCombined, 1, r => r.RuleSource == rule.RuleSource && r.RuleDescriptionEnglish == rule.RuleDescriptionEnglish && r.OrganismNames == rule.OrganismNames)]++;
         }
     }
 }

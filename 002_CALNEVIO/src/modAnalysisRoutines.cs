@@ -1432,6 +1432,9 @@ namespace CALNEVIO
                                     case AnalysisStudyTypes.BacTrack:
                                         modAnalysisRoutines.BacTrackRoutines.SaveBactrackDictionaryInfo(curOrg);
                                         break;
+                                    case AnalysisStudyTypes.IsolateAlerts:
+                                        modAnalysisRoutines.ExpertRules.ExpertRuleSummary(conn);
+                                        break;
                                     case AnalysisStudyTypes.ClusterAlerts:
                                         if (!m1_ClusterAlertsNeedsProfiles)
                                         {

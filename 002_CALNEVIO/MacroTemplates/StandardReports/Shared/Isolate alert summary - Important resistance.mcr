@@ -1,0 +1,9 @@
+Macro name = Important resistance
+Study = Isolate alerts
+Organisms = ALL
+Isolate alerts: BacTrack summary = True
+Isolate alerts: Microbiological = True
+Isolate alerts: High priority = True
+Isolate alerts: Medium priority = True
+Isolate alerts: Important resistance = True
+Output = Text File ({SessionKey}_Isolate alert summary - Important resistance.txt)

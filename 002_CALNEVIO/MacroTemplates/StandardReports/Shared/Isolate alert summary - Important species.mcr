@@ -1,0 +1,10 @@
+Macro name = Important species
+Study = Isolate alerts
+Organisms = ALL
+Isolate alerts: BacTrack summary = True
+Isolate alerts: Microbiological = True
+Isolate alerts: High priority = True
+Isolate alerts: Medium priority = True
+Isolate alerts: Low priority = True
+Isolate alerts: Important species = True
+Output = Text File ({SessionKey}_Isolate alert summary - Important species.txt)

@@ -1,0 +1,6 @@
+Macro name = Organism by specimen category - Soft tissue - Female
+Study = Isolate listing summary (Rows = ORGANISM)
+Organisms = ALL
+Isolates: SPEC_TYPE = wd, pu, sf
+Isolates: SEX = f
+Output = Text File ({SessionKey}_Isolate listing summary - Organism by specimen category - Soft tissue - Female.txt)

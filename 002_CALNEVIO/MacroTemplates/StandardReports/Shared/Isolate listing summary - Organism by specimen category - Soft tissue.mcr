@@ -1,0 +1,5 @@
+Macro name = Organism by specimen category - Soft tissue
+Study = Isolate listing summary (Rows = ORGANISM)
+Organisms = ALL
+Isolates: SPEC_TYPE = wd, pu, sf
+Output = Text File ({SessionKey}_Isolate listing summary - Organism by specimen category - Soft tissue.txt)
