@@ -59,13 +59,15 @@ namespace CALNEVIO
                 // the export status decides the columns, as for the dBASE files: NO_EXPORT is left
                 // out, EXPORTABLE only when its column holds data. Cluster alert and resistance profile
                 // tables keep every column, in the places the Word reports read them (EPI_DQ_ReportLibrary:
-                // a profile's MDR/XDR/PDR 11-13 and isolates 18, a cluster's p-value 18, counting from 1)
+                // a profile's MDR/XDR/PDR 11-13 and isolates 18, a cluster's p-value 18, counting from 1); an
+                // isolate alert summary starts with its rule number, without the macro name
                 var fields = new List<DataField>();
                 var decimalPlaces = new Dictionary<string, int>();
                 bool everyColumn = Globals.Analysis.Study == AnalysisStudyTypes.NosocomialListing || Globals.Analysis.Study == AnalysisStudyTypes.ResistanceProfiles || Globals.Analysis.Study == AnalysisStudyTypes.ClusterAlerts;
                 for (int i = 1; i <= Information.UBound(TheDatabaseFields, 1); i++)
                 {
                     string exportStatus = TheDatabaseFieldsOtherInfo != null && i < TheDatabaseFieldsOtherInfo.Length ? TheDatabaseFieldsOtherInfo[i].ColumnExportStatus : null;
+                    if (Globals.Analysis.Study == AnalysisStudyTypes.IsolateAlerts && TheDatabaseFields[i].dbName == CommonFields.AnalysisOutput.MacroName) continue;
                     if (everyColumn || exportStatus != "NO_EXPORT" && (exportStatus != "EXPORTABLE" || TheColumnHasData[i]))
                     {
                         fields.Add(TheDatabaseFields[i]);
