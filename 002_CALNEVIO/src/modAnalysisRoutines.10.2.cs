@@ -353,8 +353,11 @@ namespace CALNEVIO
                     {
                         // Cluster methods other than CUSUM, EWMA, FARRINGTON and TwoLevel support only
                         // daily signals, so the user's summary and isolate choices are overwritten; a
-                        // SaTScan scan keeps a summary asked for (FinishClusterAlerts consolidates its signals).
-                        if ((Globals.s_analysisClusterDetectionOptions.AnalysisMethod > ClusterAnalysisMethod.SpaceTimeMultinomial || Globals.s_analysisClusterDetectionOptions.AnalysisMethod == ClusterAnalysisMethod.SpatialMultinomial || !Globals.Analysis.ClusterAlertsSelectedAnalyses.Summary) && Globals.s_analysisClusterDetectionOptions.AnalysisMethod != ClusterAnalysisMethod.CUSUM && Globals.s_analysisClusterDetectionOptions.AnalysisMethod != ClusterAnalysisMethod.EWMA && Globals.s_analysisClusterDetectionOptions.AnalysisMethod != ClusterAnalysisMethod.FARRINGTON && Globals.s_analysisClusterDetectionOptions.AnalysisMethod != ClusterAnalysisMethod.TwoLevel)
+                        // SaTScan scan over time (the methods up to SpaceTimeMultinomial but the spatial
+                        // multinomial) keeps a summary asked for (FinishClusterAlerts consolidates its signals).
+                        ClusterAnalysisMethod clusterMethod = Globals.s_analysisClusterDetectionOptions.AnalysisMethod;
+                        bool scanKeepsSummary = clusterMethod <= ClusterAnalysisMethod.SpaceTimeMultinomial && clusterMethod != ClusterAnalysisMethod.SpatialMultinomial && Globals.Analysis.ClusterAlertsSelectedAnalyses.Summary;
+                        if (!scanKeepsSummary && Globals.s_analysisClusterDetectionOptions.AnalysisMethod != ClusterAnalysisMethod.CUSUM && Globals.s_analysisClusterDetectionOptions.AnalysisMethod != ClusterAnalysisMethod.EWMA && Globals.s_analysisClusterDetectionOptions.AnalysisMethod != ClusterAnalysisMethod.FARRINGTON && Globals.s_analysisClusterDetectionOptions.AnalysisMethod != ClusterAnalysisMethod.TwoLevel)
                         {
                             Globals.Analysis.ClusterAlertsSelectedAnalyses.DailySignals = true;
                             Globals.Analysis.ClusterAlertsSelectedAnalyses.Summary = false;
