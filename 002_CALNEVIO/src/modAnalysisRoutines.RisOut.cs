@@ -76,7 +76,8 @@ namespace CALNEVIO
                                 ["@BP_TYPE"] = currentDrug.BreakpointType,
                                 ["@HOST"] = currentDrug.Host,
                                 ["@SITE_INF"] = currentDrug.SiteOfInfection,
-                                ["@BREAKPOINT"] = BreakpointText(currentDrug, drug),
+                                // a row that the engine's breakpoints interpreted (ResultsUnderLabDrugs) shows none of the laboratory's
+                                ["@BREAKPOINT"] = s_labDrugsReadByEngine.Contains(ab) ? null : BreakpointText(currentDrug, drug),
                                 // The wild-type limit of an ECOFF row, "WT <= 4" (MIC) or "WT >= 20" (disk), whose third word the screen colours by
                                 ["@ECOFF"] = currentDrug.BreakpointType != "ECOFF" ? null : Globals.s_mic[(int)drug.TestMethod] == 0 ? $"WT >= {currentDrug.HighBreakPoint + 1}" : $"WT <= {currentDrug.LowBreakPoint}",
                                 ["@" + CommonFields.RIS.NumberTested] = tested,
@@ -122,6 +123,7 @@ namespace CALNEVIO
                 }
 
                 // The next organism or summary row starts from zero
+                s_labDrugsReadByEngine.Clear();
                 bool preserveValues = false;
                 InitializeRisStats(ref preserveValues, ref numDrugs);
             }
@@ -137,7 +139,8 @@ namespace CALNEVIO
             /// <summary>
             /// The laboratory antibiotic at position l as RisIn counts it: under ResultsUnderLabDrugs with dynamic
             /// breakpoints, the first of the engine's breakpoints of its drug (of the drug code's test methods in their
-            /// order of priority, where combined) that interprets the isolate's result; else the laboratory's own.
+            /// order of priority, where combined) that interprets the isolate's result, the position then noted (its row shows
+            /// no laboratory breakpoints); else the laboratory's own.
             /// </summary>
             internal static CurrentDrug LabDrugResult(int l)
             {
@@ -145,8 +148,13 @@ namespace CALNEVIO
                 int[] drugs = Globals.s_analysisOptions.CombineTestMethods ? (s_analysisLabDrugs[l].ProxyDrugNumbers ?? "").Split(new[] { '^' }, StringSplitOptions.RemoveEmptyEntries).Select(int.Parse).ToArray() : new[] { l };
                 CurrentDrug engine = drugs.SelectMany(drug => Globals.s_analysisCurrentDrugAdditionalBreakpoints.Skip(1).Where(breakpoint => breakpoint.DrugNumber == drug))
                     .FirstOrDefault(breakpoint => !string.IsNullOrEmpty(breakpoint.TestInterpretationRaw) && breakpoint.TestInterpretationRaw != "-");
-                return engine.DrugNumber != 0 ? engine : Globals.s_analysisCurrentLabDrugs[l];
+                if (engine.DrugNumber == 0) return Globals.s_analysisCurrentLabDrugs[l];
+                s_labDrugsReadByEngine.Add(l);
+                return engine;
             }
+
+            /// <summary>The laboratory positions of the row group whose results LabDrugResult read through the engine's breakpoints.</summary>
+            private static readonly HashSet<int> s_labDrugsReadByEngine = new HashSet<int>();
 
             /// <summary>
             /// The breakpoints that interpreted the row, as the output screen colours the zone and MIC columns

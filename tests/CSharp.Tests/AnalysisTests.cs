@@ -529,7 +529,8 @@ namespace CSharp.Tests
 
         // %RIS over several organisms, macros run as `CALNEVIO.exe <file>.rpt`, with the engine's breakpoints: all
         // organisms together keep each antibiotic under its own row (cefoxitin: the 3 S. aureus, 2 resistant, not the
-        // other organisms' drugs at the positions of the engine's breakpoints), ciprofloxacin by MIC and (the K.
+        // other organisms' drugs at the positions of the engine's breakpoints; no laboratory breakpoints beside the
+        // engine's figures), ciprofloxacin by MIC and (the K.
         // pneumoniae) by disk combined in one row of 12; S. aureus and K. pneumoniae one by one to one text file: the
         // rows of both under the one heading line.
         [Fact]
@@ -549,7 +550,7 @@ namespace CSharp.Tests
             File.WriteAllLines(Folder + "several.rpt", new[] { "Report name = Several", "all.mcr", "each.mcr" });
             RunFromCommandLine("several.rpt");
             var cefoxitin = TextRow("all.txt", "Code", "FOX_ND30");
-            Assert.Equal(("3", "66.7"), (cefoxitin["Number"], cefoxitin["%R"]));
+            Assert.Equal(("3", "66.7", ""), (cefoxitin["Number"], cefoxitin["%R"], cefoxitin["Breakpoints"]));
             string[][] all = File.ReadAllLines(Folder + "all.txt").Select(line => line.Split(',')).ToArray(), each = File.ReadAllLines(Folder + "each.txt").Select(line => line.Split(',')).ToArray();
             Assert.Equal(new[] { "12" }, all.Where(line => line[Array.IndexOf(all[0], "Code")].StartsWith("CIP")).Select(line => line[Array.IndexOf(all[0], "Number")]));
             Assert.Equal(new[] { "Organisms", "sau", "kpn" }, each.Select(line => line[Array.IndexOf(each[0], "Organisms")]).Distinct());
