@@ -15,8 +15,9 @@ namespace CALNEVIO
         internal static int m1_AnalysisFileNumber;
         internal static int m1_AnalysisFileIterationNumber;
         internal static int m1_OrganismIterationNumber;
-        // The text file the run's output wrote last, the organism iteration that wrote it and its columns (SaveRecordsetToTextFile)
-        internal static (string File, int Iteration, List<string> Columns) s_textFileOfRun;
+        // The text file the run's output wrote last, the organism iteration that wrote it, where that organism's rows start,
+        // the columns of the organism before it and its own columns (SaveRecordsetToTextFile)
+        internal static (string File, int Iteration, long Start, List<TorroTec.DataField> Before, List<TorroTec.DataField> Columns) s_textFileOfRun;
         internal static bool m1_AnalyzingPartTwo;
         internal static bool m1_DisplayMessages;
         internal static bool m1_ClusterAlertsNeedsProfiles;

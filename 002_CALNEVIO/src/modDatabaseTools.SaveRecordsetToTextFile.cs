@@ -31,10 +31,14 @@ namespace CALNEVIO
             SQLiteDataReader outputReader, bool EnforceCodeLists)
         {
             // A file output's later organisms (BeginAnalysis' iterations) add their rows to the file an earlier organism of
-            // the run wrote, under its heading line and in its columns
+            // the run wrote: under its heading line and in its columns where the later table fits them, else under a heading of their
+            // own. A later section of the same organism (a profile listing's summary) takes the place of its earlier one
             string file = TheOutputFilePath + TheOutputFileName;
             var earlier = modAnalysisRoutines.s_textFileOfRun;
-            bool append = earlier.File == file && earlier.Iteration != modAnalysisRoutines.m1_OrganismIterationNumber;
+            bool append = earlier.File == file, sameOrganism = append && earlier.Iteration == modAnalysisRoutines.m1_OrganismIterationNumber;
+            long start = sameOrganism ? earlier.Start : append ? new FileInfo(file).Length : 0;
+            var earlierColumns = sameOrganism ? earlier.Before : append ? earlier.Columns : null;
+            if (sameOrganism) using (var stream = new FileStream(file, FileMode.Open)) stream.SetLength(start);
             using (var writer = new StreamWriter(file, append))
             {
                 if (DatabaseFormat == DataFileFormats.SaTScan)
@@ -82,13 +86,16 @@ namespace CALNEVIO
                     antibiotics = fields.Where(field => field.dbType == FieldTypes.Antibiotic).ToList();
                     fields = fields.Except(antibiotics).ToList();
                 }
-                var fieldNames = fields.Select(field => field.dbName).ToList();
                 var headings = antibiotics.Count == 0 ? fields : fields.Concat(new[] { new DataField { dbName = "ANTIBIOTIC", Description = TorroTec.TorroTec_Resources.Resources.Antibiotic }, new DataField { dbName = "RESULT", Description = TorroTec.TorroTec_Resources.Resources.Results } });
                 // the TEXT header holds the field descriptions (the report tables show them as
-                // headings), a two-line heading such as "AMP\r%S" on one line
-                if (append) fieldNames = earlier.Columns;
+                // headings), a two-line heading such as "AMP\r%S" on one line. A later organism keeps the earlier heading and columns
+                // when each of its fields stands there under its own description and its table holds them all (%RIS); a profile or
+                // summary table, whose columns take their headings from each organism's data, may get a heading line of its own
+                var readerNames = Enumerable.Range(0, outputReader.FieldCount).Select(outputReader.GetName).ToList();
+                if (earlierColumns != null && fields.All(field => earlierColumns.Any(column => column.dbName == field.dbName && column.Description == field.Description)) && earlierColumns.All(column => readerNames.Contains(column.dbName))) fields = earlierColumns;
                 else writer.WriteLine(DatabaseFormat == DataFileFormats.Text ? headings.Select(field => (field.Description ?? string.Empty).Replace("\r\n", " ").Replace('\r', ' ').Replace('\n', ' ')).ToLine(delimiter) : headings.Select(field => field.dbName).ToLine(delimiter));
-                if (Globals.Analysis.OutputMode == OutputModes.File) modAnalysisRoutines.s_textFileOfRun = (file, modAnalysisRoutines.m1_OrganismIterationNumber, fieldNames);
+                if (Globals.Analysis.OutputMode == OutputModes.File) modAnalysisRoutines.s_textFileOfRun = (file, modAnalysisRoutines.m1_OrganismIterationNumber, start, earlierColumns, fields);
+                var fieldNames = fields.Select(field => field.dbName).ToList();
                 // a number with decimal places in its field definition is written rounded to them, as the output screen shows it
                 string Value(string name) => outputReader[name] is System.DateTime date ? date.ToString("yyyy-MM-dd", System.Globalization.CultureInfo.InvariantCulture)
                     : System.Convert.ToString(outputReader[name] is double number && decimalPlaces.TryGetValue(name, out int places) && places > 0 ? System.Math.Round(number, places, System.MidpointRounding.AwayFromZero) : outputReader[name], System.Globalization.CultureInfo.InvariantCulture);
