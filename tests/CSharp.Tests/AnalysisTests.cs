@@ -556,6 +556,29 @@ namespace CSharp.Tests
             Assert.Single(each, line => line[0] == each[0][0]);
         }
 
+        // Resistance profiles (listing and summary) of two organisms to one text file (issue 35): each organism's
+        // summary rows with its own figures; S. aureus, at another ward than E. coli, under a heading of its own
+        [Fact]
+        public void ProfilesOfSeveralOrganismsKeepEachOrganismsRowsUnderItsHeading()
+        {
+            StartProgram();
+            File.Copy(Folder + "data.sqlite", Folder + "wards.sqlite", true);
+            using (var connection = new SQLiteConnection("Data Source=" + Folder + "wards.sqlite"))
+            {
+                connection.Open();
+                new SQLiteCommand("UPDATE Isolates SET WARD = 'W2' WHERE ORGANISM = 'sau'", connection).ExecuteNonQuery();
+            }
+            File.WriteAllLines(Folder + "profiles.mcr", new[] { "Laboratory = " + Folder + "labTST.T1", "Data file = " + Folder + "wards.sqlite", "Organisms = eco, sau",
+                "Study = Resistance profiles listing and summary (Rows = Resistance profile, Columns = WARD)", "Output = Text File (" + Folder + "profiles.txt)" });
+            RunFromCommandLine("profiles.mcr");
+            // fields split at the commas outside quotes ("Fluoroquinolones, Penicillins"); each organism's isolates at its ward
+            var rows = File.ReadAllLines(Folder + "profiles.txt").Select(line => System.Text.RegularExpressions.Regex.Split(line, ",(?=(?:[^\"]*\"[^\"]*\")*[^\"]*$)")).ToList();
+            var headings = rows.Where(row => row[1] == "Organisms").ToList();
+            int AtWard(string organism, string[] heading, string ward) => rows.Where(row => row[1] == organism).Sum(row => int.Parse(row[Array.IndexOf(heading, ward)]));
+            Assert.Equal(new[] { "Organisms", "eco", "Organisms", "sau" }, rows.Select(row => row[1]).Where((organism, i) => i == 0 || organism != rows[i - 1][1]));
+            Assert.Equal((6, 3), (AtWard("eco", headings[0], "w1"), AtWard("sau", headings[1], "w2")));
+        }
+
         // `CALNEVIO.exe <file>.rpt` runs the report's macros one after the other, each on its own
         // data file list: 7 E. coli, then 3 S. aureus isolates tested with ampicillin (not the
         // first macro's file counted again).
