@@ -1,3 +1,16 @@
 Macro name = Microbiological alerts
 Study = Isolate alerts
 Organisms = ALL
+Isolate alerts: BacTrack summary = True
+Isolate alerts: Microbiological = True
+Isolate alerts: High priority = True
+Isolate alerts: Medium priority = True
+Isolate alerts: Low priority = True
+Isolate alerts: Quality control = True
+Isolate alerts: Important species = True
+Isolate alerts: Important resistance = True
+Isolate alerts: Save isolate = True
+Isolate alerts: Send to reference laboratory = True
+Isolate alerts: Other = True
+Isolate alerts: Infection control = True
+Isolate alerts: Therapy comment = True
