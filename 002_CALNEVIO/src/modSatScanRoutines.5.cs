@@ -104,13 +104,14 @@ namespace CALNEVIO
                 parameterFileStream.WriteLine(
                     ";analysis type (1=Purely Spatial, 2=Purely Temporal, 3=Retrospective Space-Time, 4=Prospective Space-Time, 5=Spatial Variation in Temporal Trends, 6=Prospective Purely Temporal)");
                 // The analysis type number comes from the type and the method together. A purely
-                // spatial choice maps to 3 for space-time methods, 2 for temporal methods and 1
-                // for the spatial multinomial method. Retrospective, prospective and simulated
-                // prospective (a prospective run per day) map to 4 for space-time methods and 6 for
-                // temporal ones. Any pairing not listed writes no
+                // spatial or retrospective choice (windows anywhere in the study period) maps to 3
+                // for space-time methods, 2 for temporal methods and 1 for the spatial multinomial
+                // method. Prospective and simulated prospective (a prospective run per day) map to 4
+                // for space-time methods and 6 for temporal ones. Any pairing not listed writes no
                 // AnalysisType line at all.
                 switch (Globals.s_analysisClusterDetectionOptions.AnalysisType) {
                     case ClusterAnalysisType.PurelySpatial:
+                    case ClusterAnalysisType.Retrospective:
                         if (Globals.s_analysisClusterDetectionOptions.AnalysisMethod == ClusterAnalysisMethod.SpaceTimePermutation || Globals.s_analysisClusterDetectionOptions.AnalysisMethod == ClusterAnalysisMethod.SpaceTimePoisson || Globals.s_analysisClusterDetectionOptions.AnalysisMethod == ClusterAnalysisMethod.SpaceTimeUniform || Globals.s_analysisClusterDetectionOptions.AnalysisMethod == ClusterAnalysisMethod.SpaceTimeMultinomial) {
                             parameterFileStream.WriteLine("AnalysisType=3");
                         } else if (Globals.s_analysisClusterDetectionOptions.AnalysisMethod == ClusterAnalysisMethod.TemporalPoisson || Globals.s_analysisClusterDetectionOptions.AnalysisMethod == ClusterAnalysisMethod.TemporalUniform || Globals.s_analysisClusterDetectionOptions.AnalysisMethod == ClusterAnalysisMethod.TemporalMultinomial) {
@@ -120,7 +121,6 @@ namespace CALNEVIO
                         }
 
                         break;
-                    case ClusterAnalysisType.Retrospective:
                     case ClusterAnalysisType.Prospective:
                     case ClusterAnalysisType.SimulatedProspective:
                         if (Globals.s_analysisClusterDetectionOptions.AnalysisMethod == ClusterAnalysisMethod.SpaceTimePermutation || Globals.s_analysisClusterDetectionOptions.AnalysisMethod == ClusterAnalysisMethod.SpaceTimePoisson || Globals.s_analysisClusterDetectionOptions.AnalysisMethod == ClusterAnalysisMethod.SpaceTimeUniform || Globals.s_analysisClusterDetectionOptions.AnalysisMethod == ClusterAnalysisMethod.SpaceTimeMultinomial) {

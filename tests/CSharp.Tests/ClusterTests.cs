@@ -69,10 +69,11 @@ namespace CSharp.Tests
         }
 
         // A "Cluster alerts" macro (space-time permutation, locations by ward) run as `CALNEVIO.exe <file>.mcr` over
-        // 80 E. coli isolates, one a day from 1 January 2024 in wards W1-W5 in turn, and ten more in W1 on the last two
-        // days (19 and 20 March): SaTScan (its stand-in) finds that burst, and the text output lists it with its dates,
-        // its 10 cases and the 3.47 expected (W1's 26 of 90 cases times the 12 of those two days, over 90), its
-        // isolates under the monthly column headed Mar (the columns count months from January, as their headings).
+        // 80 E. coli isolates, one a day from 1 January 2024 in wards W1-W5 in turn, and ten more in W1 on 9 and 10
+        // February, mid-period (a retrospective scan, whose windows need not end on the last day): SaTScan (its stand-in)
+        // finds that burst, and the text output lists it with its dates, its 11 cases (with the W1 isolate of 10 February)
+        // and the 3.47 expected (W1's 26 of 90 cases times the 12 of those two days, over 90), its isolates under the
+        // monthly column headed Feb (the columns count months from January, as their headings).
         [Fact]
         public void ClusterAlertsFindABurstAtOneWard()
         {
@@ -87,7 +88,7 @@ namespace CSharp.Tests
                 Execute(connection, "CREATE TABLE Isolates (COUNTRY_A TEXT, LABORATORY TEXT, PATIENT_ID TEXT, WARD TEXT, SPEC_NUM TEXT, SPEC_DATE DATE, ORGANISM TEXT, AMP_ND10 TEXT)");
                 for (int i = 0; i < 90; i++)
                     Execute(connection, "INSERT INTO Isolates VALUES ('TST', 'T1', @n, @ward, @n, @date, 'eco', '20')", ("@n", "P" + i),
-                        ("@ward", i < 80 ? "W" + (1 + i % 5) : "W1"), ("@date", new DateTime(2024, 1, 1).AddDays(i < 80 ? i : 78 + i % 2)));
+                        ("@ward", i < 80 ? "W" + (1 + i % 5) : "W1"), ("@date", new DateTime(2024, 1, 1).AddDays(i < 80 ? i : 39 + i % 2)));
             }
             SQLiteConnection.ClearAllPools();
             File.WriteAllLines(folder + "burst.mcr", new[] { "Macro name = Burst", "Laboratory = " + folder + "LABTST.T1", "Data file = " + folder + "data.sqlite",
@@ -101,11 +102,11 @@ namespace CSharp.Tests
             string Value(string heading) => lines[1][Array.IndexOf(lines[0], heading)];
             Assert.Equal(2, lines.Length);
             Assert.Equal("W1", Value("Cluster Code"));
-            Assert.Equal("2024-03-19", Value("Start Date"));
-            Assert.Equal("2024-03-20", Value("Signal Date"));
-            Assert.Equal("10", Value("Number Observed"));
+            Assert.Equal("2024-02-09", Value("Start Date"));
+            Assert.Equal("2024-02-10", Value("Signal Date"));
+            Assert.Equal("11", Value("Number Observed"));
             Assert.Equal("3.47", Value("Number Expected"));
-            Assert.Equal("10", Value("Mar"));
+            Assert.Equal("11", Value("Feb"));
             Assert.True(double.Parse(Value("P Value"), System.Globalization.CultureInfo.InvariantCulture) <= 0.05, Value("P Value"));
         }
 
