@@ -348,13 +348,14 @@ namespace CALNEVIO
                                     switch (effectiveAnalysisMethod)
                                     {
                                         // Temporal-only methods have no per-location count to
-                                        // check, so the row is kept only when some location has
-                                        // isolates on the target day. Methods outside both groups
-                                        // pass with no isolate check.
+                                        // check, so a prospective row is kept only when some
+                                        // location has isolates on the target day; a retrospective
+                                        // run (no per-day counts) keeps its rows. Methods outside
+                                        // both groups pass with no isolate check.
                                         case ClusterAnalysisMethod.TemporalPoisson:
                                         case ClusterAnalysisMethod.TemporalUniform:
                                         case ClusterAnalysisMethod.TemporalMultinomial:
-                                            var skip = false;
+                                            var skip = Globals.s_analysisClusterDetectionOptions.AnalysisType == ClusterAnalysisType.Retrospective;
                                             for (var i1 = 1; i1 <= theNumIsolatesByCodeByDay.GetLength(1) - 1; i1++)
                                             {
                                                 if (theNumIsolatesByCodeByDay[theCurrentDay, i1] > 0)
