@@ -357,7 +357,7 @@ namespace CALNEVIO
                         // multinomial) keeps a summary asked for (FinishClusterAlerts consolidates its signals).
                         ClusterAnalysisMethod clusterMethod = Globals.s_analysisClusterDetectionOptions.AnalysisMethod;
                         bool scanKeepsSummary = clusterMethod <= ClusterAnalysisMethod.SpaceTimeMultinomial && clusterMethod != ClusterAnalysisMethod.SpatialMultinomial && Globals.Analysis.ClusterAlertsSelectedAnalyses.Summary;
-                        if (!scanKeepsSummary && Globals.s_analysisClusterDetectionOptions.AnalysisMethod != ClusterAnalysisMethod.CUSUM && Globals.s_analysisClusterDetectionOptions.AnalysisMethod != ClusterAnalysisMethod.EWMA && Globals.s_analysisClusterDetectionOptions.AnalysisMethod != ClusterAnalysisMethod.FARRINGTON && Globals.s_analysisClusterDetectionOptions.AnalysisMethod != ClusterAnalysisMethod.TwoLevel)
+                        if (!scanKeepsSummary && clusterMethod != ClusterAnalysisMethod.CUSUM && clusterMethod != ClusterAnalysisMethod.EWMA && clusterMethod != ClusterAnalysisMethod.FARRINGTON && clusterMethod != ClusterAnalysisMethod.TwoLevel)
                         {
                             Globals.Analysis.ClusterAlertsSelectedAnalyses.DailySignals = true;
                             Globals.Analysis.ClusterAlertsSelectedAnalyses.Summary = false;
