@@ -987,7 +987,7 @@ internal partial class BacLinkMainForm : TorroTec.FormTemplate
 				ComboBox tableNameComboBox = cmbTableName;
 				Label tableNameLabel = InputTableNameLabel;
 				bool updateTables = true;
-				MainModule.EnableTableName(ref configMode, ref tableNameComboBox, ref tableNameLabel, ref Path, ref FileName, ref updateTables);
+				MainModule.EnableTableName(ref configMode, ref tableNameComboBox, ref tableNameLabel, ref FileName, ref Path, ref updateTables);
 				cmbTableName = tableNameComboBox;
 				InputTableNameLabel = tableNameLabel;
 				SelectDatesButton.Visible = cmbTableName.Visible && !BacLinkInputFileFormats.ExcelFormats.Contains(Globals.BaclinkConfig.ImportFile.FileFormat);
