@@ -55,7 +55,7 @@ internal static class CodeFileLibrary
 		bool localShowMessages = true;
 		if (modDatabaseRoutines.FileExists(dictFilePath, dictFileNameBase + FileExtensions.Text, ref localPathIsValid, ref localShowMessages))
 		{
-			CopyFile(Globals.ApplicationPath, dictFileNameBase + FileExtensions.Text, dictFilePath, dictFileName);
+			CopyFile(dictFilePath, dictFileNameBase + FileExtensions.Text, dictFilePath, dictFileName);
 			bool copiedPathIsValid = false;
 			bool copiedShowMessages = true;
 			return modDatabaseRoutines.FileExists(dictFilePath, dictFileName, ref copiedPathIsValid, ref copiedShowMessages);
@@ -184,6 +184,8 @@ internal static class CodeFileLibrary
 			// The file is missing but the path is valid, so a base dictionary is copied in if one
 			// exists. In that case the header and column numbering below are skipped and the
 			// copy's own layout is kept.
+			TheDictionary.DictFilePath = text2;
+			TheDictionary.DictFileName = text;
 			baseFileExists = BaseDictionaryFileExists(ref TheDictionary);
 		}
 		if (result)
@@ -362,7 +364,7 @@ internal static class CodeFileLibrary
 				}
 				if ((TheDictionary.DictFieldName ?? "") == (CommonFields.Microbiology.Organism ?? ""))
 				{
-					TheDictionary.DictNumFields = 3;
+					TheDictionary.DictNumFields = 4;
 					TheDictionary.DictFieldNumLocalCode = 2;
 					TheDictionary.DictFieldNumDescription = 3;
 					break;
