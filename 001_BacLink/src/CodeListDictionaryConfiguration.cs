@@ -356,12 +356,18 @@ namespace BacLink
             DataGridViewSelectedRowCollection SelectedRows = CodeTableDataGridView.SelectedRows;
             if (SelectedRows.Count > 0)
             {
+                List<DataRow> RowsToRemove = new List<DataRow>();
                 foreach (DataGridViewRow SelectedRow in SelectedRows)
                 {
-                    if (SelectedRow.Index <= _codesDataTable.Rows.Count - 1)
+                    DataRowView SelectedView = SelectedRow.DataBoundItem as DataRowView;
+                    if (!SelectedRow.IsNewRow && SelectedView != null)
                     {
-                        _codesDataTable.Rows.RemoveAt(SelectedRow.Index);
+                        RowsToRemove.Add(SelectedView.Row);
                     }
+                }
+                foreach (DataRow RowToRemove in RowsToRemove)
+                {
+                    _codesDataTable.Rows.Remove(RowToRemove);
                 }
             }
         }
