@@ -581,8 +581,8 @@ namespace BacLink
                         withBlock.Version = Conversions.ToString("A");
                         withBlock.SpecimenDate.DateFormat = Conversions.ToString("D/M/Y");
                         withBlock.BirthDate.DateFormat = Conversions.ToString("D/M/Y");
-                        withBlock.DateFinalized.DateDelimiter = Conversions.ToString("D/M/Y");
-                        withBlock.DateAdmission.DateDelimiter = Conversions.ToString("D/M/Y");
+                        withBlock.DateFinalized.DateFormat = Conversions.ToString("D/M/Y");
+                        withBlock.DateAdmission.DateFormat = Conversions.ToString("D/M/Y");
                         // The code settings below are comma-separated lists of accepted codes.
                         withBlock.MaleCodes = Conversions.ToString("M,MALE");
                         withBlock.FemaleCodes = Conversions.ToString("F,FEMALE");
@@ -870,11 +870,10 @@ namespace BacLink
                                           TemporaryFilesPath + ValidEntriesTempFile))
                 {
                     MessageBox.Show(Resources.ChangesSavedSuccessfully);
+                    _configChanges = false;
                 }
 
                 Text = Conversions.ToString(TorroTec_Resources.Resources.BacLinkConfiguration + TitleSpace + Globals.BaclinkConfig.LaboratoryName);
-
-                _configChanges = false;
             }
 
             catch (Exception ex)
