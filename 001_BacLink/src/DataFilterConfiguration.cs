@@ -222,7 +222,11 @@ namespace BacLink
 				break;
 			}
 			case 2:
-				Globals.Criteria = new Criteria[1];
+				if (_criteriaOriginal != null)
+				{
+					Globals.Criteria = new Criteria[Information.UBound(_criteriaOriginal) + 1];
+					_criteriaOriginal.CopyTo(Globals.Criteria, 0);
+				}
 				break;
 			}
 			FillIsolateCriteria();
