@@ -112,6 +112,7 @@ namespace BacLink {
                 drugs.DrugResultField = "RESULT_1";
                 drugs.DrugQualResultField = "RESULT_2";
                 drugs.DrugTestMethod = -1;
+                Globals.ImportFileDrugs[1] = drugs;
             }
 
             public static void DalmeRix() {
@@ -162,6 +163,7 @@ namespace BacLink {
                 drugs.DrugResultField = "Merged Result";
                 drugs.DrugQualResultField = "SIR";
                 drugs.DrugTestMethod = -1;
+                Globals.ImportFileDrugs[1] = drugs;
             }
 
             public static void SEDRI_LIMS() {
@@ -228,6 +230,7 @@ namespace BacLink {
                 drugs.DrugResultField = "MEASUREMENT";
                 drugs.DrugQualResultField = "INTERPRETATION";
                 drugs.DrugTestMethod = -1;
+                Globals.ImportFileDrugs[1] = drugs;
             }
 
             public static void VitekCompactVitek2() {
@@ -289,6 +292,7 @@ namespace BacLink {
                 caf.DrugResultField = string.Empty;
                 caf.DrugQualResultField = string.Empty;
                 caf.DrugTestMethod = -1;
+                Globals.ImportFileDrugs[0] = caf;
 
                 numberExtraColumns = 4;
                 // UBound returns the last index, not the count. The resize gives last index + 4 +
