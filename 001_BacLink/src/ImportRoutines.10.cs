@@ -93,48 +93,46 @@ namespace BacLink
                             DrugQualFieldFound = true;
                         }
 
+                        int DrugSlot = NewDrugIndex + 1;
                         for (int SeqDrug = 1, loopTo = Information.UBound(LocalFieldNames, 1); SeqDrug <= loopTo; SeqDrug++)
                         {
                             if (StringComparer.InvariantCultureIgnoreCase.Equals(LocalFieldNames[SeqDrug], Globals.ImportFileDrugs[i].DrugNameField))
                             {
                                 DrugNameFieldFound = true;
                                 AntibioticCount += 1;
-                                NewImportFileDrugs[AntibioticCount].DrugNameField = LocalFieldNames[SeqDrug];
-                                NewImportFileDrugs[AntibioticCount].DrugTestMethod = Globals.ImportFileDrugs[i].DrugTestMethod;
+                                NewImportFileDrugs[DrugSlot].DrugNameField = LocalFieldNames[SeqDrug];
+                                NewImportFileDrugs[DrugSlot].DrugTestMethod = Globals.ImportFileDrugs[i].DrugTestMethod;
 
                                 // We have the name field. Check for disk and zone field.
                                 for (int DrugNameField = 1, loopTo1 = Information.UBound(LocalFieldNames, 1); DrugNameField <= loopTo1; DrugNameField++)
                                 {
                                     if (StringComparer.InvariantCultureIgnoreCase.Equals(LocalFieldNames[DrugNameField], Globals.ImportFileDrugs[i].DrugNameTwoField))
                                     {
-                                        NewImportFileDrugs[AntibioticCount].DrugNameTwoField = LocalFieldNames[DrugNameField];
+                                        NewImportFileDrugs[DrugSlot].DrugNameTwoField = LocalFieldNames[DrugNameField];
                                     }
                                     else if (StringComparer.InvariantCultureIgnoreCase.Equals(LocalFieldNames[DrugNameField], Globals.ImportFileDrugs[i].DrugNameThreeField))
                                     {
-                                        NewImportFileDrugs[AntibioticCount].DrugNameThreeField = LocalFieldNames[DrugNameField];
+                                        NewImportFileDrugs[DrugSlot].DrugNameThreeField = LocalFieldNames[DrugNameField];
                                     }
                                 }
                             }
                             else if (StringComparer.InvariantCultureIgnoreCase.Equals(LocalFieldNames[SeqDrug], Globals.ImportFileDrugs[i].DrugResultField))
                             {
                                 ColMICFieldFound = true;
-                                // Name matches advance AntibioticCount and result matches advance
-                                // NewDrugIndex, which are two separate counters. The qualitative
-                                // and modifier columns below are written into the NewDrugIndex
-                                // slot, so they attach to the most recently matched result column.
-                                // When NewDrugIndex is still 0, they land in the unused slot 0.
-                                NewDrugIndex += 1;
-                                NewImportFileDrugs[NewDrugIndex].DrugResultField = LocalFieldNames[SeqDrug];
+                                // Every column of this master drug is written into the same
+                                // DrugSlot, whatever order the columns appear in. The slot is
+                                // kept only when a result column is found.
+                                NewImportFileDrugs[DrugSlot].DrugResultField = LocalFieldNames[SeqDrug];
                             }
                             else if (StringComparer.InvariantCultureIgnoreCase.Equals(LocalFieldNames[SeqDrug], Globals.ImportFileDrugs[i].DrugQualResultField))
                             {
                                 DrugQualFieldFound = true;
-                                NewImportFileDrugs[NewDrugIndex].DrugQualResultField = LocalFieldNames[SeqDrug];
+                                NewImportFileDrugs[DrugSlot].DrugQualResultField = LocalFieldNames[SeqDrug];
                             }
                             else if (StringComparer.InvariantCultureIgnoreCase.Equals(LocalFieldNames[SeqDrug], Globals.ImportFileDrugs[i].DrugMicModifierFieldName))
                             {
                                 DrugMicModifierFieldFound = true;
-                                NewImportFileDrugs[NewDrugIndex].DrugMicModifierFieldName = LocalFieldNames[SeqDrug];
+                                NewImportFileDrugs[DrugSlot].DrugMicModifierFieldName = LocalFieldNames[SeqDrug];
                             }
 
                             // The header scan for this master drug stops as soon as every column
@@ -145,6 +143,11 @@ namespace BacLink
                                 break;
                             }
                         }
+
+                        if (ColMICFieldFound)
+                            NewDrugIndex = DrugSlot;
+                        else
+                            NewImportFileDrugs[DrugSlot] = default;
                     }
 
                     // Only slots 1 to NewDrugIndex are copied back. NewDrugIndex counts
