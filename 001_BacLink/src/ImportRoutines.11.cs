@@ -53,6 +53,7 @@ namespace BacLink
                             case "PARSEWORD":
                                 for (myCounter = 1; myCounter <= Microsoft.VisualBasic.Strings.Len(theWord); myCounter++)
                                 {
+                                    myByte = System.Convert.ToByte(Microsoft.VisualBasic.Strings.Asc(Microsoft.VisualBasic.Strings.Mid(theWord, myCounter, 1)));
                                     Microsoft.VisualBasic.FileSystem.FilePut(myFile, myByte, -1);
                                 }
                                 break;
