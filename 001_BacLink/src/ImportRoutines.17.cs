@@ -82,6 +82,7 @@ namespace BacLink
                         mdbDrug.DrugQualResultField = "osjetljivost";
                         // Test method 0 is kept the same for both subformats.
                         mdbDrug.DrugTestMethod = 0;
+                        Globals.ImportFileDrugs[1] = mdbDrug;
                         break;
                     // The TXT variant uses the same row-per-drug layout, but with its own column
                     // names.
@@ -103,6 +104,7 @@ namespace BacLink
                         txtDrug.DrugResultField = "zona";
                         txtDrug.DrugQualResultField = "Osjetljivost";
                         txtDrug.DrugTestMethod = 0;
+                        Globals.ImportFileDrugs[1] = txtDrug;
                         break;
                 }
 
