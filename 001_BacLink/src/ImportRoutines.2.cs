@@ -171,7 +171,11 @@ namespace BacLink
                                 {
                                     if (theDictionary.DictFieldNumCalnevioSpecimenTypeNumber > 0 // ***SPECIMENTYPENUMBER***
                                                                                                  & theDictionary.DictFieldNumCalnevioSpecimenTypeNumber <= Information.UBound(calnevioCodesArray, 1))
-                                        specimenNumber = Conversion.Val(calnevioCodesArray[theDictionary.DictFieldNumCalnevioSpecimenTypeNumber]).ToString();
+                                    {
+                                        string specimenCell = calnevioCodesArray[theDictionary.DictFieldNumCalnevioSpecimenTypeNumber];
+                                        if (Conversion.Val(specimenCell) != 0.0 || Information.IsNumeric(specimenCell))
+                                            specimenNumber = Conversion.Val(specimenCell).ToString();
+                                    }
                                     // A missing specimen number or one above 999 falls back to 90.
                                     // This keeps the lookup in SpecimenTypeNumberListPositions on
                                     // a known number.
@@ -275,7 +279,7 @@ namespace BacLink
                                         // code "SAU", InStr gives 6, n is 7 and Mid at 10 returns
                                         // "a".
                                         n = Strings.InStr(allowedOrganismString, "^" + organismCodesArray[k], CompareMethod.Binary) + 1;
-                                        if (n != 1) // Check if organism is bacterium or non-bacterium from list of all codes
+                                        if (n != 1 && !string.IsNullOrEmpty(organismCodesArray[k])) // Check if organism is bacterium or non-bacterium from list of all codes
                                             organismType = organismType + Strings.Mid(allowedOrganismString, n + 3, 1) + "^"; // Build list of types
                                     }
                                     // The types are joined with "^" in the same order as the
