@@ -134,13 +134,14 @@ namespace BacLink
                 // Length 2 is needed because drug groups are read from index 1. Index 0 is left
                 // unused.
                 Globals.ImportFileDrugs = new Type_ImportAntibioticFields[2];
-                Type_ImportAntibioticFields drugGroup = Globals.ImportFileDrugs[1]; // There is only one antibiotic group in this file type
+                Type_ImportAntibioticFields drugGroup = new Type_ImportAntibioticFields(); // There is only one antibiotic group in this file type
                 drugGroup.DrugNameField = "Antibiotic Name";
                 // The MIC value gives the numeric result, and the category column gives the
                 // interpreted result. Both are read from each antibiotic row.
                 drugGroup.DrugResultField = "Final MIC";
                 drugGroup.DrugQualResultField = "Final Category";
                 drugGroup.DrugTestMethod = 1;
+                Globals.ImportFileDrugs[1] = drugGroup;
             }
 
             /// <summary>
@@ -251,12 +252,13 @@ namespace BacLink
 
                 // Index 0 stays unused. The single antibiotic group is configured at index 1.
                 Globals.ImportFileDrugs = new Type_ImportAntibioticFields[2];
-                Type_ImportAntibioticFields drugGroup = Globals.ImportFileDrugs[1]; // There is only one antibiotic group in this file type
+                Type_ImportAntibioticFields drugGroup = new Type_ImportAntibioticFields(); // There is only one antibiotic group in this file type
                 // The header must match the file's column text exactly, including spacing.
                 drugGroup.DrugNameField = "Drug  Name";
                 drugGroup.DrugResultField = "MIC";
                 drugGroup.DrugQualResultField = "Result";
                 drugGroup.DrugTestMethod = 1;
+                Globals.ImportFileDrugs[1] = drugGroup;
             }
 
             /// <summary>
@@ -360,11 +362,12 @@ namespace BacLink
 
                 // Index 0 stays unused. The single antibiotic group is configured at index 1.
                 Globals.ImportFileDrugs = new Type_ImportAntibioticFields[2];
-                Type_ImportAntibioticFields drugGroup = Globals.ImportFileDrugs[1]; // There is only one antibiotic group in this file type
+                Type_ImportAntibioticFields drugGroup = new Type_ImportAntibioticFields(); // There is only one antibiotic group in this file type
                 drugGroup.DrugNameField = "Drug Name";
                 drugGroup.DrugResultField = "MIC";
                 drugGroup.DrugQualResultField = "Result";
                 drugGroup.DrugTestMethod = 1;
+                Globals.ImportFileDrugs[1] = drugGroup;
             }
 
             /// <summary>
@@ -413,13 +416,14 @@ namespace BacLink
 
                 // Index 0 stays unused. The single antibiotic group is configured at index 1.
                 Globals.ImportFileDrugs = new Type_ImportAntibioticFields[2];
-                Type_ImportAntibioticFields drugGroup = Globals.ImportFileDrugs[1]; // There is only one antibiotic group in this file type
+                Type_ImportAntibioticFields drugGroup = new Type_ImportAntibioticFields(); // There is only one antibiotic group in this file type
                 drugGroup.DrugNameField = "Antibiótico (Cód)";
                 // The numeric result header must match exactly as written, including the spacing
                 // between the words.
                 drugGroup.DrugResultField = "Valor  Resultado antibiograma";
                 drugGroup.DrugQualResultField = "Resultado antibiograma (Cód)";
                 drugGroup.DrugTestMethod = 1;
+                Globals.ImportFileDrugs[1] = drugGroup;
             }
 
             /// <summary>
@@ -468,7 +472,7 @@ namespace BacLink
                 Globals.BacLinkFields[(int)fields.TestMethod].ImportField.IncludeInDisplay = true;
 
                 Globals.ImportFileDrugs = new Type_ImportAntibioticFields[2];
-                Type_ImportAntibioticFields drugGroup = Globals.ImportFileDrugs[1]; // There is only one antibiotic group in this file type
+                Type_ImportAntibioticFields drugGroup = new Type_ImportAntibioticFields(); // There is only one antibiotic group in this file type
                 // Drugs are read from a column of codes rather than drug names.
                 drugGroup.DrugNameField = "CALNEVIO_CODIGO";
                 // The numeric result is read from the ATB_HALO column, while ATB_SENSIBILIDAD
@@ -476,6 +480,7 @@ namespace BacLink
                 drugGroup.DrugResultField = "ATB_HALO";
                 drugGroup.DrugQualResultField = "ATB_SENSIBILIDAD";
                 drugGroup.DrugTestMethod = 1;
+                Globals.ImportFileDrugs[1] = drugGroup;
             }
         }
 
