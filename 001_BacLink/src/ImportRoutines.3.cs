@@ -732,6 +732,7 @@ namespace BacLink
 							newEntry.DictCalnevioCode = theMasterDictionaryCodes[masterLineNumber].DictCalnevioCode;
 							newEntry.DictFullText = theMasterDictionaryCodes[masterLineNumber].DictFullText;
 							newEntry.DictCalnevioOrganismType = theMasterDictionaryCodes[masterLineNumber].DictCalnevioOrganismType;
+							newEntry.DictCalnevioOrganismFlags = theMasterDictionaryCodes[masterLineNumber].DictCalnevioOrganismFlags;
 							localCodeFound = true;
 						}
 
