@@ -490,7 +490,7 @@ namespace BacLink
                 }
                 // The count is written to the global location dictionary, not to the TheDictionary
                 // parameter.
-                Globals.BaclinkConfig.LocationDictionary.DictNumFields = 7;
+                Globals.BaclinkConfig.LocationDictionary.DictNumFields = 6;
             }
             catch (Exception excep)
             {
