@@ -854,9 +854,10 @@ namespace BacLink
                                         firstCriteriaFlag = false;
                                     }
 
-                                    // Standard field names are matched exactly, against the text
-                                    // before any parenthesis.
-                                    string s_criteriaFieldName = s_tmpString ?? "";
+                                    // Standard field names are matched without regard to case,
+                                    // against the text before any parenthesis.
+                                    string s_criteriaFieldName = Strings.UCase(s_tmpString ?? "");
+                                    s_importDataNumberField = 0;
 
                                     if (s_criteriaFieldName == "COUNTRY")
                                         s_importDataNumberField = Globals.FieldNumber.Country;
@@ -935,7 +936,7 @@ namespace BacLink
                                     int s_parsedUBound = Information.UBound(s_parsedLine, 1);
                                     switch (s_parsedUBound)
                                     {
-                                        case 2:
+                                        case 3:
                                         case 4:
                                             // Padding to six slots lets parts 4 and 5 be read when
                                             // the optional display/export flags are absent.
