@@ -255,8 +255,7 @@ namespace BacLink
 					{
 						theAgeValue = Convert.ToInt32(Conversion.Val(theCriteria[a].StartAge));
 						// A suffix "m", "d" or "w" converts to years, e.g. "6m" gives 0.5 and
-						// "14d" about 0.038; with no suffix the caller's start and end ages are
-						// left as they were.
+						// "14d" about 0.038; with no suffix the value is taken as years.
 						switch (Strings.LCase(Strings.Right(theCriteria[a].StartAge, 1)) ?? "")
 						{
 							case "m":
@@ -272,6 +271,11 @@ namespace BacLink
 							case "w":
 							{
 								theStartAge = theAgeValue / 52f;
+								break;
+							}
+							default:
+							{
+								theStartAge = theAgeValue;
 								break;
 							}
 						}
@@ -292,6 +296,11 @@ namespace BacLink
 							case "w":
 							{
 								theEndAge = theAgeValue / 52f;
+								break;
+							}
+							default:
+							{
+								theEndAge = theAgeValue;
 								break;
 							}
 						}
@@ -335,8 +344,8 @@ namespace BacLink
 				// -1 is not skipped.
 				string fieldName = theDataFields[criterion.VariableFieldNumber].ExportField.dbName;
 				string fieldType = theDataFields[criterion.VariableFieldNumber].ExportField.dbType;
-				// For field types other than TEXT and DATE, fieldValue keeps the value from the
-				// previous criterion.
+				// For field types other than TEXT and DATE, fieldValue is the field's current
+				// text.
 				switch (fieldType ?? "")
 				{
 					case "TEXT":
@@ -365,6 +374,11 @@ namespace BacLink
 							fieldValue = "exists";
 						}
 
+						break;
+					}
+					default:
+					{
+						fieldValue = theDataFields[criterion.VariableFieldNumber].ImportField.CurrentCalnevioText;
 						break;
 					}
 				}
