@@ -578,7 +578,7 @@ namespace BacLink
                                 TheDictionaryHeaders[i] = TorroTec.DatabaseHelper.NullSafeString(TheDictionaryReader.Fields[i].dbName);
 
                             FindCodeFields(TheDictionaryHeaders, ref TheDictionary, theCodeListOrDictionary: TheCodeListOrDictionary,
-                                           dictionaryFieldCount: localCodesNotFoundOnConversionCounter, ref badDictionary, ref IfUpdateDictionary);
+                                           dictionaryFieldCount: TheDictionaryHeaders.Length - 1, ref badDictionary, ref IfUpdateDictionary);
 
                             // Entries start at index 1 after a blank entry at index 0, the same
                             // 1-based layout the text import uses.
