@@ -70,13 +70,14 @@ namespace BacLink
         // convention of leaving slot 0 unused. Each row of this file carries one antibiotic, named
         // in DrugNameField.
         Globals.ImportFileDrugs = new Type_ImportAntibioticFields[2];
-        Type_ImportAntibioticFields AddDrug = Globals.ImportFileDrugs[1];
+        Type_ImportAntibioticFields AddDrug = new Type_ImportAntibioticFields();
         // The drug name, the measured value and the interpretation come from three separate
         // columns of the same row.
         AddDrug.DrugNameField = "LIMSSubstanceName";
         AddDrug.DrugResultField = "ASTValue";
         AddDrug.DrugQualResultField = "ASTResult";
         AddDrug.DrugTestMethod = -1;
+        Globals.ImportFileDrugs[1] = AddDrug;
 
       }
 
@@ -134,11 +135,12 @@ namespace BacLink
         // A single drug layout at index 1. Name, value and interpretation are read from one row
         // per antibiotic.
         Globals.ImportFileDrugs = new Type_ImportAntibioticFields[2];
-        Type_ImportAntibioticFields AddDrug = Globals.ImportFileDrugs[1];
+        Type_ImportAntibioticFields AddDrug = new Type_ImportAntibioticFields();
         AddDrug.DrugNameField = "Nom de l'antibiotique";
         AddDrug.DrugResultField = "Method value";
         AddDrug.DrugQualResultField = "Resultat d'antibiotique";
         AddDrug.DrugTestMethod = -1;
+        Globals.ImportFileDrugs[1] = AddDrug;
 
       }
 
@@ -277,11 +279,12 @@ namespace BacLink
         Globals.ImportFileDrugs = new Type_ImportAntibioticFields[2];
         // One drug layout at index 1. "Measurement" holds the value and "Interpretation" holds the
         // qualitative result.
-        Type_ImportAntibioticFields AddDrug = Globals.ImportFileDrugs[1];
+        Type_ImportAntibioticFields AddDrug = new Type_ImportAntibioticFields();
         AddDrug.DrugNameField = "Antibiotic";
         AddDrug.DrugResultField = "Measurement";
         AddDrug.DrugQualResultField = "Interpretation";
         AddDrug.DrugTestMethod = -1;
+        Globals.ImportFileDrugs[1] = AddDrug;
 
       }
 
@@ -735,12 +738,13 @@ namespace BacLink
         Globals.ImportFileDrugs = new Type_ImportAntibioticFields[2];
         // One drug layout at index 1. "RESULT SENTENCE" and "SECOND RESULT SENTENCE" are read as
         // the value and the interpretation.
-        Type_ImportAntibioticFields AddDrug = Globals.ImportFileDrugs[1];
+        Type_ImportAntibioticFields AddDrug = new Type_ImportAntibioticFields();
         AddDrug.DrugNameField = "ANTIBIOTIC";
         AddDrug.DrugResultField = "RESULT SENTENCE";
         AddDrug.DrugQualResultField = "SECOND RESULT SENTENCE";
         // DrugTestMethod is set to -1 in every layout in this file.
         AddDrug.DrugTestMethod = -1;
+        Globals.ImportFileDrugs[1] = AddDrug;
 
       }
 
