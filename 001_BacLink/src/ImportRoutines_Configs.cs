@@ -57,6 +57,7 @@ namespace BacLink
                 // The drug test method is set to -1 here, as in NARMS, while the fixed-column
                 // formats below use 1.
                 fields.DrugTestMethod = -1;
+                Globals.ImportFileDrugs[1] = fields;
                 // num3 must equal the number of DefineBacLinkField calls that follow. The array is
                 // grown by exactly that many slots past the current upper bound.
                 int num3 = 6;
@@ -173,6 +174,7 @@ namespace BacLink
                         field.DrugResultField = "FIELD " + (22 + index).ToString();
                         field.DrugQualResultField = "FIELD " + (54 + index).ToString();
                         field.DrugTestMethod = 1;
+                        Globals.ImportFileDrugs[index] = field;
                         num++;
                     }
                     else
@@ -425,6 +427,7 @@ namespace BacLink
                 fieldsKid.DrugResultField = "RSLT";
                 fieldsKid.DrugQualResultField = "CONCL";
                 fieldsKid.DrugTestMethod = -1;
+                Globals.ImportFileDrugs[1] = fieldsKid;
 
             }
         }
