@@ -468,7 +468,7 @@ namespace BacLink
                         }
                     }
 
-                    message = message + TorroTec_Resources.Resources.ReviewTheAntibioticConfigurationAndMakeAnyNeededCorrections + "\r\r";
+                    message = message + drugCode + "\r\r" + TorroTec_Resources.Resources.ReviewTheAntibioticConfigurationAndMakeAnyNeededCorrections + "\r\r";
                 }
                 else
                 {
@@ -555,7 +555,15 @@ namespace BacLink
 
                     }
 
-                    message = message + TorroTec_Resources.Resources.ReviewTheAntibioticConfigurationAndMakeAnyNeededCorrections + "\r\r";
+                    message = message + drugCode + "\r\r" + TorroTec_Resources.Resources.ReviewTheAntibioticConfigurationAndMakeAnyNeededCorrections + "\r\r";
+                }
+
+                if (!string.IsNullOrEmpty(drugCode))
+                {
+                    if (!Globals.BatchMode)
+                        Interaction.MsgBox(message, MsgBoxStyle.Exclamation);
+                    else
+                        Console.WriteLine(message);
                 }
 
                 // Dictionary version "A" is moved to "B" once the check completes. The catch path
