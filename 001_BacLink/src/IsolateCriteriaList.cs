@@ -378,6 +378,9 @@ internal class IsolateCriteriaList : FormTemplate
                         }
 
                         break;
+                    default:
+                        selectionCriteriaListBoxLine = DynamicTranslator.DataField(_isolateCriteriaDataFields[index1].Description);
+                        break;
                 }
                 SelectionCriteriaListBox.Items.Add(selectionCriteriaListBoxLine);
             }
@@ -454,7 +457,8 @@ internal class IsolateCriteriaList : FormTemplate
             num1 = Information.UBound(Globals.Criteria, 1);
             for (int resizedArrayIndex1 = 1; resizedArrayIndex1 <= num1; ++resizedArrayIndex1)
             {
-                if (!(_isolateCriteriaDataFields[currentVariableNumber].dbName ==
+                if (Globals.Criteria[resizedArrayIndex1].VariableFieldNumber == -1 ||
+                    !(_isolateCriteriaDataFields[currentVariableNumber].dbName ==
                       _isolateCriteriaDataFields[Globals.Criteria[resizedArrayIndex1].VariableFieldNumber].dbName)) continue;
                 resizedArrayIndex2 = resizedArrayIndex1;
                 break;
