@@ -802,7 +802,12 @@ namespace BacLink
             // ------------------------------------------------------------- 
             //  Grab the SystemInconsistentData flag from the worker 
             // ------------------------------------------------------------- 
-            if (!e.Cancelled)
+            if (e.Error is not null)
+            {
+                bool argResetError = false;
+                MainModule.SystemErrorHandler(e.Error, nameof(WorkerCompleted), MODULE_NAME, false, ref argResetError);
+            }
+            else if (!e.Cancelled)
             {
                 // The result is read as (inconsistent-data flag, isolate count). A null result
                 // counts as (false, 0): no review is offered and the count shown is 0.
@@ -898,7 +903,8 @@ namespace BacLink
             {
                 string fileFromName = Path.GetFileName(fileName);
                 string fileFromExtension = Path.GetFileNameWithoutExtension(fileName) + FileExtensions.SQLite;
-                OutputFileNameTextBox.Text = fileName.Replace(fileFromName, fileFromExtension);
+                if (fileFromName.Length > 0)
+                    OutputFileNameTextBox.Text = fileName.Replace(fileFromName, fileFromExtension);
             }
         }
 
