@@ -623,6 +623,7 @@ namespace BacLink
             string FullPath;
             // Resets the preview cursor so that the first record is shown again for the new file.
             CurrentRowIndex = -1;
+            FirstFewRows.Clear();
             locSampleFilePath = Globals.BaclinkConfig.ImportFile.DataFileLocation;
             // With no saved data location, the dialog opens in the application data folder.
             if ((locSampleFilePath ?? "") == (string.Empty ?? ""))
@@ -844,7 +845,7 @@ namespace BacLink
                     {
                         ConfigSampleFileFields = new Type_ImportNormalFields[columnSchemaTable.Rows.Count + 1];
                         for (int i = 0, loopTo = columnSchemaTable.Rows.Count - 1; i <= loopTo; i++)
-                            ConfigSampleFileFields[Conversions.ToInteger(DatabaseHelper.NullSafeLong(RuntimeHelpers.GetObjectValue(columnSchemaTable.Rows[i].ItemArray[6]), 0L) + 1L)].LocalFieldName = DatabaseHelper.NullSafeString(RuntimeHelpers.GetObjectValue(columnSchemaTable.Rows[i].ItemArray[3]));
+                            ConfigSampleFileFields[Conversions.ToInteger(DatabaseHelper.NullSafeLong(RuntimeHelpers.GetObjectValue(columnSchemaTable.Rows[i].ItemArray[6]), 0L))].LocalFieldName = DatabaseHelper.NullSafeString(RuntimeHelpers.GetObjectValue(columnSchemaTable.Rows[i].ItemArray[3]));
 
                         // Closing brackets in the table name are doubled so that it stays a single
                         // bracketed identifier.
