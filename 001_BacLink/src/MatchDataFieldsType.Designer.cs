@@ -1169,7 +1169,7 @@ namespace BacLink
 						// map
 						itemPosition = _firstAntibioticField + (intArrayPosition - 1) * 2;
 						withBlock.Items[itemPosition - 1].Text = MakeAntibioticDisplayName(ref intArrayPosition, "ABXNAME") + " = " + antibioticResultField;
-						withBlock.Items[itemPosition - 1].Text = MakeAntibioticDisplayName(ref intArrayPosition, "ABXRESULT") + " = " + antibioticNameField;
+						withBlock.Items[itemPosition].Text = MakeAntibioticDisplayName(ref intArrayPosition, "ABXRESULT") + " = " + antibioticNameField;
 					}
 					else
 					{
@@ -1567,7 +1567,7 @@ namespace BacLink
 			// Align mouse clicks to character boundaries.
 			float in_fToX = Utils.ConvertPixelsToXTwips(CreateGraphics(), eventArgs.X);
 			int mouseClickChar;
-			int horePixels = 0;
+			int horePixels = (int)Math.Round((double)Utils.ConvertPixelsToXTwips(CreateGraphics(), TextRenderer.MeasureText("X", picParseFixedLine.Font, Size.Empty, TextFormatFlags.NoPadding).Width));
 			string[] tempSampleField = new string[0];
 
 			mouseClickChar = (int)((long)Math.Round((double)(in_fToX + horePixels / 2)) / horePixels);
