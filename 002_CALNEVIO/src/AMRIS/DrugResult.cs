@@ -33,11 +33,11 @@ namespace CALNEVIO.AMRIS
             = new Dictionary<string, string>(StringComparer.InvariantCultureIgnoreCase);
 
         /// <summary>
-        /// Maps an interpretation code to its display text, with the same sharing and key
-        /// comparison as the guideline cache.
+        /// Maps an interpretation code to its display text, shared like the guideline cache but
+        /// with case-sensitive keys to match the exact code comparisons.
         /// </summary>
         private static readonly Dictionary<string, string> s_interpretationLookup
-            = new Dictionary<string, string>(StringComparer.InvariantCultureIgnoreCase);
+            = new Dictionary<string, string>(StringComparer.Ordinal);
 
         #endregion Private Members
 
