@@ -799,6 +799,9 @@ namespace CALNEVIO
 
         private void Cancel_Button_Click(object s, EventArgs e)
         {
+            Globals.s_expertRulesUserDefined = this._expertRulesUserDefinedOriginal;
+            Globals.s_expertRulesPreDefined = this._expertRulesPreDefinedOriginal;
+            Globals.s_expertRulesAlertCombined = this._expertRulesAlertCombinedOriginal;
             Close();
         }
 
@@ -947,6 +950,10 @@ namespace CALNEVIO
                 {
                     theForm.RetrieveFormOptions(ref Globals.Laboratory.PredefinedExpertRuleSets);
                     modConfigurationRoutines.ReadPredefinedExpertRules();
+                    _currentExpertRuleNumberCombined = 0;
+                    _currentExpertRuleNumberUserDefined = 0;
+                    _currentExpertRuleNumberPreDefined = 0;
+                    _userClicked = false;
                     int theRuleNumber = 0;
                     string tempFullText = "";
                     UpdateExpertRuleList(ref theRuleNumber, ref tempFullText);
