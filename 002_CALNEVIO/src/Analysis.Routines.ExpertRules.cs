@@ -56,8 +56,8 @@ namespace CALNEVIO
                     // start at 1. For example, "A = R & B = S" yields criteriaSets[1] = "A = R"
                     // and criteriaSets[2] = "B = S".
                     TorroTec.Misc.ParseDelimitedLine(t, "&", false, ref NumParse, ref criteriaSets);
-                    // sAntibiotics is not cleared between criteria sets, so in the "=" branch the
-                    // antibiotic text from earlier sets is appended again. Keep this in mind
+                    // sAntibiotics is cleared at the start of each "=" criteria set, so only that
+                    // set's antibiotic text is appended. Keep this in mind
                     // before changing the order of resets.
                     string sAntibiotics = string.Empty;
                     string sTemp = string.Empty;
@@ -105,6 +105,7 @@ namespace CALNEVIO
                             // The left side is parsed into the same Antibiotics array, replacing
                             // the "=" split that came before it.
                             TorroTec.Misc.ParseDelimitedLine(Antibiotics[1], " " + Operator + " ", false, ref NumParse, ref Antibiotics);
+                            sAntibiotics = string.Empty;
                             int numAntibioticsCriteria2 = Microsoft.VisualBasic.Information.UBound(Antibiotics, 1);
                             var loopTo2 = numAntibioticsCriteria2;
                             for (k = 1; k <= loopTo2; k++)
@@ -136,7 +137,7 @@ namespace CALNEVIO
                             sTemp += sAntibiotics;
                         }
                         else
-                            sTemp += TorroTec.DynamicTranslator.ExpertRule(t);
+                            sTemp += TorroTec.DynamicTranslator.ExpertRule(criteriaSets[i]);
 
                         if (i < Microsoft.VisualBasic.Information.UBound(criteriaSets, 1))
                             sTemp = sTemp + " & ";
