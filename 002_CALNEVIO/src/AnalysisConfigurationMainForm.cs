@@ -1669,7 +1669,16 @@ namespace CALNEVIO
                 base.BeginInvoke((Action)delegate ()
                 {
                     AnalysisInProgress(false);
-                    AnalysisStatusLabel.Text = TorroTec_Resources.Resources.AnalysisFinished;
+                    if (e.Error != null)
+                    {
+                        var pbCanceled = false;
+                        modMiscellaneous.SystemErrorHandler(e.Error, "RunAnalysis", this.Name, false, ref pbCanceled);
+                        AnalysisStatusLabel.Text = string.Empty;
+                    }
+                    else
+                    {
+                        AnalysisStatusLabel.Text = TorroTec_Resources.Resources.AnalysisFinished;
+                    }
                     // Same title format as ApplyTranslations.
                     Text = $"{TorroTec_Resources.Resources.DataAnalysis}: {Globals.Laboratory.LaboratoryName}";
                 });
