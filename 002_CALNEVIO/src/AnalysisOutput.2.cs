@@ -144,13 +144,13 @@ namespace CALNEVIO
                                 // Avoid closure capture issues.
                                 var graphNum = theGraphSelectionNumber;
                                 // The ref parameter is copied into a local because C# does not let
-                                // a lambda capture a ref parameter. Selections 1 to 4 take RR, II,
-                                // SSDD and SS. Every other selection takes NumTested.
+                                // a lambda capture a ref parameter. Selections 1 to 5 take RR, II,
+                                // SSDD, SS and Unk. Every other selection takes NumTested.
                                 highValue = _risStats.Skip(1).Max((Type_RisStats s) => graphNum == 1 ? s.RR :
                                                                                        graphNum == 2 ? s.II :
                                                                                        graphNum == 3 ? s.SSDD :
                                                                                        graphNum == 4 ? s.SS :
-                                                                                       s.NumTested > 0 ? s.NumTested :
+                                                                                       graphNum == 5 ? s.Unk :
                                                                                        s.NumTested);
                             }
 
