@@ -225,6 +225,17 @@ namespace CALNEVIO
                     columnVariable = CommonFields.ResistanceProfiles.Profile;
                 }
 
+                // Same mapping for the column variable.
+                string clusterColumnVariable = string.Empty;
+                if (Globals.Analysis.ClusterAlertsColumnVariable > 0)
+                {
+                    clusterColumnVariable = Globals.s_labDataFields[Globals.Analysis.ClusterAlertsColumnVariable].dbName;
+                }
+                else if (Globals.Analysis.ClusterAlertsColumnVariable == -1)
+                {
+                    clusterColumnVariable = CommonFields.ResistanceProfiles.Profile;
+                }
+
                 // "TABLE" tells the shared dialog which export formats to offer; it is passed by
                 // ref like the other dialog arguments.
                 string exportDialogProperties = "TABLE";
@@ -256,13 +267,13 @@ namespace CALNEVIO
                                 // Hands over the open connection and reader, the destination and
                                 // format, and the form's field arrays and statistics by ref. The
                                 // printColumnHeaders flag set just above asks for a header line.
-                                // The last variable name comes directly from
-                                // ClusterAlertsColumnVariable's entry in s_labDataFields.
+                                // The last variable name is mapped from
+                                // ClusterAlertsColumnVariable like the row variables.
                                 modDatabaseTools.SaveRecordsetToFile(connection, rdr, ref _currentResultsTable, ref path, ref fileName, ref outputFileFormat, true, ref _databaseFields, ref _databaseFieldsOtherInfo,
                                                      ref _columnHasData, ref _printPart, ref _analysisOrganismText, ref _perctRes, ref _perctInt,
                                                      ref _perctSDD, ref _perctSusc, ref _perctUnk, ref _perctNonSusc, ref _profileAbxHeadings, ref _numIsolates,
                                                      ref _graphTot, ref _regressTot, ref _regressionLineYIntercept, ref _regressionLineSlope, ref _regressionR,
-                                                     ref rowVariable, ref tableVariable1, ref columnVariable, ref Globals.s_labDataFields[Globals.Analysis.ClusterAlertsColumnVariable].dbName, ref printColumnHeaders);
+                                                     ref rowVariable, ref tableVariable1, ref columnVariable, ref clusterColumnVariable, ref printColumnHeaders);
                             }
                         }
                     }
