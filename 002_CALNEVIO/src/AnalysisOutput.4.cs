@@ -75,7 +75,7 @@ namespace CALNEVIO
 					return;
 				}
 
-				var cellValue = DatabaseHelper.NullSafeString(cell.Value.ToString());
+				var cellValue = DatabaseHelper.NullSafeString(cell.Value?.ToString());
 
 				if (!string.IsNullOrEmpty(cellValue) && RedCellValues.Contains(cellValue) && cell.Style.BackColor != Color.Red)
 				{
@@ -218,12 +218,12 @@ namespace CALNEVIO
 						if (diluteValue.Contains("-"))
 						{
 							string[] concentrations = diluteValue.Split('-');
-							dilutionMin = decimal.Parse(concentrations[0]);
-							dilutionMax = decimal.Parse(concentrations[1]);
+							dilutionMin = decimal.Parse(concentrations[0], CultureInfo.InvariantCulture);
+							dilutionMax = decimal.Parse(concentrations[1], CultureInfo.InvariantCulture);
 						}
 						else
 						{
-							dilutionMin = decimal.Parse(diluteValue);
+							dilutionMin = decimal.Parse(diluteValue, CultureInfo.InvariantCulture);
 							dilutionMax = dilutionMin;
 						}
 
