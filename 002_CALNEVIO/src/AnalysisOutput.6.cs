@@ -99,9 +99,9 @@ namespace CALNEVIO
                 if (!(cell.Style.BackColor.IsEmpty))
                     return;
 
-                // cell.Value.ToString() is called before the null-safe helper, so a null cell
-                // value throws here. The helper only guards against the text itself being null.
-                var value = DatabaseHelper.NullSafeString(cell.Value.ToString());
+                // A null cell value gives null text, which the null-safe helper turns into
+                // empty text; other values keep their text form.
+                var value = DatabaseHelper.NullSafeString(cell.Value?.ToString());
                 if (!(string.IsNullOrEmpty(value)) && RedCellValues.Contains(value))
                 {
                     // The style is replaced only when the cell is not already red. The early
@@ -184,14 +184,14 @@ namespace CALNEVIO
                             if (dilutions.Contains("-"))
                             {
                                 var dilutionRange = dilutions.Split('-');
-                                // The range bounds are parsed with the current culture. A lower
+                                // The range bounds are parsed with the invariant culture. A lower
                                 // bound written with a leading minus sign would split into the
                                 // wrong parts.
-                                min = Decimal.Parse(dilutionRange[0]);
-                                max = Decimal.Parse(dilutionRange[1]);
+                                min = Decimal.Parse(dilutionRange[0], CultureInfo.InvariantCulture);
+                                max = Decimal.Parse(dilutionRange[1], CultureInfo.InvariantCulture);
                             }
                             else
-                                min = max = Decimal.Parse(dilutions);
+                                min = max = Decimal.Parse(dilutions, CultureInfo.InvariantCulture);
 
                             // A result outside the tested range is drawn grey like an untested
                             // cell, so results dropped by a tube dilution rule do not look
