@@ -362,7 +362,10 @@ namespace CALNEVIO{
 				using (var stream = new System.IO.MemoryStream())
 				{
 					this.GraphicalOutput.SaveImage(stream, System.Windows.Forms.DataVisualization.Charting.ChartImageFormat.Bmp);
-					return new Bitmap(stream);
+					using (var streamBitmap = new Bitmap(stream))
+					{
+						return new Bitmap(streamBitmap);
+					}
 				}
 			}));
 
