@@ -435,9 +435,8 @@ namespace CALNEVIO
                         ClusterAnalysis = "Isolates";
                     else
                         ClusterAnalysis = string.Empty;
-                    // Unlike section 1, this call does not pass the WHO Candida period dates, so
-                    // they fall back to their defaults.
-                    LoadOutputFormRoutine(ThePrintSection, TheExportFilePath, TheExportFileName, EARSNetCAESAR_DataSource, EARSNetEncryptSpecimenNumber, ClusterAnalysis, EnforceCodeLists, DalmeRix_Month);
+                    // Like section 1, this call passes the WHO Candida period dates.
+                    LoadOutputFormRoutine(ThePrintSection, TheExportFilePath, TheExportFileName, EARSNetCAESAR_DataSource, EARSNetEncryptSpecimenNumber, ClusterAnalysis, EnforceCodeLists, DalmeRix_Month, whoCandidaReportingPeriodStartDate, whoCandidaReportingPeriodEndDate);
                 }
 
                 if (Globals.CancelAnalysis)
