@@ -1851,7 +1851,7 @@ namespace CALNEVIO
 								if (nextValue < theRuleDrugNumber)
 									theRules[k].DrugCriteriaSets[i].DrugCriteria[n].AntibioticNumber = theRules[k].DrugCriteriaSets[i].DrugCriteria[n + 1].AntibioticNumber;
 								else if (nextValue > theRuleDrugNumber)
-									theRules[k].DrugCriteriaSets[i].DrugCriteria[n].AntibioticNumber = theRules[k].DrugCriteriaSets[i].DrugCriteria[n + 1].AntibioticNumber - 1;
+									theRules[k].DrugCriteriaSets[i].DrugCriteria[n].AntibioticNumber = theRules[k].DrugCriteriaSets[i].DrugCriteria[n + 1].AntibioticNumber;
 							}
 
 							theRules[k].DrugCriteriaSets[i].DrugCriteria[Information.UBound(theRules[k].DrugCriteriaSets[i].DrugCriteria, 1)].AntibioticNumber = 0;
@@ -1879,7 +1879,7 @@ namespace CALNEVIO
 								if (nextValue < theRuleDrugNumber)
 									theRules[k].DrugCriteriaSets[i].DrugCriteriaAbridged[n].AntibioticNumber = theRules[k].DrugCriteriaSets[i].DrugCriteriaAbridged[n + 1].AntibioticNumber;
 								else if (nextValue > theRuleDrugNumber)
-									theRules[k].DrugCriteriaSets[i].DrugCriteriaAbridged[n].AntibioticNumber = theRules[k].DrugCriteriaSets[i].DrugCriteriaAbridged[n + 1].AntibioticNumber - 1;
+									theRules[k].DrugCriteriaSets[i].DrugCriteriaAbridged[n].AntibioticNumber = theRules[k].DrugCriteriaSets[i].DrugCriteriaAbridged[n + 1].AntibioticNumber;
 							}
 
 							theRules[k].DrugCriteriaSets[i].DrugCriteriaAbridged[Information.UBound(theRules[k].DrugCriteriaSets[i].DrugCriteriaAbridged, 1)].AntibioticNumber = 0;
@@ -1908,7 +1908,7 @@ namespace CALNEVIO
 							if (nextValue < theRuleDrugNumber)
 								theRules[k].AbxSelectiveReporting[n] = theRules[k].AbxSelectiveReporting[n + 1];
 							else if (nextValue > theRuleDrugNumber)
-								theRules[k].AbxSelectiveReporting[n] = theRules[k].AbxSelectiveReporting[n + 1] - 1;
+								theRules[k].AbxSelectiveReporting[n] = theRules[k].AbxSelectiveReporting[n + 1];
 						}
 
 						theRules[k].AbxSelectiveReporting[Information.UBound(theRules[k].AbxSelectiveReporting, 1)] = 0;
@@ -1936,7 +1936,7 @@ namespace CALNEVIO
 							if (nextValue < theRuleDrugNumber)
 								theRules[k].AbxChangeInterpretation[n] = theRules[k].AbxChangeInterpretation[n + 1];
 							else if (nextValue > theRuleDrugNumber)
-								theRules[k].AbxChangeInterpretation[n] = theRules[k].AbxChangeInterpretation[n + 1] - 1;
+								theRules[k].AbxChangeInterpretation[n] = theRules[k].AbxChangeInterpretation[n + 1];
 						}
 
 						theRules[k].AbxChangeInterpretation[Information.UBound(theRules[k].AbxChangeInterpretation, 1)] = 0;
