@@ -86,14 +86,14 @@ namespace CALNEVIO.CALTELIO
         public static ExportDataFieldMap OtherSTISpecified { get; private set; } = new ExportDataFieldMap("OTH_STI_SP", "stioth_spc", CALTELIO.Constants.s_textMaxLength25);
         public static ExportDataFieldMap Laboratory { get; private set; } = new ExportDataFieldMap("EGASP_LAB", "id_labo", 4);
         /// <summary>
-        /// The date columns here use width 1, but the specimen date and AST date columns use width
-        /// 10 for yyyy-MM-dd. Any width check on these columns will accept only one character.
+        /// The date columns here use width 10 for yyyy-MM-dd, like the specimen date and AST date
+        /// columns.
         /// </summary>
-        public static ExportDataFieldMap DateReceived { get; private set; } = new ExportDataFieldMap(CommonFields.Specimen.DateReceived, "date_r", 1);
-        public static ExportDataFieldMap DateOfGramStain { get; private set; } = new ExportDataFieldMap("DATE_GRAM", "date_gram", 1);
+        public static ExportDataFieldMap DateReceived { get; private set; } = new ExportDataFieldMap(CommonFields.Specimen.DateReceived, "date_r", 10);
+        public static ExportDataFieldMap DateOfGramStain { get; private set; } = new ExportDataFieldMap("DATE_GRAM", "date_gram", 10);
         public static ExportDataFieldMap Gram { get; private set; } = new ExportDataFieldMap("GRAM_RSLT", "gram", 1);
         public static ExportDataFieldMap SpecimenQualityBeforeCulture { get; private set; } = new ExportDataFieldMap("SPECQUALBC", "specqual", 1);
-        public static ExportDataFieldMap DateOfCultureResult { get; private set; } = new ExportDataFieldMap("DATE_CULT", "date_cult", 1);
+        public static ExportDataFieldMap DateOfCultureResult { get; private set; } = new ExportDataFieldMap("DATE_CULT", "date_cult", 10);
         public static ExportDataFieldMap CultureResult { get; private set; } = new ExportDataFieldMap(CommonFields.Microbiology.Organism, "cult", 1);
         public static ExportDataFieldMap SpecimenQualityBeforeTesting { get; private set; } = new ExportDataFieldMap("SPECQUALBT", "specqual2", 1);
         /// <summary>
@@ -101,7 +101,7 @@ namespace CALNEVIO.CALTELIO
         /// </summary>
         public static ExportDataFieldMap DateAST { get; private set; } = new ExportDataFieldMap(CommonFields.Microbiology.AST_Date, "date_ast", 10);  // yyyy-MM-dd
         public static ExportDataFieldMap Retested { get; private set; } = new ExportDataFieldMap("RETESTED", "retest", 1);
-        public static ExportDataFieldMap DateOfConfirmation { get; private set; } = new ExportDataFieldMap("DATE_CONF", "date_conf", 1);
+        public static ExportDataFieldMap DateOfConfirmation { get; private set; } = new ExportDataFieldMap("DATE_CONF", "date_conf", 10);
         /// <summary>
         /// Other antibiotic names use the shared 20-character limit rather than 25.
         /// </summary>
