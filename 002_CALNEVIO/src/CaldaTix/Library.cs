@@ -73,10 +73,11 @@ namespace CALNEVIO.CaldaTix
             // after the loop; with 10 existing drugs and 59 module drugs this is 69.
             Int32 arrayMaxDimension = drugNum + CaldaTixDrugList.Count;
             Array.Resize(ref addlDrugArray, arrayMaxDimension + 1);
-            // These panel arrays start empty, so panel flags already on the lab's existing drugs
-            // are not carried over into them.
+            // These panel arrays start with the panel flags already on the lab's existing drugs.
             Int32[,] addlDrugPanels = new Int32[s_numPanels + 1, arrayMaxDimension + 1];
             Int32[,] addlDrugPanelsSelective = new Int32[s_numPanels + 1, arrayMaxDimension + 1];
+            CopyPanels(s_drugPanels, addlDrugPanels);
+            CopyPanels(s_drugPanelsSelective, addlDrugPanelsSelective);
 
             // Resize s_antibiotics drug arrays
             using (DataView dv = new DataView(s_antibioticsTable))
@@ -453,6 +454,15 @@ namespace CALNEVIO.CaldaTix
                                                                                                         "TGC", 
                                                                                                         "NIT", 
                                                                                                         "SDM" };
+
+        private static void CopyPanels(Int32[,] source, Int32[,] target)
+        {
+            if (source is null)
+                return;
+            for (Int32 p = 0; p < Math.Min(source.GetLength(0), target.GetLength(0)); p++)
+                for (Int32 d = 0; d < Math.Min(source.GetLength(1), target.GetLength(1)); d++)
+                    target[p, d] = source[p, d];
+        }
 
         // This is created to force the use of EUCAST panels for modern drugs
         static private HashSet<String> EUCAST_OnlyDrugs { get; set; } = new HashSet<String>() { "CFR", "TGC" };
