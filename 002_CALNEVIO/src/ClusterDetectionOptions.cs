@@ -1090,7 +1090,7 @@ namespace CALNEVIO
 
             if (_clusterDetectionSettings.AnalysisMethod == ClusterAnalysisMethod.SpaceTimePermutation || _clusterDetectionSettings.AnalysisMethod == ClusterAnalysisMethod.SpaceTimePoisson || _clusterDetectionSettings.AnalysisMethod == ClusterAnalysisMethod.TemporalPoisson || _clusterDetectionSettings.AnalysisMethod == ClusterAnalysisMethod.SpaceTimeUniform || _clusterDetectionSettings.AnalysisMethod == ClusterAnalysisMethod.TemporalUniform || _clusterDetectionSettings.AnalysisMethod == ClusterAnalysisMethod.TemporalMultinomial || _clusterDetectionSettings.AnalysisMethod == ClusterAnalysisMethod.SpaceTimeMultinomial)
             {
-                var value = HiddenDateSummaryFormat.Text;
+                var value = HiddenDateSummaryFormat.SelectedIndex.ToString();
                 switch (value)
                 {
                 case var @case when @case == 0.ToString():
@@ -1108,7 +1108,7 @@ namespace CALNEVIO
             }
             else
             {
-                var value = HiddenDateSummaryFormat.Text;
+                var value = HiddenDateSummaryFormat.SelectedIndex.ToString();
 
                 switch (value)
                 {
