@@ -57,6 +57,8 @@ namespace CALNEVIO
 		}
 		private void CreateOrCopyExistingLaboratory_Load(object eventSender, EventArgs eventArgs)
 		{
+			bool humanLab = Globals.Laboratory.HumanLab;
+			bool animalLab = Globals.Laboratory.AnimalLab;
 
 			if (p_CopyOrCreate == SpecialLabTypes.Copy)
 			{
@@ -165,17 +167,17 @@ namespace CALNEVIO
 					Text = TorroTec.TorroTec_Resources.Resources.NewLaboratory + TorroTec.TextConstants.HyphenSpacer + TorroTec.Properties.Resources.NonTranslatedResources.AMRIS + string.Format(" ({0})", DynamicTranslator.Country("Nigeria"));
 				}
 				// Only the animal-programme branches force the laboratory type. CYRETIX gets HumanLab
-				// true and AnimalLab false; every other branch here gets the reverse. This writes
-				// to the shared Globals.Laboratory before OK is pressed.
+				// true and AnimalLab false; every other branch here gets the reverse. Only the
+				// checkbox defaults change; the shared Globals.Laboratory is left as it is.
 				if (setAnimalLab)
 				{
-					Globals.Laboratory.HumanLab = isHealth;
-					Globals.Laboratory.AnimalLab = !isHealth;
+					humanLab = isHealth;
+					animalLab = !isHealth;
 				}
 			}
 			// Must run after the special-lab block so the checkboxes show the type it just forced.
-			HumanCheckbox.Checked = Globals.Laboratory.HumanLab;
-			AnimalCheckbox.Checked = Globals.Laboratory.AnimalLab;
+			HumanCheckbox.Checked = humanLab;
+			AnimalCheckbox.Checked = animalLab;
 			FoodCheckbox.Checked = Globals.Laboratory.FoodLab;
 			EnvironmentalCheckbox.Checked = Globals.Laboratory.EnvironmentalLab;
 		}
