@@ -394,7 +394,8 @@ namespace CALNEVIO
 							if (refAdditionalBreakpoint.DrugNumber == datacolIndex)
 							{
 								//there may be many (HAQ can display 4)
-								if (!(refAdditionalBreakpoint.BreakpointType.ToLowerInvariant() == "Human".ToLowerInvariant() ||
+								if (!string.IsNullOrWhiteSpace(refAdditionalBreakpoint.BreakpointType) &&
+								    !(refAdditionalBreakpoint.BreakpointType.ToLowerInvariant() == "Human".ToLowerInvariant() ||
 								      refAdditionalBreakpoint.BreakpointType.ToLowerInvariant() == "ECOFF".ToLowerInvariant() ||
 								      refAdditionalBreakpoint.BreakpointType.ToLowerInvariant() == "Intrinsic".ToLowerInvariant() ||
 								      OriginType.ToLowerInvariant() != "Human".ToLowerInvariant()))
