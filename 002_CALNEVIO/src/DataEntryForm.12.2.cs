@@ -529,9 +529,8 @@ internal partial class DataEntryForm
             thisPanel.BorderStyle = BorderStyle.None;
 			if (NumVisibleDrugs[TestMethod] != 0)
 			{
-				// The panel height reaches half a box below the box at index count - 1. This is
-				// the box for that drug index, not the last box placed in the panel.
-				thisPanel.Height = (int)Math.Round(_antibioticTextBoxes[NumVisibleDrugs[TestMethod] - 1].Top + _antibioticTextBoxes[NumVisibleDrugs[TestMethod] - 1].Height * 1.5);
+				// The panel height reaches half a box below the last box placed in the panel.
+				thisPanel.Height = (int)Math.Round(_antibioticTextBoxes[LastVisibleDrug[TestMethod] - 1].Top + _antibioticTextBoxes[LastVisibleDrug[TestMethod] - 1].Height * 1.5);
 			}
 			else
 			{
