@@ -592,7 +592,7 @@ namespace CALNEVIO
 				_dataEntryOrg.Code = OrgCode;
 
 				IsolateDisplayGrid.BeginEdit(true);
-				OldCellValue = IsolateDisplayGrid[e.ColumnIndex, e.RowIndex].Value.ToString();
+				OldCellValue = IsolateDisplayGrid[e.ColumnIndex, e.RowIndex].Value?.ToString();
 			}
 		}
 
