@@ -746,7 +746,7 @@ namespace CALNEVIO
             this._antibioticInterpretationLabels[drugNum - 1].Text = rawInterpretationText;
             // A white background marks antibiotics included in the clinical report; light gray
             // marks those left out.
-            if (includeAntibioticInReport[drugNum])
+            if (drugNum >= includeAntibioticInReport.Length || includeAntibioticInReport[drugNum])
             {
                 this._antibioticTextBoxes[drugNum - 1].BackColor = Color.White;
             }
