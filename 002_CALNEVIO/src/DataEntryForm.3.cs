@@ -134,7 +134,11 @@ namespace CALNEVIO
 
                             // The backend is chosen from the file name: Access through OleDb,
                             // SQLite natively, and anything else is read as dBASE.
-                            if (Globals.s_dataEntryFileInfo.FileName.IsAccess())
+                            if (Globals.s_dataEntryFileInfo.FileName.IsAccess() && selectedIDs.Count == 0)
+                            {
+                                // No selected isolates to query, so nothing is printed.
+                            }
+                            else if (Globals.s_dataEntryFileInfo.FileName.IsAccess())
                             {
                                 using (var reader_ = new OleDbConnection(DatabaseHelper.GetConnectionString(Globals.s_dataEntryFileInfo.FullPath)))
                                 {
