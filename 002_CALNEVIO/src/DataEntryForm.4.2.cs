@@ -132,7 +132,11 @@ namespace CALNEVIO
                             // instead.
                             var queryParams = Array.Empty<string>();
 
-                            if (Globals.s_dataEntryFileInfo.FileName.IsAccess())
+                            if (recordIndexes.Count == 0)
+                            {
+                                // No row index to query, so no report is printed.
+                            }
+                            else if (Globals.s_dataEntryFileInfo.FileName.IsAccess())
                             {
                                 using var conn = new OleDbConnection(DatabaseHelper.GetConnectionString(Globals.s_dataEntryFileInfo.FullPath, false));
                                 conn.Open();
