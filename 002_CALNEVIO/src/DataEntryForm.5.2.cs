@@ -605,14 +605,24 @@ namespace CALNEVIO
             DataIsModified = false;
         }
 
+        private static IEnumerable<Control> EnumerateNestedControls(Control.ControlCollection controls)
+        {
+            foreach (Control c in controls)
+            {
+                yield return c;
+                foreach (Control child in EnumerateNestedControls(c.Controls))
+                    yield return child;
+            }
+        }
+
         private void LoadFieldValuesFromTextBoxes()
         {
             // Do controls first
-            foreach (Control ctrl in Controls)
+            foreach (Control ctrl in EnumerateNestedControls(Controls))
             {
                 if (ctrl is TextBox)
                 {
-                    string parentString = ctrl.Parent.ToString();
+                    string parentString = ctrl.Parent.Text;
                     // Only text boxes whose parent's text matches one of these section captions
                     // are read, and ElementAt needs at least ten sections.
                     if ((parentString ?? "") == (_dataEntrySections.ElementAt(0).Text ?? "") || (parentString ?? "") == (_dataEntrySections.ElementAt(4).Text ?? "") || (parentString ?? "") == (_dataEntrySections.ElementAt(6).Text ?? "") || (parentString ?? "") == (_dataEntrySections.ElementAt(7).Text ?? "") || (parentString ?? "") == (_dataEntrySections.ElementAt(8).Text ?? "") || (parentString ?? "") == (_dataEntrySections.ElementAt(9).Text ?? ""))
