@@ -29,7 +29,7 @@ namespace CALNEVIO
 			// first antibiotic box is number 10 and box 12 has focus, the index is 3.
 			int set_DrugIndex = CurrentTextBoxNumber - FirstAntibioticTextBoxNumber + 1;
 			theAntibioticNumber = 0;
-			bool maxColumns = AntibioticUpLeft == "LEFT" ? ((bool)Conversions.ToBoolean(1)) : ((bool)Conversions.ToBoolean(4));
+			int maxColumns = AntibioticUpLeft == "LEFT" ? 1 : 4;
 			// Looks through the panel sequence of the current drug's test method to find where
 			// that drug sits, then takes the drug at an offset from that slot.
 			for (int set_LabDrugNumber = 1, loopTo = Information.UBound(DataEntryDrugs, 1) - 1; set_LabDrugNumber <= loopTo; set_LabDrugNumber++)
@@ -207,6 +207,8 @@ namespace CALNEVIO
 
 			// Counters are cleared first, so an organism or profile missing from the summary table
 			// shows zero instead of the last lookup's values.
+			Globals.s_numIsolatesByOrganismLookup = 0;
+			Globals.s_numPatientsByOrganismLookup = 0;
 			Globals.s_numIsolatesByProfileLookup = 0;
 			Globals.s_numPatientsByProfileLookup = 0;
 			Globals.s_numPatientsByColumnLookup = new int[201];
