@@ -226,7 +226,7 @@ namespace CALNEVIO
                                     if (ir.DrugCriteriaSets[i4].DrugCriteria[j].AntibioticNumbers[k] <= 0)
                                     {
                                         jjj += 1;
-                                        theExpertRulesAdjusted[ii].DrugCriteriaSets[i4].DrugCriteria[jj].AntibioticNumbers[jjj] = ir.DrugCriteriaSets[i4].DrugCriteria[j].AntibioticNumber;
+                                        theExpertRulesAdjusted[ii].DrugCriteriaSets[i4].DrugCriteria[jj].AntibioticNumbers[jjj] = ir.DrugCriteriaSets[i4].DrugCriteria[j].AntibioticNumbers[k];
                                         break;
                                     }
                                     else if ((Globals.s_labDrugs[ir.DrugCriteriaSets[i4].DrugCriteria[j].AntibioticNumbers[k]].DrugCodeComplete ?? "") == (theDataFileDrugs[kk].DrugCodeComplete ?? ""))
@@ -525,7 +525,7 @@ namespace CALNEVIO
                         adapter.Fill(IsolateDataTable);
                     }
 
-                    string _sql = $"SELECT {string.Join(", ", textFields.Select(x => $"MAX({x.dbName}) AS {x.dbName}"))}";
+                    string _sql = $"SELECT {string.Join(", ", textFields.Select(x => $"MAX({x.dbName}) AS {x.dbName}"))} FROM [{IsolatesTableName}]";
                     using (var dbCommand = new SQLiteCommand(_sql, data_conn))
                     using (var rdr = dbCommand.ExecuteReader())
                     {
