@@ -178,7 +178,7 @@ namespace CALNEVIO
 					else
 					{
 						// Cancelled
-						formOption = DataEntryInitMode.ClearAll;
+						formOption = DataEntryInitMode.NotInitialized;
 					}
 				}
 			}
