@@ -379,7 +379,7 @@ namespace CALNEVIO
                             ref CurrentDrug additionalBreakpoint = ref DataEntryAdditionalBreakpoints[i];
                             if (additionalBreakpoint.DrugNumber == locDrugIndex)
                             {
-                                if (!(additionalBreakpoint.BreakpointType.ToLowerInvariant() == "Human".ToLowerInvariant() || additionalBreakpoint.BreakpointType.ToLowerInvariant() == "ECOFF".ToLowerInvariant() || (additionalBreakpoint.BreakpointType.ToLowerInvariant() == "Intrinsic".ToLowerInvariant()) || (OriginType.ToLowerInvariant() != "Human".ToLowerInvariant())))
+                                if (!(string.IsNullOrWhiteSpace(additionalBreakpoint.BreakpointType) || additionalBreakpoint.BreakpointType.ToLowerInvariant() == "Human".ToLowerInvariant() || additionalBreakpoint.BreakpointType.ToLowerInvariant() == "ECOFF".ToLowerInvariant() || (additionalBreakpoint.BreakpointType.ToLowerInvariant() == "Intrinsic".ToLowerInvariant()) || (OriginType.ToLowerInvariant() != "Human".ToLowerInvariant())))
                                     continue;
                                 if (!string.IsNullOrEmpty(locInterpretationRaw))
                                 {
