@@ -724,15 +724,15 @@ internal partial class DataEntryForm : FormTemplate
 	private void LoadFieldValuesFromTextBoxes()
 	{
 		// First, the fields that are edited in the display
-		foreach (Control foundControl in Controls)
+		foreach (Control foundControl in GetAllDescendantControls(Controls))
 		{
-			// Only direct children of the form are read, because Controls is not searched
-			// recursively.
+			// Every control on the form is read, including those nested inside panels and
+			// group boxes.
 			if (foundControl is TextBox)
 			{
 				// A text box is read only when its parent's string form equals the text of section
 				// 0, 4, 6, 7, 8 or 9.
-				if ((foundControl.Parent.ToString() ?? "") != (_dataEntrySections[0].Text ?? "") && (foundControl.Parent.ToString() ?? "") != (_dataEntrySections[4].Text ?? "") && (foundControl.Parent.ToString() ?? "") != (_dataEntrySections[6].Text ?? "") && (foundControl.Parent.ToString() ?? "") != (_dataEntrySections[7].Text ?? "") && (foundControl.Parent.ToString() ?? "") != (_dataEntrySections[8].Text ?? "") && (foundControl.Parent.ToString() ?? "") != (_dataEntrySections[9].Text ?? ""))
+				if ((foundControl.Parent.Text ?? "") != (_dataEntrySections[0].Text ?? "") && (foundControl.Parent.Text ?? "") != (_dataEntrySections[4].Text ?? "") && (foundControl.Parent.Text ?? "") != (_dataEntrySections[6].Text ?? "") && (foundControl.Parent.Text ?? "") != (_dataEntrySections[7].Text ?? "") && (foundControl.Parent.Text ?? "") != (_dataEntrySections[8].Text ?? "") && (foundControl.Parent.Text ?? "") != (_dataEntrySections[9].Text ?? ""))
 					continue;
 				// A Tag that is non-numeric or non-positive gives index 0 or less, and the box is
 				// skipped.
@@ -788,6 +788,18 @@ internal partial class DataEntryForm : FormTemplate
 				{
 					DataEntryFieldsOtherInfo[DataFileFieldNumber.Origin].CurrentText = DataEntryOrigin;
 				}
+			}
+		}
+	}
+
+	private static IEnumerable<Control> GetAllDescendantControls(Control.ControlCollection controls)
+	{
+		foreach (Control child in controls)
+		{
+			yield return child;
+			foreach (Control descendant in GetAllDescendantControls(child.Controls))
+			{
+				yield return descendant;
 			}
 		}
 	}
