@@ -232,9 +232,9 @@ namespace CALNEVIO.DataManipulationExtension
                                             {
                                                 // Without hashing, Access copies the whole table in
                                                 // one statement, and the count is the rows it
-                                                // reports as affected. The target column list is not
-                                                // given here, so values go in by column position.
-                                                using (var insertSelectCommand = new OleDbCommand($"INSERT INTO [{DatabaseHelper.IsolatesTableName}] SELECT {inputFieldsString} FROM [;DATABASE={inputFile.FullPath};].[{DatabaseHelper.IsolatesTableName}]", conn))
+                                                // reports as affected. The target column list is
+                                                // given here, so values go in by column name.
+                                                using (var insertSelectCommand = new OleDbCommand($"INSERT INTO [{DatabaseHelper.IsolatesTableName}] ({inputFieldsString}) SELECT {inputFieldsString} FROM [;DATABASE={inputFile.FullPath};].[{DatabaseHelper.IsolatesTableName}]", conn))
                                                     isolateCount += insertSelectCommand.ExecuteNonQuery();
                                             }
                                         }
@@ -808,7 +808,7 @@ namespace CALNEVIO.DataManipulationExtension
             /// field.
             /// </summary>
             public bool Equals(KeyValuePair<string, dBASE_Field> x, KeyValuePair<string, dBASE_Field> y) => x.Key.ToUpperInvariant() == y.Key.ToUpperInvariant();
-            public int GetHashCode(KeyValuePair<string, dBASE_Field> obj) => obj.GetHashCode();
+            public int GetHashCode(KeyValuePair<string, dBASE_Field> obj) => obj.Key.ToUpperInvariant().GetHashCode();
         }
         #endregion
         #region Privacy policy stuff
