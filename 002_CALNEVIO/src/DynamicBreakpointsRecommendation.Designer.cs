@@ -121,6 +121,7 @@ namespace CALNEVIO
             NoButton.Text = TorroTec.TorroTec_Resources.Resources.No1;
 
             LinkLabel.Link link = new LinkLabel.Link(0, LinkToWebPage.Text.Length, "https://breakpoints.example/DataDrivenBreakpoints.html");
+            this.LinkToWebPage.Links.Clear();
             this.LinkToWebPage.Links.Add(link);
         }
 
