@@ -408,7 +408,7 @@ namespace CALNEVIO.EARS_Net
                         }
 
                         // Get potency
-                        if (testMethod == Drug.TestCodes.SIRTest)
+                        if (testMethod == Drug.TestCodes.SIRTest && !string.IsNullOrEmpty(guideline))
                         {
                             potency = "";
                             // Potency is looked up only for SIR tests; selective-report entries
