@@ -94,8 +94,8 @@ namespace CALNEVIO.EARS_Vet
             // 10 existing plus 20 codes gives room for 70.
             int numPotentialAntibiotics = (resultingDrugsCount + (Antibiotic.ProtocolAntibiotics.Count * 3));
             Array.Resize(ref drugs, numPotentialAntibiotics + 1);
-            int[,] drugPanels = new int[Globals.s_numPanels + 1, numPotentialAntibiotics + 1];
-            int[,] drugPanelsSelective = new int[Globals.s_numPanels + 1, numPotentialAntibiotics + 1];
+            int[,] drugPanels = Globals.s_drugPanels ?? new int[Globals.s_numPanels + 1, numPotentialAntibiotics + 1];
+            int[,] drugPanelsSelective = Globals.s_drugPanelsSelective ?? new int[Globals.s_numPanels + 1, numPotentialAntibiotics + 1];
 
             using (var antimicrobialDataView = new DataView(Globals.s_antibioticsTable))
             {
