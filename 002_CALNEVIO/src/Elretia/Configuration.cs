@@ -28,8 +28,8 @@ public class Configuration
         // and adding a case. Cases 27 and 28 both use FOS, with different potencies, so the count
         // is not the number of distinct codes.
         int columnCounter, numDrugs = 56;
-        // These start with zero rows, so the copy guards further down skip them. The arrays are
-        // then sized from s_numPanels and the drug count.
+        // These start with zero rows. The arrays are then sized from s_numPanels and the drug
+        // count, and filled from the lab's current panels.
         int[,] drugPanels = new int[0, 0];
         int[,] drugPanelsSelective = new int[0, 0];
         int[,] tempDrugPanels;
@@ -230,7 +230,7 @@ public class Configuration
         // MIC, Etest). With 56 drugs that is 168 extra slots. The arrays are trimmed to the real
         // count after the loop.
         Array.Resize(ref drugListNew, Information.UBound(Globals.s_labDrugs) + (numDrugs * 3) + 1);
-        tempDrugPanels = drugPanels;
+        tempDrugPanels = Globals.s_drugPanels;
         // drugPanels holds one row per panel number and one column per drug slot. A value of -1
         // marks a drug as included in that panel.
         drugPanels = new int[Globals.s_numPanels + 1, Information.UBound(Globals.s_labDrugs) + (numDrugs * 3) + 1];
@@ -241,7 +241,7 @@ public class Configuration
             for (int i = 0, loopTo = tempDrugPanels.Length / tempDrugPanels.GetLength(1); i <= loopTo - 1; i++)
                 Array.Copy(tempDrugPanels, (i * tempDrugPanels.GetLength(1)), drugPanels, (i * drugPanels.GetLength(1)), Math.Min(tempDrugPanels.GetLength(1), drugPanels.GetLength(1)));
 
-        tempDrugPanelsSelective = drugPanelsSelective;
+        tempDrugPanelsSelective = Globals.s_drugPanelsSelective;
         drugPanelsSelective = new int[Globals.s_numPanels + 1, Information.UBound(Globals.s_labDrugs) + (numDrugs * 3) + 1];
 
         if (tempDrugPanelsSelective is not null && tempDrugPanelsSelective.GetLength(1) > 0)
