@@ -432,6 +432,7 @@ namespace CALNEVIO.GLASS.Library
                                 // Potency is only looked up for TestCodeAll. It is taken from the
                                 // first antibiotics row that has this code and is marked 1 in the
                                 // chosen guideline's column.
+                                potency = string.Empty;
                                 view.RowFilter =
                                     $"[CALNEVIO_ABX_CODE] = '{String_Ext.EscapeRowFilterTerm(drugCode)}' AND [{panelName}] = 1";
 
