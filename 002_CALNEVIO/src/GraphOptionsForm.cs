@@ -249,7 +249,9 @@ namespace CALNEVIO
 			XAxisTitleTextbox.Text = options.X_AxisTitle;
 			YAxisTitleTextbox.Text = options.Y_AxisTitle;
 			// NumericUpDown.Value throws ArgumentOutOfRangeException outside Minimum..Maximum.
-			// Minimum is left at 0, so negative stored limits fail to load.
+			// Minimum mirrors Maximum, so negative stored limits load and can be entered.
+			YAxisMin.Minimum = -YAxisMin.Maximum;
+			YAxisMax.Minimum = -YAxisMax.Maximum;
 			YAxisMin.Value = options.Y_AxisMin;
 			YAxisMax.Value = options.Y_AxisMax;
 			ThreeDCheckbox.Checked = options.ThreeDimensionalGraph;
