@@ -386,7 +386,7 @@ namespace CALNEVIO.INFECT_AMR
                         + _patientDOB.NullSafeDate().ToInvarientString(Constants.DateFormatString)
                         + _patientSex.NullSafeString()
                         + _institution.NullSafeString();
-                    if (!string.IsNullOrWhiteSpace(nameIdentifier))
+                    if (!string.IsNullOrWhiteSpace(_patientName.NullSafeString() + _patientSex.NullSafeString() + _institution.NullSafeString()) || _patientDOB != DateTime.MinValue)
                     {
                         // The same input always yields the same 32-character hash, so rows from
                         // one patient link together without exposing the identifier.
