@@ -111,7 +111,7 @@ namespace CALNEVIO
             // message.
             if (!e.Cancelled)
             {
-                string result = (string)e.Result;
+                string result = e.Error != null ? e.Error.Message : (string)e.Result;
                 // An empty result means success; any other text is the error message to show.
                 if (string.IsNullOrWhiteSpace(result))
                 {
