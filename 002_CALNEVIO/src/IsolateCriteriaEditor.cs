@@ -433,7 +433,7 @@ namespace CALNEVIO
                                 {
                                     if ( !string.IsNullOrEmpty( tempArrayTxtValues[j] ) )
                                     {
-                                        if ( !string.IsNullOrEmpty( candidateValueList.Items[0].ToString() ) )
+                                        if ( candidateValueList.Items.Count > 0 && !string.IsNullOrEmpty( candidateValueList.Items[0].ToString() ) )
                                         {
                                             textValueName = tempArrayTxtValues[j];
                                             var imax1 = candidateValueList.Items.Count - 1;
