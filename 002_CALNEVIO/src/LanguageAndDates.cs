@@ -895,7 +895,7 @@ namespace CALNEVIO
 		private void SaveChanges(System.Object eventSender, System.EventArgs eventArgs)
 		{
 			// Store language choice
-			string messagesCultureCode = MessagesDropDown.SelectedValue.ToString();
+			string messagesCultureCode = MessagesDropDown.SelectedValue?.ToString() ?? CALNEVIO.Properties.Settings.Default.MessagesCultureCode;
 			// An empty code leaves the stored setting unchanged. The same rule applies to each
 			// area and to the date format below.
 			if (!string.IsNullOrEmpty(messagesCultureCode))
