@@ -543,7 +543,7 @@ namespace CALNEVIO
             {
                 foreach (DataGridViewRow selectedRow in LocationDataGrid.SelectedRows)
                 {
-                    if (selectedRow.Index >= 0)
+                    if (selectedRow.Index >= 0 && !selectedRow.IsNewRow)
                         selectedRows.Add(selectedRow.Index);
                 }
             }
@@ -551,7 +551,7 @@ namespace CALNEVIO
             {
                 foreach (DataGridViewCell selectedCell in LocationDataGrid.SelectedCells)
                 {
-                    if (selectedCell.RowIndex >= 0)
+                    if (selectedCell.RowIndex >= 0 && !LocationDataGrid.Rows[selectedCell.RowIndex].IsNewRow)
                         selectedRows.Add(selectedCell.RowIndex);
                 }
             }
