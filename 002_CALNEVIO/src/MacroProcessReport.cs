@@ -686,7 +686,7 @@ namespace CALNEVIO
 
 		/// <summary>
 		/// Copies whichever of the three logs exist into a per-session, per-index folder under the
-		/// application's Log directory. File.Copy does not overwrite, so an existing copy throws.
+		/// application's Log directory. An existing copy from an earlier run is overwritten.
 		/// </summary>
 		static void PreserveDiagnostics(WorkerContext context, int index)
 		{
@@ -694,7 +694,7 @@ namespace CALNEVIO
 			Directory.CreateDirectory(preserved);
 			foreach (string name in new[] { "stdout.log", "stderr.log", "error.log" }) {
 				string source = Path.Combine(context.Directory, name);
-				if (File.Exists(source)) File.Copy(source, Path.Combine(preserved, name));
+				if (File.Exists(source)) File.Copy(source, Path.Combine(preserved, name), true);
 			}
 			Console.Error.WriteLine("Worker diagnostics: " + preserved);
 		}
