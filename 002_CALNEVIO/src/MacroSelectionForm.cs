@@ -326,10 +326,10 @@ namespace CALNEVIO
 					// === The list is not empty because we found macros ===
 
 					// === If the option to select a particular macro was requested, look for it ===
-					if ((!string.IsNullOrEmpty(selectedMacro)) && MacroListBox.Items.Contains(selectedMacro))
+					if ((!string.IsNullOrEmpty(selectedMacro)) && macroItems.Exists(t => string.Equals(t.Item2, selectedMacro, StringComparison.OrdinalIgnoreCase)))
 					{
 						// === Select the macro ===
-						MacroListBox.SelectedItem = selectedMacro;
+						MacroListBox.SelectedIndex = macroItems.FindIndex(t => string.Equals(t.Item2, selectedMacro, StringComparison.OrdinalIgnoreCase));
 
 					}
 					else
