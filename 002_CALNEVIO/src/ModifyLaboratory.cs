@@ -997,15 +997,18 @@ namespace CALNEVIO
 		private void txtLaboratoryCode_Leave(object eventSender, EventArgs eventArgs)
 		{
 			// Runs before the globals are updated, since it may reset the text boxes from them.
-			// This handler then replaces the whole institution list with the two-entry default.
+			// This handler then fills an empty institution list with the two-entry default.
 			GetConfigFileName();
 			Globals.Laboratory.LaboratoryName = LaboratoryNameTextbox.Text;
 			Globals.Laboratory.LaboratoryCode = LaboratoryCodeTextbox.Text;
-			Globals.s_institutions = new TorroTec.CodeText[3];
-			Globals.s_institutions[1].Code = LaboratoryCodeTextbox.Text.Trim();
-			Globals.s_institutions[1].Text = LaboratoryNameTextbox.Text.Trim();
-			Globals.s_institutions[2].Code = "oth";
-			Globals.s_institutions[2].Text = TorroTec.TorroTec_Resources.Resources.Other;
+			if (Globals.s_institutions == null || Globals.s_institutions.Length <= 1)
+			{
+				Globals.s_institutions = new TorroTec.CodeText[3];
+				Globals.s_institutions[1].Code = LaboratoryCodeTextbox.Text.Trim();
+				Globals.s_institutions[1].Text = LaboratoryNameTextbox.Text.Trim();
+				Globals.s_institutions[2].Code = "oth";
+				Globals.s_institutions[2].Text = TorroTec.TorroTec_Resources.Resources.Other;
+			}
 		}
 
 		private void txtLaboratoryName_TextChanged(object eventSender, EventArgs eventArgs)
@@ -1025,11 +1028,14 @@ namespace CALNEVIO
 		{
 			Globals.Laboratory.LaboratoryName = LaboratoryNameTextbox.Text;
 			Globals.Laboratory.LaboratoryCode = LaboratoryCodeTextbox.Text;
-			Globals.s_institutions = new TorroTec.CodeText[3];
-			Globals.s_institutions[1].Code = LaboratoryCodeTextbox.Text.Trim();
-			Globals.s_institutions[1].Text = LaboratoryNameTextbox.Text.Trim();
-			Globals.s_institutions[2].Code = "oth";
-			Globals.s_institutions[2].Text = TorroTec.TorroTec_Resources.Resources.Other;
+			if (Globals.s_institutions == null || Globals.s_institutions.Length <= 1)
+			{
+				Globals.s_institutions = new TorroTec.CodeText[3];
+				Globals.s_institutions[1].Code = LaboratoryCodeTextbox.Text.Trim();
+				Globals.s_institutions[1].Text = LaboratoryNameTextbox.Text.Trim();
+				Globals.s_institutions[2].Code = "oth";
+				Globals.s_institutions[2].Text = TorroTec.TorroTec_Resources.Resources.Other;
+			}
 		}
 	}
 }
