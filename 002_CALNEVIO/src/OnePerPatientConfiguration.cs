@@ -610,11 +610,11 @@ namespace CALNEVIO
 				TimeInterval_PreviousIsolationRadioButton.Checked = withBlock.EpisodeIntervalPreviousUse;
 				TimeInterval_FirstIsolationRadioButton.Checked = !withBlock.EpisodeIntervalPreviousUse;
 				// NumericUpDown.Value throws unless the value lies between Minimum and Maximum,
-				// which are 1 and 1000 here. A negative stored interval is therefore replaced by 7
+				// which are 1 and 1000 here. A stored interval below 1 is therefore replaced by 7
 				// before it is shown, and that 7 stays in the options.
-				if (withBlock.EpisodeIntervalPrevious < 0)
+				if (withBlock.EpisodeIntervalPrevious < 1)
 					withBlock.EpisodeIntervalPrevious = 7;
-				if (withBlock.EpisodeIntervalFirst < 0)
+				if (withBlock.EpisodeIntervalFirst < 1)
 					withBlock.EpisodeIntervalFirst = 7;
 				TimeInterval_PreviousIsolationNumericUpDown.Value = (decimal) withBlock.EpisodeIntervalPrevious;
 				TimeInterval_FirstIsolationNumericUpDown.Value = (decimal) withBlock.EpisodeIntervalFirst;
