@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Data;
 using System.Drawing;
 using System.Linq;
@@ -18,6 +19,7 @@ namespace CALNEVIO
         /// </summary>
         private readonly DataTable _conditionalReportingDataTable = new DataTable();
         private readonly ExpertAbxSelectivePanels[] _expertRulesAbxPanels;
+        private readonly List<int> _comboPanelNumbers = new List<int>();
         private int[,] _drugPanels;
         private int[,] _drugPanelsSelective;
         private int _currentPanelNumber;
@@ -120,6 +122,7 @@ namespace CALNEVIO
                 if (!string.IsNullOrEmpty(Globals.s_profileNames[t]))
                 {
                     cmbAntibioticPanel.Items.Add(Globals.s_profileNames[t]);
+                    _comboPanelNumbers.Add(t);
                 }
             }
         }
@@ -306,9 +309,10 @@ namespace CALNEVIO
 
         private void cmbAntibioticPanel_SelectedIndexChanged(object eventSender, EventArgs eventArgs)
         {
-            // Combo index 0 is panel 1, matching the loop in the constructor. The number is set
-            // before LoadDrugPanel so the handlers fired while loading write to the new panel.
-            _currentPanelNumber = cmbAntibioticPanel.SelectedIndex + 1;
+            // The combo index maps to the panel number recorded by the loop in the constructor.
+            // The number is set before LoadDrugPanel so the handlers fired while loading write to
+            // the new panel.
+            _currentPanelNumber = cmbAntibioticPanel.SelectedIndex >= 0 ? _comboPanelNumbers[cmbAntibioticPanel.SelectedIndex] : 0;
             LoadDrugPanel(ref _currentPanelNumber, ref _drugPanels, ref _drugPanelsSelective);
 
             if (cmbAntibioticPanel.Visible)
@@ -321,6 +325,11 @@ namespace CALNEVIO
 
         private void cmbNumberOfResistances_SelectedIndexChanged(object eventSender, EventArgs eventArgs)
         {
+            if (cmbNumberOfResistances.SelectedIndex < 0)
+            {
+                return;
+            }
+
             _expertRulesAbxPanels[_currentPanelNumber].NumberOfFirstLineResistant = Conversions.ToShort(cmbNumberOfResistances.Text);
         }
 
