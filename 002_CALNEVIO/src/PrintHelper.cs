@@ -79,9 +79,9 @@ internal class PrintHelper
             }
         }
 
-        // More sheets are asked for until the line count reaches the last index, then the next
+        // More sheets are asked for until every line has been drawn, then the next
         // page of text starts at its first line.
-        if (CurrentLineNumber < allLines.Count() - 1)
+        if (CurrentLineNumber < allLines.Count() && (allLines.Count() != 1 || !string.IsNullOrEmpty(allLines[0])))
         {
             ev.HasMorePages = true;
         }
