@@ -136,7 +136,16 @@ internal partial class ProfileConfiguration : FormTemplate
             Globals.s_profileNames[p] = Globals.s_profileNames[o];
             Globals.s_numProfileDrugsPrimary[p] = Globals.s_numProfileDrugsPrimary[o];
             Globals.s_numProfileDrugsTotal[p] = Globals.s_numProfileDrugsTotal[o];
+            for (int Z = 0, loopTo1 = Globals.s_profileDrugs.GetUpperBound(1); Z <= loopTo1; Z++)
+            {
+                Globals.s_profileDrugs[p, Z] = Globals.s_profileDrugs[o, Z];
+            }
         }
+
+        int last = Enumerable.Count(Globals.s_profileNames) - 1;
+        Globals.s_profileNames[last] = string.Empty;
+        Globals.s_numProfileDrugsPrimary[last] = 0;
+        Globals.s_numProfileDrugsTotal[last] = 0;
     }
 
     private void cmdEdit_Click(object sender, EventArgs e)
