@@ -401,7 +401,7 @@ namespace CALNEVIO
         BeginInvoke(new System.Action(
           () =>
           {
-            if(e.Cancelled || Globals.CancelAnalysis)
+            if(e.Cancelled || e.Error != null || Globals.CancelAnalysis)
             {
               ToggleControls(true);
               return;
@@ -483,10 +483,15 @@ namespace CALNEVIO
         int[,] currentProfileConfigurations = new int[Globals.s_profileDrugs.GetLength(0),Globals.s_profileDrugs.GetLength(1)];
         Array.Copy(Globals.s_profileDrugs, currentProfileConfigurations, Globals.s_profileDrugs.Length);
 
-        RunProfileAnalysis(dataFiles, intermediateTableFilename);
-
-        //Restore the user's configurations
-        Array.Copy(currentProfileConfigurations, Globals.s_profileDrugs, currentProfileConfigurations.Length);
+        try
+        {
+          RunProfileAnalysis(dataFiles, intermediateTableFilename);
+        }
+        finally
+        {
+          //Restore the user's configurations
+          Array.Copy(currentProfileConfigurations, Globals.s_profileDrugs, currentProfileConfigurations.Length);
+        }
 
         //create the indexes
         string intermediateTablesPathAndFilename = Globals.TemporaryFilesPath + intermediateTableFilename;
