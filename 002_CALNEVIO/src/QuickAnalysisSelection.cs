@@ -1352,9 +1352,9 @@ namespace CALNEVIO
 				_workerThread = new BackgroundWorker();
 				_workerThread.DoWork += RunAnalyses;
 				_workerThread.RunWorkerCompleted += WorkerThreadCompleted;
-				// The UI culture is passed as the worker argument and applied to the worker
+				// The formatting and UI cultures are passed as the worker argument and applied to the worker
 				// thread, so translated resources and number and date formats match the form.
-				_workerThread.RunWorkerAsync(Application.CurrentCulture);
+				_workerThread.RunWorkerAsync(new[] { Application.CurrentCulture, System.Globalization.CultureInfo.CurrentUICulture });
 
 				// This is set only after the worker has started. Every earlier return (validation
 				// failure, cancelled dialog, declined overwrite) goes through the finally block,
@@ -1392,9 +1392,9 @@ namespace CALNEVIO
 			try
 			{
 
-				var argCulture = (System.Globalization.CultureInfo)e.Argument;
-				System.Threading.Thread.CurrentThread.CurrentCulture = argCulture;
-				System.Threading.Thread.CurrentThread.CurrentUICulture = argCulture;
+				var argCultures = (System.Globalization.CultureInfo[])e.Argument;
+				System.Threading.Thread.CurrentThread.CurrentCulture = argCultures[0];
+				System.Threading.Thread.CurrentThread.CurrentUICulture = argCultures[1];
 
 				if (Globals.CancelAnalysis) return;
 
@@ -1926,6 +1926,10 @@ namespace CALNEVIO
 
 		private void cmdEdit_Click(object sender, EventArgs e)
 		{
+			if (this.UserDefinedReportsListView.SelectedItems.Count == 0)
+			{
+				return;
+			}
 			FileInfo selectedReportFileInfo = ((FileInfo)this.UserDefinedReportsListView.SelectedItems[0].Tag);
 			string reportPath = selectedReportFileInfo.DirectoryName + Conversions.ToString(Path.DirectorySeparatorChar);
 			string reportName = selectedReportFileInfo.Name;
