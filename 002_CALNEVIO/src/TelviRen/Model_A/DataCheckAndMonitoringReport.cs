@@ -997,7 +997,7 @@ namespace CALNEVIO.TelviRen.Model_A
                 // The selected '' fills the sixth column that the detail sheet expects, because
                 // there is no single field value to show.
                 var getOutputWithoutTestResults = $"SELECT DISTINCT [{DataFields.ID_LAB.Export_Name}], [{DataFields.ID_SAMPLE.Export_Name}], [{DataFields.ID_ISOLATE.Export_Name}], [{DataFields.ID_SAMPLE.Export_Name + Constants.OriginalDataFieldsSuffix}], [{DataFields.ID_ISOLATE.Export_Name + Constants.OriginalDataFieldsSuffix}], '' FROM [{Constants.ModelA_TempTableName}] " +
-                    $"WHERE coalesce({string.Join(", ", AntibioticFields.Select(f => $"[{f}]"))}, @emptyString) = @emptyString";
+                    $"WHERE coalesce({string.Join(", ", AntibioticFields.Select(f => $"nullif([{f}], @emptyString)"))}, @emptyString) = @emptyString";
 
                 using (var cmd = new System.Data.SQLite.SQLiteCommand(getOutputWithoutTestResults, connection))
                 {
@@ -1011,7 +1011,7 @@ namespace CALNEVIO.TelviRen.Model_A
 
             private static int SuppressForLackOfTesting(System.Data.SQLite.SQLiteConnection connection)
             {
-                var suppressIncompleteOutputCommand = $"DELETE FROM [{Constants.ModelA_TempTableName}] WHERE coalesce({string.Join(", ", AntibioticFields.Select(f => $"[{f}]"))}, @emptyString) = @emptyString";
+                var suppressIncompleteOutputCommand = $"DELETE FROM [{Constants.ModelA_TempTableName}] WHERE coalesce({string.Join(", ", AntibioticFields.Select(f => $"nullif([{f}], @emptyString)"))}, @emptyString) = @emptyString";
 
                 using (var cmd = new System.Data.SQLite.SQLiteCommand(suppressIncompleteOutputCommand, connection))
                 {
