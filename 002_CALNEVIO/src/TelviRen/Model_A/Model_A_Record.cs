@@ -127,8 +127,8 @@ namespace CALNEVIO.TelviRen.Model_A
                             if (DrugResults[guideline].ContainsKey(testMethod))
                             {
                                 // If two lab drugs share the same guideline, method and drug code,
-                                // Add throws on the duplicate key.
-                                DrugResults[guideline][testMethod].Add(drugCode, drugResult);
+                                // the later result replaces the earlier one.
+                                DrugResults[guideline][testMethod][drugCode] = drugResult;
                             }
                             else
                             {
