@@ -1330,7 +1330,7 @@ namespace CALNEVIO.TelviRen.Model_B
             private static System.Data.DataTable IdentifyIndividualFieldWithInvalidIntegers(SQLiteConnection connection, string fieldName)
             {
                 using (SQLiteCommand command = new SQLiteCommand($"SELECT DISTINCT [{DataFields.ORIGIN.Export_Name}], [{DataFields.SPECIES.Export_Name}], [{DataFields.SPECIES_SCALE.Export_Name}], [{DataFields.SPECIES_PROD.Export_Name}], [{DataFields.MARKET_CAT.Export_Name}], [{DataFields.REASON.Export_Name}], [{DataFields.SPECIMEN.Export_Name}], [{DataFields.MICROORG.Export_Name}], [{DataFields.MICROORG_SEROTYPE.Export_Name}], [{DataFields.RES_PHENOTYPE.Export_Name}] " +
-                                                                $"FROM [{Constants.ModelB_TempTableName}] WHERE coalesce([{fieldName}], @emptyString) <> @emptyString AND (CAST([{fieldName}] AS INTEGER) IS NULL OR CAST([{fieldName}] AS INTEGER) < @zero)",
+                                                                $"FROM [{Constants.ModelB_TempTableName}] WHERE coalesce([{fieldName}], @emptyString) <> @emptyString AND (TRIM([{fieldName}]) GLOB '*[^0-9]*' OR CAST([{fieldName}] AS INTEGER) < @zero)",
                                                                 connection))
                 {
                     command.Parameters.AddWithValue("@emptyString", string.Empty);
@@ -1344,7 +1344,7 @@ namespace CALNEVIO.TelviRen.Model_B
             /// </summary>
             private static int SuppressIndividualFieldWithInvalidIntegers(SQLiteConnection connection, string fieldName)
             {
-                using (SQLiteCommand command = new SQLiteCommand($"DELETE FROM [{Constants.ModelB_TempTableName}] WHERE coalesce([{fieldName}], @emptyString) <> @emptyString AND (CAST([{fieldName}] AS INTEGER) IS NULL OR CAST([{fieldName}] AS INTEGER) < @zero)",
+                using (SQLiteCommand command = new SQLiteCommand($"DELETE FROM [{Constants.ModelB_TempTableName}] WHERE coalesce([{fieldName}], @emptyString) <> @emptyString AND (TRIM([{fieldName}]) GLOB '*[^0-9]*' OR CAST([{fieldName}] AS INTEGER) < @zero)",
                                                                 connection))
                 {
                     command.Parameters.AddWithValue("@emptyString", string.Empty);
