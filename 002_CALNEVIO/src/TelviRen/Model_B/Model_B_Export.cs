@@ -107,7 +107,7 @@ namespace CALNEVIO.TelviRen.Model_B
             // drop then recreate temp tables
             // ----------
 
-            using (SQLiteCommand command = new SQLiteCommand(string.Format("DROP TABLE IF EXISTS [{0}]", Constants.ModelA_TempTableName), connection))
+            using (SQLiteCommand command = new SQLiteCommand(string.Format("DROP TABLE IF EXISTS [{0}]", Constants.ModelB_TempTableName), connection))
             {
                 command.ExecuteNonQuery();
             }
