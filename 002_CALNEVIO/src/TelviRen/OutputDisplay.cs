@@ -209,7 +209,11 @@ namespace CALNEVIO.TelviRen
 			// Selects every visible row so the copy includes the whole filtered table. Header text
 			// is included through ClipboardCopyMode.
 			this.OutputDisplayDataGrid.SelectAll();
-			Clipboard.SetDataObject(this.OutputDisplayDataGrid.GetClipboardContent());
+			var clipboardContent = this.OutputDisplayDataGrid.GetClipboardContent();
+			if (clipboardContent != null)
+			{
+				Clipboard.SetDataObject(clipboardContent);
+			}
 		}
 
 		#endregion
