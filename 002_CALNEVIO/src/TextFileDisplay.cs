@@ -207,6 +207,8 @@ namespace CALNEVIO
                         tempstring += "\r\n  You can use Word or Notepad to view the complete file.";
                         tempstring += "\r\n  Or use Print to print out the complete file.";
                         TextFileTextBox.Text = tempstring;
+                        // Only part of the file is shown, so it stays read-only.
+                        EditButton.Enabled = false;
                     }
                     else
                     {
