@@ -143,7 +143,7 @@ namespace CALNEVIO.WelveTecExports
                     // The last character is the unit: "m" months, "d" days, and any other unit
                     // that matches NonYearAges is treated as weeks.
                     var unit = _age.Last().ToString().ToLowerInvariant();
-                    var intValue = int.Parse(_age.Replace(unit, string.Empty));
+                    var intValue = int.Parse(_age.Remove(_age.Length - 1));
 
                     int fromYears;
                     switch (unit)
