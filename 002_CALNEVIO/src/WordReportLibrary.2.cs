@@ -268,6 +268,10 @@ namespace CALNEVIO
             {
                 if (lastP.Descendants<Drawing>().Any())
                 {
+                    if (lastP.ParagraphProperties == null)
+                    {
+                        lastP.PrependChild(new ParagraphProperties());
+                    }
                     lastP.ParagraphProperties.KeepNext = new KeepNext();
                 }
             }
