@@ -237,7 +237,7 @@ namespace CALNEVIO
                     {
                         // The loop index is copied into a local that the lambda below captures.
                         int columnIndex = c;
-                        if (values.All(thisRow => string.IsNullOrEmpty(thisRow[columnIndex])))
+                        if (values.All(thisRow => columnIndex >= thisRow.Length || string.IsNullOrEmpty(thisRow[columnIndex])))
                         {
                             emptyColumns.Add(columnIndex);
                         }
@@ -317,7 +317,7 @@ namespace CALNEVIO
                             // empty columns, and stops once currentColumn reaches the column cap.
                             for (int c = maxIndex, loopTo2 = headers.Count() - 1; c <= loopTo2; c++)
                             {
-                                if (currentColumn >= MaximumWordTableColumns)
+                                if (currentColumn > MaximumWordTableColumns)
                                 {
                                     break;
                                 }
@@ -390,7 +390,7 @@ namespace CALNEVIO
                                 // rather than the header count.
                                 for (int c = maxIndex, loopTo2 = values[r].Length - 1; c <= loopTo2; c++)
                                 {
-                                    if (currentColumn >= MaximumWordTableColumns)
+                                    if (currentColumn > MaximumWordTableColumns)
                                     {
                                         break;
                                     }
