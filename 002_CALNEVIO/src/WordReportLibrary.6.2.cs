@@ -201,7 +201,7 @@ namespace CALNEVIO
                         {
                             // Values are rounded to one decimal, so the labels may not add up to
                             // exactly 100. For example, 1,1,1 give 33.3 each.
-                            return Math.Round(currentValue * 100 / totalOfValues, 1);
+                            return totalOfValues == decimal.Zero ? decimal.Zero : Math.Round(currentValue * 100 / totalOfValues, 1);
                         }
                         else
                         {
