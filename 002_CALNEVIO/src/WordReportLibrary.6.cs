@@ -209,8 +209,8 @@ namespace CALNEVIO
                         decimal sumY = 0;
 
                         // The total covers only the displayed slices, so grouping does not change
-                        // the percentages. If all displayed values are zero, the division below
-                        // throws a DivideByZeroException.
+                        // the percentages. If all displayed values are zero, the values are left
+                        // as they are.
                         if (convertValuesToPercentages)
                             sumY = categoryItems.Sum(r => r.value);
 
@@ -221,7 +221,7 @@ namespace CALNEVIO
                             // With slices 50, 20, 10, 8, 5 and All others 5, the total is 98, so
                             // 50 becomes Math.Round(5000/98, 1) = 51.0. Each slice is rounded
                             // separately, so the labels may not add up to exactly 100.
-                            if (convertValuesToPercentages)
+                            if (convertValuesToPercentages && sumY != 0)
                                 tmp = Math.Round(tmp * 100 / sumY, 1);
 
                             return tmp;
