@@ -47,8 +47,9 @@ namespace CALNEVIO
         public void LoadUserSpeciesForm(Drug.TestCodes testMethod_)
         {
             TestMethod = testMethod_;
-            // Reset so RetrieveFormOptions reports a cancel until both an organism and a drug are
-            // chosen.
+            // Reset so RetrieveFormOptions reports a cancel until OK is pressed with both an
+            // organism and a drug chosen.
+            _locCancel = true;
             _locOrganismCode = string.Empty;
             _locDrugNumber = 0;
         }
