@@ -1150,6 +1150,8 @@ namespace CALNEVIO
 				}
 				else if (dictFileFormat3 == DataFileFormats.SQLite)
 				{
+					try
+					{
 					using (SQLiteConnection DBLink = new SQLiteConnection(SQLite_Database.GetSQLiteConnectionString(this._codeFileInfo.DictFilePath + this._codeFileInfo.DictFileName, false)))
 					{
 						DBLink.Open();
@@ -1164,9 +1166,16 @@ namespace CALNEVIO
 							}
 						}
 					}
+					}
+					catch (Exception)
+					{
+						isValid = false;
+					}
 				}
 				else if (dictFileFormat3 == DataFileFormats.dBASE)
 				{
+					try
+					{
 					int recordCount = 0;
 					ushort fieldCountTemp = 0;
 					DataField[] schema = dBASE_Library.GetSchema(this._codeFileInfo.DictFilePath + this._codeFileInfo.DictFileName, ref recordCount, ref fieldCountTemp);
@@ -1176,6 +1185,11 @@ namespace CALNEVIO
 					for (int j = 1; j <= schema.Length - 1; j++)
 					{
 						fieldNames[j] = schema[j].dbName;
+					}
+					}
+					catch (Exception)
+					{
+						isValid = false;
 					}
 				}
 			}
