@@ -18,8 +18,8 @@ namespace CALNEVIO
 			//set original values in case we cancel
 			_originalDrugName = TheDrugName;
 			_originalDiskPotency = TheDiskPotency;
-			// Reset so that a reused form does not report an earlier cancel.
-			_cancelAbx = false;
+			// Treat any close other than OK as a cancel; OK clears this flag.
+			_cancelAbx = true;
 			txtAntibioticCode.Enabled = false;
 			txtAntibioticCode.Text = TheDrugCode;
 
@@ -76,6 +76,7 @@ namespace CALNEVIO
 				MessageBox.Show(TorroTec.TorroTec_Resources.Resources.YouMustEnterTheNameOfTheAntibiotic);
 				txtAntibioticName.Focus();
             } else {
+				_cancelAbx = false;
 				this.Close();
 			}
         }
