@@ -210,9 +210,11 @@ namespace CALNEVIO
 
                 // Within one organism and pair of row variables, rows are ordered by resistant
                 // count and then missing count before the profile key.
+                if (m1_AnalysisSummaryRowVariable1 == 3)
+                    sqlQueryDescending += $", [{CommonFields.ResistanceProfiles.NumberOfClassesNonsusceptible}]";
                 sqlQueryDescending += $", [{CommonFields.ResistanceProfiles.NumberResistant}], [{CommonFields.ResistanceProfiles.NumberMissing}]";
 
-                // Only options 0 and 1 add a sort key; the value used by option 2, the resistant
+                // Only options 0 and 1 add a sort key here (option 3 adds its key above); the value used by option 2, the resistant
                 // count, is already in the key above.
                 switch (m1_AnalysisSummaryRowVariable1)
                 {
@@ -305,30 +307,6 @@ namespace CALNEVIO
                     string currentMDR2 = DatabaseHelper.NullSafeString(rdrProfileListingQuery[CommonFields.ResistanceProfiles.MDR]);
                     string currentXDR2 = DatabaseHelper.NullSafeString(rdrProfileListingQuery[CommonFields.ResistanceProfiles.XDR]);
                     string currentPDR = DatabaseHelper.NullSafeString(rdrProfileListingQuery[CommonFields.ResistanceProfiles.PDR]);
-
-                    // A row counts as MDR only when its MDR field holds exactly the same text as
-                    // the MDR column name constant.
-                    if (currentMDR2 == CommonFields.ResistanceProfiles.MDR)
-                    {
-                        currentMDRCases++; // Counter for an organism.
-                    }
-
-                    // XDR also counts when the field equals the true-XDR resource text or contains
-                    // the possible-XDR text, so possible cases are included in the count.
-                    if (currentXDR2 == CommonFields.ResistanceProfiles.XDR ||
-                        currentXDR2.Contains(Resources.PossibleXdr) ||
-                        currentXDR2 == Resources.TrueXDR)
-                    {
-                        currentXDRCases++; // Counter for an organism.
-                    }
-
-                    // PDR counts exact matches only, either the PDR constant or the possible-PDR
-                    // resource text.
-                    if (currentPDR == CommonFields.ResistanceProfiles.PDR ||
-                        currentPDR == Resources.PossiblePdr)
-                    {
-                        currentPDRCases++;
-                    }
 
                     // Which field will be used to sort data by the text year fields?
                     switch (m1_AnalysisSummaryRowVariable1)
@@ -626,6 +604,30 @@ namespace CALNEVIO
                         }
                     }
 
+                    // A row counts as MDR only when its MDR field holds exactly the same text as
+                    // the MDR column name constant.
+                    if (currentMDR2 == CommonFields.ResistanceProfiles.MDR)
+                    {
+                        currentMDRCases++; // Counter for an organism.
+                    }
+
+                    // XDR also counts when the field equals the true-XDR resource text or contains
+                    // the possible-XDR text, so possible cases are included in the count.
+                    if (currentXDR2 == CommonFields.ResistanceProfiles.XDR ||
+                        currentXDR2.Contains(Resources.PossibleXdr) ||
+                        currentXDR2 == Resources.TrueXDR)
+                    {
+                        currentXDRCases++; // Counter for an organism.
+                    }
+
+                    // PDR counts exact matches only, either the PDR constant or the possible-PDR
+                    // resource text.
+                    if (currentPDR == CommonFields.ResistanceProfiles.PDR ||
+                        currentPDR == Resources.PossiblePdr)
+                    {
+                        currentPDRCases++;
+                    }
+
                     // Every row adds one isolate to the open group.
                     isolatesInProfileRow++;
 
@@ -750,10 +752,11 @@ namespace CALNEVIO
                                     if (patientsInProfileRow != 0)
                                     {
                                         // The percentage is the column count divided by the
-                                        // group's patient count, formatted with P0 after the
+                                        // group's patient count (isolate count when
+                                        // ProfileSummaryByIsolate is set), formatted with P0 after the
                                         // heading in brackets. Example: 3 of 4 patients gives 75
                                         // percent. With no patients counted, the text is empty.
-                                        resultString = $"{temporaryString} ({column1NumberIsolates / (double)patientsInProfileRow:P0})";
+                                        resultString = $"{temporaryString} ({column1NumberIsolates / (double)(Globals.s_analysisOptions.ProfileSummaryByIsolate ? isolatesInProfileRow : patientsInProfileRow):P0})";
                                     }
 
                                     else
