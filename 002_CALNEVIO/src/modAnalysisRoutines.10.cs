@@ -1032,9 +1032,13 @@ namespace CALNEVIO
                     }
                     else
                     {
-                        // With no proxies under combined methods, only the value is cleared. The
-                        // other current variables keep what they held.
+                        // With no proxies under combined methods, the value, result string, test
+                        // method and breakpoints are cleared.
                         currentResultValue = 0f;
+                        currentResultString = string.Empty;
+                        currentTestMethod = 0;
+                        currentBreakpointS = 0f;
+                        currentBreakpointR = 0f;
                     }
                 }
 
