@@ -842,6 +842,11 @@ namespace CALNEVIO
                     // Zero marks "no result". A proxy whose genuine value is 0 is treated as
                     // unreported and cannot be chosen.
                     finalTestResultValue = 0f; // This means no result yet.
+                    finalTestResultString = string.Empty;
+                    newFirstEndPointCode = 0;
+                    firstReportedEndpointValue = 0f;
+                    secondReportedEndpointValue = 0f;
+                    currentTestAdditionalInfo = string.Empty;
                     for (int proxyIndex = 1; proxyIndex <= howMany; proxyIndex++)
                     {
                         // Takes the proxyIndex-th 4-character slot at offset 1 + (proxyIndex - 1)
@@ -879,7 +884,7 @@ namespace CALNEVIO
                     }
                     // The chosen proxy's result, breakpoints and QC text replace the loop's
                     // last-read values. If no proxy reported, all of these become the zero and
-                    // empty defaults from the first proxy found.
+                    // empty defaults set before the proxy loop.
                     currentTestResultValue = finalTestResultValue;
                     currentTestResultString = finalTestResultString;
                     newBreakpointCode = newFirstEndPointCode;
