@@ -204,7 +204,7 @@ namespace CALNEVIO
                         // Each patient lands in exactly one category, the most resistant one
                         // flagged, in this order: resistant, resistant unknown, non-susceptible,
                         // non-susceptible unknown, intermediate, intermediate unknown, SDD, SDD
-                        // unknown, susceptible.
+                        // unknown, susceptible, susceptible unknown, unknown.
                         case AnalysisOptions.OnePerPatientOptions.MostResistantResultByAbx:
                         {
                             if (s_resistantFlag[ab] == 1)
@@ -241,18 +241,15 @@ namespace CALNEVIO
                             }
                             else if (s_susceptibleFlag[ab] == 1)
                             {
-                                // In the susceptible case the patient also adds to the
-                                // susceptible-unknown or unknown rate, so these two sums can
-                                // overlap with the susceptible sum.
                                 s_susceptibleRates[ab]++;
-                                if (s_susceptibleUnkFlag[ab] == 1)
-                                {
-                                    s_susceptibleUnknownRates[ab] += 1;
-                                }
-                                else if (s_unknownFlag[ab] == 1)
-                                {
-                                    s_unknownRates[ab] += 1;
-                                }
+                            }
+                            else if (s_susceptibleUnkFlag[ab] == 1)
+                            {
+                                s_susceptibleUnknownRates[ab] += 1;
+                            }
+                            else if (s_unknownFlag[ab] == 1)
+                            {
+                                s_unknownRates[ab] += 1;
                             }
 
                             // The patient counts as tested for this drug if any listed flag is
