@@ -194,6 +194,7 @@ namespace CALNEVIO
                                 s_susceptibleCount[iCount] +
                                 s_unknownCount[iCount] +
                                 s_nonSusceptibleCount[iCount] +
+                                s_nonSusceptibleUnkCount[iCount] +
                                 s_resistantUnkCount[iCount] +
                                 s_susceptibleUnkCount[iCount] +
                                 s_wildTypeCount[iCount] +
@@ -768,10 +769,10 @@ namespace CALNEVIO
 
         internal static bool TryParseFloat(ref string drugResultString, ref float retVal)
         {
-            // Only whole-number text parses; decimal text such as "0.5" fails. On failure the
+            // Whole-number and decimal text such as "0.5" both parse. On failure the
             // output becomes 0 and false is returned.
-            bool retValBool = int.TryParse(drugResultString, out int intRetVal);
-            retVal = intRetVal;
+            bool retValBool = float.TryParse(drugResultString, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, out float floatRetVal);
+            retVal = floatRetVal;
             return retValBool;
         }
     }
