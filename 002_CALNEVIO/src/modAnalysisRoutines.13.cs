@@ -78,8 +78,8 @@ namespace CALNEVIO
                 bool theExpertRuleLogical = false;
                 // On/off flags for five interpretation rules, indexed 1 to 5: MRS, ESBL-CONFIRMED,
                 // ESBL-AMPC-PROBABLE, BLNAR-HFLU, and INDUCIBLE-CLINDA or MLS-DTEST sharing index
-                // 5. The array is given its six slots only when rules are reinitialised for
-                // interpretation changes.
+                // 5. The array is given its six slots when rules are reinitialised for
+                // interpretation changes, or otherwise at the first INTERPRETATION RULE line.
                 bool[] ifExpertRuleAntibiotic = Array.Empty<bool>();
                 string theExpertRuleHeading = string.Empty;
                 // Set only by an ANTIBIOTIC PANEL line and not cleared between rules, so every
@@ -502,6 +502,14 @@ namespace CALNEVIO
                                                         // not listed change nothing. INDUCIBLE-CLINDA and
                                                         // MLS-DTEST both control flag 5.
                                                         string theInterpretationRule = theInput.NullSafeUpperInvariant();
+                                                        if (ifExpertRuleAntibiotic.Length == 0)
+                                                        {
+                                                            ifExpertRuleAntibiotic = new bool[6];
+                                                            for (i = 1, j = Information.UBound(ifExpertRuleAntibiotic, 1); i <= j; i++)
+                                                            {
+                                                                ifExpertRuleAntibiotic[i] = (i != 2 && i != 3);
+                                                            }
+                                                        }
                                                         if (theParameter.NullSafeUpperInvariant() == "INACTIVE")
                                                         {
                                                             switch (theInterpretationRule ?? "")
@@ -655,7 +663,7 @@ namespace CALNEVIO
                                                                             // is the range as written.
                                                                             criteria.DisplayTextEnglish = theInput;
                                                                             criteria.DisplayText = criteria.DisplayTextEnglish;
-                                                                            criteria.StartAge = Strings.Left(theInput, dashPos - 1).Trim();
+                                                                            criteria.StartAge = dashPos > 0 ? Strings.Left(theInput, dashPos - 1).Trim() : theInput.Trim();
                                                                             criteria.EndAge = Strings.Mid(theInput, dashPos + 1).Trim();
                                                                         }
                                                                         else if (theFieldName == (CommonFields.Specimen.SpecimenType ?? ""))
@@ -703,7 +711,7 @@ namespace CALNEVIO
                                                                             criteria.DisplayTextEnglish = criteria.DisplayText;
                                                                         }
                                                                     }
-                                                                    else if (theFieldType == (FieldTypes.Date_ ?? "") && DateTime.TryParse(Strings.Left(theInput, dashPos - 1).Trim(), out startDate) && DateTime.TryParse(Strings.Mid(theInput, dashPos + 1).Trim(), out endDate))
+                                                                    else if (theFieldType == (FieldTypes.Date_ ?? "") && dashPos > 0 && DateTime.TryParse(Strings.Left(theInput, dashPos - 1).Trim(), out startDate) && DateTime.TryParse(Strings.Mid(theInput, dashPos + 1).Trim(), out endDate))
                                                                     {
                                                                         // Both sides of the first '-' must parse as dates,
                                                                         // so the start date must be written without dashes.
