@@ -645,12 +645,12 @@ internal static partial class modAnalysisRoutines
             rowText3 = String.Empty;
             columnText = String.Empty;
             //first we determine the desired rows -- could be up to three dimensions
-            if (Strings.InStr(parameterParenth, "Rows", CompareMethod.Binary) != 0)
+            if (Strings.InStr(parameterParenth, "Rows", CompareMethod.Text) != 0)
             {
                 // Mid is 1-based, so the keyword position plus its length is the first character
                 // after "ROWS", and the extra + 1 skips one more character. The same applies after
                 // "=", so the value is expected to follow one separating character.
-                string stringPiece = Strings.Mid(parameterParenth, Strings.InStr(parameterParenth, "ROWS", CompareMethod.Binary) + Strings.Len("ROWS") + 1).Trim();
+                string stringPiece = Strings.Mid(parameterParenth, Strings.InStr(parameterParenth, "ROWS", CompareMethod.Text) + Strings.Len("ROWS") + 1).Trim();
                 stringPiece = Strings.Mid(stringPiece, Strings.InStr(stringPiece, "=", CompareMethod.Binary) + Strings.Len("=") + 1).Trim();
                 if (Strings.InStr(stringPiece, ",", CompareMethod.Binary) > 0)
                 {
@@ -703,11 +703,11 @@ internal static partial class modAnalysisRoutines
             }
 
             //then any specified columns
-            if (Strings.InStr(parameterParenth, "Columns", CompareMethod.Binary) != 0)
+            if (Strings.InStr(parameterParenth, "Columns", CompareMethod.Text) != 0)
             {
                 // The column text runs to the end of the string with no cut at a comma, so
                 // anything after COLUMNS becomes part of the column.
-                columnText = Strings.Mid(parameterParenth, Strings.InStr(parameterParenth, "COLUMNS", CompareMethod.Binary) + Strings.Len("COLUMNS") + 1).Trim();
+                columnText = Strings.Mid(parameterParenth, Strings.InStr(parameterParenth, "COLUMNS", CompareMethod.Text) + Strings.Len("COLUMNS") + 1).Trim();
                 columnText = Strings.Mid(columnText, Strings.InStr(columnText, "=", CompareMethod.Binary) + Strings.Len("=") + 1).Trim();
 
                 //now for the time log at the end - if any
