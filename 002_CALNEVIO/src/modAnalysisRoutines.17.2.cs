@@ -1263,8 +1263,7 @@ namespace CALNEVIO
                         }
 
                         // mecA and PBP2a are only mapped for S. aureus. Values other than
-                        // 1/+/2/-/9/blank fall through, so the result keeps whatever it was on an
-                        // earlier row.
+                        // 1/+/2/- are treated as unknown.
                         if (organism == "sau")
                         {
                             switch (mrsa ?? "")
@@ -1301,6 +1300,7 @@ namespace CALNEVIO
 
                                 case "9":
                                 case "":
+                                default:
                                     {
                                         if (earsNetCountry)
                                         {
@@ -1371,6 +1371,7 @@ namespace CALNEVIO
 
                                 case "9":
                                 case "":
+                                default:
                                     {
                                         if (earsNetCountry)
                                         {
