@@ -753,8 +753,8 @@ namespace CALNEVIO
                                                                             L_Criterion.DisplayText = L_Criterion.DisplayTextEnglish;
                                                                             // For "0-5", X3 is 2, StartAge is "0" and EndAge is
                                                                             // "5". The ages stay as text.
-                                                                            L_Criterion.StartAge = Strings.Left(J_LeftVar, X3 - 1).Trim();
-                                                                            L_Criterion.EndAge = Strings.Mid(J_LeftVar, X3 + 1).Trim();
+                                                                            L_Criterion.StartAge = (X3 > 0 ? Strings.Left(J_LeftVar, X3 - 1) : J_LeftVar).Trim();
+                                                                            L_Criterion.EndAge = (X3 > 0 ? Strings.Mid(J_LeftVar, X3 + 1) : J_LeftVar).Trim();
                                                                         }
                                                                         else if (L_FieldName == (CommonFields.Specimen.SpecimenType ?? ""))
                                                                         {
@@ -932,7 +932,7 @@ namespace CALNEVIO
 
                                     // The last rule has no following start keyword to trigger its
                                     // save, so it is saved here.
-                                    if (L_NewRule)
+                                    if (L_NewRule && TheExpertRuleType != "MODIFY ANTIBIOTIC INTERPRETATIONS")
                                     {
                                         // CHECK THE LAST RULE IN THE FILE
                                         CheckAndSaveExpertRule(L_SelectiveFrom, L_RuleZero, L_OtherResultsCriteria,
@@ -973,6 +973,7 @@ namespace CALNEVIO
                                         L_RuleV02_CritB = 0;
                                         L_IsolatesCriterion = false;
                                         L_AbxCriterion = false;
+                                        L_OtherResultsCriteria = false;
                                         L_NewRule = true; // NOW WE'RE DEALING WITH A NEW RULE
 
                                         L_RuleZero1.RuleDescriptionEnglish = DatabaseHelper.NullSafeString(row[ExpertRuleColumns.Description.ColumnName]);
