@@ -262,7 +262,7 @@ namespace CALNEVIO
                                         // The format keeps at most one decimal, and Conversion.Val
                                         // turns the string back into a number. Example: 33.3333
                                         // becomes "33.3", then 33.3; 50 becomes "50".
-                                        string finalValueToCheckString = valueToCheck.ToString("##0.#");
+                                        string finalValueToCheckString = valueToCheck.ToString("##0.#", System.Globalization.CultureInfo.InvariantCulture);
                                         AddParameterByName(s_multiSuscInsertCmd, "@" + variable + s_analysisLabDrugs[Globals.s_analysisCurrentLabDrugs[drugIdx].DrugNumber].DrugCodeComplete, s_multiSuscParameters, Conversion.Val(finalValueToCheckString));
                                         // The tested count is bound as a digit string, and it is
                                         // rebound with the same value for every summary type of
