@@ -121,22 +121,22 @@ namespace CALNEVIO
                     case "GRA":
                         organism.Code = organism.Code.NullSafeUpperInvariant();
                         organism.Name = Resources.SalmonellaSpGroupA;
-                        organism.TypeValue = TorroTec.OrganismGroups.GramPositiveOrganisms.TypeValue;
+                        organism.TypeValue = TorroTec.OrganismGroups.GramNegativeOrganisms.TypeValue;
                         break;
                     case "GRB":
                         organism.Code = organism.Code.NullSafeUpperInvariant();
                         organism.Name = Resources.SalmonellaSpGroupB;
-                        organism.TypeValue = TorroTec.OrganismGroups.GramPositiveOrganisms.TypeValue;
+                        organism.TypeValue = TorroTec.OrganismGroups.GramNegativeOrganisms.TypeValue;
                         break;
                     case "GRC":
                         organism.Code = organism.Code.NullSafeUpperInvariant();
                         organism.Name = Resources.SalmonellaSpGroupC;
-                        organism.TypeValue = TorroTec.OrganismGroups.GramPositiveOrganisms.TypeValue;
+                        organism.TypeValue = TorroTec.OrganismGroups.GramNegativeOrganisms.TypeValue;
                         break;
                     case "GRD":
                         organism.Code = organism.Code.NullSafeUpperInvariant();
                         organism.Name = Resources.SalmonellaSpGroupD;
-                        organism.TypeValue = TorroTec.OrganismGroups.GramPositiveOrganisms.TypeValue;
+                        organism.TypeValue = TorroTec.OrganismGroups.GramNegativeOrganisms.TypeValue;
                         break;
                     case "MAX":
                         organism.Code = organism.Code.NullSafeUpperInvariant();
