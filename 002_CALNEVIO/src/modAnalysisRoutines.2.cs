@@ -142,22 +142,22 @@ namespace CALNEVIO
           case "GRA":
             theOrganism.Code = theOrganism.Code.NullSafeUpperInvariant();
             theOrganism.Name = Resources.SalmonellaSpGroupA;
-            theOrganism.TypeValue = OrganismGroups.GramPositiveOrganisms.TypeValue;
+            theOrganism.TypeValue = OrganismGroups.GramNegativeOrganisms.TypeValue;
             break;
           case "GRB":
             theOrganism.Code = theOrganism.Code.NullSafeUpperInvariant();
             theOrganism.Name = Resources.SalmonellaSpGroupB;
-            theOrganism.TypeValue = OrganismGroups.GramPositiveOrganisms.TypeValue;
+            theOrganism.TypeValue = OrganismGroups.GramNegativeOrganisms.TypeValue;
             break;
           case "GRC":
             theOrganism.Code = theOrganism.Code.NullSafeUpperInvariant();
             theOrganism.Name = Resources.SalmonellaSpGroupC;
-            theOrganism.TypeValue = OrganismGroups.GramPositiveOrganisms.TypeValue;
+            theOrganism.TypeValue = OrganismGroups.GramNegativeOrganisms.TypeValue;
             break;
           case "GRD":
             theOrganism.Code = theOrganism.Code.NullSafeUpperInvariant();
             theOrganism.Name = Resources.SalmonellaSpGroupD;
-            theOrganism.TypeValue = OrganismGroups.GramPositiveOrganisms.TypeValue;
+            theOrganism.TypeValue = OrganismGroups.GramNegativeOrganisms.TypeValue;
             break;
           case "MAX":
             theOrganism.Code = theOrganism.Code.NullSafeUpperInvariant();
