@@ -626,9 +626,9 @@ namespace CALNEVIO
                 #region " --> GET THE DATA VALUE FOR 'ROWS' "
 
                 // Get the data value for 'Rows'
-                if (InStr(parameterParenth, "Rows", CompareMethod.Binary) != 0)
+                if (InStr(parameterParenth, "Rows", CompareMethod.Text) != 0)
                 {
-                    string thePart = Mid(parameterParenth, InStr(parameterParenth, "ROWS", CompareMethod.Binary) + Len("ROWS") + 1).Trim();
+                    string thePart = Mid(parameterParenth, InStr(parameterParenth, "ROWS", CompareMethod.Text) + Len("ROWS") + 1).Trim();
                     thePart = Mid(thePart, InStr(thePart, "=", CompareMethod.Binary) + Len("=") + 1).Trim();
                     if (InStr(thePart, ",", CompareMethod.Binary) > 0)
                     {
