@@ -360,7 +360,7 @@ namespace CALNEVIO
                                                 // Column 0 is skipped in the copy loop below for the
                                                 // same reason.
                                                 TorroTec.DataField[] fieldsWithoutRowIndex = RemoveRowIndexField(m_MainTempFileFields);
-                                                using (var dbCommand = new SQLiteCommand($"SELECT * FROM [{icoOrgRecSetName}] ORDER BY {sequenceInformation} COLLATE NOCASE", dbConnection))
+                                                using (var dbCommand = new SQLiteCommand(nosoOrgGroupFileIsValid ? $"SELECT s.* FROM [{icoOrgRecSetName}] s LEFT JOIN [OrgGroups] groups ON s.[ORGANISM] = groups.[OrgCode] ORDER BY {sequenceInformation} COLLATE NOCASE" : $"SELECT * FROM [{icoOrgRecSetName}] ORDER BY {sequenceInformation} COLLATE NOCASE", dbConnection))
                                                 {
                                                     using (var recordSet2 = dbCommand.ExecuteReader())
                                                     {
@@ -1282,7 +1282,7 @@ namespace CALNEVIO
                                         // The per-patient column flags are reset when a new
                                         // patient or group starts, so each patient is counted at
                                         // most once per column.
-                                        s_patientColumnFlag = new bool[summaryColumnCount + 1];
+                                        s_patientColumnFlag = new bool[201];
                                     }
 
                                     if (Globals.s_analysisOptions.OnePerPatientOption == AnalysisOptions.OnePerPatientOptions.NoOnePerPatient)
