@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.Linq;
 using TorroTec;
 using TorroTec.TorroTec_Resources;
@@ -653,7 +654,7 @@ namespace CALNEVIO
                         item = $"0{item}";
                     }
 
-                    if (float.TryParse(item, out float outVal))
+                    if (float.TryParse(item, NumberStyles.Float, CultureInfo.InvariantCulture, out float outVal))
                     {
                         if (MIC_Value <= outVal)
                         {
@@ -671,7 +672,7 @@ namespace CALNEVIO
                             item = $"0{item}";
                         }
 
-                        if (float.TryParse(item, out float outVal))
+                        if (float.TryParse(item, NumberStyles.Float, CultureInfo.InvariantCulture, out float outVal))
                         {
                             if (MIC_Value >= outVal)
                             {
@@ -686,7 +687,7 @@ namespace CALNEVIO
                             item = $"0{item}";
                         }
 
-                        if (float.TryParse(item, out float outVal))
+                        if (float.TryParse(item, NumberStyles.Float, CultureInfo.InvariantCulture, out float outVal))
                         {
                             if (MIC_Value <= outVal)
                             {
