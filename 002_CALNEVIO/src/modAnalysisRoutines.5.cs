@@ -92,9 +92,9 @@ namespace CALNEVIO
                                     }
                                 case "m":
                                     {
-                                        // Produces a month-year string such as '05-2021', month
+                                        // Produces a year-month string such as '2021-05', year
                                         // first.
-                                        summaryVariableSortMask = $"strftime('%m-%Y', [{summaryVariableName}])";
+                                        summaryVariableSortMask = $"strftime('%Y-%m', [{summaryVariableName}])";
                                         break;
                                     }
                                 case "q":
@@ -514,6 +514,8 @@ namespace CALNEVIO
 
                         // in a datafile name, the country code can only be at most 3 characters long (to total 11 including a possible dot separator and the 3-digit lab code)
                         if (startPos >= 4)
+                            s_fileCountryCode = Strings.Mid(theFileName, startPos - 3, 3).NullSafeUpperInvariant();
+                        else
                             s_fileCountryCode = string.Empty;
                         break;
                     }
@@ -833,12 +835,13 @@ namespace CALNEVIO
                     case (AnalysisStudyTypes.SpaceTimeClustering or AnalysisStudyTypes.SpaceTimePermutation):
                         {
                             int a1col = 1;
+                            statementFormat += " 1 = 1";
 
                             if (m1_AnalysisSummaryRowVariable1 == -1)
                             {
-                                // Space-time studies have no organism condition, so the first row
-                                // variable's condition follows WHERE directly, without AND.
-                                statementFormat += $" (CASE TRIM([{CommonFields.ResistanceProfiles.Profile}]) WHEN '' THEN @susceptible ELSE [{CommonFields.ResistanceProfiles.Profile}] END) = @profile";
+                                // Space-time studies have no organism condition, so an always-true
+                                // condition follows WHERE and each row variable adds an AND.
+                                statementFormat += $" AND (CASE TRIM([{CommonFields.ResistanceProfiles.Profile}]) WHEN '' THEN @susceptible ELSE [{CommonFields.ResistanceProfiles.Profile}] END) = @profile";
                                 sqlParameterNumbers.Add("@susceptible", sqlParameterNumbers.Count);
                                 sqlParameterNumbers.Add("@profile", sqlParameterNumbers.Count);
                             }
@@ -846,7 +849,7 @@ namespace CALNEVIO
                             {
                                 // a1col numbers the CODEn columns in the same way
                                 // summaryColumnNumber does in the resistance-profile branch.
-                                statementFormat += $" [CODE{a1col}] = @var{a1col}";
+                                statementFormat += $" AND [CODE{a1col}] = @var{a1col}";
                                 sqlParameterNumbers.Add($"@var{a1col}", sqlParameterNumbers.Count);
                                 a1col++;
                             }
