@@ -69,9 +69,9 @@ namespace CALNEVIO
 
                         case "m":
                             {
-                                // Month key is "mm-yyyy" text. For example, 2021-05-10 gives
-                                // "05-2021".
-                                SummaryRowVariableSort = string.Format("strftime('%m-%Y', [{0}])", SummaryRowVariableFieldName);
+                                // Month key is "yyyy-mm" text. For example, 2021-05-10 gives
+                                // "2021-05".
+                                SummaryRowVariableSort = string.Format("strftime('%Y-%m', [{0}])", SummaryRowVariableFieldName);
                                 break;
                             }
 
@@ -156,8 +156,7 @@ namespace CALNEVIO
                                 string interpretation = currentDrug.TestInterpretationExpert ?? "";
 
                                 // A blank interpretation counts only for comparison type 11. For
-                                // any other type it stops the scan, and only the matches counted
-                                // so far are kept.
+                                // any other type it is not counted.
                                 if (interpretation == "")
                                 {
                                     if (comparisonType == 11)
@@ -226,17 +225,16 @@ namespace CALNEVIO
                                     }
                                 }
 
-                                // The first result that does not fit ends the scan, so later drugs
-                                // are never counted toward the threshold of 3.
+                                // A result that does not fit is skipped, and later drugs are still
+                                // counted toward the threshold of 3.
                                 if (ifCriteriaError)
                                 {
-                                    break;
+                                    continue;
                                 }
                             }
 
-                            // Example: with R, R, S, R under type 0, the S stops the scan after 2
-                            // matches, so the criterion is not met even though there are 3 R
-                            // results.
+                            // Example: with R, R, S, R under type 0, the S is skipped and the 3 R
+                            // results meet the criterion.
                             if (x >= 3)
                             {
                                 ifCriteriaMet = true;
