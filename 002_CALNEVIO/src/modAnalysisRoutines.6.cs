@@ -608,7 +608,7 @@ namespace CALNEVIO
 
             // Antibiotic criteria are skipped when organisms are grouped, and they need at least
             // one entry beyond index 0.
-            if (includeRecord && !s_groupOrganisms && Globals.s_drugCriteria.Count() > 1)
+            if (!s_groupOrganisms && Globals.s_drugCriteria.Count() > 1)
             {
                 string analysisTitle = "DATA ANALYSIS";
                 // In AND mode the antibiotic check runs on a record already accepted by the text
