@@ -37,7 +37,7 @@ namespace CALNEVIO
             }
 
             // antibiotic criteria:
-            if (includeRecordInAnalysis && !s_groupOrganisms && (Globals.s_drugCriteria.Count() > 1))
+            if (!s_groupOrganisms && (Globals.s_drugCriteria.Count() > 1))
             {
                 // With AND logic the drug test runs only for records that already passed, and can
                 // only narrow the result. With OR logic it runs only for records that failed, to
@@ -463,9 +463,8 @@ namespace CALNEVIO
                 // Date of birth protection:
                 if (m1_AnalysisLabDataFieldsOtherInfo[s_labFieldsFieldNumber.DateOfBirth].FieldFoundInFile && dateOfBirth != default(DateTime))
                 {
-                    // Date of birth is shifted only here, since the loop exempted it from the
+                    // Date of birth was already shifted in the loop, which exempted it only from the
                     // other-date options. It is shifted once.
-                    dateOfBirth = dateOfBirth.ApplyDateShift(Laboratory.EncryptionSettings.AddOrSubtractDays, Laboratory.EncryptionSettings.AddDays, Laboratory.EncryptionSettings.ShiftDays);
                     switch (Laboratory.EncryptionSettings.DateOfBirthProtection ?? "")
                     {
                         case var case16 when case16 == (DataProtectionConfiguration.DateProtectionOptions.Delete ?? ""):
