@@ -625,13 +625,11 @@ internal static partial class modAnalysisRoutines
                                         }
                                     }
 
-                                    // Because && binds tighter than ||, this is true when none of
-                                    // the three variables is Organism, or when none is the
-                                    // resistance profile; it is false only when at least one is
-                                    // Organism and at least one is the profile. For example
-                                    // Organism, Ward, Ward gives true, while Organism with a -1
-                                    // variable gives false.
-                                    if ((variable_dbname_1 ?? "") != (TorroTec.CommonFields.Microbiology.Organism ?? "") && (variable_dbname_2 ?? "") != (TorroTec.CommonFields.Microbiology.Organism ?? "") && (variable_dbname_3 ?? "") != (TorroTec.CommonFields.Microbiology.Organism ?? "") || (variable_dbname_1 ?? "") != (TorroTec.CommonFields.ResistanceProfiles.Profile ?? "") && (variable_dbname_2 ?? "") != (TorroTec.CommonFields.ResistanceProfiles.Profile ?? "") && (variable_dbname_3 ?? "") != (TorroTec.CommonFields.ResistanceProfiles.Profile ?? ""))
+                                    // This is true only when none of the three variables is
+                                    // Organism and none is the resistance profile. For example
+                                    // Ward, Ward, Ward gives true, while Organism, Ward, Ward
+                                    // gives false.
+                                    if ((variable_dbname_1 ?? "") != (TorroTec.CommonFields.Microbiology.Organism ?? "") && (variable_dbname_2 ?? "") != (TorroTec.CommonFields.Microbiology.Organism ?? "") && (variable_dbname_3 ?? "") != (TorroTec.CommonFields.Microbiology.Organism ?? "") && (variable_dbname_1 ?? "") != (TorroTec.CommonFields.ResistanceProfiles.Profile ?? "") && (variable_dbname_2 ?? "") != (TorroTec.CommonFields.ResistanceProfiles.Profile ?? "") && (variable_dbname_3 ?? "") != (TorroTec.CommonFields.ResistanceProfiles.Profile ?? ""))
                                     {
                                         // The third section reuses the export path and name chosen
                                         // for section 2, or for section 1 when the count matched
