@@ -183,7 +183,7 @@ namespace CALNEVIO
                                 {
                                     if (k > i)
                                     {
-                                        j = 0;
+                                        k = 0;
                                     }
                                     else
                                     {
