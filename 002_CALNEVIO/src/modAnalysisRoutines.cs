@@ -316,12 +316,12 @@ namespace CALNEVIO
                                     sortFields = new[] { sortFieldValue2, sortFieldValue3, TorroTec.CommonFields.Microbiology.Organism, TorroTec.CommonFields.Origin.PatientID, TorroTec.CommonFields.Hidden.Laboratory, CommonFields.Specimen.SpecimenDate, TorroTec.CommonFields.Specimen.SpecimenNumber };
                                 }
                                 // For GLASS exports with no third row variable and a location-type
-                                // field, the term at index 2 of the chosen array is replaced by a
+                                // field, the third row variable's term in the chosen array is replaced by a
                                 // rank. Lowercased ward types out, com, eme, nur and o rank 1 and
                                 // all others, null included, rank 2, so each set sorts together.
                                 if (Globals.s_glassExportRunning && string.IsNullOrEmpty(sortFieldName3) && s_labFieldsFieldNumber.LocationType > 0)
                                 {
-                                    sortFields[2] = $"(CASE LOWER(COALESCE([{CommonFields.Location.WardType}], '')) WHEN 'out' THEN 1 WHEN 'com' THEN 1 WHEN 'eme' THEN 1 WHEN 'nur' THEN 1 WHEN 'o' THEN 1 ELSE 2 END)";
+                                    sortFields[Array.IndexOf(sortFields, sortFieldValue3)] = $"(CASE LOWER(COALESCE([{CommonFields.Location.WardType}], '')) WHEN 'out' THEN 1 WHEN 'com' THEN 1 WHEN 'eme' THEN 1 WHEN 'nur' THEN 1 WHEN 'o' THEN 1 ELSE 2 END)";
                                 }
                                 sortExpression = MakeSortExpression(sortFields);
                                 break;
@@ -344,10 +344,11 @@ namespace CALNEVIO
                                         SQLite_Database.CreateSQLiteTableDef(string.Concat(Globals.TemporaryFilesPath, Globals.TempFileCalnevioSessionSQLite), outputRecordsetNameNoDupes, m_MainTempFileFields);
 
                                         var m_TempFileFieldsNoIdHash = RemoveRowIndexField(m_MainTempFileFields);
-                                        // sortExpression here is still the base order chosen
-                                        // above, organism first and then patient, which keeps each
+                                        // The base order chosen above is used here with the
+                                        // organism code first and then patient, which keeps each
                                         // patient's records for one organism next to each other.
-                                        using (SQLiteCommand select = new SQLiteCommand($"SELECT * FROM [{outputRecordsetName}] ORDER BY {sortExpression} COLLATE NOCASE", conn))
+                                        string noDupesSortExpression = MakeSortExpression(new[] { TorroTec.CommonFields.Microbiology.Organism }.Concat(sortFields.Skip(1)).ToArray());
+                                        using (SQLiteCommand select = new SQLiteCommand($"SELECT * FROM [{outputRecordsetName}] ORDER BY {noDupesSortExpression} COLLATE NOCASE", conn))
                                         {
                                             using (SQLiteDataReader selectReader = select.ExecuteReader())
                                             {
@@ -1321,14 +1322,14 @@ namespace CALNEVIO
                                         // values, but not for resistance profiles, and also per
                                         // file when files are analysed separately. The per-column
                                         // patient flags are reset for the new patient, sized to
-                                        // the column count plus one.
+                                        // the 201 column slots.
                                         if (newPatientOnSort || (modDatabaseTools.SmartLowerCase(itemFieldValue) ?? "") != (modDatabaseTools.SmartLowerCase(prevSummaryValue1) ?? "") || (modDatabaseTools.SmartLowerCase(itemFieldValue2) ?? "") != (modDatabaseTools.SmartLowerCase(prevSummaryValue2) ?? "") || (modDatabaseTools.SmartLowerCase(itemFieldValue3) ?? "") != (modDatabaseTools.SmartLowerCase(prevSummaryValue3) ?? ""))
                                         {
                                             if (Globals.Analysis.Study != AnalysisStudyTypes.ResistanceProfiles)
                                                 s_thisOrganismPatientCount += 1L;
                                             if (s_analyzeFilesSeparately)
                                                 s_thisFileCountPatientSelection[m1_AnalysisFileNumber] = s_thisFileCountPatientSelection[m1_AnalysisFileNumber] + 1L;
-                                            s_patientColumnFlag = new bool[summaryColumnCount + 1];
+                                            s_patientColumnFlag = new bool[201];
                                         }
 
                                         // All isolates: each record adds to its column's isolate
