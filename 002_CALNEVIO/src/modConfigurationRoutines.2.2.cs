@@ -996,6 +996,7 @@ namespace CALNEVIO
                                                     unqa[Information.UBound(Globals.s_labDrugs, 1)] = ValidateDBaseFieldName(value[1].NullSafeUpperInvariant());
 
                                                     completeName = value[2];  // column 2, drug code
+                                                    fHigh = 0f; fLow = 0f; fMeasure = 0f;
                                                     if (numFields > 2)
                                                     {
                                                         fHigh = Convert.ToSingle(Conversion.Val(value[3]));
