@@ -682,6 +682,7 @@ namespace CALNEVIO
                                                 {
                                                     list.Add(" " + Resources.Maximum + ":  " + MaxTextLength + " " + Resources.Characters);
                                                 }
+                                                ValuesFound = false;
                                             }
                                         }
                                         else
@@ -773,6 +774,7 @@ namespace CALNEVIO
                                                 {
                                                     list.Add(" " + Resources.Maximum + ":  " + MaxTextLength + " " + Resources.Characters);
                                                 }
+                                                ValuesFound = false;
                                             }
 
                                         }
