@@ -634,6 +634,7 @@ namespace CALNEVIO
                         string tableName = (TheDictionary.DictFieldName ?? string.Empty).Replace("]", "]]");
                         string codeColumnName = (TheDictionary.DictFieldNameCalnevioCode ?? string.Empty).Replace("]", "]]");
                         string sqlCommand = string.Format("SELECT * FROM [{0}] WHERE [{1}] IS NOT NULL AND TRIM([{1}]) <> @empty", tableName, codeColumnName);
+                        if (!ifBadDictionary)
                         using (var retrieveDictCommand = new SQLiteCommand(sqlCommand, conn))
                         {
                             retrieveDictCommand.Parameters.AddWithValue("@empty", string.Empty);
@@ -698,7 +699,7 @@ namespace CALNEVIO
                     // GetNextRecord returns null after the last record. Each record maps column
                     // names to values, so the code and the description are looked up by name.
                     record = reader.GetNextRecord();
-                    while (record != null)
+                    while (record != null && !ifBadDictionary)
                     {
                         theCalnevioCode = DatabaseHelper.NullSafeString(record[TheDictionary.DictFieldNameCalnevioCode]).Trim();
                         // The description column is read only when FindDictionaryCodeFields found
@@ -738,12 +739,13 @@ namespace CALNEVIO
             else
             {
                 // Builds the result with an empty slot 0 followed by the entries in file order,
-                // then caches it with the headers. Because of the cache check at the top, Add only
-                // runs for a field name not yet stored.
+                // then caches it with the headers unless only the header was checked. Because of
+                // the cache check at the top, Add only runs for a field name not yet stored.
                 DictionaryCodes = new DictionaryEntry[1];
                 DictionaryCodes = DictionaryCodes.Concat(entryList).ToArray();
 
-                s_knownCodeListsDictionary.Add(TheDictionary.DictFieldName, new Tuple<DictionaryEntry[], string[]>(DictionaryCodes, DictionaryHeaders));
+                if (!ValidityCheck)
+                    s_knownCodeListsDictionary.Add(TheDictionary.DictFieldName, new Tuple<DictionaryEntry[], string[]>(DictionaryCodes, DictionaryHeaders));
             }
 
         }
