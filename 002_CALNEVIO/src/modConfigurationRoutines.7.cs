@@ -84,6 +84,7 @@ namespace CALNEVIO
 							if ((Strings.Left(SourceLine, 1) ?? "") == ("["))
 							{
 								string UpperLine = SourceLine.NullSafeUpperInvariant();
+								insideRelevantSection = false;
 
 								// "Error checking:" sections are treated the same as "Code list:" sections
 								UpperLine = UpperLine.Replace("ERROR CHECKING", "CODE LIST");
@@ -110,7 +111,7 @@ namespace CALNEVIO
 									}
 
 									// Copy the section for any valid field except the current one
-									insideRelevantSection = (FieldNumberFieldName ?? "") != (TheLabDataFields[CurrentFieldNumber].dbName ?? "") & FieldNameIsValid;
+									insideRelevantSection = (FieldNumberFieldName ?? "") != (TheLabDataFields[CurrentFieldNumber].dbName.NullSafeUpperInvariant() ?? "") & FieldNameIsValid;
 									if (insideRelevantSection)
 									{
 										writerDestination.WriteLine(SourceLine);
