@@ -712,7 +712,7 @@ namespace CALNEVIO
                 // antibiotic interpretation rules
                 string bulkReportElement2 = "ANTIBIOTIC INTERPRETATION RULES";
                 string parameterCoding2 = string.Empty;
-                modAnalysisRoutines.ExpertRules.SaveMacroExpertRulesParameters(ref bulkReportElement2, sw, ref parameterCoding2, ref saveMacroSchedule, ref Globals.s_expertRulesAbxReporting);
+                modAnalysisRoutines.ExpertRules.SaveMacroExpertRulesParameters(ref bulkReportElement2, sw, ref parameterCoding2, ref saveMacroSchedule, ref Globals.s_expertRulesAbxInterpretation);
                 sw.WriteLine();
 
                 // user-defined rules
