@@ -303,10 +303,15 @@ namespace CALNEVIO
                 }
 
                 // A month counts only once the day of the month has been reached. March 20 to
-                // April 10 yields 0m, not 1m.
+                // May 10 yields 1m, not 2m. Less than a full month gives the day count instead.
                 if (endDate.Day < startDate.Day)
                 {
                     monthDifference -= 1;
+                }
+
+                if (monthDifference <= 0)
+                {
+                    return $"{endDate.Subtract(startDate).Days}d";
                 }
 
                 return $"{monthDifference}m";
