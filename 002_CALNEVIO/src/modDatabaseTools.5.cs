@@ -328,7 +328,7 @@ namespace CALNEVIO
       SpecialBreakpoint[] NewSpeciesBreakpoints = new SpecialBreakpoint[1];
 
       // Keep the empty slot at index 0 and order the rest by drug, breakpoint type priority and host.
-      NewSpeciesBreakpoints = NewSpeciesBreakpoints.Concat(SpeciesBreakpointsLocal.Skip(1).OrderBy(bp => bp.DrugNumber).ThenBy(bp => breakpointTypeOrder.ContainsKey(bp.BreakpointType) ? breakpointTypeOrder[bp.BreakpointType] : int.MaxValue).ThenBy(bp => bp.Host)).ToArray();
+      NewSpeciesBreakpoints = NewSpeciesBreakpoints.Concat(SpeciesBreakpointsLocal.Skip(1).OrderBy(bp => bp.DrugNumber).ThenBy(bp => breakpointTypeOrder.ContainsKey(bp.BreakpointType ?? "") ? breakpointTypeOrder[bp.BreakpointType ?? ""] : int.MaxValue).ThenBy(bp => bp.Host)).ToArray();
       // Information.UBound returns the last index, so the loop covers slots 1 to the end and skips
       // the empty slot 0.
       for (int index = 1; index <= Information.UBound(NewSpeciesBreakpoints, 1); ++index)
