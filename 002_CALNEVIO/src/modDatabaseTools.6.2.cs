@@ -183,6 +183,7 @@ namespace CALNEVIO
             // Every case follows the same pattern: answer from the cache if present, otherwise
             // check, cache the verdict and return it. A recognized value is cached as itself and
             // reaches the final return of originalValue through break.
+            s_sanitizedDataFields.TryGetValue(columnName, out columnName);
             switch (columnName)
             {
                 case CommonFields.Hidden.Origin:
