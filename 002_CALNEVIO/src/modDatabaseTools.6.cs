@@ -55,7 +55,7 @@ namespace CALNEVIO
                         // spreadsheet/PDF branch.
                         switch (DatabaseFormat ?? "")
                         {
-                            case var @case when @case == DataFileFormats.DalmeRix ?? "":
+                            case var @case when @case == (DataFileFormats.DalmeRix ?? ""):
                                 {
                                     // Reads the whole table with no ORDER BY, unlike the default
                                     // branch.
@@ -66,7 +66,7 @@ namespace CALNEVIO
                                     break;
                                 }
 
-                            case var case1 when case1 == DataFileFormats.SaTScan ?? "":
+                            case var case1 when case1 == (DataFileFormats.SaTScan ?? ""):
                                 {
                                     // Builds a grouped query with one output row per distinct
                                     // combination of organism (profile studies only), up to three
@@ -245,9 +245,9 @@ namespace CALNEVIO
 
                             // No query is needed for the SQLite formats, because their writer
                             // below takes the connection and the table name directly.
-                            case var case2 when case2 == DataFileFormats.SQLite ?? "":
+                            case var case2 when case2 == (DataFileFormats.SQLite ?? ""):
 
-                            case var case3 when case3 == DataFileFormats.CALNEVIO_SQLite ?? "":
+                            case var case3 when case3 == (DataFileFormats.CALNEVIO_SQLite ?? ""):
                                 {
                                     break;
                                 }
@@ -268,15 +268,15 @@ namespace CALNEVIO
                     {
                         // Plain text, pipe-delimited, VECNA and space-time output all use the same
                         // text writer, which receives the format name and decides the layout.
-                        case var @case when @case == DataFileFormats.Text ?? "":
+                        case var @case when @case == (DataFileFormats.Text ?? ""):
 
-                        case var case4 when case4 == DataFileFormats.VECNA ?? "":
+                        case var case4 when case4 == (DataFileFormats.VECNA ?? ""):
 
-                        case var case5 when case5 == DataFileFormats.SaTScan ?? "":
+                        case var case5 when case5 == (DataFileFormats.SaTScan ?? ""):
 
-                        case var case6 when case6 == DataFileFormats.Text_CALNEVIO ?? "":
+                        case var case6 when case6 == (DataFileFormats.Text_CALNEVIO ?? ""):
 
-                        case var case7 when case7 == DataFileFormats.Text_Pipe ?? "":
+                        case var case7 when case7 == (DataFileFormats.Text_Pipe ?? ""):
                             {
                                 // Runs whichever query the first switch set. For the space-time
                                 // format that is the grouped count query, and for the others it is
@@ -292,15 +292,15 @@ namespace CALNEVIO
                                 break;
                             }
 
-                        case var case8 when case8 == DataFileFormats.EARSNetCAESAR ?? "":
+                        case var case8 when case8 == (DataFileFormats.EARSNetCAESAR ?? ""):
 
-                        case var case9 when case9 == DataFileFormats.DalmeRix ?? "":
+                        case var case9 when case9 == (DataFileFormats.DalmeRix ?? ""):
 
-                        case var case10 when case10 == DataFileFormats.GLASS_Fungi ?? "":
+                        case var case10 when case10 == (DataFileFormats.GLASS_Fungi ?? ""):
 
-                        case var case11 when case11 == DataFileFormats.WHO_IndividualStudy ?? "":
+                        case var case11 when case11 == (DataFileFormats.WHO_IndividualStudy ?? ""):
 
-                        case var case12 when case12 == DataFileFormats.PAHO_ReLAVRA ?? "":
+                        case var case12 when case12 == (DataFileFormats.PAHO_ReLAVRA ?? ""):
                             {
                                 // The special submission writers run only when the table name
                                 // begins with "IsolateListing". Any other table in these formats
@@ -309,13 +309,13 @@ namespace CALNEVIO
                                 {
                                     switch (DatabaseFormat ?? "")
                                     {
-                                        case var case13 when case13 == DataFileFormats.EARSNetCAESAR ?? "":
+                                        case var case13 when case13 == (DataFileFormats.EARSNetCAESAR ?? ""):
 
-                                        case var case14 when case14 == DataFileFormats.GLASS_Fungi ?? "":
+                                        case var case14 when case14 == (DataFileFormats.GLASS_Fungi ?? ""):
 
-                                        case var case15 when case15 == DataFileFormats.WHO_IndividualStudy ?? "":
+                                        case var case15 when case15 == (DataFileFormats.WHO_IndividualStudy ?? ""):
 
-                                        case var case16 when case16 == DataFileFormats.PAHO_ReLAVRA ?? "":
+                                        case var case16 when case16 == (DataFileFormats.PAHO_ReLAVRA ?? ""):
                                             {
                                                 // These four formats share one writer that reads the
                                                 // ordered full-table query. The data-source label,
@@ -329,7 +329,7 @@ namespace CALNEVIO
                                                 break;
                                             }
 
-                                        case var case17 when case17 == DataFileFormats.DalmeRix ?? "":
+                                        case var case17 when case17 == (DataFileFormats.DalmeRix ?? ""):
                                             {
                                                 // The DalmeRix writer does not use the query built
                                                 // above. It receives the open connection, the
@@ -359,9 +359,9 @@ namespace CALNEVIO
 
                         // PDF output is built from a spreadsheet: both formats go through the same
                         // spreadsheet writer, and PDF then adds the report tool step.
-                        case var case18 when case18 == DataFileFormats.Excel ?? "":
+                        case var case18 when case18 == (DataFileFormats.Excel ?? ""):
 
-                        case var case19 when case19 == DataFileFormats.PDF ?? "":
+                        case var case19 when case19 == (DataFileFormats.PDF ?? ""):
                             {
                                 // For scatterplot studies the count stays 0, because no count
                                 // query is run for them.
@@ -498,7 +498,7 @@ namespace CALNEVIO
                                 break;
                             }
 
-                        case var case20 when case20 == DataFileFormats.Access ?? "":
+                        case var case20 when case20 == (DataFileFormats.Access ?? ""):
                             {
                                 using (SQLiteDataReader _outputReader = _tempFileCommand.ExecuteReader())
                                 {
@@ -511,9 +511,9 @@ namespace CALNEVIO
                                 break;
                             }
 
-                        case var case21 when case21 == DataFileFormats.SQLite ?? "":
+                        case var case21 when case21 == (DataFileFormats.SQLite ?? ""):
 
-                        case var case22 when case22 == DataFileFormats.CALNEVIO_SQLite ?? "":
+                        case var case22 when case22 == (DataFileFormats.CALNEVIO_SQLite ?? ""):
                             {
                                 // Both SQLite formats copy the table through the connection by
                                 // name; outputToCALNEVIOStructure tells the writer which structure
@@ -522,9 +522,9 @@ namespace CALNEVIO
                                 break;
                             }
 
-                        case var case23 when case23 == DataFileFormats.dBASE ?? "":
+                        case var case23 when case23 == (DataFileFormats.dBASE ?? ""):
 
-                        case var case24 when case24 == DataFileFormats.dBASEIII ?? "":
+                        case var case24 when case24 == (DataFileFormats.dBASEIII ?? ""):
                             {
                                 // An empty result writes nothing, so no dBASE file is created for
                                 // a table with no rows.
@@ -616,7 +616,7 @@ namespace CALNEVIO
                                 break;
                             }
 
-                        case var case25 when case25 == DataFileFormats.DHIS2 ?? "":
+                        case var case25 when case25 == (DataFileFormats.DHIS2 ?? ""):
                             {
                                 // The DHIS2 exports read the temporary table through the
                                 // connection and do not use the query built above. Study types not
