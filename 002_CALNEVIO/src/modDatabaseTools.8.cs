@@ -534,7 +534,8 @@ namespace CALNEVIO
                 {
                     // just digits; nothing to fix; type conversion simple since number should already be valid since it is validated against a Regex
 
-                    age = int.Parse(ageInputString);
+                    if (!int.TryParse(ageInputString, out age))
+                        return false;
                 }
                 else
                 {
@@ -544,9 +545,10 @@ namespace CALNEVIO
 
                     ageSuffix = ageInputString.Last().ToString().NullSafeLowerInvariant();
                     // Only the final character is taken as the suffix, so this relies on every age
-                    // code being one character long. A digit string too large for Int32 throws an
-                    // OverflowException instead of returning false.
-                    age = int.Parse(ageInputString.Substring(0, ageInputString.Length - 1));
+                    // code being one character long. A digit string too large for Int32 makes the
+                    // method return false.
+                    if (!int.TryParse(ageInputString.Substring(0, ageInputString.Length - 1), out age))
+                        return false;
                 }
 
                 // keep as much data as possible; for example 0d should be converted to 0y so we can find data bugs
