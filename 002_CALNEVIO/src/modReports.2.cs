@@ -826,11 +826,13 @@ namespace CALNEVIO
                             BytesPerChar = 1;
 
                         AddOutputField(ref TheOutputFields, ref TheOutputFieldsOtherInfo, 6, TorroTec.CommonFields.ResistanceProfiles.ResistanceClasses, 100 * BytesPerChar, TorroTec.FieldTypes.Text, TorroTec.TorroTec_Resources.Resources.ResistanceClasses, "", "HIDDEN", "HIDDEN", "NO_EXPORT", false, "L", 0, true);
+                        iFieldLength = System.Math.Min(255, System.Math.Max(3, GetFieldLength(TheLabDataFields[Globals.Analysis.ProfileSummaryRowVariable2])));
                         AddOutputField(ref TheOutputFields, ref TheOutputFieldsOtherInfo, 7, "CODE1", iFieldLength, TorroTec.FieldTypes.Text, TorroTec.TorroTec_Resources.Resources.Code, "", "HIDABLE", "NOTFIXED_HIDABLE", "EXPORTABLE", true, "L", 0, true);
                         // The description headings come from row variables 2 and 3 of the profile
                         // summary settings. The code and description columns are optional, hidable
                         // and only exportable.
                         AddOutputField(ref TheOutputFields, ref TheOutputFieldsOtherInfo, 8, "DESCRIPT1", 50, TorroTec.FieldTypes.Text, TheLabDataFields[Globals.Analysis.ProfileSummaryRowVariable2].Description, "", "HIDABLE", "NOTFIXED_HIDABLE", "EXPORTABLE", true, "L", 0, true);
+                        iFieldLength = System.Math.Min(255, System.Math.Max(3, GetFieldLength(TheLabDataFields[Globals.Analysis.ProfileSummaryRowVariable3])));
                         AddOutputField(ref TheOutputFields, ref TheOutputFieldsOtherInfo, 9, "CODE2", iFieldLength, TorroTec.FieldTypes.Text, TorroTec.TorroTec_Resources.Resources.Code, "", "HIDABLE", "NOTFIXED_HIDABLE", "EXPORTABLE", true, "L", 0, true);
                         AddOutputField(ref TheOutputFields, ref TheOutputFieldsOtherInfo, 10, "DESCRIPT2", 50, TorroTec.FieldTypes.Text, TheLabDataFields[Globals.Analysis.ProfileSummaryRowVariable3].Description, "", "HIDABLE", "NOTFIXED_HIDABLE", "EXPORTABLE", true, "L", 0, true);
                         // Here MDR, XDR and PDR are integer counts, 6 wide, hidable on screen,
