@@ -404,7 +404,7 @@ namespace CALNEVIO
 					dbNameLocal = "CUSUM";
 					fieldLengthLocal = 200;
 					dbTypeLocal = TorroTec.FieldTypes.Text;
-					columnHeadingLocal = TorroTec_Resources.Resources.StandardDeviationsAboveTheMean;
+					columnHeadingLocal = "CUSUM";
 					formatLocal = "";
 					columnStatusScreenLocal = "HIDABLE";
 					columnStatusPrinterLocal = "NOTFIXED_HIDABLE";
