@@ -809,11 +809,14 @@ namespace CALNEVIO
                         string attempt = GetTextBoxNumberFromFieldNumber(theClinicalReportFormat.DataFieldsResults[TheFieldCtr], textBoxes, theFirstAntibioticTextBoxNumber, test).ToString();
 
                         // Contents are taken from a text box only when the field maps to a
-                        // non-negative text box index. Otherwise TheContents keeps the previous
-                        // field's value.
+                        // non-negative text box index. Otherwise TheContents is empty.
                         if (Conversion.Val(attempt) >= 0.0 )
                         {
                             TheContents = theTextBoxContents[Convert.ToInt32(attempt)];
+                        }
+                        else
+                        {
+                            TheContents = string.Empty;
                         }
                     }
                     else
