@@ -425,7 +425,7 @@ namespace CALNEVIO
       // decides the result and ends the search.
       for ( int textBoxNumber = 1; textBoxNumber <= count; textBoxNumber++ )
       {
-        if ( Microsoft.VisualBasic.Conversion.Val( textBoxes[ textBoxNumber ].Tag ) == theFieldNumber )
+        if ( Microsoft.VisualBasic.Conversion.Val( textBoxes[ textBoxNumber - 1 ].Tag ) == theFieldNumber )
         {
           // Boxes before the first antibiotic box map to their zero-based index; for example, box
           // 5 gives 4.
