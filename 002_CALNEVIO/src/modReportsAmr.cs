@@ -232,7 +232,7 @@ namespace CALNEVIO
                         aField = 5;
                         MakeOutputFieldDefinition(ref aField, ref TheOutputFields, ref TheOutputFieldsOtherInfo,
                             "DESCRIPT1", 50, FieldTypes.Text,
-                            TheLabDataFields[Globals.Analysis.ListingSummaryRowVariable1].Description, string.Empty,
+                            TheLabDataFields[rowVariable1].Description, string.Empty,
                             "FIXED", "FIXED", "EXPORT", false, "L", 0, true);
 
                         currentRowVariable = rowVariable2;
@@ -247,7 +247,7 @@ namespace CALNEVIO
                         aField = 7;
                         MakeOutputFieldDefinition(ref aField, ref TheOutputFields, ref TheOutputFieldsOtherInfo,
                             "DESCRIPT2", 50, FieldTypes.Text,
-                            TheLabDataFields[Globals.Analysis.ListingSummaryRowVariable2].Description, string.Empty,
+                            TheLabDataFields[rowVariable2].Description, string.Empty,
                             "HIDABLE", "NOTFIXED_HIDABLE", "EXPORT", true, "L", 0, true);
 
                         currentRowVariable = rowVariable3;
@@ -262,7 +262,7 @@ namespace CALNEVIO
                         aField = 9;
                         MakeOutputFieldDefinition(ref aField, ref TheOutputFields, ref TheOutputFieldsOtherInfo,
                             "DESCRIPT3", 50, FieldTypes.Text,
-                            TheLabDataFields[Globals.Analysis.ListingSummaryRowVariable3].Description, string.Empty,
+                            TheLabDataFields[rowVariable3].Description, string.Empty,
                             "HIDABLE", "NOTFIXED_HIDABLE", "EXPORT", true, "L", 0, true);
 
                         aField = 10;
@@ -1334,6 +1334,7 @@ namespace CALNEVIO
                             TorroTec.TorroTec_Resources.Resources.ResistanceClasses, string.Empty,
                             "HIDDEN", "HIDDEN", "NO_EXPORT", false, "L", 0, true);
 
+                        theColWidth = Math.Min(255, Math.Max(3, GetFieldLength(TheLabDataFields[Globals.Analysis.ProfileSummaryRowVariable2])));
                         aField = 7;
                         MakeOutputFieldDefinition(ref aField, ref TheOutputFields, ref TheOutputFieldsOtherInfo,
                             "CODE1", theColWidth, FieldTypes.Text,
@@ -1346,6 +1347,7 @@ namespace CALNEVIO
                             TheLabDataFields[Globals.Analysis.ProfileSummaryRowVariable2].Description, string.Empty,
                             "HIDABLE", "NOTFIXED_HIDABLE", "EXPORTABLE", true, "L", 0, true);
 
+                        theColWidth = Math.Min(255, Math.Max(3, GetFieldLength(TheLabDataFields[Globals.Analysis.ProfileSummaryRowVariable3])));
                         aField = 9;
                         MakeOutputFieldDefinition(ref aField, ref TheOutputFields, ref TheOutputFieldsOtherInfo,
                             "CODE2", theColWidth, FieldTypes.Text,
