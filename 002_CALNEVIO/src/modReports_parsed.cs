@@ -787,6 +787,7 @@ namespace CALNEVIO
 						// A field is mapped to its text box; only non-negative numbers index
 						// theTextBoxContents.
 						string TheTextBoxNumber = GetTextBoxNumberFromFieldNumber(theClinicalReportFormat.DataFieldsResults[i1], textBoxes, theFirstAntibioticTextBoxNumber, NumberOfDrugs).ToString();
+						TheFieldContents = string.Empty;
 						if (Conversions.ToDouble(TheTextBoxNumber) >= 0d)
 						{
 							TheFieldContents = theTextBoxContents[Conversions.ToInteger(TheTextBoxNumber)];
