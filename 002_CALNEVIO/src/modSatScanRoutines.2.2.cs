@@ -314,7 +314,7 @@ namespace CALNEVIO
                                 }
                             }
 
-                            if (!string.IsNullOrEmpty(summaryRowVariable2DbField))
+                            if (!string.IsNullOrEmpty(summaryRowVariable2DbField) && saTScanLocationFieldNames.Count > 1)
                             {
                                 using (var selectCommand = new SQLiteCommand(string.Format("SELECT DISTINCT [{0}] FROM [{1}] ORDER BY [{0}]", summaryRowVariable2DbField, dataRecordset), connection))
                                 {
@@ -827,7 +827,6 @@ namespace CALNEVIO
                                             }
 
                                             tempInt2 = s_saTScanCodesDictionary[code];
-                                            s_saTScanNumIsolatesByCodeByDay[dayIndex, tempInt2] += 1;
                                         }
                                     }
                                 }
