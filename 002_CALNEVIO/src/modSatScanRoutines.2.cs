@@ -441,7 +441,7 @@ namespace CALNEVIO
                                 outputInsertCmd.Parameters[outputParamDictionary["@REPORTNAME"]].Value = cluster.ReportName;
 
                                 // Find date
-                                if (DateTime.TryParseExact(vals[headers["END_DATE"]], "yyyy/M/d", null, System.Globalization.DateTimeStyles.None, out cluster.TimeFrameEnd))
+                                if (DateTime.TryParseExact(vals[headers["END_DATE"]], "yyyy/M/d", System.Globalization.CultureInfo.InvariantCulture, System.Globalization.DateTimeStyles.None, out cluster.TimeFrameEnd))
                                     outputInsertCmd.Parameters[outputParamDictionary["@ENDDATE"]].Value = cluster.TimeFrameEnd;
                                 
                                 // Prefix organisms with value for a temporal-only analysis to differentiate them
@@ -530,7 +530,7 @@ namespace CALNEVIO
                                 outputInsertCmd.Parameters[outputParamDictionary["@CLUSTDESC"]].Value = newDesc;
 
                                 // Beginning of the time frame where cluster was observed (yyyy/mm/dd)
-                                if (DateTime.TryParseExact(vals[headers["START_DATE"]], "yyyy/M/d", null, System.Globalization.DateTimeStyles.None, out cluster.TimeFrameStart))
+                                if (DateTime.TryParseExact(vals[headers["START_DATE"]], "yyyy/M/d", System.Globalization.CultureInfo.InvariantCulture, System.Globalization.DateTimeStyles.None, out cluster.TimeFrameStart))
                                     outputInsertCmd.Parameters[outputParamDictionary["@STARTDATE"]].Value = cluster.TimeFrameStart;
 
                                 // Modified 07/08/2019
