@@ -670,7 +670,6 @@ namespace CALNEVIO {
                                             }
 
                                             intSaTScanCodesDictionaryCount1 = s_saTScanCodesDictionary[variableOneProfile];
-                                            s_saTScanNumIsolatesByCodeByDay[iAnalysisIterationNumber, intSaTScanCodesDictionaryCount1] += 1;
                                         }
                                     }
                                 }
@@ -701,6 +700,8 @@ namespace CALNEVIO {
                                 if (Globals.s_analysisClusterDetectionOptions.AnalysisType == ClusterAnalysisType.Prospective) {
                                     var onlyAZeroOrSoFoundDistinctLocationOnDate = false;
                                     CheckScanDates(ref scanIterationNumber, dtmSaTScanStartDate, dtmSaTScanEndDate, strDateField, ref onlyAZeroOrSoFoundDistinctLocationOnDate);
+                                    if (Globals.CancelAnalysis) { return; } // user canceled date and days agreement
+                                    if (onlyAZeroOrSoFoundDistinctLocationOnDate) { break; }
 
                                     SaTScanCreateParameterFileVersion_9_7_0(Globals.TempFileSaTScanParameterFile, Globals.TempFileSaTScanCasesFile, localUseMetaFile, localGeoFileType, geoFileTempPath, geoFileName, Globals.TemporaryFilesPath, Globals.TempFileSaTScanNeighborsFile, Globals.TemporaryFilesPath, Globals.TempSaTScanGeneratedMetaFile, Globals.TempFileSaTScanOutputFile, dtmSaTScanStartDate, dtmSaTScanEndDate, scanIterationNumber, saTScanNumReplications, Globals.TemporaryFilesPath, Globals.TempFileSaTScanPopulationFile);
 
