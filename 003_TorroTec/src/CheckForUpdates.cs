@@ -229,8 +229,13 @@ namespace TorroTec
             {
                 updateText = reader.ReadLine();
             }
-            string[] updateParts = updateText.Split('|');
+            string[] updateParts = (updateText ?? string.Empty).Split('|');
             latestBuildNumber    = updateParts[0];
+            if (updateParts.Length < 2)
+            {
+                updateUrl = string.Empty;
+                return;
+            }
             updateUrl            = updateParts[1];
 
             if (!CompareBuildNumbers(latestBuildNumber))
