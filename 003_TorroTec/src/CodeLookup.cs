@@ -327,8 +327,8 @@ namespace TorroTec
                     }
             }
 
-            // This comparison is case-sensitive, while the switch above is not.
-            if (sType != "SPECIES")
+            // This comparison ignores case, as the switch above does.
+            if (((sType is null ? null : sType.ToUpperInvariant()) ?? "") != "SPECIES")
             {
                 var dv0 = new DataView(g_CurrentOrganismsTable);
                 dv0.RowFilter = selectTerm;
