@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using System.Linq;
 using System.Windows.Forms;
 
 namespace TorroTec
@@ -9,7 +10,8 @@ namespace TorroTec
         /// <summary>
         /// Read once per process and shared by all instances.
         /// </summary>
-        private static char[] InvalidChars { get; set; } = Path.GetInvalidPathChars();
+        private static char[] InvalidChars { get; set; } = Path.GetInvalidFileNameChars()
+            .Where(c => c != Path.DirectorySeparatorChar && c != Path.AltDirectorySeparatorChar).ToArray();
 
         public CreateNewDirectoryDialog(DirectoryInfo parentDir)
         {
