@@ -61,8 +61,8 @@ namespace TorroTec.DataManipulation
                         // stay 0.
                         if (!(col25 is System.DBNull) && !(col26 is System.DBNull))
                         {
-                            decimalPrecision = (long)col25;
-                            decimalScale = (long)col26;
+                            decimalPrecision = System.Convert.ToInt64(col25);
+                            decimalScale = System.Convert.ToInt64(col26);
                         }
                     }
 
