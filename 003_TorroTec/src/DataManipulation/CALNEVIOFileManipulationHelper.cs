@@ -168,7 +168,8 @@ namespace TorroTec.DataManipulation
         /// </summary>
         private void ProcessCompleted(object s, RunWorkerCompletedEventArgs e)
         {
-            ProcessComplete?.Invoke(UpdatedFiles);
+            // A failed run reports no updated files.
+            ProcessComplete?.Invoke(e.Error != null ? new List<string>() : UpdatedFiles);
         }
 
         private static string ToFileNameSegment(string value)
