@@ -360,8 +360,8 @@ namespace TorroTec.DataManipulation
                 else if (!(row[15] is DBNull) && !(row[16] is DBNull) && type2 == typeof(decimal))
                 {
                     // Precision goes into maxDecPoint and scale into decPrec.
-                    maxDecPoint = (long)row[15];
-                    decPrec = (long)row[16];
+                    maxDecPoint = Convert.ToInt64(row[15]);
+                    decPrec = Convert.ToInt64(row[16]);
                 }
                 dBASE_Field f = new dBASE_Field(type2, maxLen, maxDecPoint, decPrec);
                 KeyValuePair<string, dBASE_Field> fieldPair = new KeyValuePair<string, dBASE_Field>(name, f);
@@ -812,9 +812,13 @@ namespace TorroTec.DataManipulation
         {
             type = OleDbType.Single;
         }
-        else if (dataType == typeof(int) || dataType == typeof(double))
+        else if (dataType == typeof(int))
         {
             type = OleDbType.Integer;
+        }
+        else if (dataType == typeof(double))
+        {
+            type = OleDbType.Double;
         }
         else if (dataType == typeof(bool))
         {
