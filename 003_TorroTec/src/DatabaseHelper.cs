@@ -35,8 +35,8 @@ namespace TorroTec
         /// </summary>
         public static string GetConnectionString(string dbPath, bool pooling = false)
         {
-            return pooling ? string.Format(ConnectionStringTemplatePooling, dbPath) :
-                string.Format(ConnectionStringTemplateNoServices, dbPath);
+            return pooling ? string.Format(ConnectionStringTemplatePooling, dbPath?.Replace("'", "''")) :
+                string.Format(ConnectionStringTemplateNoServices, dbPath?.Replace("'", "''"));
         }
 
         public static DataTable GetTables(string accessFile)
