@@ -87,9 +87,13 @@ namespace TorroTec
                 // case must match the SelectedAbx text.
                 if (drugCodesToInclude.Contains(DatabaseHelper.NullSafeString(rowToAdd[ProfileGenerator.ProfileSchema.DrugCode])))
                 {
-                    // Include is only ever set to true here; rows not in the list keep the Include
-                    // value copied from the source row.
+                    // Include is set to true for codes in the list and to false for all other
+                    // rows.
                     newRow[ProfileGenerator.ProfileSchema.Include] = true;
+                }
+                else
+                {
+                    newRow[ProfileGenerator.ProfileSchema.Include] = false;
                 }
 
                 uniqueAbx.Add(drugCode);
