@@ -766,9 +766,9 @@ namespace TorroTec
                 }
                 else
                 {
-                    // An empty search string re-selects the current directory. This is also the
-                    // path a null CurrentDirectory would reach through SelectDirectory.
-                    return SelectDirectory(FolderBrowserTreeView, CurrentDirectory);
+                    // An empty search string re-selects the current directory. When no current
+                    // directory is set yet, nothing is selected.
+                    return CurrentDirectory != null && SelectDirectory(FolderBrowserTreeView, CurrentDirectory);
                 }
             }
 
