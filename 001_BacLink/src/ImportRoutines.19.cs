@@ -91,6 +91,7 @@ namespace BacLink
 								argTabImportField.DrugResultField = "Isolate Antimicrobial MIC";
 								break;
 						}
+						ImportFileDrugs[I] = argTabImportField;
 
 						I_++;
 					}
@@ -235,6 +236,7 @@ namespace BacLink
 					argImportField.DrugNameField = string.Format("FIELD {0}", ColIndex.ToInvariant());
 					argImportField.DrugResultField = string.Format("FIELD {0}", (ColIndex + 1).ToInvariant());
 					argImportField.DrugQualResultField = string.Format("FIELD {0}", (ColIndex + 2).ToInvariant());
+					Globals.ImportFileDrugs[i] = argImportField;
 				}
 			}
 
@@ -279,12 +281,14 @@ namespace BacLink
 				arg1.DrugResultField = "Sone";
 				arg1.DrugQualResultField = "Grad";
 				arg1.DrugTestMethod = DefaultPipInterpretation.DiskDiffusion;
+				ImportFileDrugs[1] = arg1;
 
 				var arg2 = ImportFileDrugs[2];
 				arg2.DrugNameField = "Antibiotikum";
 				arg2.DrugResultField = "MIC";
 				arg2.DrugQualResultField = "";
 				arg2.DrugTestMethod = DefaultPipInterpretation.Broth;
+				ImportFileDrugs[2] = arg2;
 
 				int cntAdd = 8;
 				// The upper bound plus eight plus one gives eight new slots. arg3 to arg10 below
@@ -423,6 +427,7 @@ namespace BacLink
 				// A single layout covers both disk and MIC results, so the test method is left to
 				// automatic detection.
 				arg.DrugTestMethod = DefaultPipInterpretation.AutoDetect;
+				ImportFileDrugs[1] = arg;
 			}
 
 			/// <summary>
@@ -469,6 +474,7 @@ namespace BacLink
 				arg.DrugResultField = "MIC/KB_Z";
 				arg.DrugQualResultField = "S/R";
 				arg.DrugTestMethod = DefaultPipInterpretation.AutoDetect;
+				ImportFileDrugs[1] = arg;
 
 				const int cntAdd = 5;
 				int n_OldFields = ((Array)BacLinkFields).GetUpperBound(0);
@@ -575,6 +581,7 @@ namespace BacLink
 				argImportDrug.DrugResultField = "ZoneSizeMIC";
 				argImportDrug.DrugQualResultField = "DrugResult";
 				argImportDrug.DrugTestMethod = DefaultPipInterpretation.AutoDetect;
+				ImportFileDrugs[1] = argImportDrug;
 
 				// Only one field is added, so the new index is the old upper bound plus one.
 				int cntAdd = 1;
