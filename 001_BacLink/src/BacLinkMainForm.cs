@@ -755,7 +755,12 @@ internal partial class BacLinkMainForm : TorroTec.FormTemplate
 				}));
 			}
 
-			if (!e.Cancelled)
+			if (e.Error != null)
+			{
+				bool BlankVariable = false;
+				MainModule.SystemErrorHandler(e.Error, "WorkerCompleted", ModuleName, false, ref BlankVariable);
+			}
+			else if (!e.Cancelled)
 			{
 				// When the worker returns no result, the defaults mean no unknown codes and zero
 				// isolates.
@@ -857,7 +862,8 @@ internal partial class BacLinkMainForm : TorroTec.FormTemplate
 				// Forces the SQLite extension. For example, "C:\Data\out.txt" becomes
 				// "C:\Data\out" plus the SQLite extension. An empty box is left alone.
 				string dataFileName = System.IO.Path.GetFileNameWithoutExtension(outputConfigValue) + TorroTec.FileExtensions.SQLite;
-				OutputFileNameTextBox.Text = outputConfigValue.Replace(dataFilename, dataFileName);
+				if (dataFilename.Length > 0)
+					OutputFileNameTextBox.Text = outputConfigValue.Replace(dataFilename, dataFileName);
 			}
 		}
 
