@@ -1215,7 +1215,7 @@ namespace BacLink
                 InputFileNameTextBox.Text = Path + FileName;
                 bool argmwResetRows = false;
                 bool enableIndexChanged = true;
-                MainModule.EnableTableName(ref argmwResetRows, ref cmbTableName, ref InputTableNameLabel, ref Path, ref FileName, ref enableIndexChanged);
+                MainModule.EnableTableName(ref argmwResetRows, ref cmbTableName, ref InputTableNameLabel, ref FileName, ref Path, ref enableIndexChanged);
                 SelectDatesButton.Visible = cmbTableName.Visible && !BacLinkInputFileFormats.ExcelFormats.Contains(Globals.BaclinkConfig.ImportFile.FileFormat);
                 Globals.BaclinkConfig.ImportFile.DataFileName = FileName;
                 Globals.BaclinkConfig.ImportFile.DataFileLocation = Path;
