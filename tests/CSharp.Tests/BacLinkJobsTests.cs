@@ -451,6 +451,23 @@ namespace CSharp.Tests
             Assert.Equal("R,POS,SYN-R", Globals.BaclinkConfig.ResistantCodes);
         }
 
+        // File structure: a format read one antibiotic per row (SEDRI-LIMS) brings the columns of
+        // that row: the antibiotic, its measurement and its interpretation.
+        [Fact]
+        public void PickedFormatBringsItsAntibioticColumns()
+        {
+            string dir = NewFolder();
+            SaveFormat(dir, "lab.cfg", "Hospital");
+            using (var structure = new SourceFileStructure())
+            {
+                Call(structure, "SourceFileStructure_Load");
+                structure.FileFormatComboBox.SelectedItem = BacLinkInputFileFormats.SEDRI_LIMS;
+            }
+            Assert.Equal("ANTIBIOTIC+++POTENCY", Globals.ImportFileDrugs[1].DrugNameField);
+            Assert.Equal("MEASUREMENT", Globals.ImportFileDrugs[1].DrugResultField);
+            Assert.Equal("INTERPRETATION", Globals.ImportFileDrugs[1].DrugQualResultField);
+        }
+
         // Dates: a format read by dates (CROATIA-MIKRA) shows the Dates button; the range chosen
         // there is what the main window hands the conversion as its table.
         [Fact]
