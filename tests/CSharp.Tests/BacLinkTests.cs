@@ -186,6 +186,26 @@ namespace CSharp.Tests
             Assert.Equal(new[] { "P1" }, ReadIsolates(dir + "out.sqlite").Rows.Cast<System.Data.DataRow>().Select(r => (string)r["PATIENT_ID"]));
         }
 
+        // A file read one antibiotic per row, where one configured drug's result column is
+        // missing: the other drug keeps its own name and result columns together.
+        [Fact]
+        public void VariableSequenceHeaderKeepsEachDrugsColumnsTogether()
+        {
+            ImportRoutines.InitializeConfiguration();
+            Globals.BaclinkConfig.ImportFile.FieldDelimiter = "\t";
+            Globals.BaclinkConfig.ImportFile.VariableSequence = true;
+            Globals.BaclinkConfig.UseAntibioticDictionary = true;
+            Globals.ImportFileDrugs = new Type_ImportAntibioticFields[3];
+            Globals.ImportFileDrugs[1] = new Type_ImportAntibioticFields { DrugNameField = "DISK NAME", DrugResultField = "ZONE" };
+            Globals.ImportFileDrugs[2] = new Type_ImportAntibioticFields { DrugNameField = "MIC NAME", DrugResultField = "MIC" };
+
+            var openHeader = typeof(ImportRoutines).GetMethod("OpenDelimitedHeader", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Static);
+            openHeader.Invoke(null, new object[] { "PATIENT\tDISK NAME\tMIC NAME\tMIC", null, null });
+
+            Assert.Equal("MIC NAME", Globals.ImportFileDrugs.Skip(1).Single().DrugNameField);
+            Assert.Equal("MIC", Globals.ImportFileDrugs[1].DrugResultField);
+        }
+
         private static System.Data.DataTable ReadIsolates(string file)
         {
             using (var conn = new System.Data.SQLite.SQLiteConnection("Data Source=" + file))
