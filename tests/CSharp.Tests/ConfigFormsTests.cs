@@ -101,6 +101,22 @@ namespace CSharp.Tests
             }
         }
 
+        // AntibioticConfigurationForm, antibiotic 2 removed: a rule listing antibiotics 2, 3 and 4 keeps the other two, renumbered 2 and 3
+        [Fact]
+        public void RemovedAntibioticLeavesTheRulesLaterAntibioticsOneLower()
+        {
+            var rules = new CALNEVIO.ExpertRule[2];
+            rules[1].DrugCriteriaSets = new CALNEVIO.CriteriaSet[1];
+            rules[1].AbxSelectiveReporting = new[] { 0, 2, 3, 4 };
+            rules[1].AbxChangeInterpretation = new[] { 0, 2, 3, 4 };
+            var form = System.Runtime.Serialization.FormatterServices.GetUninitializedObject(typeof(CALNEVIO.AntibioticConfigurationForm));
+            var args = new object[] { rules, 2 };
+            typeof(CALNEVIO.AntibioticConfigurationForm).GetMethod("RemoveAntibioticFromRules", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(form, args);
+            rules = (CALNEVIO.ExpertRule[])args[0];
+            Assert.Equal(new[] { 0, 2, 3 }, rules[1].AbxSelectiveReporting);
+            Assert.Equal(new[] { 0, 2, 3 }, rules[1].AbxChangeInterpretation);
+        }
+
         [Fact]
         public void InstitutionEditorDropsBlankRowsAndTakesTheCodeLengthOfTheLaboratoryField()
         {

@@ -503,6 +503,42 @@ namespace CSharp.Tests
             Assert.Equal(3, Globals.s_numProfileDrugsTotal[profile]);
         }
 
+        // ProfileConfiguration.cmdDelete_Click on profile 21 of 23: the later profiles move up with their drugs, the last slot is freed
+        [Fact]
+        public void DeletedProfileTakesItsDrugsAlong()
+        {
+            NewLaboratory();
+            AddAntibiotics("Ciprofloxacin (5)", "Ampicillin (10)");
+            for (int p = 21; p <= 23; p++)
+            {
+                Globals.s_profileNames[p] = "Profile " + p;
+                Globals.s_numProfileDrugsPrimary[p] = Globals.s_numProfileDrugsTotal[p] = 1;
+                Globals.s_profileDrugs[p, 1] = p == 22 ? 2 : 1;
+            }
+            var form = (ProfileConfiguration)System.Runtime.Serialization.FormatterServices.GetUninitializedObject(typeof(ProfileConfiguration));
+            typeof(ProfileConfiguration).GetMethod("DeleteProfile", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, new object[] { 21 });
+            Assert.Equal("Profile 22", Globals.s_profileNames[21]);
+            Assert.Equal(2, Globals.s_profileDrugs[21, 1]);
+            Assert.Equal(1, Globals.s_profileDrugs[22, 1]);
+            Assert.Equal(1, Globals.s_profileNames.Count(n => n == "Profile 23"));
+            Assert.Equal(string.Empty, Globals.s_profileNames.Last());
+        }
+
+        // ModifyLaboratory: tabbing out of the laboratory name and code boxes keeps the institutions configured
+        [Fact]
+        public void LeavingTheLaboratoryNameAndCodeKeepsTheInstitutions()
+        {
+            NewLaboratory();
+            Globals.s_institutions = new[] { new TorroTec.CodeText(), new TorroTec.CodeText("h1", "Hospital Uno"), new TorroTec.CodeText("cs", "Clinica Sur"), new TorroTec.CodeText("oth", "Other") };
+            using (var form = new ModifyLaboratory())
+            {
+                form.Show();
+                Handler(form, "txtLaboratoryName_Leave");
+                Handler(form, "txtLaboratoryCode_Leave");
+            }
+            Assert.Equal(new[] { "h1", "cs", "oth" }, Globals.s_institutions.Skip(1).Select(i => i.Code));
+        }
+
         [Fact]
         public void InstitutionsAndDepartments()
         {

@@ -51,6 +51,18 @@ namespace CSharp.Tests
             Assert.Equal((-1, " "), (value, type));
         }
 
+        // The species type is read without regard to case, as the other types are: only the species' own codes come back.
+        [Fact]
+        public void LowercaseSpeciesTypeGivesOnlyTheSpeciesCodes()
+        {
+            var organisms = new System.Data.DataTable();
+            organisms.Columns.Add("ORG", typeof(string));
+            organisms.Rows.Add("eco");
+            organisms.Rows.Add("sau");
+            string code = "HIN", type = "species";
+            Assert.Equal("hin\thxt\thxb\thib\t", CodeLookup.FindSpecies(ref code, ref type, organisms, false));
+        }
+
         [Fact]
         public void SQLiteTableKeepsItsFieldTypes()
         {
