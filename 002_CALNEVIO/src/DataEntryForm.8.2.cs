@@ -194,7 +194,7 @@ namespace CALNEVIO
 									if (oldRule.DrugCriteriaSets[DrugCriteriaSet].DrugCriteria[DrugCriterion].AntibioticNumbers[j] <= 0)
 									{
 										newRuleDrugNumber++;
-										theExpertRulesAdjusted[NewRuleNumber].DrugCriteriaSets[DrugCriteriaSet].DrugCriteria[newDrugCriterion].AntibioticNumbers[newRuleDrugNumber] = oldRule.DrugCriteriaSets[DrugCriteriaSet].DrugCriteria[DrugCriterion].AntibioticNumber;
+										theExpertRulesAdjusted[NewRuleNumber].DrugCriteriaSets[DrugCriteriaSet].DrugCriteria[newDrugCriterion].AntibioticNumbers[newRuleDrugNumber] = oldRule.DrugCriteriaSets[DrugCriteriaSet].DrugCriteria[DrugCriterion].AntibioticNumbers[j];
 										break;
 									}
 									if ((Globals.s_labDrugs[oldRule.DrugCriteriaSets[DrugCriteriaSet].DrugCriteria[DrugCriterion].AntibioticNumbers[j]].DrugCodeComplete ?? "") == (theDataFileDrugs[d].DrugCodeComplete ?? ""))
