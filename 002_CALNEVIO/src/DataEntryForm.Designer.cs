@@ -143,7 +143,7 @@ namespace CALNEVIO
 				}
 				else
 				{
-					SaveOptions = DataEntryInitMode.ClearAll;
+					SaveOptions = DataEntryInitMode.None;
 				}
 			}
 			else
