@@ -973,7 +973,7 @@ namespace CALNEVIO
             _workerThread.DoWork += this.RunAnalysis;
             _workerThread.RunWorkerCompleted += this.BackgroundWorkCompleted;
             // The UI culture is handed to RunAnalysis, which applies it to the worker thread.
-            _workerThread.RunWorkerAsync(System.Windows.Forms.Application.CurrentCulture);
+            _workerThread.RunWorkerAsync(new[] { System.Windows.Forms.Application.CurrentCulture, CultureInfo.CurrentUICulture });
         }
 
         /// <summary>
@@ -1626,8 +1626,8 @@ namespace CALNEVIO
             // The worker thread does not take the UI thread's culture, so the culture is passed in
             // as the argument. Both culture and UI culture are set, so resource strings and number
             // formats match the screen.
-            Thread.CurrentThread.CurrentCulture = (CultureInfo)e.Argument;
-            Thread.CurrentThread.CurrentUICulture = (CultureInfo)e.Argument;
+            Thread.CurrentThread.CurrentCulture = ((CultureInfo[])e.Argument)[0];
+            Thread.CurrentThread.CurrentUICulture = ((CultureInfo[])e.Argument)[1];
 
             if (Globals.Analysis.Study != AnalysisStudyTypes.SynchronizeClusters)
             {
