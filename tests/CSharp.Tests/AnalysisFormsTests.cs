@@ -81,5 +81,20 @@ namespace CSharp.Tests
 
             Assert.Equal(new[] { 0, 5, 10, 3 }, Globals.s_analysisAlerts.BacTrackUncommonPerct);
         }
+
+        // Graph options of a graph whose Y axis goes below zero open with that range and keep it on OK.
+        [Fact]
+        public void GraphOptionsKeepANegativeYAxisRange()
+        {
+            var options = new GraphOptions { Y_AxisMin = -20m, Y_AxisMax = 80m };
+            using (var form = new GraphOptionsForm(options))
+            {
+                Click(form, "LoadInitialOptions");
+                Click(form, "OkButton_Click");
+            }
+
+            Assert.Equal(-20m, options.Y_AxisMin);
+            Assert.Equal(80m, options.Y_AxisMax);
+        }
     }
 }

@@ -519,6 +519,25 @@ namespace CSharp.Tests
                 Globals.s_locations = saved;
             }
         }
+
+        // Save isolate, then Cancel in the save options dialog: nothing is written and the entry
+        // stays on the form.
+        [Fact]
+        public void SaveIsolateCancelledInTheOptionsDialogWritesNothing()
+        {
+            string dir = OpenLaboratory();
+            string file = dir + "W2026USA.TST";
+            using (var form = NewDataFile(file))
+            {
+                Enter(form, "PATIENT_ID", "P1");
+                Enter(form, "ORGANISM", "eco");
+                var answered = AnswerDialogs(null, "Cancel");
+                Call(form, "SaveIsolateButton_Click", form, EventArgs.Empty);
+                Assert.Equal(1, answered());
+                Assert.Equal("P1", Box(form, "PATIENT_ID").Text);
+            }
+            Assert.Empty(ReadDbase(file));
+        }
     }
 
     // The code tables, read as the program reads them on start (CALNEVIO_Main.ReadCodeFiles), once a
