@@ -972,6 +972,11 @@ namespace CALNEVIO
                     if (!string.IsNullOrEmpty(s_analysisLabDrugs[i].ProxyDrugNumbers))
                     {
                         finalResultValue = 0f;
+                        finalResultString = string.Empty;
+                        finalTestMethod = 0;
+                        finalBreakpointS = 0f;
+                        finalBreakpointR = 0f;
+                        proxies_orgClassCodes = string.Empty;
                         // This will find the breakpoint for the other antibiotic in the set matching the proxy number (only).
                         int antibioticSetCount;
                         // ProxyDrugNumbers holds five-character slots, and each slot's first four
