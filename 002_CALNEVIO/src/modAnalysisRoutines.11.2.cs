@@ -899,6 +899,7 @@ namespace CALNEVIO
                 {
                     // No proxy breakpoint. Skip analyzing this antibiotic column.
                     currentTestResultValue = 0f;
+                    currentTestResultString = string.Empty;
                 }
 
                 // Save final result using user-defined test methods.
