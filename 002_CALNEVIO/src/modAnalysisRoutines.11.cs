@@ -148,6 +148,7 @@ namespace CALNEVIO
                                 + s_susceptibleCount[ab]
                                 + s_unknownCount[ab]
                                 + s_nonSusceptibleCount[ab]
+                                + s_nonSusceptibleUnkCount[ab]
                                 + s_resistantUnkCount[ab]
                                 + s_susceptibleUnkCount[ab]
                                 + s_wildTypeCount[ab]
