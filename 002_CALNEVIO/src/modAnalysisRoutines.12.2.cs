@@ -257,14 +257,11 @@ namespace CALNEVIO
                             else if (s_susceptibleDoseDependentUnknownFlag[iCount] == 1)
                                 s_susceptibleDoseDependentUnknownRates[iCount] += 1;
                             else if (s_susceptibleFlag[iCount] == 1)
-                            {
-                                // A susceptible patient can also add to the susceptible-unknown or
-                                // the unknown rate, so in this mode the category totals can exceed
-                                // the tested count.
                                 s_susceptibleRates[iCount]++;
-                                if (s_susceptibleUnkFlag[iCount] == 1) s_susceptibleUnknownRates[iCount] += 1;
-                                else if (s_unknownFlag[iCount] == 1) s_unknownRates[iCount] += 1;
-                            }
+                            else if (s_susceptibleUnkFlag[iCount] == 1)
+                                s_susceptibleUnknownRates[iCount] += 1;
+                            else if (s_unknownFlag[iCount] == 1)
+                                s_unknownRates[iCount] += 1;
 
                             // The patient counts as tested if any interpretation flag is set;
                             // wild-type flags are not in this list.
