@@ -808,7 +808,7 @@ namespace CALNEVIO
                                 }
                             }
                             // Check/save the very last expert rule.
-                            if (theTestRule)
+                            if (theTestRule && (TheExpertRuleType != "MODIFY ANTIBIOTIC INTERPRETATIONS"))
                             {
                                 // Runs after the loop so that the last rule, which no later
                                 // heading would save, is also kept.
@@ -841,6 +841,7 @@ namespace CALNEVIO
                                 antibioticCriteriaCount = 0;
                                 ifHaveIsolateCriteria = false;
                                 ifHaveAntibioticCriteria = false;
+                                ifHaveOrOperator = false;
                                 theTestRule = true;
                                 theExpertRule2.RuleDescriptionEnglish = DatabaseHelper.NullSafeString(theSQLQueryRow[CodeLookup.ExpertRuleColumns.Description.ColumnName]);
                                 theExpertRule2.RuleDescriptionDisplay = theExpertRule2.RuleDescriptionEnglish;
