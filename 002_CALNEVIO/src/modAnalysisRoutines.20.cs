@@ -678,9 +678,9 @@ namespace CALNEVIO
                 #region " --> GET THE DATA VALUE FOR 'COLUMNS' "
 
                 // Get the data value for 'Columns'
-                if (InStr(parameterParenth, "Columns", CompareMethod.Binary) != 0)
+                if (InStr(parameterParenth, "Columns", CompareMethod.Text) != 0)
                 {
-                    columnText = Mid(parameterParenth, InStr(parameterParenth, "COLUMNS", CompareMethod.Binary) + Len("COLUMNS") + 1).Trim();
+                    columnText = Mid(parameterParenth, InStr(parameterParenth, "COLUMNS", CompareMethod.Text) + Len("COLUMNS") + 1).Trim();
                     columnText = Mid(columnText, InStr(columnText, "=", CompareMethod.Binary) + Len("=") + 1).Trim();
                     columnTimeInterval = string.Empty;
                     // Columns accept a single field, with an optional " BY " interval split off
