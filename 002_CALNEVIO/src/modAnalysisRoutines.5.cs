@@ -177,8 +177,8 @@ namespace CALNEVIO
                         if (currentAntibioticIndex == -1)
                         {
                             // Counts the current drugs, in order, whose expert interpretation
-                            // matches the comparison type. Counting stops at the first drug that
-                            // has a recognized interpretation which does not match.
+                            // matches the comparison type. A drug whose interpretation does not
+                            // match is not counted.
                             int k = 0;
                             for (int m = 1, loopTo2 = Conversions.ToInteger(Information.UBound((Array)theCurrentDrugs, 1)); m <= loopTo2; m++)
                             {
@@ -191,7 +191,7 @@ namespace CALNEVIO
                                 switch (theDrug.TestInterpretationExpert ?? "")
                                 {
                                     // A blank interpretation counts only for comparison type 11.
-                                    // For any other type it stops the scan.
+                                    // For any other type it is not counted.
                                     case "":
                                         {
                                             if (comparisonType == 11)
@@ -289,17 +289,15 @@ namespace CALNEVIO
                                         }
                                 }
 
-                                // Breaking here means a mismatch ends the run, so only the matches
-                                // before the first mismatch are counted.
+                                // A mismatch is skipped, and later drugs are still counted.
                                 if (bk)
                                 {
-                                    break;
+                                    continue;
                                 }
                             }
 
-                            // The "any drug" entry passes only when at least three drugs matched
-                            // before the scan stopped. For example, R, R, blank, R with type 0
-                            // stops at the blank with k = 2, so it fails.
+                            // The "any drug" entry passes only when at least three drugs matched.
+                            // For example, R, R, blank, R with type 0 gives k = 3, so it passes.
                             currentAntibioticMetCriteria = k >= 3;
                         }
                         else
