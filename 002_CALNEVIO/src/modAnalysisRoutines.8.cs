@@ -1101,7 +1101,6 @@ namespace CALNEVIO
                 // none of the cases, the parameter keeps the value written in the loop.
                 if (m1_AnalysisLabDataFieldsOtherInfo[s_labFieldsFieldNumber.DateOfBirth].FieldFoundInFile && dateOfBirth != DateTime.MinValue)
                 {
-                    dateOfBirth = DateTimeExtensions.ApplyDateShift(dateOfBirth, Globals.Laboratory.EncryptionSettings.AddOrSubtractDays, Globals.Laboratory.EncryptionSettings.AddDays, Globals.Laboratory.EncryptionSettings.ShiftDays);
                     switch (Globals.Laboratory.EncryptionSettings.DateOfBirthProtection ?? "")
                     {
                         case var @case when @case == DataProtectionConfiguration.DateProtectionOptions.Delete:
