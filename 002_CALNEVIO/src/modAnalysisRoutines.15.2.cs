@@ -136,6 +136,8 @@ namespace CALNEVIO
 
                 // NUM_RES and NUM_MISS sort before the profile key, so within each field group,
                 // rows are ordered by resistance count first.
+                if (modAnalysisRoutines.m1_AnalysisSummaryRowVariable1 == 3)
+                    orderByFilter += string.Format(", [{0}]", CommonFields.ResistanceProfiles.NumberOfClassesNonsusceptible);
                 orderByFilter += ", [NUM_RES], [NUM_MISS]";
 
                 switch (modAnalysisRoutines.m1_AnalysisSummaryRowVariable1)
@@ -474,11 +476,10 @@ namespace CALNEVIO
                                     string columnWithPercentage;
 
                                     // The percentage is counted isolates or patients over the
-                                    // group's patients, so it can exceed 100% when isolates are
-                                    // counted. For example, 3 over 4 patients shows as 75%. With
+                                    // group's isolates or patients, whichever is counted. For example, 3 over 4 patients shows as 75%. With
                                     // no patients, the label is blank.
                                     if (numPatientsLine != 0)
-                                        columnWithPercentage = columnText + " (" + ((double)thisCount / numPatientsLine).ToString("P0") + ")";
+                                        columnWithPercentage = columnText + " (" + ((double)thisCount / (Globals.s_analysisOptions.ProfileSummaryByIsolate ? numIsolatesLine : numPatientsLine)).ToString("P0") + ")";
                                     else
                                         columnWithPercentage = string.Empty;
 
