@@ -332,7 +332,7 @@ namespace CALNEVIO
                                     // is the organism slot.
                                     if (Globals.s_glassExportRunning && string.IsNullOrEmpty(summaryRowString3) && s_labFieldsFieldNumber.LocationType > 0)
                                     {
-                                        sortFields[2] = $"(CASE LOWER(COALESCE([{CommonFields.Location.WardType}], '')) WHEN 'out' THEN 1 WHEN 'com' THEN 1 WHEN 'eme' THEN 1 WHEN 'nur' THEN 1 WHEN 'o' THEN 1 ELSE 2 END)";
+                                        sortFields[Array.IndexOf(sortFields, summaryRowString3Previous)] = $"(CASE LOWER(COALESCE([{CommonFields.Location.WardType}], '')) WHEN 'out' THEN 1 WHEN 'com' THEN 1 WHEN 'eme' THEN 1 WHEN 'nur' THEN 1 WHEN 'o' THEN 1 ELSE 2 END)";
                                     }
 
                                     sequenceInformation = MakeSortExpression(sortFields);
