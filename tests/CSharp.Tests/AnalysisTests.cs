@@ -225,6 +225,16 @@ namespace CSharp.Tests
             Assert.Equal((3, 3, 8), (Convert.ToInt32(cefoxitin["NUM_TESTED"]), Convert.ToInt32(cefoxitin["NUM_UNK"]), Convert.ToInt32(cefoxitin["NUM_NT"])));
         }
 
+        // %RIS of the S. aureus in counts mode with the most resistant result of each patient: cefoxitin
+        // (no breakpoints: ?) gives each of the 3 patients an unknown result, counted as unknown.
+        [Fact]
+        public void RisWithTheMostResistantResultCountsAPatientWithOnlyUnknownResults()
+        {
+            var ris = Analyse("RIS", "Study = %RIS", "Organisms = sau", "One per patient, unit = By patient, Most resistant result by antibiotic", "Options, %RIS and test measurements: Number of isolates = True");
+            var cefoxitin = Row(ris, "DRUG_CODE", "FOX_ND30");
+            Assert.Equal((3, 3), (Convert.ToInt32(cefoxitin["NUM_TESTED"]), Convert.ToInt32(cefoxitin["NUM_UNK"])));
+        }
+
         // The analysis-type screen on a fresh analysis (the analysis screen's start): it shows the starting
         // values (time intervals by month) and OK on the %RIS tab sets the study the analysis runs.
         [Fact]
@@ -678,6 +688,15 @@ namespace CSharp.Tests
                 Assert.Equal(susceptible, Convert.ToDouble(ward["SAMP_ND10"]), 1);
                 Assert.Equal(tested, Convert.ToInt32(ward["NAMP_ND10"]));
             }
+        }
+
+        // The same summary with the macro's keywords in capitals (ROWS, COLUMNS): the E. coli row by ward.
+        [Fact]
+        public void SusceptibilitySummaryReadsItsRowsInCapitals()
+        {
+            var ward = Row(Analyse("SUSC", "Study = Susceptibility summary (ROWS = WARD, COLUMNS = %Resistant+%Susceptible)", "Study antibiotics = All",
+                "Organisms = eco", "One per patient, unit = By patient, First isolate"), "CODE1", "W1");
+            Assert.Equal(33.3, Convert.ToDouble(ward["RAMP_ND10"]), 1);
         }
 
         // Microbiological alerts to an Excel file when no alert is found (no alert rules): the sheet
