@@ -466,7 +466,7 @@ namespace CALNEVIO
                             else
                                 rowVariable3Name = CommonFields.ResistanceProfiles.Profile;
                             // If we need isolates, set it now
-                            if (((rowVariable1Name ?? "") != (CommonFields.Microbiology.Organism ?? "") && (rowVariable2Name ?? "") != (CommonFields.Microbiology.Organism ?? "") && (rowVariable3Name ?? "") != (CommonFields.Microbiology.Organism ?? "")) || ((rowVariable1Name ?? "") != (CommonFields.ResistanceProfiles.Profile ?? "") && (rowVariable2Name ?? "") != (CommonFields.ResistanceProfiles.Profile ?? "") && (rowVariable3Name ?? "") != (CommonFields.ResistanceProfiles.Profile ?? "")))
+                            if (((rowVariable1Name ?? "") != (CommonFields.Microbiology.Organism ?? "") && (rowVariable2Name ?? "") != (CommonFields.Microbiology.Organism ?? "") && (rowVariable3Name ?? "") != (CommonFields.Microbiology.Organism ?? "")) && ((rowVariable1Name ?? "") != (CommonFields.ResistanceProfiles.Profile ?? "") && (rowVariable2Name ?? "") != (CommonFields.ResistanceProfiles.Profile ?? "") && (rowVariable3Name ?? "") != (CommonFields.ResistanceProfiles.Profile ?? "")))
                             {
                                 // Section 3 reuses section 2's export path and name, or section
                                 // 1's when the study has only one part.
