@@ -415,10 +415,11 @@ namespace CALNEVIO
                             s_fileLabCode = string.Empty;
                         }
 
-                        // The country code is cleared only when the period is at position 4 or
-                        // later. With an earlier period, or with no period at all, it keeps the
-                        // value from the previous file.
+                        // The country code is the three characters before the period when the
+                        // period is at position 4 or later; otherwise it is cleared.
                         if (firstPeriodLocation >= 4)
+                            s_fileCountryCode = Strings.Mid(theFileName, firstPeriodLocation - 3, 3).NullSafeUpperInvariant();
+                        else
                             s_fileCountryCode = string.Empty;
                         break;
                     }
@@ -718,17 +719,18 @@ namespace CALNEVIO
                     case var @case when @case == AnalysisStudyTypes.ResistancePhenotypes || @case == AnalysisStudyTypes.ResistanceProfileDistributions || @case == AnalysisStudyTypes.JalraroCalnevio:
                         {
                             int i = 1;
+                            insertSQL += " 1 = 1";
                             if (m1_AnalysisSummaryRowVariable1 == -1)
                             {
-                                // These studies have no organism column, so the first condition
-                                // has no leading AND.
-                                insertSQL += string.Format(" (CASE TRIM([{0}]) WHEN '' THEN @susceptible ELSE [{0}] END) = @profile", CommonFields.ResistanceProfiles.Profile);
+                                // These studies have no organism column, so an always-true
+                                // condition comes first and each condition adds an AND.
+                                insertSQL += string.Format(" AND (CASE TRIM([{0}]) WHEN '' THEN @susceptible ELSE [{0}] END) = @profile", CommonFields.ResistanceProfiles.Profile);
                                 sqlParamNames.Add("@susceptible", sqlParamNames.Count);
                                 sqlParamNames.Add("@profile", sqlParamNames.Count);
                             }
                             else if (m1_AnalysisSummaryRowVariable1 != 0)
                             {
-                                insertSQL += string.Format(" [CODE{0}] = @var{0}", i);
+                                insertSQL += string.Format(" AND [CODE{0}] = @var{0}", i);
                                 sqlParamNames.Add(string.Format("@var{0}", i), sqlParamNames.Count);
                                 i++;
                             }
