@@ -524,6 +524,33 @@ namespace CSharp.Tests
             Assert.Equal("33.3", ampicillin["%R"]);
         }
 
+        // An isolate listing with patient information protected, run as `CALNEVIO.exe <file>.mcr`: the laboratory
+        // shifts dates by 30 days and keeps month and year of birth; a birth date of 10 January 2000 is listed as
+        // February 2000 (shifted once).
+        [Fact]
+        public void ProtectedListingShiftsTheBirthDateOnce()
+        {
+            StartProgram();
+            File.WriteAllLines(Folder + "labDOB.T1", File.ReadAllLines(Folder + "labTST.T1").Select(line => line.StartsWith("Age,") ? line + "\nDate of birth,DATE_BIRTH,8,DATE,ORIGIN" : line)
+                .Concat(new[] { "", "[Encryption Settings]", "Date of birth protection = Month/Year", "Add or subtract days = True", "Add days = True", "Shift days = 30" }));
+            File.Delete(Folder + "dob.sqlite");
+            using (var connection = new SQLiteConnection("Data Source=" + Folder + "dob.sqlite"))
+            {
+                connection.Open();
+                new SQLiteCommand("CREATE TABLE Isolates (COUNTRY_A TEXT, LABORATORY TEXT, PATIENT_ID TEXT, DATE_BIRTH DATE, SPEC_NUM TEXT, SPEC_DATE DATE, ORGANISM TEXT, AMP_ND10 TEXT)", connection).ExecuteNonQuery();
+                var command = new SQLiteCommand("INSERT INTO Isolates VALUES ('TST', 'T1', 'P1', @b, 'S1', @d, 'eco', '6')", connection);
+                command.Parameters.AddWithValue("@b", new DateTime(2000, 1, 10));
+                command.Parameters.AddWithValue("@d", new DateTime(2024, 1, 1));
+                command.ExecuteNonQuery();
+            }
+            SQLiteConnection.ClearAllPools();
+            File.WriteAllLines(Folder + "dob.mcr", new[] { "Macro name = Birth", "Laboratory = " + Folder + "labDOB.T1", "Data file = " + Folder + "dob.sqlite",
+                "Study = Isolate listing", "Organisms = eco", "Options, Isolate listing: Encrypt patient information = True", "Output = Text File (" + Folder + "dob.txt)" });
+            File.Delete(Folder + "dob.txt");
+            RunFromCommandLine("dob.mcr");
+            Assert.Equal("2000-02-01", TextRow("dob.txt", "Organism", "eco")["Date of birth"]);
+        }
+
         // A %RIS macro with study antibiotics run as `CALNEVIO.exe <file>.mcr`: the file holds the rows of the
         // chosen antibiotic only (ciprofloxacin; not ampicillin, which the E. coli were tested with too)
         [Fact]
