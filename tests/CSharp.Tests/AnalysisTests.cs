@@ -266,6 +266,22 @@ namespace CSharp.Tests
             Assert.Equal(new[] { "P1/S0", "P4/S3" }, listing.Rows.Cast<System.Data.DataRow>().Select(r => r["PATIENT_ID"] + "/" + r["SPEC_NUM"]).OrderBy(x => x));
         }
 
+        // An alert rule of a rules text file with a single age (no range): the rule is read, from and to that age.
+        [Fact]
+        public void AlertRuleWithASingleAgeIsRead()
+        {
+            StartProgram();
+            File.WriteAllLines(Folder + "rules.mcr", new[] { "Study = %RIS" });
+            LoadMacro("rules.mcr");
+            File.WriteAllLines(Folder + "age-rules.txt", new[] { "[Expert Rules:  Alerts]", "Expert rule description = Age 65", "Organisms = eco", "Isolates: AGE = 65" });
+            string path = Folder, file = "age-rules.txt", type = DataFileFormats.Text, ruleType = "USER-DEFINED ALERTS", ruleSet = "";
+            var rules = new ExpertRule[1];
+            bool reinitialize = true;
+            modAnalysisRoutines.ExpertRules.ReadExpertRules(ref path, ref file, ref type, ref ruleType, ref rules, ref ruleSet, ref reinitialize);
+            var age = rules.Last().Criteria.Last();
+            Assert.Equal(("65", "65"), (age.StartAge, age.EndAge));
+        }
+
         // Resistance profiles of the E. coli (first isolate per patient): one letter per antibiotic the
         // isolate is resistant to (A ampicillin, C ciprofloxacin), blank when susceptible or intermediate,
         // "-" when not tested (cefoxitin), and the number of resistant antibiotics.
