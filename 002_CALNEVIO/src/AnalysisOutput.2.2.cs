@@ -317,7 +317,10 @@ namespace CALNEVIO
                 using (var ms = new MemoryStream())
                 {
                     GraphicalOutput.SaveImage(ms, ChartImageFormat.Bmp);
-                                       return new Bitmap(ms);
+                    using (var streamBitmap = new Bitmap(ms))
+                    {
+                        return new Bitmap(streamBitmap);
+                    }
                 }
             }));
 
