@@ -558,6 +558,7 @@ int N;
 								{
 									TheValueList.Add(" " + Resources.Maximum + ":  " + MaxTextLength.ToString() + " " + Resources.Characters);
 								}
+								EntryIsList = false;
 							}
 						}
 						else
@@ -639,6 +640,7 @@ int N;
 								{
 									TheValueList.Add(" " + Resources.Maximum + ":  " + MaxTextLength.ToString() + " " + Resources.Characters);
 								}
+								EntryIsList = false;
 							}
 						}
 
@@ -673,8 +675,7 @@ int N;
 							{
 								TheValueList.Add(" " + Resources.Maximum + ":  " + MaxTextLength.ToString() + " " + Resources.Characters);
 							}
-							// Only this fallback clears EntryIsList. The serotype fallbacks above
-							// show the same help lines but still report a list.
+							// Like the serotype fallbacks above, this fallback clears EntryIsList.
 							EntryIsList = false;
 						}
 
