@@ -513,21 +513,23 @@ namespace CALNEVIO
             // false, which includes null, empty or whitespace input. A bare number counts as
             // years: "45" is formatted with 45 and "y". With a code, only the last character is
             // taken as the unit, lower-cased, and the rest is parsed. A digit string beyond int
-            // range makes int.Parse throw OverflowException.
+            // range gives false.
             if (!string.IsNullOrWhiteSpace(ageInputString) && ValidAgePattern.IsMatch(ageInputString))
             {
                 int numericAgeValue;
                 var unitCode = "y";
                 if (NumericAgeOnly.IsMatch(ageInputString))
                 {
-                    numericAgeValue = int.Parse(ageInputString);
+                    if (!int.TryParse(ageInputString, out numericAgeValue))
+                        return false;
                 }
                 else
                 {
                     // separate the unit type and the numeric value
                     unitCode = Enumerable.Last(ageInputString).ToString().NullSafeLowerInvariant();
                     string numericAgeString = ageInputString.Substring(0, ageInputString.Length - 1);
-                    numericAgeValue = int.Parse(numericAgeString);
+                    if (!int.TryParse(numericAgeString, out numericAgeValue))
+                        return false;
                 }
                 string formattedAge = AgeCodes.FormatNumericAge(numericAgeValue, unitCode);
                 // An empty result from FormatNumericAge counts as rejection, so the typed age is
