@@ -481,13 +481,11 @@ namespace CALNEVIO
 						 ref columnStatusPrinter,  ref columnStatusExport,  ref currentTitleNotSetByUser,  ref currentJustification, 
 						 ref currentPrecision, ref currentStillBeingDone);
 
-					// Takes the same title resource as NumStdDev on the line above, so the two
-					// columns show the same heading unless the user renames one.
 					currentDataFieldNum = numBaseSummaryFields + 7;
 					currentDbName = "CUSUM";
 					currentDbLength = 200;
 					currentDbType = TorroTec.FieldTypes.Text;
-					currentTitle = TorroTec.TorroTec_Resources.Resources.StandardDeviationsAboveTheMean;
+					currentTitle = "CUSUM";
 					currentUnits = string.Empty;
 					columnStatusScreen = "HIDABLE";
 					columnStatusPrinter = "NOTFIXED_HIDABLE";
