@@ -861,10 +861,13 @@ namespace CALNEVIO
                                 if (Globals.s_analysisClusterDetectionOptions.AnalysisType == ClusterAnalysisType.Prospective)
                                 {
                                     bool DateRangesFailToSupportAnalysis = false;
-                                    // In prospective mode the result of CheckScanDates is not
-                                    // consulted. Only daysUntilEndDate is taken from it, and the
-                                    // scan runs regardless.
+                                    // A cancel in CheckScanDates ends the analysis, and too few
+                                    // days skip the run, as in the retrospective branch.
                                     CheckScanDates(ref daysUntilEndDate, saTScanStartDate, saTScanEndDate, userSummaryColName, ref DateRangesFailToSupportAnalysis);
+                                    if (Globals.CancelAnalysis)
+                                        return;
+                                    if (DateRangesFailToSupportAnalysis)
+                                        break;
 
                                     SaTScanCreateParameterFileVersion_9_7_0(Globals.TempFileSaTScanParameterFile, Globals.TempFileSaTScanCasesFile, localUseMetaFile, localGeoFileType, geoFilePath, geoFileName, Globals.TemporaryFilesPath, Globals.TempFileSaTScanNeighborsFile, Globals.TemporaryFilesPath, Globals.TempSaTScanGeneratedMetaFile, Globals.TempFileSaTScanOutputFile, saTScanStartDate, saTScanEndDate, daysUntilEndDate, runIterationsNum, Globals.TemporaryFilesPath, Globals.TempFileSaTScanPopulationFile);
 
