@@ -612,7 +612,7 @@ namespace CALNEVIO
                                         // Only rows with exactly three tab-separated fields and a
                                         // yyyy/M/d date are grouped. Field 0 is the location and
                                         // field 2 the date; all other rows are skipped silently.
-                                        if (inlineArray.Count() == 3 && DateTime.TryParseExact(inlineArray[2], "yyyy/M/d", null, System.Globalization.DateTimeStyles.None, out thisClusterDate))
+                                        if (inlineArray.Count() == 3 && DateTime.TryParseExact(inlineArray[2], "yyyy/M/d", System.Globalization.CultureInfo.InvariantCulture, System.Globalization.DateTimeStyles.None, out thisClusterDate))
                                         {
                                             if (allDates.ContainsKey(thisClusterDate))
                                             {
@@ -843,7 +843,7 @@ namespace CALNEVIO
                                         string inline = tempOutputFileReader.ReadLine();
                                         thisClusterDate = DateTime.MinValue;
                                         string[] inlineArray = inline.Split('\t');
-                                        if (inlineArray.Count() == 3 && DateTime.TryParseExact(inlineArray[2], "yyyy/M/d", null, System.Globalization.DateTimeStyles.None, out thisClusterDate))
+                                        if (inlineArray.Count() == 3 && DateTime.TryParseExact(inlineArray[2], "yyyy/M/d", System.Globalization.CultureInfo.InvariantCulture, System.Globalization.DateTimeStyles.None, out thisClusterDate))
                                         {
                                             if (allCasesByDate.ContainsKey(thisClusterDate))
                                             {
