@@ -1,7 +1,10 @@
 using System;
 using System.Drawing;
+using System.Drawing.Printing;
 using System.IO;
 using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
 using DocumentFormat.OpenXml.Packaging;
 using Style = DocumentFormat.OpenXml.Wordprocessing.Style;
 using CALNEVIO;
@@ -73,6 +76,61 @@ namespace CSharp.Tests
                 }
                 Assert.Equal(2, layout.PageCount);
                 Assert.Equal(100f, layout.GetPageData(1)[0].Y);
+            }
+        }
+
+        // Plain-text printing (PrintHelper): a page one line longer than a sheet goes on a second sheet, so
+        // its last line is printed.
+        [Fact]
+        public void TextPrintingPutsTheLastLineOfALongPageOnANewSheet()
+        {
+            using (var bitmap = new Bitmap(10, 10))
+            using (var graphics = Graphics.FromImage(bitmap))
+            using (var font = new Font(FontFamily.GenericSansSerif, 10f))
+            {
+                var helper = Activator.CreateInstance(typeof(Globals).Assembly.GetType("CALNEVIO.PrintHelper"), font, new[] { "line 1\r\nline 2\r\nline 3" });
+                var printPage = helper.GetType().GetMethod("Print_This_Page");
+                var twoLines = new Rectangle(0, 0, 850, (int)(font.GetHeight(graphics) * 2.5));
+                int sheets = 0;
+                PrintPageEventArgs sheet;
+                do
+                {
+                    sheet = new PrintPageEventArgs(graphics, twoLines, twoLines, null);
+                    printPage.Invoke(helper, new object[] { null, sheet });
+                    sheets++;
+                } while (sheet.HasMorePages && sheets < 5);
+                Assert.Equal(2, sheets);
+            }
+        }
+
+        // Age criteria: an age too large for a number is refused, not a crash.
+        [Fact]
+        public void AgeTooLargeForANumberIsNotValid()
+        {
+            string years = "99999999999", days = "99999999999d";
+            Assert.False(modDatabaseTools.CheckValidAge(ref years));
+            Assert.False(modDatabaseTools.CheckValidAge(ref days));
+        }
+
+        // Report viewer: a file too large to show whole is shown in part and cannot be edited, so a save
+        // cannot cut the file down to the part shown.
+        [Fact]
+        public void ReportViewerDoesNotEditAFileShownInPart()
+        {
+            string folder = Path.GetTempPath(), name = Guid.NewGuid() + ".txt";
+            File.WriteAllLines(folder + name, Enumerable.Repeat("line of a long report", 2000));
+            var viewer = (Form)Activator.CreateInstance(typeof(Globals).Assembly.GetType("CALNEVIO.TextFileDisplay"), true);
+            try
+            {
+                viewer.GetType().GetField("p_TextFilePath").SetValue(viewer, folder);
+                viewer.GetType().GetField("p_TextFileName").SetValue(viewer, name);
+                viewer.Show();
+                Assert.False(((Button)viewer.GetType().GetField("EditButton").GetValue(viewer)).Enabled);
+            }
+            finally
+            {
+                viewer.Dispose();
+                File.Delete(folder + name);
             }
         }
 
