@@ -474,7 +474,7 @@ namespace CALNEVIO.DataManipulationExtension
                                                 // All rows are copied in one statement. The
                                                 // affected-row count that ExecuteNonQuery reports is
                                                 // added to the running total.
-                                                string insertDatabaseName = string.Format("INSERT INTO [{0}] SELECT {1} FROM [;DATABASE={2};].[{0}]",
+                                                string insertDatabaseName = string.Format("INSERT INTO [{0}] ({1}) SELECT {1} FROM [;DATABASE={2};].[{0}]",
                                                     DatabaseHelper.IsolatesTableName, inputFieldsString, inputFile.FullPath);
                                                 using (OleDbCommand databaseCmd = new OleDbCommand(insertDatabaseName, destinataionConnection))
                                                 {
