@@ -236,6 +236,10 @@ namespace CALNEVIO
             // image.
             if (lastParaInBody != null && lastParaInBody.Descendants<Drawing>().Any())
             {
+                if (lastParaInBody.ParagraphProperties == null)
+                {
+                    lastParaInBody.PrependChild(new ParagraphProperties());
+                }
                 lastParaInBody.ParagraphProperties.KeepNext = new KeepNext();
             }
             else if (lastElementInBody is Table lastTable)
