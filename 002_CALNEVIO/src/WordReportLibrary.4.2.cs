@@ -240,7 +240,7 @@ namespace CALNEVIO
                     {
                         int columnIndex = thisColumnIndex;
 
-                        if (thisResults.All(thisRow => string.IsNullOrEmpty(thisRow[columnIndex])))
+                        if (thisResults.All(thisRow => columnIndex >= thisRow.Length || string.IsNullOrEmpty(thisRow[columnIndex])))
                             thisColumnsToSkip.Add(columnIndex);
                     }
                 }
@@ -314,10 +314,9 @@ namespace CALNEVIO
                         {
                             for (int thisColumn2 = Math.Abs(thisColumn), loopTo3 = thisResultsColumnHeaders.Length - 1; thisColumn2 <= loopTo3; thisColumn2++)
                             {
-                                // thisColumnInsertIndex is 1-based. Because of the >= test, the
-                                // range loop stops one column short of MaximumWordTableColumns,
-                                // and the last cell of a capped table stays empty.
-                                if (thisColumnInsertIndex >= MaximumWordTableColumns)
+                                // thisColumnInsertIndex is 1-based, so the range loop stops
+                                // once MaximumWordTableColumns cells are filled.
+                                if (thisColumnInsertIndex > MaximumWordTableColumns)
                                     break;
 
                                 if (!thisColumnsToSkip.Contains(thisColumn2))
@@ -390,7 +389,7 @@ namespace CALNEVIO
                                 // long row can run past the header columns until the cap stops it.
                                 for (int thisColumn2 = Math.Abs(thisColumn), loopTo4 = thisResult.Length - 1; thisColumn2 <= loopTo4; thisColumn2++)
                                 {
-                                    if (thisColumnInsertIndex >= MaximumWordTableColumns)
+                                    if (thisColumnInsertIndex > MaximumWordTableColumns)
                                         break;
 
                                     if (!thisColumnsToSkip.Contains(thisColumn2))
