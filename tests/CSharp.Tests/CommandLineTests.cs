@@ -198,6 +198,25 @@ namespace CSharp.Tests
             Assert.Contains(",Escherichia coli,Ampicillin,i,16,,2025-02-05,45y,", File.ReadAllLines(_dir + "out.csv")[1]);
         }
 
+        // INFECT-AMR: an isolate without patient identifier, name, birth date, sex and institution
+        // gets no patient identifier (not one hash of the empty birth date shared by all such rows).
+        [Fact]
+        public void InfectAmrGivesAnUnknownPatientNoIdentifier()
+        {
+            WriteIsolate("h", "Human");
+            using (var connection = new SQLiteConnection($"Data Source={_data}"))
+            {
+                connection.Open();
+                new SQLiteCommand("UPDATE Isolates SET PATIENT_ID = NULL, SEX = NULL", connection).ExecuteNonQuery();
+            }
+            SQLiteConnection.ClearAllPools();
+
+            var (exitCode, error) = Run("INFECT-AMR", _lab, "none", _dir + "out.csv", _data);
+
+            Assert.True(exitCode == 0, error);
+            Assert.Equal("", Column(File.ReadAllLines(_dir + "out.csv"), 1, "patient-identifier"));
+        }
+
         // GARRARIX fills its two templates' origin and specimen-date markers and writes the
         // delivery files: the isolate's MIC is in the resistance file.
         [Fact]
@@ -363,6 +382,25 @@ namespace CSharp.Tests
             Assert.Equal("2025-02-05", Column(lines, 1, "SAMPLE_DATE"));
             Assert.Equal("S1", Column(lines, 1, "ISOLATEID"));
             Assert.Equal(2, lines.Length);
+        }
+
+        // WHO_FUNGAL: an age in months written with an upper-case unit (30M) is exported in
+        // whole years.
+        [Fact]
+        public void WhoFungalWritesAnAgeInUpperCaseMonthsInYears()
+        {
+            WriteIsolate("h", "Human", "cal");
+            using (var connection = new SQLiteConnection($"Data Source={_data}"))
+            {
+                connection.Open();
+                new SQLiteCommand("UPDATE Isolates SET AGE = '30M'", connection).ExecuteNonQuery();
+            }
+            SQLiteConnection.ClearAllPools();
+
+            var (exitCode, error) = Run("WHO_FUNGAL", _lab, "false", "2025", "20250101", "20251231", _data, _dir + "out.csv");
+
+            Assert.True(exitCode == 0, error);
+            Assert.Equal("2", Column(File.ReadAllLines(_dir + "out.csv"), 1, "AGE"));
         }
 
         // A known mode with too few arguments is a configuration problem (INFECT-AMR needs 5).

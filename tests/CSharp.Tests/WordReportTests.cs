@@ -70,6 +70,40 @@ namespace CSharp.Tests
             }
         }
 
+        // A table whose open column range (0, then 1 onward) meets a data line with fewer fields
+        // than the header is written: the column empty in every line is left out, and the short
+        // line fills only the cells it has.
+        [Fact]
+        public void ShortDataLineUnderAnOpenColumnRangeIsWritten()
+        {
+            string folder = Globals.TemporaryFilesPath;
+            var table = new SessionFile(Guid.NewGuid() + "_table.txt");
+            string documentName = Guid.NewGuid() + ".docx";
+            WordprocessingDocument doc = null;
+            try
+            {
+                File.WriteAllLines(folder + table.FileName, new[] { "Organism,Number,Other", "Escherichia coli,3,", "Klebsiella pneumoniae" });
+                Assert.True(WordLibrary.CreateDocument(ref doc, folder, documentName));
+                ReportDocument.AddTable(doc, new TableInfo(table, new[] { 0, -1 }, new[] { 0 }));
+                WordLibrary.CleanupWord();
+
+                using (WordprocessingDocument written = WordprocessingDocument.Open(Path.Combine(folder, documentName), false))
+                {
+                    Table writtenTable = written.MainDocumentPart.Document.Body.Elements<Table>().Single();
+                    string[][] rows = writtenTable.Elements<TableRow>().Select(r => r.Elements<TableCell>().Select(cell => cell.InnerText).ToArray()).ToArray();
+                    Assert.Equal(new[] { "Organism", "Number" }, rows[0]);
+                    Assert.Equal(new[] { "Escherichia coli", "3" }, rows[1]);
+                    Assert.Equal("Klebsiella pneumoniae", rows[2][0]);
+                }
+            }
+            finally
+            {
+                WordLibrary.CleanupWord();
+                File.Delete(folder + table.FileName);
+                File.Delete(Path.Combine(folder, documentName));
+            }
+        }
+
         // The text output of an analysis, which the Word reports read: comma-separated (a value with
         // a comma in quotes), headed by the field descriptions with a two-line heading on one line,
         // numbers as written, and without the columns that are not exported (NO_EXPORT) or that
