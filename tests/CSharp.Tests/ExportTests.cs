@@ -69,6 +69,18 @@ namespace CSharp.Tests
             Assert.Equal(string.Empty, blank.Measurement);
         }
 
+        // AMRIS drug result: an interpretation code read first in lower case (an unknown code,
+        // "invalid") does not make the same code in its own case invalid afterwards.
+        [Fact]
+        public void AmrisDrugResultReadsACodeAfterItsLowerCaseForm()
+        {
+            var lowerCase = new CALNEVIO.AMRIS.DrugResult("Ampicillin", "X", TorroTec.Drug.TestCodes.MIC, "8", "nwt");
+            var code = new CALNEVIO.AMRIS.DrugResult("Ampicillin", "X", TorroTec.Drug.TestCodes.MIC, "8", AMRIE.Library.Constants.InterpretationCodes.NonWildType);
+
+            Assert.Equal("invalid", lowerCase.Interpretation);
+            Assert.Equal("non-wild-type", code.Interpretation);
+        }
+
         // A sample holds at most five isolates: the sixth finds no space.
         [Fact]
         public void DalmeRixSampleTakesFiveIsolates()
