@@ -660,13 +660,7 @@ namespace CALNEVIO
 							{
 								if (Information.UBound(Globals.s_institutions, 1) == 0)
 								{
-									// Length 3: slot 0 unused, slot 1 the laboratory itself, slot
-									// 2 the "oth" entry.
-									Globals.s_institutions = new TorroTec.CodeText[3];
-									Globals.s_institutions[1].Code = LaboratoryCodeTextbox.Text.Trim();
-									Globals.s_institutions[1].Text = LaboratoryNameTextbox.Text.Trim();
-									Globals.s_institutions[2].Code = "oth";
-									Globals.s_institutions[2].Text = TorroTec.TorroTec_Resources.Resources.Other;
+									SetDefaultInstitutions();
 								}
 							}
 						}
@@ -1002,13 +996,7 @@ namespace CALNEVIO
 			Globals.Laboratory.LaboratoryName = LaboratoryNameTextbox.Text;
 			Globals.Laboratory.LaboratoryCode = LaboratoryCodeTextbox.Text;
 			if (Globals.s_institutions == null || Globals.s_institutions.Length <= 1)
-			{
-				Globals.s_institutions = new TorroTec.CodeText[3];
-				Globals.s_institutions[1].Code = LaboratoryCodeTextbox.Text.Trim();
-				Globals.s_institutions[1].Text = LaboratoryNameTextbox.Text.Trim();
-				Globals.s_institutions[2].Code = "oth";
-				Globals.s_institutions[2].Text = TorroTec.TorroTec_Resources.Resources.Other;
-			}
+				SetDefaultInstitutions();
 		}
 
 		private void txtLaboratoryName_TextChanged(object eventSender, EventArgs eventArgs)
@@ -1029,13 +1017,18 @@ namespace CALNEVIO
 			Globals.Laboratory.LaboratoryName = LaboratoryNameTextbox.Text;
 			Globals.Laboratory.LaboratoryCode = LaboratoryCodeTextbox.Text;
 			if (Globals.s_institutions == null || Globals.s_institutions.Length <= 1)
-			{
-				Globals.s_institutions = new TorroTec.CodeText[3];
-				Globals.s_institutions[1].Code = LaboratoryCodeTextbox.Text.Trim();
-				Globals.s_institutions[1].Text = LaboratoryNameTextbox.Text.Trim();
-				Globals.s_institutions[2].Code = "oth";
-				Globals.s_institutions[2].Text = TorroTec.TorroTec_Resources.Resources.Other;
-			}
+				SetDefaultInstitutions();
+		}
+
+		// The two-entry default institution list, from the laboratory code and name boxes. Length 3:
+		// slot 0 unused, slot 1 the laboratory itself, slot 2 the "oth" entry.
+		private void SetDefaultInstitutions()
+		{
+			Globals.s_institutions = new TorroTec.CodeText[3];
+			Globals.s_institutions[1].Code = LaboratoryCodeTextbox.Text.Trim();
+			Globals.s_institutions[1].Text = LaboratoryNameTextbox.Text.Trim();
+			Globals.s_institutions[2].Code = "oth";
+			Globals.s_institutions[2].Text = TorroTec.TorroTec_Resources.Resources.Other;
 		}
 	}
 }
