@@ -356,5 +356,21 @@ namespace CALNEVIO
             }
             return MakeFullAntibioticNameRet;
         }
+
+        /// <summary>
+        /// Copies the panel flags of a [panel, drug] matrix into a larger one, row by row, over the
+        /// panels and drugs that both hold. A null source leaves the target as it is.
+        /// </summary>
+        internal static void CopyPanelRows(int[,] source, int[,] target)
+        {
+            if (source == null)
+            {
+                return;
+            }
+            for (int r = 0, rows = Math.Min(source.GetLength(0), target.GetLength(0)); r < rows; r++)
+            {
+                Array.Copy(source, r * source.GetLength(1), target, r * target.GetLength(1), Math.Min(source.GetLength(1), target.GetLength(1)));
+            }
+        }
     }
 }

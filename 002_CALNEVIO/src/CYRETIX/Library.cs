@@ -50,8 +50,8 @@ namespace CALNEVIO.CYRETIX
 
             int[,] tempPanelDefs = new int[Globals.s_numPanels + 1, newlastdrug + 1];
             int[,] tempSelectiveDefs = new int[Globals.s_numPanels + 1, newlastdrug + 1];
-            CopyPanelRows(Globals.s_drugPanels, tempPanelDefs);
-            CopyPanelRows(Globals.s_drugPanelsSelective, tempSelectiveDefs);
+            modConfigurationRoutines.CopyPanelRows(Globals.s_drugPanels, tempPanelDefs);
+            modConfigurationRoutines.CopyPanelRows(Globals.s_drugPanelsSelective, tempSelectiveDefs);
 
             using (DataView workDataView = new DataView(Globals.s_antibioticsTable))
             {
@@ -281,18 +281,6 @@ namespace CALNEVIO.CYRETIX
                 }
             }
             return true;
-        }
-
-        private static void CopyPanelRows(int[,] source, int[,] target)
-        {
-            if (source == null)
-            {
-                return;
-            }
-            for (int r = 0, rows = Math.Min(source.GetLength(0), target.GetLength(0)); r < rows; r++)
-            {
-                Array.Copy(source, r * source.GetLength(1), target, r * target.GetLength(1), Math.Min(source.GetLength(1), target.GetLength(1)));
-            }
         }
     }
 }

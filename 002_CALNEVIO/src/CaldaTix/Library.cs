@@ -76,8 +76,8 @@ namespace CALNEVIO.CaldaTix
             // These panel arrays start with the panel flags already on the lab's existing drugs.
             Int32[,] addlDrugPanels = new Int32[s_numPanels + 1, arrayMaxDimension + 1];
             Int32[,] addlDrugPanelsSelective = new Int32[s_numPanels + 1, arrayMaxDimension + 1];
-            CopyPanels(s_drugPanels, addlDrugPanels);
-            CopyPanels(s_drugPanelsSelective, addlDrugPanelsSelective);
+            CopyPanelRows(s_drugPanels, addlDrugPanels);
+            CopyPanelRows(s_drugPanelsSelective, addlDrugPanelsSelective);
 
             // Resize s_antibiotics drug arrays
             using (DataView dv = new DataView(s_antibioticsTable))
@@ -454,15 +454,6 @@ namespace CALNEVIO.CaldaTix
                                                                                                         "TGC", 
                                                                                                         "NIT", 
                                                                                                         "SDM" };
-
-        private static void CopyPanels(Int32[,] source, Int32[,] target)
-        {
-            if (source is null)
-                return;
-            for (Int32 p = 0; p < Math.Min(source.GetLength(0), target.GetLength(0)); p++)
-                for (Int32 d = 0; d < Math.Min(source.GetLength(1), target.GetLength(1)); d++)
-                    target[p, d] = source[p, d];
-        }
 
         // This is created to force the use of EUCAST panels for modern drugs
         static private HashSet<String> EUCAST_OnlyDrugs { get; set; } = new HashSet<String>() { "CFR", "TGC" };

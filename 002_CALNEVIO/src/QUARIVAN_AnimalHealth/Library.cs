@@ -190,25 +190,9 @@ namespace CALNEVIO.QUARIVAN_AnimalHealth
             // Rows are panel numbers, also 1-based. Columns are drug indices. A value of -1 marks
             // a drug as part of that panel.
             var tempPanelDefs = new int[Globals.s_numPanels + 1, newlastdrug + 1];
-            if (Globals.s_drugPanels != null)
-            {
-                for (int i = 0, loopTo2 = Math.Min(Globals.s_drugPanels.GetLength(0), tempPanelDefs.GetLength(0)) - 1; i <= loopTo2; i += 1)
-                {
-                    Array.Copy(Globals.s_drugPanels, i * Globals.s_drugPanels.GetLength(1), tempPanelDefs,
-                        i * tempPanelDefs.GetLength(1),
-                        Math.Min(Globals.s_drugPanels.GetLength(1), tempPanelDefs.GetLength(1)));
-                }
-            }
             var tempSelectiveDefs = new int[Globals.s_numPanels + 1, newlastdrug + 1];
-            if (Globals.s_drugPanelsSelective != null)
-            {
-                for (int i = 0, loopTo2 = Math.Min(Globals.s_drugPanelsSelective.GetLength(0), tempSelectiveDefs.GetLength(0)) - 1; i <= loopTo2; i += 1)
-                {
-                    Array.Copy(Globals.s_drugPanelsSelective, i * Globals.s_drugPanelsSelective.GetLength(1), tempSelectiveDefs,
-                        i * tempSelectiveDefs.GetLength(1),
-                        Math.Min(Globals.s_drugPanelsSelective.GetLength(1), tempSelectiveDefs.GetLength(1)));
-                }
-            }
+            modConfigurationRoutines.CopyPanelRows(Globals.s_drugPanels, tempPanelDefs);
+            modConfigurationRoutines.CopyPanelRows(Globals.s_drugPanelsSelective, tempSelectiveDefs);
 
             using (var workDataView = new DataView(Globals.s_antibioticsTable))
             {

@@ -76,8 +76,8 @@ namespace CALNEVIO.TriCycle
             // and the protocol drugs are then marked in panel 7.
             var updatedDrugPanels = new int[(Globals.s_numPanels + 1), maxIndex + 1];
             var updatedDrugPanelsSelective = new int[(Globals.s_numPanels + 1), maxIndex + 1];
-            CopyPanelMatrix(Globals.s_drugPanels, updatedDrugPanels);
-            CopyPanelMatrix(Globals.s_drugPanelsSelective, updatedDrugPanelsSelective);
+            modConfigurationRoutines.CopyPanelRows(Globals.s_drugPanels, updatedDrugPanels);
+            modConfigurationRoutines.CopyPanelRows(Globals.s_drugPanelsSelective, updatedDrugPanelsSelective);
 
             using (DataView antibioticsDataView = new DataView(Globals.s_antibioticsTable))
             {
@@ -215,17 +215,6 @@ namespace CALNEVIO.TriCycle
 			Globals.Laboratory.PredefinedExpertRuleSets = new string[] { null, ExpertRuleSets.CALNEVIO };
 
 			return true;
-		}
-
-		private static void CopyPanelMatrix(int[,] source, int[,] target)
-		{
-			if (source is null)
-				return;
-			int rows = Math.Min(source.GetLength(0), target.GetLength(0));
-			int cols = Math.Min(source.GetLength(1), target.GetLength(1));
-			for (int p = 0; p < rows; p++)
-				for (int d = 0; d < cols; d++)
-					target[p, d] = source[p, d];
 		}
 	}
 	#endregion
