@@ -400,6 +400,8 @@ public class FindAndReplace : FormTemplate
         else
         {
             MainTabContainer.SelectedTab = ReplaceTab;
+            ReplaceAllButton.Visible = true;
+            ReplaceButton.Visible = true;
         }
         // Set last so TabChanged, raised while the starting tab is chosen, does not toggle the
         // replace buttons before construction is done.
