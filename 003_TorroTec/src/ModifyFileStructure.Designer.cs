@@ -12,6 +12,7 @@ namespace TorroTec
             this.FieldDataGrid = new global::TorroTec.DoubleBufferedDataGridView();
             this.FieldDataGrid.Resize += new global::System.EventHandler(this.FieldDataGrid_Resize);
             this.FieldDataGrid.CellValidating += new global::System.Windows.Forms.DataGridViewCellValidatingEventHandler(this.FieldDataGrid_TextChanged);
+            this.FieldDataGrid.CellEndEdit += new global::System.Windows.Forms.DataGridViewCellEventHandler(this.FieldDataGrid_CellEndEdit);
             this.MoveUpButton = new global::System.Windows.Forms.Button();
             this.MoveUpButton.Click += new global::System.EventHandler(this.MoveUpButton_Click);
             this.MoveDownButton = new global::System.Windows.Forms.Button();

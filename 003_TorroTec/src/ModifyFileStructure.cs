@@ -275,17 +275,9 @@ namespace TorroTec
                         // The pattern requires a leading letter followed by at least one letter,
                         // digit or underscore, so names are 2 or more characters long.
                         // MaxInputLength in SetupDataGrid caps them at 10.
-                        if (s_validColumnName.IsMatch(fnvalue))
-                        {
-                            // The table is only written when normalisation changed the typed text,
-                            // such as after trimming or replacing spaces.
-                            if ((fnvalue ?? "") != (NullSafeString(e.FormattedValue) ?? ""))
-                            {
-                                _fieldDataTable.Rows[e.RowIndex][ColumnNames.FieldName] = fnvalue;
-                            }
-
-                            return;
-                        }
+                        // The grid commits the typed text after this handler (Mono even reads
+                        // it before), so FieldDataGrid_CellEndEdit writes the normalised name.
+                        if (s_validColumnName.IsMatch(fnvalue)) return;
 
                     }
 
@@ -296,6 +288,16 @@ namespace TorroTec
                     e.Cancel = true;
                 }
             }
+        }
+
+        /// <summary>
+        /// Runs once the grid has committed the typed text: a field name gets the normalisation
+        /// that FieldDataGrid_TextChanged validated, e.g. " lab id" becomes "lab_id".
+        /// </summary>
+        private void FieldDataGrid_CellEndEdit(System.Object s, DataGridViewCellEventArgs e)
+        {
+            if ((_fieldDataTable.Columns[e.ColumnIndex].ColumnName ?? "") == (ColumnNames.FieldName ?? ""))
+                _fieldDataTable.Rows[e.RowIndex][ColumnNames.FieldName] = NullSafeString(_fieldDataTable.Rows[e.RowIndex][ColumnNames.FieldName]).Trim().Replace(" ", "_");
         }
 
         #endregion
