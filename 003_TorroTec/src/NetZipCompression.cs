@@ -15,9 +15,9 @@ namespace TorroTec {
             using(var archive = ZipFile.Open(archivePath, ZipArchiveMode.Create)) {
                 foreach(var file in Directory.EnumerateFiles(inputFolder, "*", SearchOption.AllDirectories)) {
                     numFiles++;
-                    // Every occurrence of the folder path is removed, not only the leading one,
+                    // Only the leading folder path is removed,
                     // and the backslashes around it are trimmed to leave a relative entry name.
-                    string entryPath = file.Replace(inputFolder, string.Empty).Trim(new char[1] { '\\' });
+                    string entryPath = file.Substring(inputFolder.Length).Trim(new char[1] { '\\' });
                     archive.CreateEntryFromFile(file, entryPath, CompressionLevel.Optimal);
                 }
             }
