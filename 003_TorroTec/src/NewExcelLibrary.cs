@@ -170,8 +170,7 @@ namespace TorroTec
         /// <returns></returns>
         public static bool IsValidExcelDocument(string excelFile)
         {
-            // Only OpenXmlPackageException is caught; a missing file or a locked file throws other
-            // exception types out of this method.
+            // An invalid package, a missing file or a locked file all return false.
             try
             {
                 using (var d = SpreadsheetDocument.Open(excelFile, false))
@@ -180,6 +179,10 @@ namespace TorroTec
                 }
             }
             catch (OpenXmlPackageException)
+            {
+                return false;
+            }
+            catch (IOException)
             {
                 return false;
             }
@@ -247,6 +250,7 @@ namespace TorroTec
                             // Only the first Row element met is read, whatever its row number; an
                             // empty first row yields no headers.
                             reader.ReadFirstChild();
+                            int position = 0;
                             // Read the cells in the header row.
                             do
                             {
@@ -259,11 +263,14 @@ namespace TorroTec
                                     var c = (Cell)reader.LoadCurrentElement();
 
                                     // Item2 of each tuple is the column letters, used later to
-                                    // place data cells under the right header.
-                                    string cr = rgx.Match(c.CellReference.Value).Value;
+                                    // place data cells under the right header. A cell written
+                                    // without a reference, as ConvertTextFileToExcel writes
+                                    // them, takes the letters of its position.
+                                    position++;
+                                    string cr = rgx.Match(c.CellReference?.Value ?? ExcelLibrary.GetExcelColumnName(position)).Value;
 
                                     // skip over blank cells
-                                    if (c.CellValue != null)
+                                    if (c.CellValue != null || c.InlineString != null)
                                     {
                                         // The value type not specified? Silly Excel
                                         if (c.DataType == null)
@@ -284,11 +291,10 @@ namespace TorroTec
                                                 var date = c.InnerText;
                                                 colHeader.Add(new Tuple<string, string>(date.ToString(), cr));
                                             }
-                                            else if (cellType == CellValues.String || cellType == CellValues.SharedString)
+                                            else if (cellType == CellValues.String || cellType == CellValues.SharedString || cellType == CellValues.InlineString)
                                             {
-                                                // Inline strings have no CellValue and were already
-                                                // skipped above, so only String and SharedString
-                                                // values reach here.
+                                                // Inline strings carry their text in the
+                                                // InlineString element rather than a CellValue.
                                                 var value = GetCellValue(wbPart, c);
                                                 colHeader.Add(new Tuple<string, string>(value, cr));
                                             }
@@ -304,8 +310,8 @@ namespace TorroTec
                                             }
                                             else
                                             {
-                                                // Any other data type, such as Error or InlineString
-                                                // with a value, stops the whole read.
+                                                // Any other data type, such as Error, stops the
+                                                // whole read.
                                                 throw new NotImplementedException(cellType.ToString());
                                             }
                                         }
@@ -414,12 +420,16 @@ namespace TorroTec
                         for (int i = 0; i <= r.Elements<Cell>().Count() - 1; i++)
                         {
                             var c = r.Descendants<Cell>().ElementAt(i);
-                            // A data cell in a column with no header has no entry in match, and
-                            // indexing it throws KeyNotFoundException.
-                            var cr = rgx.Match(c.CellReference.Value).Value;
+                            // A data cell in a column with no header has no entry in match and
+                            // is skipped.
+                            var cr = rgx.Match(c.CellReference?.Value ?? ExcelLibrary.GetExcelColumnName(i + 1)).Value;
+                            if (!match.ContainsKey(cr))
+                            {
+                                continue;
+                            }
 
                             // skip over blank cells
-                            if (c.CellValue != null)
+                            if (c.CellValue != null || c.InlineString != null)
                             {
                                 // The value type not specified? Silly Excel
                                 if (c.DataType == null)
@@ -457,7 +467,7 @@ namespace TorroTec
                                         // converted like decimal untyped cells.
                                         rw[match[cr]] = date.ToString();
                                     }
-                                    else if (cellType == CellValues.String || cellType == CellValues.SharedString)
+                                    else if (cellType == CellValues.String || cellType == CellValues.SharedString || cellType == CellValues.InlineString)
                                     {
                                         var value = GetCellValue(wbPart, c);
                                         rw[match[cr]] = value;
@@ -625,10 +635,11 @@ namespace TorroTec
                                         if (!(col1Null && col2Null))
                                         {
                                             // Comparing the cell's inner XML also compares
-                                            // formulas and raw values, but not the cell's
+                                            // formulas and raw values, with shared strings
+                                            // compared by their text, but not the cell's
                                             // attributes such as reference, type or style.
-                                            var col1XML = (DatabaseHelper.NullSafeString(col1.InnerXml) ?? "");
-                                            var col2XML = (DatabaseHelper.NullSafeString(col2.InnerXml) ?? "");
+                                            var col1XML = (col1.DataType != null && col1.DataType.Value == CellValues.SharedString) ? GetCellValue(doc1.WorkbookPart, col1) : (DatabaseHelper.NullSafeString(col1.InnerXml) ?? "");
+                                            var col2XML = (col2.DataType != null && col2.DataType.Value == CellValues.SharedString) ? GetCellValue(doc2.WorkbookPart, col2) : (DatabaseHelper.NullSafeString(col2.InnerXml) ?? "");
 
                                             //check brute xml
                                             if (col1XML != col2XML)
