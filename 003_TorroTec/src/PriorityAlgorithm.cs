@@ -30,7 +30,7 @@ namespace TorroTec
                         new Tuple<decimal, int, Color>( 96.5M, 6, System.Drawing.Color.LightGreen ),
                         new Tuple<decimal, int, Color>( 95.0M, 6, System.Drawing.Color.LightGreen ),
                         new Tuple<decimal, int, Color>( 90.0M, 8, System.Drawing.Color.Yellow ),
-                        new Tuple<decimal, int, Color>( 95.0M, 6, System.Drawing.Color.Yellow ),
+                        new Tuple<decimal, int, Color>( 90.0M, 6, System.Drawing.Color.Yellow ),
                         new Tuple<decimal, int, Color>( 85.0M, 6, System.Drawing.Color.Yellow ),
                         new Tuple<decimal, int, Color>( 96.5M, 4, System.Drawing.Color.LightPink ),
                         new Tuple<decimal, int, Color>( 95.0M, 4, System.Drawing.Color.LightPink ),
