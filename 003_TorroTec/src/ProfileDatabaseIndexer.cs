@@ -15,7 +15,7 @@ namespace TorroTec
         /// {0} is the column name and {1} the table name; IF NOT EXISTS lets the indexer be run
         /// again on the same database without failing.
         /// </summary>
-        private static string IndividualIndexSql { get; set; } = "CREATE INDEX IF NOT EXISTS [{0}_IDX] ON [{1}] ([{0}])";
+        private static string IndividualIndexSql { get; set; } = "CREATE INDEX IF NOT EXISTS [{1}_{0}_IDX] ON [{1}] ([{0}])";
         private static List<string> IndexFields { get; set; } = new List<string>(new string[] { "CODE1", "ORGANISMS", "DRUG_CODE", "NUM_TESTED", "PERC_RES", "PERC_UNK", "PERC_INT" });
 
         public static void CreateProfileIndexes(string sqliteDatabase)
