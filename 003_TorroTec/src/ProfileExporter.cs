@@ -202,8 +202,8 @@ namespace TorroTec
                         on_profile_section = true;
                         break;
                     // Only an empty line ends the profile section. Profiles not already in the
-                    // file are added at that point, before the blank line, so if the file ends
-                    // without a blank line after the section, new profiles are never written.
+                    // file are added at that point, before the blank line, or at the end of the
+                    // file if no blank line follows the section.
                     case "":
                         if (on_profile_section)
                         {
@@ -236,6 +236,11 @@ namespace TorroTec
                         }
                         break;
                 }
+            }
+
+            if (on_profile_section)
+            {
+                newProfiles.ToList().ForEach(np => updated_config_file.Add(np.Value));
             }
 
             //Write back to file
@@ -280,9 +285,9 @@ namespace TorroTec
                             if (dr_drug <= selectedAbxCodes.Count && (primaryDrugsCount + profileCounter) < selectedAbxCodes.Count)
                             {
                                 var durgFound = false;
-                                // Skips selected codes that are not among the lab drugs. If no
-                                // remaining code matches, the index runs past the end of
-                                // selectedAbxCodes and throws.
+                                profileDrugs[profileIndex, dr_drug] = 0;
+                                // Skips selected codes that are not among the lab drugs, stopping
+                                // at the end of selectedAbxCodes if no remaining code matches.
                                 do
                                 {
                                     for (int lab_drug = 1; lab_drug <= (labDrugs.Length - 1); lab_drug++)
@@ -300,7 +305,7 @@ namespace TorroTec
                                         //could be a secondary Drug, try next one
                                         profileCounter++;
                                     }
-                                } while (!durgFound);
+                                } while (!durgFound && (primaryDrugsCount + profileCounter) < selectedAbxCodes.Count);
                             }
                             else
                             {
