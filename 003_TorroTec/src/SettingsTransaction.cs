@@ -23,6 +23,7 @@ namespace TorroTec
             {
                 ValidateWithRetry();
                 ReloadWithoutTracking(settings, tracker);
+                tracker.Clear();
             }
         }
 
