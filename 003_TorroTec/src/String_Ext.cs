@@ -106,7 +106,7 @@ namespace TorroTec
             }
 
             // Quotes are escaped before wrapping, so the enclosing quotes are not doubled.
-            if (input.Contains("\""))
+            if (input != null && input.Contains("\""))
             {
                 input = input.Replace("\"", quoteEscapeSequence);
             }
