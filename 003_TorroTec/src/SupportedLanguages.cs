@@ -91,7 +91,7 @@ namespace TorroTec
                 { Res.Tajik, new Tuple<string, string>("tg", Properties.Languages.Tajik) },
                 { Res.Dzongkha, new Tuple<string, string>("dz", Properties.Languages.Dzongkha) },
                 { Res.Hindi, new Tuple<string, string>("hi", Properties.Languages.Hindi) },
-                { Res.KurdishKurmanji, new Tuple<string, string>("kl-GL", Properties.Languages.KurdishKurmanji) },
+                { Res.KurdishKurmanji, new Tuple<string, string>("ku-Latn", Properties.Languages.KurdishKurmanji) },
                 { Res.KurdishSorani, new Tuple<string, string>("ku-Arab-IR", Properties.Languages.KurdishSorani) },
                 { Res.Malagasy, new Tuple<string, string>("mg", Properties.Languages.Malagasy) },
                 { Res.Nepali, new Tuple<string, string>("ne", Properties.Languages.Nepali) },
