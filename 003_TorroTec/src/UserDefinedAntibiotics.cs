@@ -12,6 +12,7 @@ namespace TorroTec
         public void InitializeForm(string TheDrugCode, string TheDrugName, string TheDiskPotency, int TheTestMethod)
         {
             _cancelAbx = false;
+            _antibioticCode = TheDrugCode;
             AntibioticCodeTextBox.Text = TheDrugCode;
             AntibioticNameTextBox.Text = TheDrugName;
             AntibioticNameTextBox.Enabled = false;
