@@ -73,7 +73,7 @@ namespace TorroTec
                         return false;
                     }
 
-                    if (replaceExisting)
+                    if (replaceExisting && File.Exists(destination))
                     {
                         // File.Replace needs the destination to exist already and throws if it
                         // does not; null means no backup copy is kept.
