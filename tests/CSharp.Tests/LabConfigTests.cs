@@ -524,6 +524,26 @@ namespace CSharp.Tests
             Assert.Equal(string.Empty, Globals.s_profileNames.Last());
         }
 
+        // ProfileConfigurationForm: the selected profiles applied (ProfileExporter.UpdateCurrentInstance); a profile whose
+        // selected codes are none of the laboratory's antibiotics is left with no antibiotic
+        [Fact]
+        public void AppliedProfileWithNoLaboratoryAntibioticIsLeftEmpty()
+        {
+            NewLaboratory();
+            AddAntibiotics("Ciprofloxacin (5)");
+            int profile = Array.IndexOf(Globals.s_profileNames, "Gram negative");
+            Globals.s_profileDrugs[profile, 1] = 1;
+            var selected = new System.Data.DataTable();
+            selected.Columns.Add(TorroTec.ProfileExporter.GroupSchema.Profile);
+            selected.Columns.Add(TorroTec.ProfileExporter.GroupSchema.SelectedAbx);
+            selected.Columns.Add(TorroTec.ProfileExporter.GroupSchema.Include, typeof(bool));
+            selected.Rows.Add("Gram negative", "AMK_ND30,GEN_ND10", true);
+            TorroTec.ProfileExporter.UpdateCurrentInstance(selected, Globals.s_profileNames, 20, Globals.s_labDrugs,
+                ref Globals.s_profileDrugs, ref Globals.s_numProfileDrugsPrimary, ref Globals.s_numProfileDrugsTotal);
+            Assert.Equal(0, Globals.s_profileDrugs[profile, 1]);
+            Assert.Equal(0, Globals.s_numProfileDrugsPrimary[profile]);
+        }
+
         // ModifyLaboratory: tabbing out of the laboratory name and code boxes keeps the institutions configured
         [Fact]
         public void LeavingTheLaboratoryNameAndCodeKeepsTheInstitutions()
