@@ -223,7 +223,7 @@ namespace TorroTec
                 // type to be recognised.
                 if ((_fieldDataTable.Columns[e.ColumnIndex].ColumnName ?? "") == (ColumnNames.FieldLength ?? ""))
                 {
-                    string gridTextValue = NullSafeString(e.FormattedValue).Trim();
+                    string gridTextValue = Convert.ToString(e.FormattedValue).Trim();
                     string typeValue = NullSafeString(_fieldDataTable.Rows[e.RowIndex][ColumnNames.DataType]);
                     if ((typeValue ?? "") == (TorroTec_Resources.Resources.Text ?? ""))
                     {
