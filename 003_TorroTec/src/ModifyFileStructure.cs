@@ -245,15 +245,13 @@ namespace TorroTec
                     else if ((typeValue ?? "") == (TorroTec_Resources.Resources.Date_ ?? "") || (typeValue ?? "") == (TorroTec_Resources.Resources.Number ?? ""))
                     {
                         // Date and Number fields have no editable length. Any typed value triggers
-                        // a warning, the length is cleared to DBNull, and the edit is not
-                        // cancelled.
+                        // a warning and the edit is not cancelled; the grid commits it after this
+                        // handler, so FieldDataGrid_CellEndEdit clears the length to DBNull.
                         if (!string.IsNullOrEmpty(gridTextValue))
                         {
                             SystemSounds.Exclamation.Play();
                             MessageBox.Show(TorroTec_Resources.Resources.FixedValue);
                         }
-
-                        _fieldDataTable.Rows[e.RowIndex][ColumnNames.FieldLength] = DBNull.Value;
 
                         return;
                     }
@@ -292,12 +290,16 @@ namespace TorroTec
 
         /// <summary>
         /// Runs once the grid has committed the typed text: a field name gets the normalisation
-        /// that FieldDataGrid_TextChanged validated, e.g. " lab id" becomes "lab_id".
+        /// that FieldDataGrid_TextChanged validated, e.g. " lab id" becomes "lab_id", and a date or
+        /// number field loses the length typed.
         /// </summary>
         private void FieldDataGrid_CellEndEdit(System.Object s, DataGridViewCellEventArgs e)
         {
             if ((_fieldDataTable.Columns[e.ColumnIndex].ColumnName ?? "") == (ColumnNames.FieldName ?? ""))
                 _fieldDataTable.Rows[e.RowIndex][ColumnNames.FieldName] = NullSafeString(_fieldDataTable.Rows[e.RowIndex][ColumnNames.FieldName]).Trim().Replace(" ", "_");
+            else if ((_fieldDataTable.Columns[e.ColumnIndex].ColumnName ?? "") == (ColumnNames.FieldLength ?? "") &&
+                new[] { TorroTec_Resources.Resources.Date_, TorroTec_Resources.Resources.Number }.Contains(NullSafeString(_fieldDataTable.Rows[e.RowIndex][ColumnNames.DataType])))
+                _fieldDataTable.Rows[e.RowIndex][ColumnNames.FieldLength] = DBNull.Value;
         }
 
         #endregion
