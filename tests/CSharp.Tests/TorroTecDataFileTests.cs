@@ -3,14 +3,16 @@ using System.Collections.Generic;
 using System.Data.SQLite;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Text;
+using System.Windows.Forms;
 using TorroTec;
 using TorroTec.DataManipulation;
 using Xunit;
 
 namespace CSharp.Tests
 {
-    // The SQLite data file jobs of the shared library: combining two files, removing fields.
+    // The SQLite data file jobs of the shared library: combining two files, removing fields, the Modify data file structure screen.
     public class TorroTecDataFileTests : IDisposable
     {
         private readonly string _folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"));
@@ -93,6 +95,55 @@ namespace CSharp.Tests
             Assert.Equal(new[] { "eco", "sau" }, Values(file, "ORGANISM"));
             // the second row set no specimen type: the first row's value did not carry over
             Assert.Equal(new[] { "", "ur" }, Values(file, "SPEC_TYPE"));
+        }
+
+        // Modify data file structure on the file, Edit table pressed: the text typed into the column of the last field
+        // is committed as when the cell is left (a message box that opens is closed); gives the cell's value.
+        private static object TypeIntoLastField(string file, string column, string text)
+        {
+            var fieldList = new System.Data.DataTable();
+            fieldList.Columns.Add("FIELD_NAME");
+            fieldList.Columns.Add("FIELD_DESC");
+            using (var form = new ModifyFileStructure(new FileNameInfo(file), fieldList, "Lab", "LAB", Encoding.UTF8))
+            using (var timer = new Timer { Interval = 100 })
+            {
+                form.Show();
+                // the load that the form's timer runs
+                typeof(ModifyFileStructure).GetMethod("LoadFileDataFields", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, null);
+                ((Button)form.Controls.Find("EditTableButton", true)[0]).PerformClick();
+                var grid = (DataGridView)form.Controls.Find("FieldDataGrid", true)[0];
+                grid.CurrentCell = grid[column, grid.RowCount - 1];
+                grid.BeginEdit(true);
+                grid.EditingControl.Text = text;
+                timer.Tick += (s, e) => Application.OpenForms.Cast<Form>().LastOrDefault(f => f.Modal)?.Close();
+                timer.Start();
+                Assert.True(grid.EndEdit());
+                return grid[column, grid.RowCount - 1].Value;
+            }
+        }
+
+        // a field name typed with a space keeps an underscore in its place
+        [Fact]
+        public void TypedFieldNameKeepsAnUnderscore()
+        {
+            Assert.Equal("lab_id", TypeIntoLastField(MakeFile("data", new[] { "PATIENT_ID" }), "FieldName", "lab id"));
+        }
+
+        // a length typed for a text field is taken (under Mono the grid validates it as a number)
+        [Fact]
+        public void TypedLengthOfATextFieldIsTaken()
+        {
+            Assert.Equal(5, TypeIntoLastField(MakeFile("data", new[] { "PATIENT_ID" }), "FieldLength", "5"));
+        }
+
+        // a date field has no length: one typed is cleared after the "Fixed value" message
+        [Fact]
+        public void LengthTypedForADateFieldIsCleared()
+        {
+            string file = Path.Combine(_folder, "dates" + FileExtensions.SQLite);
+            SQLite_Database.CreateDatabase(file);
+            SQLite_Database.CreateSQLiteTableDef(file, DatabaseHelper.IsolatesTableName, new[] { default(DataField), new DataField { dbName = "SPEC_DATE", dbType = FieldTypes.Date_ } });
+            Assert.Equal(DBNull.Value, TypeIntoLastField(file, "FieldLength", "5"));
         }
     }
 }
