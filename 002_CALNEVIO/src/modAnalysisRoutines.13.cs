@@ -19,6 +19,20 @@ namespace CALNEVIO
     {
         internal partial class ExpertRules
         {
+            /// <summary>
+            /// Six slots so that indexes 1 to 5 can be used directly. Rules 1, 4 and 5 default to
+            /// on, and 2 and 3 (the two ESBL rules) default to off; INTERPRETATION RULE lines may
+            /// then switch them.
+            /// </summary>
+            private static bool[] DefaultInterpretationRuleFlags()
+            {
+                var flags = new bool[6];
+                for (int i = 1; i < flags.Length; i++)
+                {
+                    flags[i] = (i != 2 && i != 3);
+                }
+                return flags;
+            }
 
             // ***************************************************************************
             // EXPERT RULES: 
@@ -129,14 +143,7 @@ namespace CALNEVIO
                             break;
 
                         case "MODIFY ANTIBIOTIC INTERPRETATIONS":
-                            // Six slots so that indexes 1 to 5 can be used directly. Rules 1, 4
-                            // and 5 default to on, and 2 and 3 (the two ESBL rules) default to
-                            // off; INTERPRETATION RULE lines may then switch them.
-                            ifExpertRuleAntibiotic = new bool[6];
-                            for (i = 1, j = Information.UBound(ifExpertRuleAntibiotic, 1); i <= j; i++)
-                            {
-                                ifExpertRuleAntibiotic[i] = (i != 2 && i != 3);
-                            }
+                            ifExpertRuleAntibiotic = DefaultInterpretationRuleFlags();
                             break;
                     }
                 }
@@ -503,13 +510,7 @@ namespace CALNEVIO
                                                         // MLS-DTEST both control flag 5.
                                                         string theInterpretationRule = theInput.NullSafeUpperInvariant();
                                                         if (ifExpertRuleAntibiotic.Length == 0)
-                                                        {
-                                                            ifExpertRuleAntibiotic = new bool[6];
-                                                            for (i = 1, j = Information.UBound(ifExpertRuleAntibiotic, 1); i <= j; i++)
-                                                            {
-                                                                ifExpertRuleAntibiotic[i] = (i != 2 && i != 3);
-                                                            }
-                                                        }
+                                                            ifExpertRuleAntibiotic = DefaultInterpretationRuleFlags();
                                                         if (theParameter.NullSafeUpperInvariant() == "INACTIVE")
                                                         {
                                                             switch (theInterpretationRule ?? "")
