@@ -410,7 +410,9 @@ namespace CALNEVIO.GLASS.Library
                 // Trims to the drugs actually added, keeping slot 0 unused. For example, 40 drugs
                 // give a length of 41.
                 Array.Resize(ref Globals.s_labDrugs, labDrugCount + 1);
-                Globals.s_drugPanels = ResizePanels(Globals.s_drugPanels, 21, labDrugCount + 1);
+                var drugPanels = new int[21, labDrugCount + 1];
+                modConfigurationRoutines.CopyPanelRows(Globals.s_drugPanels, drugPanels);
+                Globals.s_drugPanels = drugPanels;
                 Globals.s_drugPanelsSelective = new int[21, Globals.s_labDrugs.Length];
                 Array.Resize(ref Globals.s_expertRulesAbxPanels, 21);
                 Globals.s_profileDrugs = new int[31, labDrugCount + 1];
@@ -514,17 +516,6 @@ namespace CALNEVIO.GLASS.Library
 
             retVal = true;
             return retVal;
-        }
-
-        private static int[,] ResizePanels(int[,] source, int rows, int cols)
-        {
-            var result = new int[rows, cols];
-            var maxRow = Math.Min(rows, source.GetLength(0));
-            var maxCol = Math.Min(cols, source.GetLength(1));
-            for (var p = 0; p < maxRow; p++)
-                for (var d = 0; d < maxCol; d++)
-                    result[p, d] = source[p, d];
-            return result;
         }
     }
 }
