@@ -328,7 +328,7 @@ namespace TorroTec
             }
 
             // This comparison ignores case, as the switch above does.
-            if (((sType is null ? null : sType.ToUpperInvariant()) ?? "") != "SPECIES")
+            if (sType.NullSafeUpperInvariant() != "SPECIES")
             {
                 var dv0 = new DataView(g_CurrentOrganismsTable);
                 dv0.RowFilter = selectTerm;
