@@ -34,12 +34,12 @@ namespace CSharp.Tests
             string root = Root;
             string language = Folder + "Language" + Path.DirectorySeparatorChar;
             Directory.CreateDirectory(language);
-            foreach (string file in Directory.GetFiles(Path.Combine(root, "002_CALNEVIO", "Language"))) File.Copy(file, language + Path.GetFileName(file), true);
-            File.Copy(Path.Combine(root, "001_BacLink", "Language", "Specimens.txt"), language + "Specimens.txt", true);
+            foreach (string file in Directory.GetFiles(Path.Combine(root, "CALNEVIO", "Language"))) File.Copy(file, language + Path.GetFileName(file), true);
+            File.Copy(Path.Combine(root, "BacLink", "Language", "Specimens.txt"), language + "Specimens.txt", true);
 
             Globals.Laboratory = new LaboratoryInfo();
             modMiscellaneous.LoadApplicationSettings();
-            Globals.s_applicationCodePath = Path.Combine(root, "002_CALNEVIO", "Codes") + Path.DirectorySeparatorChar;
+            Globals.s_applicationCodePath = Path.Combine(root, "CALNEVIO", "Codes") + Path.DirectorySeparatorChar;
             Globals.s_applicationLanguagePath = language;
             Globals.SetTemporaryFilesPath(Folder);
             // The tables of countries, expert rules and MIC panels share their columns: a process
@@ -354,7 +354,7 @@ namespace CSharp.Tests
             Globals.s_applicationConfigPath = Folder;
             Globals.Laboratory.ConfigurationFile = "labTST.T1";
             Assert.True(modConfigurationRoutines.ReadConfigurationFile());
-            string reports = Path.Combine(Root, "002_CALNEVIO", "MacroTemplates", "StandardReports") + Path.DirectorySeparatorChar;
+            string reports = Path.Combine(Root, "CALNEVIO", "MacroTemplates", "StandardReports") + Path.DirectorySeparatorChar;
             var output = OutputModes.File;
             int rowHeight = 10;
             FileNameInfo[] files = { null, new FileNameInfo(Folder + "data.sqlite") };
