@@ -910,7 +910,7 @@ namespace CALNEVIO
 
 #endregion
 
-        // SQLiteSaveRecordsetToFile is brought over from modDatabaseTools.7.cs, the left-out copy of this file
+        // SQLiteSaveRecordsetToFile is brought over from modDatabaseTools.FileExport.AccessAndSQLiteCopy.cs, the left-out copy of this file
         /// <summary>
         /// Here the input is a table on the caller's connection rather than a reader, and the
         /// output file is attached to that connection for a set-based copy.
