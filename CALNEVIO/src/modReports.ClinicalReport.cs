@@ -15,7 +15,7 @@ namespace CALNEVIO
     internal static partial class modReports
     {
         private const string ModuleName = "modReports";
-        // s_printStatus, s_screenStatus, s_exportStatus and s_studyName are declared in modReports.4.2.cs
+        // s_printStatus, s_screenStatus, s_exportStatus and s_studyName are declared in modReports.LineListingFields.cs
         
         public const int ShowAllPrecision = -1;
         public const int PercentagePrecision = 1;
