@@ -8,7 +8,7 @@ namespace CALNEVIO
     internal static partial class modSatScanRoutines
     {
         private static DateTime s_saTScanSimulationStartDate;
-        // s_metaLocations is declared in modSatScanRoutines.3.cs, SaTScanBatch32Exe and SaTScanBatch64Exe in modSatScanRoutines.2.cs
+        // s_metaLocations is declared in modSatScanRoutines.SignalConsolidation.cs, SaTScanBatch32Exe and SaTScanBatch64Exe in modSatScanRoutines.Results.cs
 
         public const string SaTScanBlank = "(blank)";
         public const char SaTScanFieldSeparator = ':';

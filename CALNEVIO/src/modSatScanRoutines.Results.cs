@@ -27,7 +27,7 @@ namespace CALNEVIO
     {
 
         // Array of information about meta-locations, such as which component locations it consists of
-        // (s_metaLocations is declared once, in modSatScanRoutines.3.cs)
+        // (s_metaLocations is declared once, in modSatScanRoutines.SignalConsolidation.cs)
 
         /// <summary>
         /// The name of the 32 bit SaTScan executable

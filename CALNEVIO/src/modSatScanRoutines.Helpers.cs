@@ -16,7 +16,7 @@ namespace CALNEVIO
 {
     internal static partial class modSatScanRoutines
     {
-        // SaTScanBlank, SaTScanSpaceReplacement and SaTScanSusceptibleValue are declared in modSatScanRoutines.6.cs
+        // SaTScanBlank, SaTScanSpaceReplacement and SaTScanSusceptibleValue are declared in modSatScanRoutines.Constants.cs
 
         public static void GenerateAlternateParameterFileForTemporalPoisson()
         {
