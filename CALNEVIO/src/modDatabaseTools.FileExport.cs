@@ -1028,7 +1028,7 @@ namespace CALNEVIO
                             // Now cycle through the database checking if the table fields match.
                             for (int tableIndex = 0, loopTo1 = dataView.Count - 1; tableIndex <= loopTo1; tableIndex++)
                             {
-                                string tableName = (string)DatabaseHelper.NullSafeString(dataView[tableIndex]["TABLE_NAME"]);
+                                string tableName = DatabaseHelper.NullSafeString(dataView[tableIndex]["TABLE_NAME"]);
                                 if (tableName.Contains(TheAnalysisTableNameBase))
                                 {
                                     using (var tableSchema = Get_SQLiteSchemaDataTable(outputConnection, tableName))
@@ -1044,7 +1044,7 @@ namespace CALNEVIO
                                         bool allFieldsTheSame = true;
                                         for (int fieldIndex = 1, loopTo4 = Information.UBound(sourceFields, 1); fieldIndex <= loopTo4; fieldIndex++)
                                         {
-                                            string name = (string)DatabaseHelper.NullSafeString(tableSchema.Rows[fieldIndex - 1]["COLUMN_NAME"]);
+                                            string name = DatabaseHelper.NullSafeString(tableSchema.Rows[fieldIndex - 1]["COLUMN_NAME"]);
 
                                             if ((sourceFields[fieldIndex].dbName ?? "") != (name ?? ""))
                                             {
