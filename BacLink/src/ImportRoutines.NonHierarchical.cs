@@ -8,7 +8,7 @@ using TorroTec;
 namespace BacLink
 {
     /// <summary>
-    /// ProcessNonHierarchicalRecord of the VB module modImportRoutines (modImportRoutines.9.vb),
+    /// ProcessNonHierarchicalRecord of the VB module modImportRoutines (modImportRoutines.NonHierarchical.Copy.vb),
     /// which only the VB twin held; ProcessGeneric calls it for files without a record hierarchy.
     /// </summary>
     static partial class ImportRoutines

@@ -13,7 +13,7 @@ using TorroTec;
 namespace BacLink
 {
     /// <summary>
-    /// ImportReadFile of the VB module modImportRoutines (modImportRoutines.6.vb), which only the
+    /// ImportReadFile of the VB module modImportRoutines (modImportRoutines.ReadFile.Copy.vb), which only the
     /// VB twin held: reads the input file and hands every record to ProcessGeneric.
     /// </summary>
     static partial class ImportRoutines
