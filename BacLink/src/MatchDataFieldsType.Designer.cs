@@ -1565,12 +1565,12 @@ namespace BacLink
 		private void picParseFixedLine_MouseDown(object eventSender, MouseEventArgs eventArgs)
 		{
 			// Align mouse clicks to character boundaries.
-			float in_fToX = Utils.ConvertPixelsToXTwips(CreateGraphics(), eventArgs.X);
+			float x = Utils.ConvertPixelsToXTwips(CreateGraphics(), eventArgs.X);
 			int mouseClickChar;
-			int horePixels = (int)Math.Round((double)Utils.ConvertPixelsToXTwips(CreateGraphics(), TextRenderer.MeasureText("X", picParseFixedLine.Font, Size.Empty, TextFormatFlags.NoPadding).Width));
+			int characterWidth = (int)Math.Round((double)Utils.ConvertPixelsToXTwips(CreateGraphics(), TextRenderer.MeasureText("X", picParseFixedLine.Font, Size.Empty, TextFormatFlags.NoPadding).Width));
 			string[] tempSampleField = new string[0];
 
-			mouseClickChar = (int)((long)Math.Round((double)(in_fToX + horePixels / 2)) / horePixels);
+			mouseClickChar = (int)((long)Math.Round((double)(x + characterWidth / 2)) / characterWidth);
 
 			// Store the position of the mouse click on the line
 			if (mouseClickChar <= Information.UBound(_fixedPositionTaken, 1))
