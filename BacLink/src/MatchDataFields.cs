@@ -1341,7 +1341,7 @@ namespace BacLink
         {
             System.Drawing.Graphics graphics = CreateGraphics();
             float x = Utils.ConvertPixelsToXTwips(graphics, eventArgs.X);
-            int characterWidth = (int)Math.Round((double)Utils.ConvertPixelsToXTwips(graphics, TextRenderer.MeasureText("X", picParseFixedLine.Font, System.Drawing.Size.Empty, TextFormatFlags.NoPadding).Width));
+            int characterWidth = (int)Math.Round(Utils.ConvertPixelsToXTwips(graphics, TextRenderer.MeasureText("X", picParseFixedLine.Font, System.Drawing.Size.Empty, TextFormatFlags.NoPadding).Width));
             string[] sampleValues = new string[0];
             int position = (int)((long)Math.Round((double)(x + characterWidth / 2)) / characterWidth);
             if (position <= Information.UBound(FixedPositionTaken, 1))

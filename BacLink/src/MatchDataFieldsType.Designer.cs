@@ -1567,7 +1567,7 @@ namespace BacLink
 			// Align mouse clicks to character boundaries.
 			float x = Utils.ConvertPixelsToXTwips(CreateGraphics(), eventArgs.X);
 			int mouseClickChar;
-			int characterWidth = (int)Math.Round((double)Utils.ConvertPixelsToXTwips(CreateGraphics(), TextRenderer.MeasureText("X", picParseFixedLine.Font, Size.Empty, TextFormatFlags.NoPadding).Width));
+			int characterWidth = (int)Math.Round(Utils.ConvertPixelsToXTwips(CreateGraphics(), TextRenderer.MeasureText("X", picParseFixedLine.Font, Size.Empty, TextFormatFlags.NoPadding).Width));
 			string[] tempSampleField = new string[0];
 
 			mouseClickChar = (int)((long)Math.Round((double)(x + characterWidth / 2)) / characterWidth);
