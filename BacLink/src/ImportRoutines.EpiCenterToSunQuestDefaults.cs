@@ -246,10 +246,10 @@ namespace BacLink
 			public static void MICLIS()
 			{
 				int n_OldFields;
-				const int numSesftOrgan = 2;
+				const int drugLayoutCount = 2;
 				// Unlike the other routines, this uses Array.Resize rather than a new array, so
 				// any entries in slots 0 to 2 are kept and any slots beyond 2 are dropped.
-				Array.Resize(ref ImportFileDrugs, numSesftOrgan + 1);
+				Array.Resize(ref ImportFileDrugs, drugLayoutCount + 1);
 
 				Type_StandardFields inst = FieldNumber;
 				BacLinkFields[inst.LastName].ImportField.LocalFieldName = "Etternavn";
@@ -392,9 +392,9 @@ namespace BacLink
 			/// </summary>
 			public static void Copernico()
 			{
-				int numSesftOrgan = 1;
+				int drugLayoutCount = 1;
 				// A length of 2 leaves slot 0 unused and holds one layout in slot 1.
-				ImportFileDrugs = new Type_ImportAntibioticFields[numSesftOrgan + 1];
+				ImportFileDrugs = new Type_ImportAntibioticFields[drugLayoutCount + 1];
 
 				Type_StandardFields inst = FieldNumber;
 				BacLinkFields[inst.LastName].ImportField.LocalFieldName = LastName;
@@ -436,8 +436,8 @@ namespace BacLink
 			/// </summary>
 			public static void Meditech()
 			{
-				int numSesftOrgan = 1;
-				ImportFileDrugs = new Type_ImportAntibioticFields[numSesftOrgan + 1];
+				int drugLayoutCount = 1;
+				ImportFileDrugs = new Type_ImportAntibioticFields[drugLayoutCount + 1];
 
 				Type_StandardFields inst = FieldNumber;
 
@@ -544,8 +544,8 @@ namespace BacLink
 			/// </summary>
 			public static void SunQuest()
 			{
-				int numSesftOrgan = 1;
-				ImportFileDrugs = new Type_ImportAntibioticFields[numSesftOrgan + 1];
+				int drugLayoutCount = 1;
+				ImportFileDrugs = new Type_ImportAntibioticFields[drugLayoutCount + 1];
 
 				Type_StandardFields inst = FieldNumber;
 

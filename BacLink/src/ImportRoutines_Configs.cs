@@ -17,12 +17,12 @@ namespace BacLink
             /// </summary>
             public static void CernerMillennium()
             {
-                int num2 = 1;
+                int drugLayoutCount = 1;
                 DictionaryInfo objSpecimenDictionary = default(DictionaryInfo);
                 DictionaryInfo info2 = default(DictionaryInfo);
-                // num2 is 1, so the array has slots 0 and 1. Only slot 1 is filled below, which
+                // drugLayoutCount is 1, so the array has slots 0 and 1. Only slot 1 is filled below, which
                 // matches the 1-based loops used elsewhere in this class.
-                Globals.ImportFileDrugs = new Type_ImportAntibioticFields[num2 + 1];
+                Globals.ImportFileDrugs = new Type_ImportAntibioticFields[drugLayoutCount + 1];
                 Type_StandardFields fieldNumber = Globals.FieldNumber;
                 Globals.BacLinkFields[fieldNumber.LastName].ImportField.LocalFieldName = string.Empty;
                 Globals.BacLinkFields[fieldNumber.FirstName].ImportField.LocalFieldName = string.Empty;
