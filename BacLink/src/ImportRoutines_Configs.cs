@@ -128,8 +128,8 @@ namespace BacLink
                 // There are 32 drug slots. Array.Resize keeps existing entries and their codes,
                 // which the loop below relies on. If the array is null, it creates a new array
                 // whose entries are all empty.
-                int num5 = 0x20;
-                Array.Resize<Type_ImportAntibioticFields>(ref Globals.ImportFileDrugs, num5 + 1);
+                int drugLayoutCount = 0x20;
+                Array.Resize<Type_ImportAntibioticFields>(ref Globals.ImportFileDrugs, drugLayoutCount + 1);
                 Type_StandardFields fieldNumber = Globals.FieldNumber;
                 Globals.BacLinkFields[fieldNumber.LastName].ImportField.LocalFieldName = string.Empty;
                 Globals.BacLinkFields[fieldNumber.FirstName].ImportField.LocalFieldName = string.Empty;
@@ -213,8 +213,8 @@ namespace BacLink
             {
                 // Resizing to 32 before the loop preserves any codes already present. The count
                 // below therefore reflects drugs configured earlier.
-                int num5 = 0x20;
-                Array.Resize<Type_ImportAntibioticFields>(ref Globals.ImportFileDrugs, num5 + 1);
+                int drugLayoutCount = 0x20;
+                Array.Resize<Type_ImportAntibioticFields>(ref Globals.ImportFileDrugs, drugLayoutCount + 1);
                 int num = 0;
                 bool flag = false;
                 Type_StandardFields fieldNumber = Globals.FieldNumber;
@@ -281,11 +281,11 @@ namespace BacLink
             /// </summary>
             public static void Mic2000(bool InitializeAntibiotics)
             {
-                int num5;
+                int drugLayoutCount;
                 int num = 0;
                 bool flag = false;
-                num5 = 0x20;
-                Array.Resize<Type_ImportAntibioticFields>(ref Globals.ImportFileDrugs, num5 + 1);
+                drugLayoutCount = 0x20;
+                Array.Resize<Type_ImportAntibioticFields>(ref Globals.ImportFileDrugs, drugLayoutCount + 1);
                 Type_StandardFields fieldNumber = Globals.FieldNumber;
                 Globals.BacLinkFields[fieldNumber.LastName].ImportField.LocalFieldName = string.Empty;
                 Globals.BacLinkFields[fieldNumber.FirstName].ImportField.LocalFieldName = string.Empty;
