@@ -17,12 +17,12 @@ namespace BacLink
             /// </summary>
             public static void CernerMillennium()
             {
-                int num2 = 1;
+                int drugLayoutCount = 1;
                 DictionaryInfo objSpecimenDictionary = default(DictionaryInfo);
                 DictionaryInfo info2 = default(DictionaryInfo);
-                // num2 is 1, so the array has slots 0 and 1. Only slot 1 is filled below, which
+                // drugLayoutCount is 1, so the array has slots 0 and 1. Only slot 1 is filled below, which
                 // matches the 1-based loops used elsewhere in this class.
-                Globals.ImportFileDrugs = new Type_ImportAntibioticFields[num2 + 1];
+                Globals.ImportFileDrugs = new Type_ImportAntibioticFields[drugLayoutCount + 1];
                 Type_StandardFields fieldNumber = Globals.FieldNumber;
                 Globals.BacLinkFields[fieldNumber.LastName].ImportField.LocalFieldName = string.Empty;
                 Globals.BacLinkFields[fieldNumber.FirstName].ImportField.LocalFieldName = string.Empty;
@@ -128,8 +128,8 @@ namespace BacLink
                 // There are 32 drug slots. Array.Resize keeps existing entries and their codes,
                 // which the loop below relies on. If the array is null, it creates a new array
                 // whose entries are all empty.
-                int num5 = 0x20;
-                Array.Resize<Type_ImportAntibioticFields>(ref Globals.ImportFileDrugs, num5 + 1);
+                int drugLayoutCount = 0x20;
+                Array.Resize<Type_ImportAntibioticFields>(ref Globals.ImportFileDrugs, drugLayoutCount + 1);
                 Type_StandardFields fieldNumber = Globals.FieldNumber;
                 Globals.BacLinkFields[fieldNumber.LastName].ImportField.LocalFieldName = string.Empty;
                 Globals.BacLinkFields[fieldNumber.FirstName].ImportField.LocalFieldName = string.Empty;
@@ -213,8 +213,8 @@ namespace BacLink
             {
                 // Resizing to 32 before the loop preserves any codes already present. The count
                 // below therefore reflects drugs configured earlier.
-                int num5 = 0x20;
-                Array.Resize<Type_ImportAntibioticFields>(ref Globals.ImportFileDrugs, num5 + 1);
+                int drugLayoutCount = 0x20;
+                Array.Resize<Type_ImportAntibioticFields>(ref Globals.ImportFileDrugs, drugLayoutCount + 1);
                 int num = 0;
                 bool flag = false;
                 Type_StandardFields fieldNumber = Globals.FieldNumber;
@@ -281,11 +281,11 @@ namespace BacLink
             /// </summary>
             public static void Mic2000(bool InitializeAntibiotics)
             {
-                int num5;
+                int drugLayoutCount;
                 int num = 0;
                 bool flag = false;
-                num5 = 0x20;
-                Array.Resize<Type_ImportAntibioticFields>(ref Globals.ImportFileDrugs, num5 + 1);
+                drugLayoutCount = 0x20;
+                Array.Resize<Type_ImportAntibioticFields>(ref Globals.ImportFileDrugs, drugLayoutCount + 1);
                 Type_StandardFields fieldNumber = Globals.FieldNumber;
                 Globals.BacLinkFields[fieldNumber.LastName].ImportField.LocalFieldName = string.Empty;
                 Globals.BacLinkFields[fieldNumber.FirstName].ImportField.LocalFieldName = string.Empty;
