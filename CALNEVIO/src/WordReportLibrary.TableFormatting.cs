@@ -14,7 +14,7 @@ namespace CALNEVIO
 {
     public partial class WordReportLibrary
     {
-        // SetTableAlignment is defined once, in WordReportLibrary.3.cs
+        // SetTableAlignment is defined once, in WordReportLibrary.Tables.cs
 
         /// <summary>
         /// Shading is replaced, not merged. ShadingPatternValues.Clear with Color "auto" paints
