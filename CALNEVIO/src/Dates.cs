@@ -1,7 +1,3 @@
-/*
- * Builds month names for the current culture, with an Unknown entry at slot 0 so months 1 to 12
- * keep their numbers.
- */
 using System;
 using Microsoft.VisualBasic;
 
@@ -9,19 +5,25 @@ namespace CALNEVIO
 {
     internal class Dates
     {
-        public static Tuple<string, /*long*/string /*short*/>[] MonthNamesIncludingUnknown()
+        /// <summary>
+        /// Returns 13 pairs of full and short names: index 0 is "Unknown", and indices 1 to 12 are
+        /// the months in the current culture.
+        /// </summary>
+        public static Tuple<string, string>[]  MonthNamesIncludingUnknown()
         {
-            var ret = new Tuple<string, /*long*/string /*short*/>[13];
-            ret[0] = new Tuple<string, /*long*/string /*short*/>(TorroTec.TorroTec_Resources.Resources.Unknown, Strings.Left(TorroTec.TorroTec_Resources.Resources.Unknown, 3));
-
-            for (int m = 1; m <= 12; m++)
+            var months = new Tuple<string, string>[13];
+            months[0] = new Tuple<string, string>(TorroTec.TorroTec_Resources.Resources.Unknown, 
+                                                    Strings.Left(TorroTec.TorroTec_Resources.Resources.Unknown, 3));
+            for (int i = 1; i <= 12; i++)
             {
-                var d = new DateTime(2018, m, 1);
-                // Any year works, as only the month is formatted; dots are removed so an
-                // abbreviation like "janv." becomes "janv".
-                ret[m] = new Tuple<string, string>(d.ToString("MMMM"), d.ToString("MMM").Replace(".", string.Empty));
+                // Any year works, since only the month name is used.
+                var thisMonth = new System.DateTime(2018, i, 1);
+                // Dots are removed from short names, as some cultures write them with a trailing
+                // dot.
+                months[i] = new Tuple<string, string>(thisMonth.ToString("MMMM"), thisMonth.ToString("MMM").Replace(".", string.Empty));
             }
-            return ret;
+
+            return months;
         }
     }
 }
