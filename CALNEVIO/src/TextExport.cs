@@ -1,10 +1,4 @@
-/*
- * Starts a plain-text line listing of the given data files: it validates each file, writes the
- * listing options into the shared analysis globals, names the single export file and calls
- * BeginAnalysis, which reads everything from those globals. Globals set here stay set after the
- * call returns.
- */
-using System.IO;
+using System;
 using Microsoft.VisualBasic;
 using TorroTec;
 
@@ -12,53 +6,64 @@ namespace CALNEVIO
 {
     public class TextExport
     {
-        public static void RunExport(FileNameInfo[] datafiles, string outputFilePath, string outputFileName, bool encryptPatientInformation, bool horizontalAntimicrobialResults, bool useTestInterpretations, bool enforceCodeLists)
+        public static void RunExport(FileNameInfo[] datafiles, string outputFilePath, string outputFileName, bool encryptPatientInformation, bool horizontalAntimicrobialResults,
+                                     bool useTestInterpretations, bool enforceCodeLists)
         {
-            var m_dataFileNum = new string[Information.UBound(datafiles) + 1];     // this dimension will not be used in this sub
-
-            // make sure to make a valid data file names
-            for (int i = 1; i <= Information.UBound(datafiles); i++)
+            // Arrays here are 1-based: slot 0 is unused, so sizing by UBound plus one gives
+            // indices 1 through UBound.
+            var dataFilesState = new string[Information.UBound(datafiles) + 1];
+            int loopTo = Information.UBound(datafiles);
+            // Checks each file from index 1 up; the state written for each file is not read later
+            // in this method.
+            for (int j = 1, loopTo1 = loopTo; j <= loopTo1; j++)
             {
-                FileNameInfo dFile = datafiles[i];
-                modDatabaseTools.CheckValidDataFile(dFile.FilePath, dFile.FileName, ref m_dataFileNum[i]);
+                var thisFile = datafiles[j];
+                modDatabaseTools.CheckValidDataFile(thisFile.FilePath, thisFile.FileName, ref dataFilesState[j]);
             }
 
             Globals.Analysis.Study = AnalysisStudyTypes.IsolateListing;
-            Globals.Analysis.LineListingAndSummary = false;
-
+            Globals.Analysis.LineListingAndSummary = false; // Too slow with Summary
             Globals.Analysis.OutputMode = OutputModes.File;
+            Globals.Analysis.ListingSummaryColumnVariable = 1; // Not used because LineListingAndSummary = False
+            Globals.Analysis.ProfileSummaryColumnVariable = 1; // 1 /return all codes. 2 /return full names
 
-            Globals.Analysis.ListingSummaryColumnVariable = 1;
-            Globals.Analysis.ProfileSummaryColumnVariable = 1;
-
+            // Must be set before BeginAnalysis, which reads these global options.
             Globals.s_analysisOptions.EncryptPatientInfo = encryptPatientInformation;
             Globals.s_analysisOptions.HorizontalAntimicrobialResults = horizontalAntimicrobialResults;
             Globals.s_analysisOptions.LineListTestInterpretations = useTestInterpretations;
 
-            // If the organism list holds only slot 0 or its first entry has no code, it is
-            // replaced by a single entry "ALL" at index 1.
-            if (Information.UBound(Globals.s_analysisOrganisms) == 0 || string.IsNullOrEmpty(Globals.s_analysisOrganisms[1].Code))
+            // N.B. Update breakpoints for all organisms
+            if ((Information.UBound(Globals.s_analysisOrganisms) == 0) || string.IsNullOrEmpty(Globals.s_analysisOrganisms[1].Code))
             {
                 Globals.s_analysisOrganisms = new Organism[2];
                 Globals.s_analysisOrganisms[1].Code = "ALL";
             }
 
+            // Copied into the global list with the same 1-based layout, with slot 0 left empty.
             Globals.s_analysisFiles = new FileNameInfo[Information.UBound(datafiles) + 1];
-            for (int file = 1, loopTo1 = Information.UBound(Globals.s_analysisFiles); file <= loopTo1; file++)
-                Globals.s_analysisFiles[file] = datafiles[file];
+            int loopTo2 = Information.UBound(Globals.s_analysisFiles);
+            for (int i = 1, loopTo3 = loopTo2; i <= loopTo3; i++)
+                Globals.s_analysisFiles[i] = datafiles[i];
 
-            Globals.s_analysisExportFiles.OutputFileFormat = DataFileFormats.Text;
             Globals.s_analysisExportFiles.NumExportFiles = 1;
-            // The output location is given as a separate path and file name, stored as passed
-            // without checks.
+            Globals.s_analysisExportFiles.OutputFileFormat = DataFileFormats.Text;
+            // The output path and name are passed through unchanged, with no check here.
             Globals.s_analysisExportFiles.FirstExportFilePath = outputFilePath;
             Globals.s_analysisExportFiles.FirstExportFileName = outputFileName;
 
-            int currentCalcSetPositionNum = 0;
-            bool updateRank = false, updateAMR_Rates = false, updateR_R_Rates = false, updateProfiles = false, writeCALNEVIOLog = false, writeGISStats = false;
-            // enforceCodeLists goes through as a named argument; the by-reference flags start
-            // false and the counter at zero, and are not read afterwards.
-            modAnalysisRoutines.BeginAnalysis(ref currentCalcSetPositionNum, ref updateRank, ref updateAMR_Rates, ref updateR_R_Rates, ref updateProfiles, ref writeCALNEVIOLog, ref writeGISStats, enforceCodeLists: enforceCodeLists);
+            int numIsolates = 0;
+            bool blnSaveFilenames = false;
+            bool blnNameSearch = false;
+            bool blnShowHealthcareFacilities = false;
+            bool blnShowOrganismNames = false;
+            bool blnShowBreakpoints = false;
+            bool blnExtraOption = false;
+            bool blnEnforceCodeLists = enforceCodeLists;
+            // The dates are left at their defaults, the text is empty and the flag is false, so
+            // only the code-list setting differs from the plain call.
+            modAnalysisRoutines.BeginAnalysis(ref numIsolates, ref blnSaveFilenames, ref blnNameSearch,
+                  ref blnShowHealthcareFacilities, ref blnShowOrganismNames, ref blnShowBreakpoints, ref blnExtraOption,
+                  default(DateTime), "", false, default(DateTime), default(DateTime), blnEnforceCodeLists);
         }
     }
 }
