@@ -1,544 +1,513 @@
-/*
- * Exports surveillance records into an Excel template. ExportToEGASP first calls RunAnalysis,
- * which runs a fixed macro analysis into a temporary SQLite file. If that file exists, it reads
- * the isolate listing table. CreateDatabaseFromRecords then copies every row through Record into a
- * second temporary SQLite table that has a set column layout. ExportToEGASP reads that table back
- * and appends one sheet row per record, placing each value in the column given by
- * s_excelColumnMap. The code relies on shared Globals state, such as the cancel flag, the temp
- * file path and the analysis options, and the optional report reads the second temporary database.
- */
-using DocumentFormat.OpenXml;
-using DocumentFormat.OpenXml.Packaging;
-using DocumentFormat.OpenXml.Spreadsheet;
-using System;
-using System.Collections.Generic;
-using System.IO;
-using System.Linq;
-using System.Reflection;
-using System.Windows.Forms;
-using TorroTec;
-using TorroTec.TorroTec_Resources;
-
 namespace CALNEVIO.CALTELIO
 {
-    /// <summary>
-    /// Holds only static members, so the progress event and the column map are shared by every
-    /// export in the process.
-    /// </summary>
+    #region NameSpaces
+
+    using Microsoft.VisualBasic;
+    using Globals = global::CALNEVIO.Globals; // Microsoft.VisualBasic has a Globals too
+
+    using System;
+    using System.Collections.Generic;
+    using System.Data.SQLite;
+    using System.Data;
+    using System.IO;
+    using System.Linq;
+    using System.Reflection;
+    using System.Windows.Forms;
+
+    using DocumentFormat.OpenXml;
+    using DocumentFormat.OpenXml.Packaging;
+    using DocumentFormat.OpenXml.Spreadsheet;
+
+    using TorroTec;
+    using TorroTec_Resources = global::TorroTec.TorroTec_Resources;
+
+    #endregion
+
     class Export
     {
-        #region Members
-        /// <summary>
-        /// Macro file name, loaded from Globals.ApplicationEGASP_MacroTemplatePath; RunAnalysis
-        /// passes it both to a report component and to ReadRunMacro.
-        /// </summary>
-        private const String EgaspMacroName = "WHO-EGASP.mcr";
+        #region Global Fields
 
-        public delegate void ReportSummaryProgressMessageEventHandler(String message);
-        /// <summary>
-        /// Raised just before report generation starts; the null-conditional call means an export
-        /// with no subscribers still runs.
-        /// </summary>
-        public static event ReportSummaryProgressMessageEventHandler ReportSummaryProgressMessage;
+        private const string EgaspMacroName = "WHO-EGASP.mcr";
+        private const string OutputTemplateDataEntrySheetName = "Data Entry";
 
         /// <summary>
-        /// Maps each column of the temporary table (a Record property name) to a sheet column
-        /// letter. List order does not matter, because the cells are sorted by column number before
-        /// they are written. Letters not listed here, such as A, C to E, AO and CN onward, stay
-        /// empty in each new row. Every Item1 must exist as a column in the temporary table, or
-        /// reading the value by name fails.
+        /// This maps each temporary-table column name to its column letter in the template's
+        /// data-entry sheet. The order of the entries does not matter, because they are sorted by
+        /// column when cells are written. Column letters must not repeat.
         /// </summary>
-        private static readonly List<Tuple<String, String>> s_excelColumnMap = new List<Tuple<String, String>>()
-        {
-            new Tuple<string, string>( "id_labo", "G" ),
-            new Tuple<string, string>( "id_site", "B" ),
-            new Tuple<string, string>( "pt_id", "H" ),
-            new Tuple<string, string>( "egasp_id", "J" ),
-            new Tuple<string, string>( "repeat", "I" ),
-            new Tuple<string, string>( "date_c", "F" ),
-            new Tuple<string, string>( "anat", "K" ),
-            new Tuple<string, string>( "sex", "L" ),
-            new Tuple<string, string>( "giden", "M" ),
-            new Tuple<string, string>( "age", "N" ),
-            new Tuple<string, string>( "ethnic", "O" ),
-            new Tuple<string, string>( "disur", "P" ),
-            new Tuple<string, string>( "disvg", "Q" ),
-            new Tuple<string, string>( "disan", "R" ),
-            new Tuple<string, string>( "disor", "T" ),
-            new Tuple<string, string>( "disns", "S" ),
-            new Tuple<string, string>( "painsex", "U" ),
-            new Tuple<string, string>( "painabd", "V" ),
-            new Tuple<string, string>( "paintest", "W" ),
-            new Tuple<string, string>( "painur", "X" ),
-            new Tuple<string, string>( "painrec", "Y" ),
-            new Tuple<string, string>( "tenesmo", "Z" ),
-            new Tuple<string, string>( "arbleed", "AA" ),
-            new Tuple<string, string>( "soart", "AB" ),
-            new Tuple<string, string>( "sympoth", "AC" ),
-            new Tuple<string, string>( "symp_spc", "AD" ),
-            new Tuple<string, string>( "diag", "AE" ),
-            new Tuple<string, string>( "othdiag", "AF" ),
-            new Tuple<string, string>( "trmt1", "AG" ),
-            new Tuple<string, string>( "trmt1_oth", "AH" ),
-            new Tuple<string, string>( "trmt2", "AI" ),
-            new Tuple<string, string>( "trmt2_oth", "AJ" ),
-            new Tuple<string, string>( "trmtout", "AK" ),
-            new Tuple<string, string>( "fuvis", "AL" ),
-            new Tuple<string, string>( "toc", "AM" ),
-            new Tuple<string, string>( "toc2", "AN" ),
-            new Tuple<string, string>( "antibiot", "AP" ),
-            new Tuple<string, string>( "antibiot_spc", "AQ" ),
-            new Tuple<string, string>( "travel", "AR" ),
-            new Tuple<string, string>( "sexwith", "AS" ),
-            new Tuple<string, string>( "part_n", "AT" ),
-            new Tuple<string, string>( "ethnic2", "AU" ),
-            new Tuple<string, string>( "eth2spc", "AV" ),
-            new Tuple<string, string>( "vag", "AW" ),
-            new Tuple<string, string>( "anal1", "AX" ),
-            new Tuple<string, string>( "anal2", "AY" ),
-            new Tuple<string, string>( "anal3", "AZ" ),
-            new Tuple<string, string>( "oral1", "BA" ),
-            new Tuple<string, string>( "oral2", "BB" ),
-            new Tuple<string, string>( "oral3", "BC" ),
-            new Tuple<string, string>( "sti", "BD" ),
-            new Tuple<string, string>( "guld", "BE" ),
-            new Tuple<string, string>( "gwar", "BF" ),
-            new Tuple<string, string>( "chla", "BG" ),
-            new Tuple<string, string>( "mgn", "BI" ),
-            new Tuple<string, string>( "hsv", "BH" ),
-            new Tuple<string, string>( "hiv", "BJ" ),
-            new Tuple<string, string>( "lgv", "BK" ),
-            new Tuple<string, string>( "syph", "BL" ),
-            new Tuple<string, string>( "trich", "BM" ),
-            new Tuple<string, string>( "stioth", "BN" ),
-            new Tuple<string, string>( "stioth_spc", "BO" ),
-            new Tuple<string, string>( "date_r", "BP" ),
-            new Tuple<string, string>( "date_gram", "BQ" ),
-            new Tuple<string, string>( "gram", "BR" ),
-            new Tuple<string, string>( "specqual", "BS" ),
-            new Tuple<string, string>( "date_cult", "BT" ),
-            new Tuple<string, string>( "cult", "BU" ),
-            new Tuple<string, string>( "specqual2", "BV" ),
-            new Tuple<string, string>( "date_ast", "BW" ),
-            new Tuple<string, string>( "retest", "BX" ),
-            new Tuple<string, string>( "date_conf", "BY" ),
-            new Tuple<string, string>( "naat_ng", "CM" ),
-            new Tuple<string, string>( "cfm", "CB" ),
-            new Tuple<string, string>( "cfm_1", "CC" ),
-            new Tuple<string, string>( "cro", "CD" ),
-            new Tuple<string, string>( "cro_1", "CE" ),
-            new Tuple<string, string>( "azm", "BZ" ),
-            new Tuple<string, string>( "azm_1", "CA" ),
-            new Tuple<string, string>( "gen", "CF" ),
-            new Tuple<string, string>( "gen_1", "CG" ),
-            new Tuple<string, string>( "cip", "CH" ),
-            new Tuple<string, string>( "atb_oth", "CI" ),
-            new Tuple<string, string>( "atb_oth_mic", "CJ" ),
-            new Tuple<string, string>( "atb_oth1", "CK" ),
-            new Tuple<string, string>( "atb_oth1_mic", "CL" )
-        };
+        private static readonly List<Tuple<string, string>> s_excelColumnMap = new List<Tuple<string, string>>(86)
+                                                                               {
+                                                                                   new Tuple<string, string>("id_labo", "G"),
+                                                                                   new Tuple<string, string>("id_site", "B"),
+                                                                                   new Tuple<string, string>("pt_id", "H"),
+                                                                                   new Tuple<string, string>("egasp_id", "J"),
+                                                                                   new Tuple<string, string>("repeat", "I"),
+                                                                                   new Tuple<string, string>("date_c", "F"),
+                                                                                   new Tuple<string, string>("anat", "K"),
+                                                                                   new Tuple<string, string>("sex", "L"),
+                                                                                   new Tuple<string, string>("giden", "M"),
+                                                                                   new Tuple<string, string>("age", "N"),
+                                                                                   new Tuple<string, string>("ethnic", "O"),
+                                                                                   new Tuple<string, string>("disur", "P"),
+                                                                                   new Tuple<string, string>("disvg", "Q"),
+                                                                                   new Tuple<string, string>("disan", "R"),
+                                                                                   new Tuple<string, string>("disor", "T"),
+                                                                                   new Tuple<string, string>("disns", "S"),
+                                                                                   new Tuple<string, string>("painsex", "U"),
+                                                                                   new Tuple<string, string>("painabd", "V"),
+                                                                                   new Tuple<string, string>("paintest", "W"),
+                                                                                   new Tuple<string, string>("painur", "X"),
+                                                                                   new Tuple<string, string>("painrec", "Y"),
+                                                                                   new Tuple<string, string>("tenesmo", "Z"),
+                                                                                   new Tuple<string, string>("arbleed", "AA"),
+                                                                                   new Tuple<string, string>("soart", "AB"),
+                                                                                   new Tuple<string, string>("sympoth", "AC"),
+                                                                                   new Tuple<string, string>("symp_spc", "AD"),
+                                                                                   new Tuple<string, string>("diag", "AE"),
+                                                                                   new Tuple<string, string>("othdiag", "AF"),
+                                                                                   new Tuple<string, string>("trmt1", "AG"),
+                                                                                   new Tuple<string, string>("trmt1_oth", "AH"),
+                                                                                   new Tuple<string, string>("trmt2", "AI"),
+                                                                                   new Tuple<string, string>("trmt2_oth", "AJ"),
+                                                                                   new Tuple<string, string>("trmtout", "AK"),
+                                                                                   new Tuple<string, string>("fuvis", "AL"),
+                                                                                   new Tuple<string, string>("toc", "AM"),
+                                                                                   new Tuple<string, string>("toc2", "AN"),
+                                                                                   new Tuple<string, string>("antibiot", "AP"),
+                                                                                   new Tuple<string, string>("antibiot_spc", "AQ"),
+                                                                                   new Tuple<string, string>("travel", "AR"),
+                                                                                   new Tuple<string, string>("sexwith", "AS"),
+                                                                                   new Tuple<string, string>("part_n", "AT"),
+                                                                                   new Tuple<string, string>("ethnic2", "AU"),
+                                                                                   new Tuple<string, string>("eth2spc", "AV"),
+                                                                                   new Tuple<string, string>("vag", "AW"),
+                                                                                   new Tuple<string, string>("anal1", "AX"),
+                                                                                   new Tuple<string, string>("anal2", "AY"),
+                                                                                   new Tuple<string, string>("anal3", "AZ"),
+                                                                                   new Tuple<string, string>("oral1", "BA"),
+                                                                                   new Tuple<string, string>("oral2", "BB"),
+                                                                                   new Tuple<string, string>("oral3", "BC"),
+                                                                                   new Tuple<string, string>("sti", "BD"),
+                                                                                   new Tuple<string, string>("guld", "BE"),
+                                                                                   new Tuple<string, string>("gwar", "BF"),
+                                                                                   new Tuple<string, string>("chla", "BG"),
+                                                                                   new Tuple<string, string>("mgn", "BI"),
+                                                                                   new Tuple<string, string>("hsv", "BH"),
+                                                                                   new Tuple<string, string>("hiv", "BJ"),
+                                                                                   new Tuple<string, string>("lgv", "BK"),
+                                                                                   new Tuple<string, string>("syph", "BL"),
+                                                                                   new Tuple<string, string>("trich", "BM"),
+                                                                                   new Tuple<string, string>("stioth", "BN"),
+                                                                                   new Tuple<string, string>("stioth_spc", "BO"),
+                                                                                   new Tuple<string, string>("date_r", "BP"),
+                                                                                   new Tuple<string, string>("date_gram", "BQ"),
+                                                                                   new Tuple<string, string>("gram", "BR"),
+                                                                                   new Tuple<string, string>("specqual", "BS"),
+                                                                                   new Tuple<string, string>("date_cult", "BT"),
+                                                                                   new Tuple<string, string>("cult", "BU"),
+                                                                                   new Tuple<string, string>("specqual2", "BV"),
+                                                                                   new Tuple<string, string>("date_ast", "BW"),
+                                                                                   new Tuple<string, string>("retest", "BX"),
+                                                                                   new Tuple<string, string>("date_conf", "BY"),
+                                                                                   new Tuple<string, string>("naat_ng", "CM"),
+                                                                                   new Tuple<string, string>("cfm", "CB"),
+                                                                                   new Tuple<string, string>("cfm_1", "CC"),
+                                                                                   new Tuple<string, string>("cro", "CD"),
+                                                                                   new Tuple<string, string>("cro_1", "CE"),
+                                                                                   new Tuple<string, string>("azm", "BZ"),
+                                                                                   new Tuple<string, string>("azm_1", "CA"),
+                                                                                   new Tuple<string, string>("gen", "CF"),
+                                                                                   new Tuple<string, string>("gen_1", "CG"),
+                                                                                   new Tuple<string, string>("cip", "CH"),
+                                                                                   new Tuple<string, string>("atb_oth", "CI"),
+                                                                                   new Tuple<string, string>("atb_oth_mic", "CJ"),
+                                                                                   new Tuple<string, string>("atb_oth1", "CK"),
+                                                                                   new Tuple<string, string>("atb_oth1_mic", "CL")
+                                                                               };
 
-        /// <summary>
-        /// Sheet looked up by exact name. ExportToEGASP calls First() on it and throws if the sheet
-        /// is absent, so callers can run CheckExcelInputTemplate beforehand.
-        /// </summary>
-        private const String OutputTemplateDataEntrySheetName = "Data Entry";
         #endregion
 
-        #region Methods
-        /// <summary>
-        /// Returns true only when the file opens as an Excel document and one of its sheet names
-        /// equals the data entry name exactly, since List.Contains compares case-sensitively; an
-        /// invalid file returns false without reading sheets.
-        /// </summary>
-        public static bool CheckExcelInputTemplate(String excelInputFile)
-        {
-            if (NewExcelLibrary.IsValidExcelDocument(excelInputFile))
-            {
-                List<String> sheets = NewExcelLibrary.GetSheetNames(excelInputFile);
-                return sheets.Contains(OutputTemplateDataEntrySheetName);
-            }
+        #region Global Subs/Functions
 
-            return false;
+        public event ConsistencyCheckFailureEventHandler ConsistencyCheckFailure;
+
+        public delegate void ConsistencyCheckFailureEventHandler(string fieldName, string message, string patientID, string sampleID);
+
+        /// <summary>
+        /// A template is accepted when it is a valid Excel document and contains a sheet named
+        /// exactly as the data-entry sheet.
+        /// </summary>
+        public static bool CheckExcelInputTemplate(string excelInputFile)
+        {
+            return NewExcelLibrary.IsValidExcelDocument(excelInputFile) && NewExcelLibrary.GetSheetNames(excelInputFile).Contains(OutputTemplateDataEntrySheetName);
         }
 
-        /// <summary>
-        /// Every path is built by plain string concatenation, so each path argument must end with a
-        /// directory separator. The template is opened for editing and saved in place, so it is the
-        /// template file itself that receives the new rows. Nothing is written when RunAnalysis
-        /// returns false.
-        /// </summary>
-        public static void ExportToEGASP(FileNameInfo[] inputFiles
-            , DateTime startDate
-            , DateTime endDate
-            , String egaspExcelTemplatePath
-            , String egaspExcelTemplateFileName
-            , String reportFilePath
-            , String reportFileName
-            , bool generateReport = true)
+        public static event ReportSummaryProgressMessageEventHandler ReportSummaryProgressMessage;
+
+        public delegate void ReportSummaryProgressMessageEventHandler(string message);
+
+        public static void ExportToEGASP(TorroTec.FileNameInfo[] inputFiles, DateTime startDate, DateTime endDate, string egaspExcelTemplatePath, string egaspExcelTemplateFileName, string reportFilePath,
+                                         string reportFileName, bool generateReport = true)
         {
-            // A fresh GUID name keeps runs from colliding in the shared temp folder; the name is
-            // handed to FileHelper.AddTempFile together with Globals.s_tempFiles.
-            String analysisOutputFileName = $"{Guid.NewGuid()}.sqlite";
-            FileHelper.AddTempFile(analysisOutputFileName, Globals.s_tempFiles, Globals.TemporaryFilesPath);
-            // The analysis is asked for a single SQLite output in the temp folder; the second
-            // export slot is left empty.
-            AnalysisExportFiles outputFileInfo = new AnalysisExportFiles
-            {
-                OutputFileFormat = DataFileFormats.SQLite,
-                FirstExportFilePath = Globals.TemporaryFilesPath,
-                FirstExportFileName = analysisOutputFileName,
-                SecondExportFileName = String.Empty,
-                SecondExportFilePath = String.Empty
-            };
+            #region Run the EGASP Macro
 
-            // Second temporary database, which holds the typed copy of the listing; it is also the
-            // input to the optional report.
-            String egaspTempDatabaseFileName = $"{Guid.NewGuid()}.sqlite";
-            FileHelper.AddTempFile(egaspTempDatabaseFileName, Globals.s_tempFiles, Globals.TemporaryFilesPath);
+            // The analysis output goes to a uniquely named SQLite file in the temporary folder.
+            // Registering it as a temp file lets it be tracked with the other temporary files.
+            string tempOutputFileName = $"{Guid.NewGuid()}.sqlite";
 
-            if (RunAnalysis(inputFiles, startDate, endDate, outputFileInfo))
+            FileHelper.AddTempFile(tempOutputFileName, Globals.s_tempFiles, Globals.TemporaryFilesPath);
+
+            AnalysisExportFiles outputFile = new AnalysisExportFiles
+                                             {
+                                                 OutputFileFormat = DataFileFormats.SQLite,
+                                                 FirstExportFilePath = Globals.TemporaryFilesPath,
+                                                 FirstExportFileName = tempOutputFileName,
+                                                 SecondExportFileName = string.Empty,
+                                                 SecondExportFilePath = string.Empty
+                                             };
+
+            // The copied isolate listing lives in its own temporary database. The report step
+            // later opens this same file name.
+            string tempSummaryReportName = $"{Guid.NewGuid()}.sqlite";
+
+            FileHelper.AddTempFile(tempSummaryReportName, Globals.s_tempFiles, Globals.TemporaryFilesPath);
+
+            #endregion
+
+            // The spreadsheet is only filled, and the report made, when the analysis actually
+            // produced its output file: without it the summary database the report reads is never
+            // created (no isolate of the programme in the period).
+            bool analysisProducedOutput = RunAnalysis(inputFiles, startDate, endDate, outputFile);
+            if (analysisProducedOutput)
             {
-                using (var analysisOutputConnection = new System.Data.SQLite.SQLiteConnection(SQLite_Database.GetSQLiteConnectionString($"{outputFileInfo.FirstExportFilePath}{outputFileInfo.FirstExportFileName}")))
+                #region Populate the Egasp excel
+
+                using (SQLiteConnection connection = new SQLiteConnection(SQLite_Database.GetSQLiteConnectionString(outputFile.FirstExportFilePath + outputFile.FirstExportFileName, false)))
                 {
-                    analysisOutputConnection.Open();
+                    connection.Open();
 
-                    // The table name is "1 - " plus the IsolateListing resource string, so it
-                    // follows whatever text that resource supplies.
-                    using (var analysisOutputCommand = new System.Data.SQLite.SQLiteCommand($"SELECT * FROM [1 - {Resources.IsolateListing}]", analysisOutputConnection))
-                    using (var analysisOutputReader = analysisOutputCommand.ExecuteReader())
+                    using (SQLiteCommand analysisOutputCommand = new SQLiteCommand($"SELECT * FROM [1 - {TorroTec_Resources.Resources.IsolateListing}]", connection))
                     {
-                        // Column name to ordinal map passed to each Record; Add throws if the
-                        // query returns two columns with the same name.
-                        var analysisOutputDataFields = new Dictionary<String, int>();
-
-                        for (int dataFieldIndex = 0; dataFieldIndex <= analysisOutputReader.FieldCount - 1; dataFieldIndex++)
+                        using (SQLiteDataReader analysisOutputReader = analysisOutputCommand.ExecuteReader())
                         {
-                            String fieldName = analysisOutputReader.GetName(dataFieldIndex);
-                            analysisOutputDataFields.Add(fieldName, dataFieldIndex);
-                        }
+                            Dictionary<string, int> analysisOutputDataFields = new Dictionary<string, int>();
 
-                        // The database file is created before the connection that opens it.
-                        SQLite_Database.CreateDatabase($"{Globals.TemporaryFilesPath}{egaspTempDatabaseFileName}");
-                        using (var egaspTempConnection =
-                            new System.Data.SQLite.SQLiteConnection(
-                               SQLite_Database.GetSQLiteConnectionString($"{Globals.TemporaryFilesPath}{egaspTempDatabaseFileName}")))
-                        {
+                            for (int i = 0,
+                                     loopTo = analysisOutputReader.FieldCount - 1;
+                                 i <= loopTo;
+                                 i++)
+                            {
+                                string fieldName = analysisOutputReader.GetName(i);
+
+                                // Add throws if the isolate listing has two columns with the same
+                                // name.
+                                analysisOutputDataFields.Add(fieldName, i);
+                            }
+
+                            // The temporary database is created before it is opened, so
+                            // CreateDatabaseFromRecords has a file in which to build its table.
+                            SQLite_Database.CreateDatabase(Globals.TemporaryFilesPath + tempSummaryReportName);
+
+                            using var egaspTempConnection = new SQLiteConnection(SQLite_Database.GetSQLiteConnectionString(Globals.TemporaryFilesPath + tempSummaryReportName, false));
                             egaspTempConnection.Open();
 
-                            // This call consumes the whole analysis reader; the reader is not used
-                            // again afterwards.
                             CreateDatabaseFromRecords(egaspTempConnection, analysisOutputReader, analysisOutputDataFields);
 
-                            // Open the output template.
-                            using (var egaspOutputDocument = SpreadsheetDocument.Open($"{egaspExcelTemplatePath}{egaspExcelTemplateFileName}", true))
+                            using SpreadsheetDocument templateFile = SpreadsheetDocument.Open(egaspExcelTemplatePath + egaspExcelTemplateFileName, true);
+
+                            // First throws if the template has no data-entry sheet.
+                            // CheckExcelInputTemplate is meant to test for that sheet beforehand.
+                            Sheet desiredInputSheet = templateFile.WorkbookPart.Workbook.Sheets.Cast<Sheet>().First(s => s.Name == OutputTemplateDataEntrySheetName);
+                            SheetData sheetData = ((WorksheetPart)templateFile.WorkbookPart.GetPartById(desiredInputSheet.Id)).Worksheet.Descendants<SheetData>().First();
+
+                            // New rows are appended below the last row already in the sheet. If
+                            // the sheet has no rows, Last throws.
+                            uint rowNumber = sheetData.Descendants<Row>().Last().RowIndex;
+
+                            using (SQLiteCommand egaspTempCommand = new SQLiteCommand($"SELECT * FROM [{Constants.s_tableName}]", egaspTempConnection))
                             {
-
-                                // Find Data Entry sheet.
-                                Sheet dataEntrySheet = egaspOutputDocument.WorkbookPart.Workbook.Sheets.Cast<Sheet>().First(s => s.Name == OutputTemplateDataEntrySheetName);
-
-                                // Get the worksheet Part using the unique relationship ID of the sheet.
-                                var worksheetPart = (WorksheetPart)egaspOutputDocument.WorkbookPart.GetPartById(dataEntrySheet.Id);
-
-                                // Get the data sheet data.
-                                SheetData sheetData = worksheetPart.Worksheet.Descendants<SheetData>().First();
-
-                                // Get row index of last row in template.
-                                uint currentRowIndex = ((Row)sheetData.Descendants<Row>().Last()).RowIndex.Value;
-
-                                // Reads back the table just filled, so values come out in the
-                                // types stored there: NULL, text, or dates written as DbType.Date.
-                                using (var analysisDataCommand = new System.Data.SQLite.SQLiteCommand($"SELECT * FROM [{Constants.s_tableName}]", egaspTempConnection))
-                                using (var egaspDataReader = analysisDataCommand.ExecuteReader())
+                                using (var egaspTempReader = egaspTempCommand.ExecuteReader())
                                 {
-                                    while (egaspDataReader.Read())
+                                    while (egaspTempReader.Read())
                                     {
-                                        Row dataRow = new Row();
+                                        Row row = new Row();
+                                        rowNumber = rowNumber + 1;
+                                        row.RowIndex = rowNumber;
+
+                                        // Cells are appended in column order, A before B before
+                                        // AA, because Excel expects the cells in a row to be
+                                        // ordered by column. The map itself is not in column
+                                        // order; for example, mgn comes before hsv but maps to a
+                                        // later column.
+                                        foreach (Tuple<string, string> column in s_excelColumnMap.OrderBy(fv => ExcelLibrary.GetExcelColumnNumber(fv.Item2)))
                                         {
-                                            // New rows continue after the template's last row; for
-                                            // example, if the template ends at row 3, the first
-                                            // record goes to row 4 and the next to row 5. This
-                                            // needs the sheet to contain at least one row with a
-                                            // RowIndex.
-                                            ++currentRowIndex;
-                                            dataRow.RowIndex = currentRowIndex;
+                                            string dataValue = string.Empty;
 
-                                            // For easier dynamic written columns always use A1 notation for the cells
-                                            foreach (Tuple<String, String> fieldExcelColumn in s_excelColumnMap.OrderBy(fv => ExcelLibrary.GetExcelColumnNumber(fv.Item2)))
+                                            // The reader is indexed by name here. Every name in
+                                            // s_excelColumnMap must therefore be a column of the
+                                            // temporary table, that is, a property of Record.
+                                            if (egaspTempReader[column.Item1] is DBNull)
                                             {
-                                                // Conversion rule: NULL becomes empty text, a string
-                                                // is kept as it is, and any other value is treated
-                                                // as a date and formatted yyyy-MM-dd, which suits
-                                                // the six date columns created in
-                                                // CreateDatabaseFromRecords.
-                                                String dataValue = String.Empty;
-
-                                                if (egaspDataReader[fieldExcelColumn.Item1] is DBNull)
-                                                {
-                                                    dataValue = String.Empty;
-                                                }
-                                                else if (egaspDataReader[fieldExcelColumn.Item1].GetType() == typeof(String))
-                                                {
-                                                    dataValue = DatabaseHelper.NullSafeString(egaspDataReader[fieldExcelColumn.Item1]);
-                                                }
-                                                else
-                                                {
-                                                    DateTime valueDate = DatabaseHelper.NullSafeDate(egaspDataReader[fieldExcelColumn.Item1]);
-                                                    dataValue = valueDate.ToInvarientString("yyyy-MM-dd");
-                                                }
-
-                                                // Numeric-looking text becomes a Number cell and
-                                                // everything else, including dates and empty
-                                                // strings, becomes a text cell. A value such as
-                                                // "007" is therefore written as the number 7.
-                                                Cell dataCell = Microsoft.VisualBasic.Information.IsNumeric(dataValue)
-                                                    ? NewExcelLibrary.CreateCell(dataValue, CellValues.Number, false, false)
-                                                    : NewExcelLibrary.CreateTextCell(dataValue, false, false);
-                                                // A1 reference from the mapped letter and the
-                                                // current row, e.g. "G4" for id_labo in row 4.
-                                                dataCell.CellReference = new StringValue($"{fieldExcelColumn.Item2}{currentRowIndex}");
-                                                dataRow.Append(dataCell);
+                                                dataValue = string.Empty;
+                                            }
+                                            else if (egaspTempReader[column.Item1].GetType() == typeof(string))
+                                            {
+                                                dataValue = egaspTempReader[column.Item1].NullSafeString();
+                                            }
+                                            else
+                                            {
+                                                // Any value that is neither NULL nor text is treated
+                                                // as a date and written as yyyy-MM-dd. In this table
+                                                // only the date columns are non-text.
+                                                dataValue = egaspTempReader[column.Item1].NullSafeDate().ToInvarientString("yyyy-MM-dd");
                                             }
 
-                                            // The row is appended after the template's existing
-                                            // rows; the template's own rows are never modified.
-                                            sheetData.Append(dataRow);
+                                            //Check if the the value in the cell is numeric or not.
+
+                                            Cell dataCell;
+
+                                            // Text that looks numeric, such as an age or a MIC
+                                            // value, becomes a Number cell. Anything else becomes
+                                            // a text cell.
+                                            if (Information.IsNumeric(dataValue))
+                                            {
+                                                dataCell = NewExcelLibrary.CreateCell(dataValue, CellValues.Number, false);
+                                            }
+                                            else
+                                            {
+                                                dataCell = NewExcelLibrary.CreateTextCell(dataValue, false);
+                                            }
+
+                                            // The cell reference combines the mapped column letter
+                                            // with the new row index, for example "BZ" and 12 give
+                                            // BZ12.
+                                            dataCell.CellReference = new StringValue($"{column.Item2}{rowNumber}");
+                                            row.Append(dataCell);
                                         }
+
+                                        sheetData.Append(row);
                                     }
                                 }
-
-                                // Saves the workbook definition; the package is written when the
-                                // using block disposes the document.
-                                egaspOutputDocument.WorkbookPart.Workbook.Save();
                             }
+
+                            // Save changes to worksheet.
+                            templateFile.WorkbookPart.Workbook.Save();
                         }
                     }
+                }
 
-                    // The report runs only when the export was not cancelled, a report was
-                    // requested and the template file is still present.
-                    if (!Globals.CancelAnalysis & generateReport && File.Exists($"{egaspExcelTemplatePath}{egaspExcelTemplateFileName}"))
-                    {
-                        ReportSummaryProgressMessage?.Invoke(
-                            $"{Resources.AutomatedReportGeneration} - {Resources.PleaseWait}");
+                #endregion
+            }
 
-                        // Only the bare temp database file name is passed, not its folder. The
-                        // analysis output connection is still open at this point.
-                        DataCheckAndMonitoringReport.GenerateReport(egaspTempDatabaseFileName, reportFilePath, reportFileName);
-                    }
+            #region Generate the in-depth Report
+
+            // The report is skipped when the analysis was cancelled. It also needs the template
+            // file to exist at its path.
+            if (analysisProducedOutput && !Globals.CancelAnalysis && generateReport)
+            {
+                if (File.Exists($"{egaspExcelTemplatePath}{egaspExcelTemplateFileName}"))
+                {
+                    ReportSummaryProgressMessage?.Invoke($"{TorroTec_Resources.Resources.AutomatedReportGeneration} - {TorroTec_Resources.Resources.PleaseWait}");
+
+                    DataCheckAndMonitoringReport.GenerateReport(tempSummaryReportName, reportFilePath, reportFileName);
                 }
             }
+
+            #endregion
         }
 
-        /// <summary>
-        /// Returns true only when the analysis is not cancelled and the expected output file exists
-        /// afterwards; otherwise the export stops without touching the template.
-        /// </summary>
-        private static bool RunAnalysis(FileNameInfo[] inputFiles
-                , DateTime startDate
-                , DateTime endDate
-                , AnalysisExportFiles outputFileInfo)
+        private static bool RunAnalysis(TorroTec.FileNameInfo[] inputFiles, DateTime startDate, DateTime endDate, AnalysisExportFiles outputFileInfo)
         {
-            // Two-slot arrays whose slot 0 is left unset, matching the one-based layout also used
-            // by criteria below.
-            ReportComponent[] reportComponents = new ReportComponent[2];
-            bool[] selectedReportComponents = new bool[2];
-            reportComponents[1].ComponentFilePath = Globals.ApplicationEGASP_MacroTemplatePath;
-            reportComponents[1].ComponentFileName = EgaspMacroName;
-            selectedReportComponents[1] = true;
-            String analysis = "QUICK_ANALYSIS";
+            // Index 0 of these arrays is left unused, and only index 1 is set.
+            ReportComponent[] rptComponent = new ReportComponent[2];
+
+            var rptComponentPresent = new bool[2];
+
+            rptComponent[1].ComponentFilePath = Globals.ApplicationEGASP_MacroTemplatePath;
+            rptComponent[1].ComponentFileName = EgaspMacroName;
+            rptComponentPresent[1] = true;
 
             if (!Globals.CancelAnalysis)
             {
-                // Resets the global analysis state and the cluster count before the macro runs, so
-                // nothing from an earlier run carries over.
-                CALNEVIO.modAnalysisRoutines.InitializeAnalysis(ref Globals.Analysis, ref Globals.s_analysisOptions, ref Globals.s_analysisAlerts, ref Globals.s_analysisExportFiles, ref Globals.s_analysisClusterDetectionOptions);
+                modAnalysisRoutines.InitializeAnalysis(ref Globals.Analysis,
+                                                       ref Globals.s_analysisOptions,
+                                                       ref Globals.s_analysisAlerts,
+                                                       ref Globals.s_analysisExportFiles,
+                                                       ref Globals.s_analysisClusterDetectionOptions);
+
+                // This resets the cluster count left over from any earlier analysis before the
+                // macro runs.
                 Globals.s_saTScanClusterCount = 0;
 
-                // Slot 0 is null and slot 1 filters specimen date between startDate and endDate.
-                // VariableFieldNumber comes from searching s_labDataFields without its first entry
-                // and adding 1, which gives the field's index in the full array: a match at
-                // s_labDataFields[5] is found at position 4 of the shortened array and becomes 5.
-                // If no field matches, FindIndex returns -1 and the result is 0.
-                TorroTec.Criteria[] criteria = new TorroTec.Criteria[]
-                {
-                    null,
-                    new TorroTec.Criteria
-                    {
-                        StartDate = startDate,
-                        EndDate = endDate,
-                        FieldName = CommonFields.Specimen.SpecimenDate,
-                        VariableFieldNumber =  Array.FindIndex(Globals.s_labDataFields.Skip(1).ToArray(), f => (f.dbName ?? "") == (CommonFields.Specimen.SpecimenDate ?? "")) + 1
-                    }
-                };
+                // Only index 1 holds a filter. It restricts the specimen date to the requested
+                // range.
+                var filterInfo = new TorroTec.Criteria[2];
 
-                // Copied into locals because ReadRunMacro takes every argument by ref and may
-                // change them, including outputFileInfo.
-                String macroTemplatePath = Globals.ApplicationEGASP_MacroTemplatePath;
-                String macroName = EgaspMacroName;
-                bool componentSelected = false;
-                bool notByDefinedSiteParametersOnly = false;
-                bool notCarbapenemGramWithKpc = true;
-                OutputModes outputMode = OutputModes.File;
-                String pdtName = String.Empty;
+                filterInfo[1] = new TorroTec.Criteria
+                                {
+                                    StartDate = startDate,
+                                    EndDate = endDate,
+                                    FieldName = TorroTec.CommonFields.Specimen.SpecimenDate,
+                                    VariableFieldNumber = Array.FindIndex(Globals.s_labDataFields.Skip(1).ToArray(),
+                                                                          f => (f.dbName ?? "") == (TorroTec.CommonFields.Specimen.SpecimenDate ?? "")) + 1
+                                };
 
-                modAnalysisRoutines.MacroAnalyses.ReadRunMacro(ref analysis
-                    , ref macroTemplatePath
-                    , ref macroName
-                    , ref componentSelected
-                    , ref pdtName
-                    , ref notByDefinedSiteParametersOnly
-                    , ref notCarbapenemGramWithKpc
-                    , ref inputFiles
-                    , ref criteria
-                    , ref outputMode
-                    , ref outputFileInfo);
+                TorroTec.Criteria[] uuFilterInfo = filterInfo;
+                string argfilterName = "QUICK_ANALYSIS";
+                string argSummaryReportTemplatePath = Globals.ApplicationEGASP_MacroTemplatePath;
+                string argSummaryReportTemplateName = EgaspMacroName;
+                bool argSummaryReportPresent = false;
+                bool argdefaultOutputFilePath = false;
+                bool batchMode = true;
+                OutputModes argOutputMode = OutputModes.File;
+                string argfileFormat = string.Empty;
 
-                // Success is judged only by the output file existing, not by any result from the
-                // macro call.
-                return File.Exists($"{outputFileInfo.FirstExportFilePath}{outputFileInfo.FirstExportFileName}");
+                modAnalysisRoutines.MacroAnalyses.ReadRunMacro(ref argfilterName, ref argSummaryReportTemplatePath, ref argSummaryReportTemplateName, ref argSummaryReportPresent, ref argfileFormat,
+                                                               ref argdefaultOutputFilePath, ref batchMode, ref inputFiles, ref uuFilterInfo, ref argOutputMode, ref outputFileInfo,
+                                                               -1, false, -1, 20, 20);
+
+                // Success is judged only by whether the export file exists once the macro has
+                // returned.
+                return File.Exists(outputFileInfo.FirstExportFilePath + outputFileInfo.FirstExportFileName);
             }
 
             return false;
         }
 
-        /// <summary>
-        /// Builds the temporary table with one column per public property of Record, in reflection
-        /// order. The six date names get the Date_ type and all other properties get Text. Then it
-        /// inserts one row per analysis record. dataFields starts with a placeholder at index 0, so
-        /// table columns and parameters are taken with Skip(1) or shifted down by one.
-        /// </summary>
-        private static void CreateDatabaseFromRecords(System.Data.SQLite.SQLiteConnection egaspTempConnection
-            , System.Data.SQLite.SQLiteDataReader analysisOutputReader
-            , Dictionary<String, int> analysisOutputDataFields)
+        private static void CreateDatabaseFromRecords(SQLiteConnection egaspTempConnection, SQLiteDataReader analysisOutputReader, Dictionary<string, int> analysisOutputDataFields)
         {
-            Type recordType = typeof(Record);
-            PropertyInfo[] recordFields = recordType.GetProperties();
-            // Matched case-insensitively, so a property named Date_C would still count as a date.
-            HashSet<String> dateFields = new HashSet<string>(new[]
+            // Each public property of Record becomes one column in the temporary table, in the
+            // order GetProperties returns them.
+            PropertyInfo[] lineListingFields = typeof(Record).GetProperties();
+            // These names decide which Record properties get a Date column and a Date parameter.
+            // They are matched without regard to case, so they must match the property names apart
+            // from case.
+            HashSet<string> datefields = new HashSet<string>(new[] { "date_ast", "date_c", "date_conf", "date_cult", "date_gram", "date_r" }, StringComparer.InvariantCultureIgnoreCase);
+
+            // The list starts with one blank DataField, so real fields begin at index 1. Every
+            // later use of this list either skips that entry or starts counting at 1, and the
+            // offset has to stay in step with the parameter indexes.
+            List<TorroTec.DataField> egaspDataFields = new List<TorroTec.DataField>(1)
+                                                             {
+                                                                 new TorroTec.DataField()
+                                                             };
+
+            foreach (PropertyInfo field in lineListingFields)
             {
-                "date_ast",
-                "date_c",
-                "date_conf",
-                "date_cult",
-                "date_gram",
-                "date_r"
-            }, StringComparer.InvariantCultureIgnoreCase);
+                string columnName = field.Name;
+                string dataType;
 
-            List<DataField> dataFields = new List<DataField>(1) { new DataField() };
-
-            foreach (PropertyInfo field in recordFields)
-            {
-                String dbName = field.Name;
-
-                String dbType;
-                if (dateFields.Contains(dbName))
+                if (datefields.Contains(columnName))
                 {
-                    dbType = FieldTypes.Date_;
-                } else
+                    dataType = TorroTec.FieldTypes.Date_;
+                }
+                else
                 {
-                    dbType = FieldTypes.Text;
+                    dataType = TorroTec.FieldTypes.Text;
                 }
 
-                dataFields.Add(new DataField
-                {
-                    dbName = dbName,
-                    dbType = dbType
-                });
+                egaspDataFields.Add(new TorroTec.DataField { dbName = columnName, dbType = dataType });
             }
 
-            // Positional ? parameters in the same order as dataFields without the placeholder, so
-            // parameter i binds to column i.
-            String insertStatementSQL = $"INSERT INTO [{Constants.s_tableName}] ({String.Join(", ", dataFields.Skip(1).Select(d => $"[{d.dbName}]"))}) VALUES ({String.Join(", ", dataFields.Skip(1).Select(d => "?"))})";
+            // Columns and "?" placeholders are built from the same list with the blank first entry
+            // skipped. That keeps their count and order identical to the parameters added in the
+            // loop below.
+            string insertIntoSQLStatement = $"INSERT INTO [{Constants.s_tableName}] ({string.Join(", ", egaspDataFields.Skip(1).Select(d => $"[{d.dbName}]"))}) VALUES ({string.Join(", ", egaspDataFields.Skip(1).Select(d => "?"))})";
 
-            // Rows are inserted only if the table definition is created; otherwise the reader is
-            // left unread and the table stays empty.
-            if (SQLite_Database.CreateSQLiteTableDef(egaspTempConnection
-                    , Constants.s_tableName
-                    , dataFields.ToArray()))
             {
-                // Start a local transaction for better performance.
-                var localTransaction = egaspTempConnection.BeginTransaction();
-
-
-                using (var localCommand = new System.Data.SQLite.SQLiteCommand(insertStatementSQL, egaspTempConnection))
+                if (SQLite_Database.CreateSQLiteTableDef(egaspTempConnection, Constants.s_tableName, egaspDataFields.ToArray()))
                 {
-                    // Add generic parameters.
-                    for (int i = 1; i <= dataFields.Count - 1; i++)
-                    {
-                        if (dateFields.Contains(dataFields[i].dbName))
-                        {
-                            localCommand.Parameters.Add(new System.Data.SQLite.SQLiteParameter(System.Data.DbType.Date));
-                        }
-                        else
-                        {
-                            localCommand.Parameters.Add(new System.Data.SQLite.SQLiteParameter(System.Data.DbType.String));
-                        }
-                    }
+                    SQLiteTransaction transaction = egaspTempConnection.BeginTransaction();
 
-                    long insertCount = 0;
-                    while (analysisOutputReader.Read())
+                    using (SQLiteCommand egaspTempWriterCommand = new SQLiteCommand(insertIntoSQLStatement, egaspTempConnection))
                     {
-                        var record = new Record(analysisOutputReader, analysisOutputDataFields);
-
-                        foreach (PropertyInfo field in recordFields)
+                        // Parameters are added in the same order as the column names in the INSERT
+                        // statement, starting at 1 to skip the blank first entry. Their position
+                        // is what links each value to its column.
+                        for (int j = 1, loopTo1 = egaspDataFields.Count - 1; j <= loopTo1; j++)
                         {
-                            // Finds the property in dataFields and subtracts 1 for the
-                            // placeholder; for example, the first property sits at dataFields[1]
-                            // and binds to parameter 0.
-                            int index = dataFields.FindIndex(f => (f.dbName ?? "") == (field.Name ?? "")) - 1;
-                            if (dateFields.Contains(field.Name))
+                            if (datefields.Contains(egaspDataFields[j].dbName))
                             {
-                                DateTime value = DatabaseHelper.NullSafeDate(field.GetValue(record));
-                                // DateTime.MinValue stands for a missing date and is stored as
-                                // NULL, which the sheet writer later turns into an empty cell.
-                                if (value != DateTime.MinValue)
-                                {
-                                    localCommand.Parameters[index].Value = value;
-                                }
-                                else
-                                {
-                                    localCommand.Parameters[index].Value = DBNull.Value;
-                                }
+                                egaspTempWriterCommand.Parameters.Add(new SQLiteParameter { DbType = DbType.Date });
                             }
                             else
                             {
-                                String value = DatabaseHelper.NullSafeString(field.GetValue(record));
-                                // Empty strings are stored as NULL too, so the sheet gets an empty
-                                // cell whether the value was empty or absent.
-                                if (String.IsNullOrEmpty(value))
-                                {
-                                    localCommand.Parameters[index].Value = DBNull.Value;
-                                }
-                                else
-                                {
-                                    localCommand.Parameters[index].Value = value;
-                                }
+                                egaspTempWriterCommand.Parameters.Add(new SQLiteParameter { DbType = DbType.String });
                             }
                         }
 
-                        // insertCount sums affected rows, one per insert. Whenever it reaches a
-                        // multiple of MaximumInsertTransactionRows, the batch is committed and a
-                        // new transaction started, which caps how many rows one transaction holds.
-                        insertCount += localCommand.ExecuteNonQuery();
-                        if (insertCount % SQLite_Database.MaximumInsertTransactionRows == 0)
-                        {
-                            localTransaction.Commit();
-                            localTransaction.Dispose();
+                        long currentRow = 0;
 
-                            // in an attempt to reduce memory usage by the transaction; dispose and make another.
-                            // inserting large number of records into a transaction causes the memory usage to go out of control.
-                            localTransaction = egaspTempConnection.BeginTransaction();
+                        while (analysisOutputReader.Read())
+                        {
+                            // Record reads its values out of the current reader row, using the
+                            // column-name-to-index map built by the caller.
+                            Record analysisOutputRecord = new Record(analysisOutputReader, analysisOutputDataFields);
+
+                            foreach (PropertyInfo field in lineListingFields)
+                            {
+                                // FindIndex searches the list including its blank first entry, so
+                                // subtracting one turns the list position into the parameter
+                                // position. For example, the field at list index 3 uses parameter
+                                // 2.
+                                int fieldIndex = egaspDataFields.FindIndex(f => (f.dbName ?? "") == (field.Name ?? "")) - 1;
+
+                                if (datefields.Contains(field.Name))
+                                {
+                                    var theDate = field.GetValue(analysisOutputRecord).NullSafeDate();
+
+                                    // A value that NullSafeDate turns into DateTime.MinValue is
+                                    // stored as NULL, not as a real date.
+                                    if (theDate != DateTime.MinValue)
+                                    {
+                                        egaspTempWriterCommand.Parameters[fieldIndex].Value = theDate;
+                                    }
+                                    else
+                                    {
+                                        egaspTempWriterCommand.Parameters[fieldIndex].Value = DBNull.Value;
+                                    }
+                                }
+                                else
+                                {
+                                    string fieldValue = field.GetValue(analysisOutputRecord).NullSafeString();
+
+                                    // Empty text is stored as NULL. When the sheet is filled
+                                    // later, NULL comes back as an empty cell.
+                                    if (string.IsNullOrEmpty(fieldValue))
+                                    {
+                                        egaspTempWriterCommand.Parameters[fieldIndex].Value = DBNull.Value;
+                                    }
+                                    else
+                                    {
+                                        egaspTempWriterCommand.Parameters[fieldIndex].Value = fieldValue;
+                                    }
+                                }
+                            }
+
+                            currentRow += egaspTempWriterCommand.ExecuteNonQuery();
+
+                            // The transaction is committed and reopened every
+                            // MaximumInsertTransactionRows inserted rows, so no single transaction
+                            // grows without limit. currentRow counts the rows ExecuteNonQuery
+                            // reports as affected.
+                            if (currentRow % SQLite_Database.MaximumInsertTransactionRows == 0)
+                            {
+                                transaction.Commit();
+                                transaction.Dispose();
+
+                                transaction = egaspTempConnection.BeginTransaction();
+                            }
                         }
                     }
-                }
 
-                // Commit insert transaction.
-                localTransaction.Commit();
-                // The final commit covers the rows after the last full batch; if the total is an
-                // exact multiple of the batch size, it commits an empty transaction.
-                localTransaction.Dispose();
+                    // This commits whatever is left after the last full batch. When the reader
+                    // returned no rows, it commits an empty transaction.
+                    transaction.Commit();
+                    transaction.Dispose();
+                }
             }
         }
+
         #endregion
     }
 }
