@@ -1,201 +1,26 @@
-/*
- * Prepares a GLASS analysis run by writing a report file and one macro file per chosen macro
- * template, all under freshly named temporary files. CreateReportAndMacros checks its inputs,
- * picks GUID-based names for the report and SQLite paths, and registers them as temporary files.
- * GenerateReportAndMacros then copies the report template and swaps its macro-list line for the
- * paths of the macros that PopulateMacro writes. PopulateMacro fills each macro template's
- * placeholders with the configuration file, data file list, SQLite path and date-of-admission
- * grouping. The resulting paths are returned in an AnalysisFiles object.
- */
-#region
-
 using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
-using Microsoft.VisualBasic;
-using TorroTec;
-using TorroTec.TorroTec_Resources;
-
-#endregion
 
 namespace CALNEVIO.GLASS.Library
 {
+    // This code generation class is used to pre-process the macro template based on the selected reports
     internal class MacroPreparation
     {
-        /// <summary>
-        /// Copies the report template line by line. Only a line exactly equal to the macro-list key
-        /// is replaced; every other line is written unchanged.
-        /// </summary>
-        private static void GenerateReportAndMacros(AnalysisFiles analysisFiles, string reportTemplate,
-            bool dateOfAdmissionFieldPresent)
-        {
-            var dataFileList = GenerateDataFileList(analysisFiles.DataFiles);
-            using (var reportTemplateReader = new StreamReader(reportTemplate))
-            {
-                using (var reportWriter = new StreamWriter(analysisFiles.AnalysisReportFile))
-                {
-                    while (!reportTemplateReader.EndOfStream)
-                    {
-                        var thisLine = reportTemplateReader.ReadLine();
-                        if (thisLine == MacroTemplateKeys.MacroList)
-                        {
-                            var macroAggregateList = new List<string>();
-                            foreach (var thisMacro in analysisFiles.AnalysisMacros)
-                            {
-                                PopulateMacro(dataFileList, analysisFiles.SQLiteDatabase, thisMacro,
-                                    macroAggregateList, dateOfAdmissionFieldPresent);
-                            }
 
-                            // Aggregate without a seed throws on an empty list. The list cannot be
-                            // empty here, because CreateReportAndMacros rejects an empty macro
-                            // list and PopulateMacro adds one path per macro.
-                            thisLine = macroAggregateList.Aggregate((prev, thisMacro) =>
-                                string.Format("{0}{1}{2}", prev, "\r\n", thisMacro));
-                        }
-
-                        reportWriter.WriteLine(thisLine);
-                    }
-                }
-            }
-        }
-
-        /// <summary>
-        /// Writes one filled-in macro into a new temporary .mcr file and appends its path to
-        /// macroFileList. The caller then joins those paths into the report.
-        /// </summary>
-        private static void PopulateMacro(string dataFileList, string newAccessFile, string macroTemplate,
-            List<string> macroFileList, bool dateOfAdmissionFieldPresent)
-        {
-            // The template path is joined with plain concatenation, so it must already end with a
-            // directory separator. The same holds for TemporaryFilesPath in the name generators.
-            var input = string.Format("{0}{1}", Globals.ApplicationGLASSMacroTemplatePath, macroTemplate);
-
-            var output = GenerateNewMacroFileName(Globals.TemporaryFilesPath);
-            macroFileList.Add(output);
-
-            using (var macroTemplateReader = new StreamReader(input))
-            {
-                using (var macroWriter = new StreamWriter(output))
-                {
-                    while (!macroTemplateReader.EndOfStream)
-                    {
-                        var thisLine = macroTemplateReader.ReadLine();
-                        thisLine = thisLine.Replace(MacroTemplateKeys.LabFile, Globals.Laboratory.ConfigurationFile);
-                        thisLine = thisLine.Replace(MacroTemplateKeys.DataFiles, dataFileList);
-                        thisLine = thisLine.Replace(MacroTemplateKeys.SQLiteFileFullPath, newAccessFile);
-                        // When the field is present, the placeholder becomes "+DATE_ADMIS by
-                        // Year"; otherwise the placeholder is removed.
-                        thisLine = thisLine.Replace(MacroTemplateKeys.DateOfAdmission,
-                            Interaction.IIf(dateOfAdmissionFieldPresent, "+DATE_ADMIS by Year", string.Empty).ToString());
-
-                        macroWriter.WriteLine(thisLine);
-                    }
-                }
-            }
-        }
-
-        /// <summary>
-        /// Builds a unique name with a GUID and an .rpt extension. Only the file name is
-        /// registered, together with the temporary folder, so the file is cleaned up later.
-        /// </summary>
-        private static string GenerateNewReportFileName(string path)
-        {
-            var result = string.Format("{0}{1}.rpt", path, GenerateNewGuid());
-
-            //Register the RPT as a temp file so that it is deleted afterwards
-            FileHelper.AddTempFile(Path.GetFileName(result), Globals.s_tempFiles, Globals.TemporaryFilesPath);
-            return result;
-        }
-
-        private static string GenerateNewMacroFileName(string path)
-        {
-            var result = string.Format("{0}{1}.mcr", path, GenerateNewGuid());
-
-            //Register the MCR as a temp file so that it is deleted afterwards
-            FileHelper.AddTempFile(Path.GetFileName(result), Globals.s_tempFiles, Globals.TemporaryFilesPath);
-            return result;
-        }
-
-        private static string GenerateNewSQLiteFileName(string path)
-        {
-            var result = string.Format("{0}{1}.sqlite", path, GenerateNewGuid());
-
-            //Register the SQLite file as a temp file so that it is deleted afterwards
-            FileHelper.AddTempFile(Path.GetFileName(result), Globals.s_tempFiles, Globals.TemporaryFilesPath);
-            return result;
-        }
-
-        private static string GenerateNewGuid()
-        {
-            return Guid.NewGuid().ToString();
-        }
-
-        /// <summary>
-        /// Produces one line per file, with each line ending in CRLF. For example, a file a.txt in
-        /// C:\d\ gives the line Data file = "C:\d\a.txt". An empty list gives an empty string.
-        /// </summary>
-        private static string GenerateDataFileList(List<FileNameInfo> dataFiles)
-        {
-            var result = dataFiles.Aggregate(string.Empty,
-                (prev, thisFile) => string.Format("{0}Data file = \"{1}{2}\"{3}", prev, thisFile.FilePath,
-                    thisFile.FileName, "\r\n"
-                ));
-
-            return result;
-        }
-
-        /// <summary>
-        /// Throws ArgumentException when macroList is null or empty, and FileNotFoundException when
-        /// the report template is missing. Both checks run before any temporary file name is
-        /// created.
-        /// </summary>
-        public static AnalysisFiles CreateReportAndMacros(FileNameInfo[] dataFiles, List<string> macroList)
-        {
-            var reportTemplateFileAndPath = string.Format("{0}{1}",
-                Globals.ApplicationGLASSMacroTemplatePath, MacroTemplates.GLASS_Report);
-
-            if (macroList == null || macroList.Count == 0)
-            {
-                throw new ArgumentException(Resources.NoMacrosWereSelected);
-            }
-
-            if (!File.Exists(reportTemplateFileAndPath))
-            {
-                throw new FileNotFoundException(
-                    TorroTec.Properties.Resources.NonTranslatedResources.GLASS +
-                    "\t" + Resources.ReportTemplateNotFound);
-            }
-
-            // dataFiles is read from index 1, so slot 0 is left out.
-            var dataFilesList = dataFiles.Skip(1).ToList();
-
-            // Only names are generated and registered here. The SQLite path is passed on to the
-            // macros, and no such file is created in this code.
-            var analysisFiles = new AnalysisFiles(GenerateNewReportFileName(Globals.TemporaryFilesPath),
-                GenerateNewSQLiteFileName(Globals.TemporaryFilesPath), macroList, dataFilesList);
-
-
-            GenerateReportAndMacros(analysisFiles, reportTemplateFileAndPath,
-                Globals.s_labDataFields.Skip(1).Any(df => df.dbName == CommonFields.Location.DateOfAdmission));
-
-            return analysisFiles;
-        }
-
-        #region Nested type: AnalysisFiles
-
-        /// <summary>
-        /// Holds the paths for one analysis run. The list getters return new copies, so callers
-        /// cannot change the stored lists.
-        /// </summary>
+        // We need a composite data structure to keep all info together
         public class AnalysisFiles
         {
+            /// <summary>
+            /// The constructor keeps the caller's lists themselves, so later changes to them show
+            /// through. The properties return copies, so changes made through them do not affect
+            /// these lists.
+            /// </summary>
             private readonly List<string> _analysisMacros;
+            private readonly List<TorroTec.FileNameInfo> _dataFiles;
 
-            private readonly List<FileNameInfo> _dataFiles;
-
-            public AnalysisFiles(string analysisReportFile_, string sqliteDatabase_,
-                List<string> analysisMacroList, List<FileNameInfo> dataFiles_)
+            public AnalysisFiles(string analysisReportFile_, string sqliteDatabase_, List<string> analysisMacroList, List<TorroTec.FileNameInfo> dataFiles_)
             {
                 AnalysisReportFile = analysisReportFile_;
                 SQLiteDatabase = sqliteDatabase_;
@@ -204,19 +29,150 @@ namespace CALNEVIO.GLASS.Library
             }
 
             public string AnalysisReportFile { get; private set; }
+
             public string SQLiteDatabase { get; private set; }
 
-            public List<string> AnalysisMacros
-            {
-                get { return _analysisMacros.ToList(); }
-            }
 
-            public List<FileNameInfo> DataFiles
+            public List<string> AnalysisMacros => _analysisMacros.ToList();
+
+            public List<TorroTec.FileNameInfo> DataFiles => _dataFiles.ToList();
+        }
+
+        public static AnalysisFiles CreateReportAndMacros(TorroTec.FileNameInfo[] dataFiles, List<string> macroList)
+        {
+            // The template path is joined by plain concatenation, so
+            // ApplicationGLASSMacroTemplatePath must end with a path separator.
+            var reportTemplate = Globals.ApplicationGLASSMacroTemplatePath + MacroTemplates.GLASS_Report;
+
+            //This is a public exposed function that may be triggered by developers, so it should really
+            //not occur, but we should have this check nevertheless.
+            if (macroList == null || macroList.Count == 0)
+                throw new ArgumentException(TorroTec.TorroTec_Resources.Resources.NoMacrosWereSelected);
+
+            if (!File.Exists(reportTemplate))
+                throw new FileNotFoundException(TorroTec.Properties.Resources.NonTranslatedResources.GLASS + "\t" + TorroTec.TorroTec_Resources.Resources.ReportTemplateNotFound);
+
+            // The data files are passed with the primary data file first - so we need to remove
+            // that one before sending the collection, because I coded the rest of the code
+            // to take remaining data files as input
+            var remainingDataFiles = dataFiles.Skip(1).ToList();
+            
+
+            var analysisFiles = new AnalysisFiles(
+                    GenerateNewReportFileName(Globals.TemporaryFilesPath),
+                    GenerateNewSQLiteFileName(Globals.TemporaryFilesPath),
+                    macroList,
+                    remainingDataFiles); 
+            // Slot 0 of s_labDataFields is unused, so it is skipped. The results decide whether
+            // the macros break results down by age and by admission year.
+            GenerateReportAndMacros(analysisFiles, reportTemplate,    Globals.s_labDataFields.Skip(1).Any(df => (df.dbName ?? "") == ( TorroTec.CommonFields.Location.DateOfAdmission ?? "")), Globals.s_labDataFields.Skip(1).Any(df => (df.dbName ?? "") == (TorroTec.CommonFields.Origin.Age ?? "")));
+
+            return analysisFiles;
+        }
+
+        private static void GenerateReportAndMacros(AnalysisFiles analysisFiles, string reportTemplate,  bool dateOfAdmissionFieldPresent, bool ageFieldPresent)
+        {
+
+            var dataFilesForMacros = GenerateDataFileList(analysisFiles.DataFiles);
+
+
+            using (var reportStream = new StreamReader(reportTemplate))
             {
-                get { return _dataFiles.ToList(); }
+                using (var newReportStream = new StreamWriter(analysisFiles.AnalysisReportFile))
+                {
+                    while (!reportStream.EndOfStream)
+                    {
+                        var textLine = reportStream.ReadLine();
+                        // The marker has to fill the whole line to match. That line is replaced by
+                        // the paths of the generated macros, one per line. For example, 2 macros
+                        // give "a.mcr", a newline, then "b.mcr".
+                        if ((textLine ?? "") == (MacroTemplateKeys.MacroList ?? ""))
+                        {
+                            List<string> macroFileList = new List<string>();
+                            foreach (var item in analysisFiles.AnalysisMacros)
+                            {
+                                PopulateMacro(dataFilesForMacros,  analysisFiles.SQLiteDatabase, item, macroFileList,  dateOfAdmissionFieldPresent, ageFieldPresent);
+                            }
+                            // Aggregate with no seed throws on an empty list. It is safe here
+                            // because CreateReportAndMacros rejects an empty macro list before
+                            // this point.
+                            textLine = macroFileList.Aggregate((prev, thisMacro) => $"{prev}{Environment.NewLine}{thisMacro}");
+                        }
+
+                        newReportStream.WriteLine(textLine);
+                    }
+                }
             }
         }
 
-        #endregion
+        /// <summary>
+        /// newAccessFile receives the SQLite database path, and that path is put into each macro.
+        /// </summary>
+        private static void PopulateMacro(string dataFileList,  string newAccessFile, string macroTemplate, List<string> macroFileList, bool dateOfAdmissionFieldPresent, bool ageFieldPresent)
+        {
+            var macroFile = string.Format("{0}{1}", Globals.ApplicationGLASSMacroTemplatePath, macroTemplate);
+            var newMacro = GenerateNewMacroFileName(Globals.TemporaryFilesPath);
+            macroFileList.Add(newMacro);
+            using (StreamReader macroStream = new StreamReader(macroFile))
+            {
+                using (StreamWriter newMacroStream = new StreamWriter(newMacro))
+                {
+                    while (!macroStream.EndOfStream)
+                    {
+                        var sLine = macroStream.ReadLine();
+                        // Every key is replaced on every line, so one template line may hold more
+                        // than one key.
+                        sLine = sLine.Replace(MacroTemplateKeys.LabFile, Globals.Laboratory.ConfigurationFile);
+                        sLine = sLine.Replace(MacroTemplateKeys.DataFiles, dataFileList);
+                        sLine = sLine.Replace(MacroTemplateKeys.SQLiteFileFullPath, newAccessFile);
+                        // When the field is missing, the key is removed and no age or year breakdown
+                        // is added.
+                        sLine = sLine.Replace(MacroTemplateKeys.Age, Microsoft.VisualBasic.Interaction.IIf(ageFieldPresent, "+AGE", string.Empty).ToString());
+                        sLine = sLine.Replace(MacroTemplateKeys.DateOfAdmission, Microsoft.VisualBasic.Interaction.IIf(dateOfAdmissionFieldPresent, "+DATE_ADMIS by Year", string.Empty).ToString());
+
+                        newMacroStream.WriteLine(sLine);
+                    }
+                }
+            }
+        }
+
+        /// <summary>
+        /// Each name is a fresh GUID in the temporary folder, with the file registered in
+        /// s_tempFiles. The path must end with a separator.
+        /// </summary>
+        private static string GenerateNewReportFileName(string path)
+        {
+            var tempFile = $"{path}{GenerateNewGuid()}.rpt";
+            TorroTec.FileHelper.AddTempFile(Path.GetFileName(tempFile), Globals.s_tempFiles, Globals.TemporaryFilesPath, null, false);
+            return tempFile;
+        }
+
+        private static string GenerateNewMacroFileName(string path)
+        {
+            var tempFile = $"{path}{GenerateNewGuid()}.mcr";
+            TorroTec.FileHelper.AddTempFile(Path.GetFileName(tempFile), Globals.s_tempFiles, Globals.TemporaryFilesPath, null, false);
+            return tempFile;
+        }
+
+        private static string GenerateNewSQLiteFileName(string path)
+        {
+            var tempFile = $"{path}{GenerateNewGuid()}.sqlite";
+            TorroTec.FileHelper.AddTempFile(Path.GetFileName(tempFile), Globals.s_tempFiles, Globals.TemporaryFilesPath, null, false);
+            return tempFile;
+        }
+
+
+
+        private static string GenerateNewGuid()
+        {
+            return Guid.NewGuid().ToString();
+        }
+
+        private static string GenerateDataFileList(List<TorroTec.FileNameInfo> dataFiles)
+        {
+            // Builds one "Data file = ..." line per file, each ending in a newline. An empty list
+            // gives an empty string, so the key in the macro is simply removed.
+            return dataFiles.Aggregate(string.Empty, (prev, thisFile) => $"{prev}Data file = \"{thisFile.FilePath}{thisFile.FileName}\"{Environment.NewLine}");
+        }
     }
 }
