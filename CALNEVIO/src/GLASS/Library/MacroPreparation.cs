@@ -127,7 +127,7 @@ namespace CALNEVIO.GLASS.Library
                         sLine = sLine.Replace(MacroTemplateKeys.SQLiteFileFullPath, newAccessFile);
                         // When the field is missing, the key is removed and no age or year breakdown
                         // is added.
-                        sLine = sLine.Replace(MacroTemplateKeys.Age, Microsoft.VisualBasic.Interaction.IIf(ageFieldPresent, "+AGE", string.Empty).ToString());
+                        sLine = sLine.Replace(MacroTemplateKeys.Age, ageFieldPresent ? "+AGE" : string.Empty);
                         sLine = sLine.Replace(MacroTemplateKeys.DateOfAdmission, Microsoft.VisualBasic.Interaction.IIf(dateOfAdmissionFieldPresent, "+DATE_ADMIS by Year", string.Empty).ToString());
 
                         newMacroStream.WriteLine(sLine);
