@@ -1,6 +1,6 @@
 /*
  * Checks one value typed in data entry (a text box or a cell of the table view) against its data
- * field. Callers: DataEntryForm.2.cs (CheckValidTextBoxEntry), DataEntryForm.10.cs (table edit);
+ * field. Callers: DataEntryForm.Validation.cs (CheckValidTextBoxEntry), DataEntryForm.RecordEditing.cs (table edit);
  * the VB twins frmDataEntry.3.vb and frmDataEntry.12.vb call it the same way.
  */
 using System;

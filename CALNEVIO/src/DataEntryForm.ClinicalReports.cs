@@ -30,7 +30,7 @@ namespace CALNEVIO
 {
     internal partial class DataEntryForm : FormTemplate
     {
-        // The fields and properties this part uses are declared once, in DataEntryForm.3.2.cs and DataEntryForm.16.cs
+        // The fields and properties this part uses are declared once, in DataEntryForm.LoadAndInterpret.cs and DataEntryForm.ControlFields.cs
 
         #region Methods
         /// <summary>

@@ -26,7 +26,7 @@ namespace CALNEVIO
 {
 	internal partial class DataEntryForm : FormTemplate
 	{
-		// SetTabIndicies is defined once, in DataEntryForm.8.2.cs
+		// SetTabIndicies is defined once, in DataEntryForm.ScreenSetup.cs
 
 		private void SetupTextBoxes()
 		{
