@@ -935,6 +935,6 @@ namespace CALNEVIO
             }
         }
 
-        // MnuPrintTable_Click and MnuPrintGraph_Click are in AnalysisOutput.4.cs with the other menu handlers
+        // MnuPrintTable_Click and MnuPrintGraph_Click are in AnalysisOutput.MenusAndPainting.cs with the other menu handlers
     }
 }
