@@ -31,7 +31,7 @@ namespace CALNEVIO
 		private void SetupTextBoxes()
 		{
 			int sectionNumber, i;
-			int valftexbi;
+			int dataFieldNumber;
 			int countr;
 
 
@@ -193,9 +193,9 @@ namespace CALNEVIO
 						}
 						DataEntryFieldList.Add(_standardTextBoxes[NormalTextBoxCount - 1]);
 
-						valftexbi = _frameFieldNumbers[sectionNumber, i];
-						FieldTextBoxNumber[valftexbi] = countr;
-						_standardTextBoxes[NormalTextBoxCount - 1].Tag = valftexbi;
+						dataFieldNumber = _frameFieldNumbers[sectionNumber, i];
+						FieldTextBoxNumber[dataFieldNumber] = countr;
+						_standardTextBoxes[NormalTextBoxCount - 1].Tag = dataFieldNumber;
 						_standardTextBoxes[NormalTextBoxCount - 1].TabIndex = DataEntryFieldList.Count - 1;
 						_standardTextBoxes[NormalTextBoxCount - 1].Parent = _dataEntrySections[sectionNumber];
 						_standardTextBoxes[NormalTextBoxCount - 1].TextChanged += StandardTextBoxes_TextChanged;
@@ -273,9 +273,9 @@ namespace CALNEVIO
 
 				DataEntryFieldList.Add(_antibioticTextBoxes[i]);
 
-				valftexbi = DrugToField[i + 1];
-				_antibioticTextBoxes[i].Tag = valftexbi; // stores the datafieldnumber of the related datafield
-				FieldTextBoxNumber[valftexbi] = countr;
+				dataFieldNumber = DrugToField[i + 1];
+				_antibioticTextBoxes[i].Tag = dataFieldNumber; // stores the datafieldnumber of the related datafield
+				FieldTextBoxNumber[dataFieldNumber] = countr;
 
 				_antibioticLabels[i].Parent = _testMethodPanels[(int)DataEntryDrugs[i + 1].TestMethod];
 				_antibioticInterpretationLabels[i].Parent = _testMethodPanels[(int)DataEntryDrugs[i + 1].TestMethod];
