@@ -36,9 +36,9 @@ namespace CALNEVIO
 			{
 				if (_drugNumberInPanelSequence[(int)DataEntryDrugs[set_DrugIndex].TestMethod, set_LabDrugNumber] == set_DrugIndex)
 				{
-					if (set_LabDrugNumber - Conversions.ToInteger(maxColumns) > 0)
+					if (set_LabDrugNumber - maxColumns > 0)
 					{
-						theAntibioticNumber = _drugNumberInPanelSequence[(int)DataEntryDrugs[set_DrugIndex].TestMethod, set_LabDrugNumber - Conversions.ToInteger(maxColumns)];
+						theAntibioticNumber = _drugNumberInPanelSequence[(int)DataEntryDrugs[set_DrugIndex].TestMethod, set_LabDrugNumber - maxColumns];
 					}
 					else
 					{
