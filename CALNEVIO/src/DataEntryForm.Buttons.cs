@@ -29,7 +29,7 @@ namespace CALNEVIO
 			// first antibiotic box is number 10 and box 12 has focus, the index is 3.
 			int set_DrugIndex = CurrentTextBoxNumber - FirstAntibioticTextBoxNumber + 1;
 			theAntibioticNumber = 0;
-			int maxColumns = AntibioticUpLeft == "LEFT" ? 1 : 4;
+			int maxColumns = AntibioticUpLeft == "LEFT" ? 1 : AbxPerRow;
 			// Looks through the panel sequence of the current drug's test method to find where
 			// that drug sits, then takes the drug at an offset from that slot.
 			for (int set_LabDrugNumber = 1, loopTo = Information.UBound(DataEntryDrugs, 1) - 1; set_LabDrugNumber <= loopTo; set_LabDrugNumber++)
