@@ -94,7 +94,7 @@ namespace CALNEVIO
                 for (int x = 1; x <= maxX; x++)
                 {
                     double axisLabel = 0;
-                    if (xTestMethod == 0)
+                    if (xDrug.TestMethod == Drug.TestCodes.Disk)
                     {
                         if (x <= maxX - 2)
                             axisLabel = x * 2 + 4;
