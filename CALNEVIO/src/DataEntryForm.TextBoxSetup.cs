@@ -313,8 +313,7 @@ namespace CALNEVIO
 
 				if (found)
 				{
-					var intlverwas = 0;
-					var intlverwasText = intlverwas.ToString();
+					var errorCheckingType = "0";
 					var emptyText1 = "";
 					var emptyText2 = "";
 					var emptyText3 = "";
@@ -324,7 +323,7 @@ namespace CALNEVIO
 					var flag3 = true;
 					var flag4 = true;
 					var isAntibiotic = false;
-					modDatabaseTools.DefineDataField(ref i, ref tempFld, ref textBoxField.dbName, ref textBoxField.dbLength, ref textBoxField.dbType, ref textBoxField.Description, ref textBoxField.Category, ref intlverwasText, ref emptyText1, ref emptyText2, ref emptyText3, ref emptyText4, ref flag1, ref flag2, ref flag3, ref flag4, ref isAntibiotic);
+					modDatabaseTools.DefineDataField(ref i, ref tempFld, ref textBoxField.dbName, ref textBoxField.dbLength, ref textBoxField.dbType, ref textBoxField.Description, ref textBoxField.Category, ref errorCheckingType, ref emptyText1, ref emptyText2, ref emptyText3, ref emptyText4, ref flag1, ref flag2, ref flag3, ref flag4, ref isAntibiotic);
 				}
 			}
 
