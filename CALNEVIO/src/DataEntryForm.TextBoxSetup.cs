@@ -26,12 +26,12 @@ namespace CALNEVIO
 {
 	internal partial class DataEntryForm : FormTemplate
 	{
-		// SetTabIndicies is defined once, in DataEntryForm.8.2.cs
+		// SetTabIndicies is defined once, in DataEntryForm.ScreenSetup.cs
 
 		private void SetupTextBoxes()
 		{
 			int sectionNumber, i;
-			int valftexbi;
+			int dataFieldNumber;
 			int countr;
 
 
@@ -193,9 +193,9 @@ namespace CALNEVIO
 						}
 						DataEntryFieldList.Add(_standardTextBoxes[NormalTextBoxCount - 1]);
 
-						valftexbi = _frameFieldNumbers[sectionNumber, i];
-						FieldTextBoxNumber[valftexbi] = countr;
-						_standardTextBoxes[NormalTextBoxCount - 1].Tag = valftexbi;
+						dataFieldNumber = _frameFieldNumbers[sectionNumber, i];
+						FieldTextBoxNumber[dataFieldNumber] = countr;
+						_standardTextBoxes[NormalTextBoxCount - 1].Tag = dataFieldNumber;
 						_standardTextBoxes[NormalTextBoxCount - 1].TabIndex = DataEntryFieldList.Count - 1;
 						_standardTextBoxes[NormalTextBoxCount - 1].Parent = _dataEntrySections[sectionNumber];
 						_standardTextBoxes[NormalTextBoxCount - 1].TextChanged += StandardTextBoxes_TextChanged;
@@ -273,9 +273,9 @@ namespace CALNEVIO
 
 				DataEntryFieldList.Add(_antibioticTextBoxes[i]);
 
-				valftexbi = DrugToField[i + 1];
-				_antibioticTextBoxes[i].Tag = valftexbi; // stores the datafieldnumber of the related datafield
-				FieldTextBoxNumber[valftexbi] = countr;
+				dataFieldNumber = DrugToField[i + 1];
+				_antibioticTextBoxes[i].Tag = dataFieldNumber; // stores the datafieldnumber of the related datafield
+				FieldTextBoxNumber[dataFieldNumber] = countr;
 
 				_antibioticLabels[i].Parent = _testMethodPanels[(int)DataEntryDrugs[i + 1].TestMethod];
 				_antibioticInterpretationLabels[i].Parent = _testMethodPanels[(int)DataEntryDrugs[i + 1].TestMethod];
@@ -313,8 +313,7 @@ namespace CALNEVIO
 
 				if (found)
 				{
-					var intlverwas = 0;
-					var intlverwasText = intlverwas.ToString();
+					var errorCheckingType = "0";
 					var emptyText1 = "";
 					var emptyText2 = "";
 					var emptyText3 = "";
@@ -324,7 +323,7 @@ namespace CALNEVIO
 					var flag3 = true;
 					var flag4 = true;
 					var isAntibiotic = false;
-					modDatabaseTools.DefineDataField(ref i, ref tempFld, ref textBoxField.dbName, ref textBoxField.dbLength, ref textBoxField.dbType, ref textBoxField.Description, ref textBoxField.Category, ref intlverwasText, ref emptyText1, ref emptyText2, ref emptyText3, ref emptyText4, ref flag1, ref flag2, ref flag3, ref flag4, ref isAntibiotic);
+					modDatabaseTools.DefineDataField(ref i, ref tempFld, ref textBoxField.dbName, ref textBoxField.dbLength, ref textBoxField.dbType, ref textBoxField.Description, ref textBoxField.Category, ref errorCheckingType, ref emptyText1, ref emptyText2, ref emptyText3, ref emptyText4, ref flag1, ref flag2, ref flag3, ref flag4, ref isAntibiotic);
 				}
 			}
 
