@@ -1,7 +1,7 @@
 /*
  * Checks one value typed in data entry (a text box or a cell of the table view) against its data
  * field. Callers: DataEntryForm.2.cs (CheckValidTextBoxEntry), DataEntryForm.10.cs (table edit);
- * the VB twins frmDataEntry.3.vb and frmDataEntry.12.vb call it the same way.
+ * the VB twins frmDataEntry.Validation.vb and frmDataEntry.IsolateFields.vb call it the same way.
  */
 using System;
 using System.Globalization;
