@@ -14,7 +14,7 @@ namespace CALNEVIO
     /// <summary>
     /// File > Create a laboratory from a data file: builds the fields, antibiotics, wards,
     /// departments, institutions and code lists of a new laboratory from the structure and values
-    /// of a CALNEVIO data file (VB twin: CreateNewLabFromData in MDICalnevio.5.vb). The caller has
+    /// of a CALNEVIO data file (VB twin: CreateNewLabFromData in MDICalnevio.LabFromData.vb). The caller has
     /// made a data-driven default laboratory (CreateNewLabDefault with useDataDrivenFields) and set
     /// its name and codes; the data file comes from the CreateOrCopyExistingLaboratory dialog.
     /// </summary>
