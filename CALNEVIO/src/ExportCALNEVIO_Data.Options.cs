@@ -15,7 +15,7 @@ using TorroTec_Resources = TorroTec.TorroTec_Resources;
  * The part of the combine/export form that the C# pieces call but did not hold: the handlers the
  * designer wires (format choice, GLASS, DalmeRix and PrilaLia options, progress, stop), the option
  * set-ups and the GLASS macro choice. Written after the form's VB twin
- * (CombineExportOrEncryptFilesForm.5.vb/.6.vb); the formats the VB twin did not have (EARS-Vet,
+ * (CombineExportOrEncryptFilesForm.ProgressAndOptions.vb/.OptionsAndFiles.vb); the formats the VB twin did not have (EARS-Vet,
  * AMRIS, INFECT-AMR, GARRARIX) show their panels the same way.
  */
 namespace CALNEVIO
