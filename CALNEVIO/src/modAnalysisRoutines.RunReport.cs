@@ -720,7 +720,7 @@ internal static partial class modAnalysisRoutines
         }
     }
 
-    // QuickAnalysis is brought over from modAnalysisRoutines.20.cs, the left-out copy of this file
+    // QuickAnalysis is brought over from modAnalysisRoutines.RunReport.Copy.cs, the left-out copy of this file
     public partial class QuickAnalysis
     {
         public static void AddTextToQuickAnalysisOutput(ref OutputModes TheReportOutputChoice, ref string TheOutputFileFormat,

@@ -23,7 +23,7 @@ namespace CALNEVIO
         public static bool m1_DisplayMessageBoxes = false;
 
         // Common Lab Data Analysis Options
-        // m1_AnalysisLabDataFields is declared once, in modAnalysisRoutines.8.cs
+        // m1_AnalysisLabDataFields is declared once, in modAnalysisRoutines.AnalysisTempFile.cs
         public static int m1_AnalysisSummaryRowVariable2 = 0;
         public static int m1_AnalysisSummaryRowVariable1 = 0;
         public static int m1_AnalysisSummaryRowVariable3 = 0;
@@ -43,7 +43,7 @@ namespace CALNEVIO
         private static bool s_groupOrganisms;
         private static bool s_groupOrganismCodeIteration = false;
 
-        // s_labFieldsFieldNumber is declared once, in modAnalysisRoutines.8.cs
+        // s_labFieldsFieldNumber is declared once, in modAnalysisRoutines.AnalysisTempFile.cs
 
         /// <summary>
         /// This function is calculated once to setup critieria, options, drug labels, structural variables, profiles, etc.

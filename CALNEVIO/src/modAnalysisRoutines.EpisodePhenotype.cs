@@ -799,7 +799,7 @@ namespace CALNEVIO
         /// </summary>
         private static int[,] s_expertRuleByLaboratoryCount = new int[1, 1];
 
-        // s_labFieldsFieldNumber is declared once, in modAnalysisRoutines.8.cs
+        // s_labFieldsFieldNumber is declared once, in modAnalysisRoutines.AnalysisTempFile.cs
 
         private static string s_isolateAlertsSummaryTableName = string.Empty;
 
