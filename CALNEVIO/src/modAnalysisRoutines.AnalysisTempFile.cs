@@ -729,7 +729,6 @@ namespace CALNEVIO
             ReportProgress?.Invoke(analyzingData, filename, recordCount);
         }
 
-        // This overload (reader rows, called by ReadDataRecords) is brought over from modAnalysisRoutines.AnalysisTempFile.ReaderCopy.cs, the left-out copy of this file
         /// <summary>
         /// Expects reader columns and insert parameters to follow the order of the found fields,
         /// with any computed columns after them. Every value is staged into parameters first,

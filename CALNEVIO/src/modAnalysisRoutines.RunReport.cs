@@ -720,7 +720,6 @@ internal static partial class modAnalysisRoutines
         }
     }
 
-    // QuickAnalysis is brought over from modAnalysisRoutines.RunReport.Copy.cs, the left-out copy of this file
     public partial class QuickAnalysis
     {
         public static void AddTextToQuickAnalysisOutput(ref OutputModes TheReportOutputChoice, ref string TheOutputFileFormat,
