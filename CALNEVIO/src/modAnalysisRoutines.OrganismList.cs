@@ -453,9 +453,9 @@ namespace CALNEVIO
                     {
                         // A zone of 0 is stored as 6. Only zones from 6 to 80 inclusive are
                         // accepted; "90" returns 0 with an empty string.
-                        if ((double)num == 0.0)
+                        if (num == 0.0)
                             num = 6f;
-                        if ((double)num >= 6.0 && (double)num <= 80.0)
+                        if (num >= 6.0 && num <= 80.0)
                         {
                             DrugResultString = num.ToInvariant();
                             return num;
@@ -489,7 +489,7 @@ namespace CALNEVIO
                             }
                             // The "#.###" format keeps at most three decimals and drops a leading
                             // zero, so 0.25 is written as "<=.25".
-                            DrugResultString = string.Format((IFormatProvider)CultureInfo.InvariantCulture, "<={0:#.###}", (object)num2);
+                            DrugResultString = string.Format(CultureInfo.InvariantCulture, "<={0:#.###}", num2);
                             break;
                         case '>':
                             float num4;
@@ -514,7 +514,7 @@ namespace CALNEVIO
                                     num1 = 0.25f;
                                 num4 = (float)Conversion.Val(str3);
                             }
-                            DrugResultString = string.Format((IFormatProvider)CultureInfo.InvariantCulture, ">{0:#.###}", (object)num4);
+                            DrugResultString = string.Format(CultureInfo.InvariantCulture, ">{0:#.###}", num4);
                             break;
                         case '=':
                             str3 = Strings.Mid(DrugResultString, 2);
