@@ -446,92 +446,92 @@ namespace CALNEVIO
                 int mic = Globals.s_mic[(int)TestMethod];
                 if (mic == 0)
                 {
-                    float num = 0.0f;
+                    float zoneValue = 0.0f;
                     // For a zone, the value is parsed only through om. Anything it rejects ends as
                     // an unusable result.
-                    if (modAnalysisRoutines.om(ref DrugResultString, ref num))
+                    if (modAnalysisRoutines.om(ref DrugResultString, ref zoneValue))
                     {
                         // A zone of 0 is stored as 6. Only zones from 6 to 80 inclusive are
                         // accepted; "90" returns 0 with an empty string.
-                        if (num == 0.0)
-                            num = 6f;
-                        if (num >= 6.0 && num <= 80.0)
+                        if (zoneValue == 0.0)
+                            zoneValue = 6f;
+                        if (zoneValue >= 6.0 && zoneValue <= 80.0)
                         {
-                            DrugResultString = num.ToInvariant();
-                            return num;
+                            DrugResultString = zoneValue.ToInvariant();
+                            return zoneValue;
                         }
                     }
                 }
                 else if (mic == 1)
                 {
-                    float num1;
-                    string str3;
+                    float resultValue;
+                    string valueText;
                     // This is the second character, used to tell "<=" and ">=" apart from a bare
                     // "<" or ">".
-                    string s1 = Strings.Mid(DrugResultString, 2, 1);
+                    string secondCharacter = Strings.Mid(DrugResultString, 2, 1);
                     switch (c)
                     {
                         case '<':
-                            float num2;
-                            if ((s1 ?? "") == "=")
+                            float atMostValue;
+                            if ((secondCharacter ?? "") == "=")
                             {
-                                str3 = Strings.Mid(DrugResultString, 3);
-                                num2 = (float)Conversion.Val(str3);
-                                num1 = (float)Conversion.Val(str3);
+                                valueText = Strings.Mid(DrugResultString, 3);
+                                atMostValue = (float)Conversion.Val(valueText);
+                                resultValue = (float)Conversion.Val(valueText);
                             }
                             else
                             {
                                 // A bare "<x" is treated as one dilution lower. "<0.5" returns
                                 // 0.25 and is rewritten as "<=0.25".
-                                str3 = Strings.Mid(DrugResultString, 2);
-                                num1 = (float)(Conversion.Val(str3) / 2.0);
-                                num2 = (float)(Conversion.Val(str3) / 2.0);
+                                valueText = Strings.Mid(DrugResultString, 2);
+                                resultValue = (float)(Conversion.Val(valueText) / 2.0);
+                                atMostValue = (float)(Conversion.Val(valueText) / 2.0);
                             }
                             // The "#.###" format keeps at most three decimals and drops a leading
                             // zero, so 0.25 is written as "<=.25".
-                            DrugResultString = string.Format(CultureInfo.InvariantCulture, "<={0:#.###}", num2);
+                            DrugResultString = string.Format(CultureInfo.InvariantCulture, "<={0:#.###}", atMostValue);
                             break;
                         case '>':
-                            float num4;
-                            if ((s1 ?? "") == "=")
+                            float aboveValue;
+                            if ((secondCharacter ?? "") == "=")
                             {
                                 // ">=x" returns x, but the text is rewritten one dilution down.
                                 // ">=8" returns 8 and becomes ">4", so both forms of the same
                                 // result share one text.
-                                str3 = Strings.Mid(DrugResultString, 3);
-                                num1 = (float)Conversion.Val(str3);
-                                num4 = (float)(Conversion.Val(str3) / 2.0);
+                                valueText = Strings.Mid(DrugResultString, 3);
+                                resultValue = (float)Conversion.Val(valueText);
+                                aboveValue = (float)(Conversion.Val(valueText) / 2.0);
                             }
                             else
                             {
                                 // A bare ">x" returns the next dilution up but keeps x in the
                                 // text. ">8" returns 16 and stays ">8".
-                                str3 = Strings.Mid(DrugResultString, 2);
-                                num1 = (float)(Conversion.Val(str3) * 2.0);
+                                valueText = Strings.Mid(DrugResultString, 2);
+                                resultValue = (float)(Conversion.Val(valueText) * 2.0);
                                 // Doubling 0.12 gives 0.24, which is snapped to the standard 0.25
                                 // dilution step. For example, ">0.12" returns 0.25.
-                                if (num1 == 0.24f)
-                                    num1 = 0.25f;
-                                num4 = (float)Conversion.Val(str3);
+                                if (resultValue == 0.24f)
+                                    resultValue = 0.25f;
+                                aboveValue = (float)Conversion.Val(valueText);
                             }
-                            DrugResultString = string.Format(CultureInfo.InvariantCulture, ">{0:#.###}", num4);
+                            DrugResultString = string.Format(CultureInfo.InvariantCulture, ">{0:#.###}", aboveValue);
                             break;
                         case '=':
-                            str3 = Strings.Mid(DrugResultString, 2);
-                            num1 = (float)Conversion.Val(str3);
-                            DrugResultString = num1.ToInvariant();
+                            valueText = Strings.Mid(DrugResultString, 2);
+                            resultValue = (float)Conversion.Val(valueText);
+                            DrugResultString = resultValue.ToInvariant();
                             break;
                         default:
-                            str3 = DrugResultString;
-                            num1 = (float)Conversion.Val(str3);
-                            DrugResultString = num1.ToInvariant();
+                            valueText = DrugResultString;
+                            resultValue = (float)Conversion.Val(valueText);
+                            DrugResultString = resultValue.ToInvariant();
                             break;
                     }
                     // Only a positive parsed number counts. "<=0" and non-numeric tails such as
                     // ">abc" end as an empty string and 0, even though the string was already
                     // rewritten above.
-                    if (Conversion.Val(str3) > 0.0)
-                        return num1;
+                    if (Conversion.Val(valueText) > 0.0)
+                        return resultValue;
                 }
             }
             DrugResultString = string.Empty;
