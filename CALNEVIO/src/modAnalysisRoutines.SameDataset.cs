@@ -552,8 +552,7 @@ namespace CALNEVIO
                 }
             }
 
-            string myResult = string.Concat(lower, "-", upper);
-            return myResult;
+            return string.Concat(lower, "-", upper);
         }
 
         /// <summary>
