@@ -519,8 +519,8 @@ namespace CALNEVIO
             {
                 // With n = 0 the 1/n terms are infinite and the result is not a usable number.
                 // Callers must pass n >= 1.
-                float lowerLimit = (float)((2 * n * p + Math.Pow((double)z, 2.0) - 1.0 - z * Math.Sqrt(Math.Pow((double)z, 2.0) - (2.0 + 1.0 / n) + 4f * p * (n * alpha + 1f)))
-                    / (2.0 * (n + Math.Pow((double)z, 2.0))));
+                float lowerLimit = (float)((2 * n * p + Math.Pow(z, 2.0) - 1.0 - z * Math.Sqrt(Math.Pow(z, 2.0) - (2.0 + 1.0 / n) + 4f * p * (n * alpha + 1f)))
+                    / (2.0 * (n + Math.Pow(z, 2.0))));
                 lower = (100f * lowerLimit).ToString("0.0");
                 // Comma decimal separators from the current culture are turned into dots, so the
                 // output reads the same on every locale.
@@ -542,8 +542,8 @@ namespace CALNEVIO
             }
             else
             {
-                float upperLimit = (float)((2 * n * p + Math.Pow((double)z, 2.0) + 1.0 + z * Math.Sqrt(Math.Pow((double)z, 2.0) + (2.0 - 1.0 / n) + 4f * p * (n * alpha - 1f)))
-                    / (2.0 * (n + Math.Pow((double)z, 2.0))));
+                float upperLimit = (float)((2 * n * p + Math.Pow(z, 2.0) + 1.0 + z * Math.Sqrt(Math.Pow(z, 2.0) + (2.0 - 1.0 / n) + 4f * p * (n * alpha - 1f)))
+                    / (2.0 * (n + Math.Pow(z, 2.0))));
                 upper = (100f * upperLimit).ToString("0.0");
                 upper = upper.Replace(",", ".");
                 if (upper == "100.0")
