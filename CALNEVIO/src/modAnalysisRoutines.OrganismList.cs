@@ -241,7 +241,7 @@ namespace CALNEVIO
             // Each local function passes the current entry's code, or type string, to FindSpecies
             // by reference and stores the returned value back on the entry. As a result, the
             // caller's array can be changed by this method.
-            string localFindSpecies()
+            string localFindSpeciesOrgType()
             {
                 string typeString = organisms[x].TypeString;
                 string level = "ORGTYPE";
@@ -250,7 +250,7 @@ namespace CALNEVIO
                 return species;
             }
 
-            string localFindSpecies1()
+            string localFindSpeciesGroup()
             {
                 string code = organisms[x].Code;
                 string level = "GROUP";
@@ -259,7 +259,7 @@ namespace CALNEVIO
                 return species;
             }
 
-            string localFindSpecies2()
+            string localFindSpeciesSubGroup()
             {
                 string code = organisms[x].Code;
                 string level = "SUB_GROUP";
@@ -268,7 +268,7 @@ namespace CALNEVIO
                 return species;
             }
 
-            string localFindSpecies3()
+            string localFindSpeciesSpecies()
             {
                 string code = organisms[x].Code;
                 string level = "SPECIES";
@@ -277,7 +277,7 @@ namespace CALNEVIO
                 return species;
             }
 
-            string localFindSpecies4()
+            string localFindSpeciesCommonCommensal()
             {
                 string code = organisms[x].Code;
                 string level = "COMMON_COMMENSAL";
@@ -286,7 +286,7 @@ namespace CALNEVIO
                 return species;
             }
 
-            string localFindSpecies5()
+            string localFindSpeciesGenus()
             {
                 string code = organisms[x].Code;
                 string level = "GENUS";
@@ -309,7 +309,7 @@ namespace CALNEVIO
                 }
                 else if (str1 == (TorroTec.OrganismGroups.GramPositiveOrganisms.Code ?? "") || str1 == (TorroTec.OrganismGroups.GramNegativeOrganisms.Code ?? "") || str1 == (TorroTec.OrganismGroups.Anaerobes.Code ?? "") || str1 == (TorroTec.OrganismGroups.Mycobacteria.Code ?? "") || str1 == (TorroTec.OrganismGroups.Fungi.Code ?? "") || str1 == (TorroTec.OrganismGroups.Parasites.Code ?? "") || str1 == (TorroTec.OrganismGroups.OtherBacteria.Code ?? "") || str1 == (TorroTec.OrganismGroups.OtherOrganisms.Code ?? ""))
                 {
-                    stringList.AddRange((IEnumerable<string>)localFindSpecies().Split(Conversions.ToChar("\t")));
+                    stringList.AddRange((IEnumerable<string>)localFindSpeciesOrgType().Split(Conversions.ToChar("\t")));
                 }
                 else
                 {
@@ -327,31 +327,31 @@ namespace CALNEVIO
                         case "SGM":
                         case "RGM":
                         case "XXX":
-                            stringList.AddRange((IEnumerable<string>)localFindSpecies1().Split(Conversions.ToChar("\t")));
+                            stringList.AddRange((IEnumerable<string>)localFindSpeciesGroup().Split(Conversions.ToChar("\t")));
                             break;
                         case "ECO":
                         case "GRA":
                         case "GRB":
                         case "GRC":
                         case "GRD":
-                            stringList.AddRange((IEnumerable<string>)localFindSpecies2().Split(Conversions.ToChar("\t")));
+                            stringList.AddRange((IEnumerable<string>)localFindSpeciesSubGroup().Split(Conversions.ToChar("\t")));
                             break;
                         case "BSB":
                         case "BSA":
                         case "NME":
                         case "HIN":
                         case "CDF":
-                            stringList.AddRange((IEnumerable<string>)localFindSpecies3().Split(Conversions.ToChar("\t")));
+                            stringList.AddRange((IEnumerable<string>)localFindSpeciesSpecies().Split(Conversions.ToChar("\t")));
                             break;
                         case "CMS":
-                            stringList.AddRange((IEnumerable<string>)localFindSpecies4().Split(Conversions.ToChar("\t")));
+                            stringList.AddRange((IEnumerable<string>)localFindSpeciesCommonCommensal().Split(Conversions.ToChar("\t")));
                             break;
                         default:
                             // A code that changes when lower-cased contains upper-case letters and
                             // is treated as a genus to expand. An all-lower-case code is taken as
                             // a single species and added as it is.
                             if ((organisms[x].Code.NullSafeLowerInvariant() ?? "") != (organisms[x].Code ?? ""))
-                                stringList.AddRange((IEnumerable<string>)localFindSpecies5().Split(Conversions.ToChar("\t")));
+                                stringList.AddRange((IEnumerable<string>)localFindSpeciesGenus().Split(Conversions.ToChar("\t")));
                             else
                                 stringList.Add(organisms[x].Code);
                             break;

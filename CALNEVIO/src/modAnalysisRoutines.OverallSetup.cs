@@ -655,7 +655,7 @@ namespace CALNEVIO
 
             // The FindSpecies helpers pass the code by ref and store whatever comes back into the
             // organism entry. The array can change as a side effect of building the string.
-            string localFindSpecies()
+            string localFindSpeciesOrgType()
             {
                 string code = Globals.s_analysisOrganisms[localI].TypeString;
                 string useCode = "ORGTYPE";
@@ -664,7 +664,7 @@ namespace CALNEVIO
                 return fullSpeciesName;
             }
 
-            string localFindSpecies1()
+            string localFindSpeciesGroup()
             {
                 string code = Globals.s_analysisOrganisms[localI].Code;
                 string useCode = "GROUP";
@@ -673,7 +673,7 @@ namespace CALNEVIO
                 return fullSpeciesName;
             }
 
-            string localFindSpecies2()
+            string localFindSpeciesSubGroup()
             {
                 string code = Globals.s_analysisOrganisms[localI].Code;
                 string useCode = "SUB_GROUP";
@@ -682,7 +682,7 @@ namespace CALNEVIO
                 return fullSpeciesName;
             }
 
-            string localFindSpecies3()
+            string localFindSpeciesSpecies()
             {
                 string code = Globals.s_analysisOrganisms[localI].Code;
                 string useCode = "SPECIES";
@@ -691,7 +691,7 @@ namespace CALNEVIO
                 return fullSpeciesName;
             }
 
-            string localFindSpecies4()
+            string localFindSpeciesCommonCommensal()
             {
                 string code = Globals.s_analysisOrganisms[localI].Code;
                 string useCode = "COMMON_COMMENSAL";
@@ -700,7 +700,7 @@ namespace CALNEVIO
                 return fullSpeciesName;
             }
 
-            string localFindSpecies5()
+            string localFindSpeciesGenus()
             {
                 string code = Globals.s_analysisOrganisms[localI].Code;
                 string useCode = "GENUS";
@@ -735,7 +735,7 @@ namespace CALNEVIO
                     case var otherBacteriaCode when otherBacteriaCode == (OrganismGroups.OtherBacteria.Code ?? ""):
                     case var otherOrganismsCode when otherOrganismsCode == (OrganismGroups.OtherOrganisms.Code ?? ""):
                         {
-                            theOrganismCodeString = Conversions.ToString(Operators.ConcatenateObject(Interaction.IIf((theOrganismCodeString ?? "") == "\t", "\t", theOrganismCodeString), localFindSpecies()));
+                            theOrganismCodeString = Conversions.ToString(Operators.ConcatenateObject(Interaction.IIf((theOrganismCodeString ?? "") == "\t", "\t", theOrganismCodeString), localFindSpeciesOrgType()));
                             s_groupOrganismCodeIteration = true;
                             break;
                         }
@@ -757,7 +757,7 @@ namespace CALNEVIO
                     case "XXX":
                         {
                             s_groupOrganismCodeIteration = true;
-                            theOrganismCodeString = Conversions.ToString(Operators.ConcatenateObject(Interaction.IIf((theOrganismCodeString ?? "") == "\t", "\t", theOrganismCodeString), localFindSpecies1()));
+                            theOrganismCodeString = Conversions.ToString(Operators.ConcatenateObject(Interaction.IIf((theOrganismCodeString ?? "") == "\t", "\t", theOrganismCodeString), localFindSpeciesGroup()));
                             break;
                         }
 
@@ -768,7 +768,7 @@ namespace CALNEVIO
                     case "GRD":
                         {
                             s_groupOrganismCodeIteration = true;
-                            theOrganismCodeString = Conversions.ToString(Operators.ConcatenateObject(Interaction.IIf((theOrganismCodeString ?? "") == "\t", "\t", theOrganismCodeString), localFindSpecies2()));
+                            theOrganismCodeString = Conversions.ToString(Operators.ConcatenateObject(Interaction.IIf((theOrganismCodeString ?? "") == "\t", "\t", theOrganismCodeString), localFindSpeciesSubGroup()));
                             break;
                         }
 
@@ -778,13 +778,13 @@ namespace CALNEVIO
                     case "HIN":
                     case "CDF":
                         {
-                            theOrganismCodeString = Conversions.ToString(Operators.ConcatenateObject(Interaction.IIf((theOrganismCodeString ?? "") == "\t", "\t", theOrganismCodeString), localFindSpecies3()));
+                            theOrganismCodeString = Conversions.ToString(Operators.ConcatenateObject(Interaction.IIf((theOrganismCodeString ?? "") == "\t", "\t", theOrganismCodeString), localFindSpeciesSpecies()));
                             break;
                         }
 
                     case "CMS":
                         {
-                            theOrganismCodeString = Conversions.ToString(Operators.ConcatenateObject(Interaction.IIf((theOrganismCodeString ?? "") == "\t", "\t", theOrganismCodeString), localFindSpecies4()));
+                            theOrganismCodeString = Conversions.ToString(Operators.ConcatenateObject(Interaction.IIf((theOrganismCodeString ?? "") == "\t", "\t", theOrganismCodeString), localFindSpeciesCommonCommensal()));
                             break;
                         }
 
@@ -794,7 +794,7 @@ namespace CALNEVIO
                             if ((Globals.s_analysisOrganisms[localI].Code.NullSafeLowerInvariant() ?? "") != (Globals.s_analysisOrganisms[localI].Code ?? ""))
                             {
                                 s_groupOrganismCodeIteration = true;
-                                theOrganismCodeString = Conversions.ToString(Operators.ConcatenateObject(Interaction.IIf((theOrganismCodeString ?? "") == "\t", "\t", theOrganismCodeString), localFindSpecies5()));
+                                theOrganismCodeString = Conversions.ToString(Operators.ConcatenateObject(Interaction.IIf((theOrganismCodeString ?? "") == "\t", "\t", theOrganismCodeString), localFindSpeciesGenus()));
                             }
                             else
                             {
