@@ -181,9 +181,9 @@ namespace CALNEVIO
                     default:
                         // A code that is not a group is looked up in the full organism table. Its
                         // type is then resolved from whatever type the match filled in.
-                        bool flag2 = CodeLookup.MatchOrganism(ref organism, Globals.s_allOrganismsTable);
+                        bool matched = CodeLookup.MatchOrganism(ref organism, Globals.s_allOrganismsTable);
                         organism.Name = DynamicTranslator.Organism(organism.Name);
-                        if (flag2)
+                        if (matched)
                         {
                             int typeValue = organism.TypeValue;
                             string typeString = organism.TypeString;
@@ -295,25 +295,25 @@ namespace CALNEVIO
                 return species;
             }
 
-            int num1 = organisms.Count<TorroTec.Organism>() - 1;
-            while (x <= num1)
+            int lastIndex = organisms.Count<TorroTec.Organism>() - 1;
+            while (x <= lastIndex)
             {
-                string str1 = organisms[x].Code ?? "";
-                if (str1 == "ALL")
+                string organismCode = organisms[x].Code ?? "";
+                if (organismCode == "ALL")
                 {
-                    string str2 = "";
-                    string str3 = "ALL";
+                    string allCode = "";
+                    string allUseCode = "ALL";
                     // ALL passes an empty code with level "ALL" to list every species in the
                     // current organisms table.
-                    stringList.AddRange((IEnumerable<string>)CodeLookup.FindSpecies(ref str2, ref str3, Globals.s_currentOrganismsTable, Globals.s_fensatixLab).Split(Conversions.ToChar("\t")));
+                    stringList.AddRange((IEnumerable<string>)CodeLookup.FindSpecies(ref allCode, ref allUseCode, Globals.s_currentOrganismsTable, Globals.s_fensatixLab).Split(Conversions.ToChar("\t")));
                 }
-                else if (str1 == (TorroTec.OrganismGroups.GramPositiveOrganisms.Code ?? "") || str1 == (TorroTec.OrganismGroups.GramNegativeOrganisms.Code ?? "") || str1 == (TorroTec.OrganismGroups.Anaerobes.Code ?? "") || str1 == (TorroTec.OrganismGroups.Mycobacteria.Code ?? "") || str1 == (TorroTec.OrganismGroups.Fungi.Code ?? "") || str1 == (TorroTec.OrganismGroups.Parasites.Code ?? "") || str1 == (TorroTec.OrganismGroups.OtherBacteria.Code ?? "") || str1 == (TorroTec.OrganismGroups.OtherOrganisms.Code ?? ""))
+                else if (organismCode == (TorroTec.OrganismGroups.GramPositiveOrganisms.Code ?? "") || organismCode == (TorroTec.OrganismGroups.GramNegativeOrganisms.Code ?? "") || organismCode == (TorroTec.OrganismGroups.Anaerobes.Code ?? "") || organismCode == (TorroTec.OrganismGroups.Mycobacteria.Code ?? "") || organismCode == (TorroTec.OrganismGroups.Fungi.Code ?? "") || organismCode == (TorroTec.OrganismGroups.Parasites.Code ?? "") || organismCode == (TorroTec.OrganismGroups.OtherBacteria.Code ?? "") || organismCode == (TorroTec.OrganismGroups.OtherOrganisms.Code ?? ""))
                 {
                     stringList.AddRange((IEnumerable<string>)localFindSpeciesOrgType().Split(Conversions.ToChar("\t")));
                 }
                 else
                 {
-                    switch (str1)
+                    switch (organismCode)
                     {
                         case "EBC":
                         case "NFR":
