@@ -305,11 +305,11 @@ namespace CALNEVIO
                     string allUseCode = "ALL";
                     // ALL passes an empty code with level "ALL" to list every species in the
                     // current organisms table.
-                    stringList.AddRange((IEnumerable<string>)CodeLookup.FindSpecies(ref allCode, ref allUseCode, Globals.s_currentOrganismsTable, Globals.s_fensatixLab).Split(Conversions.ToChar("\t")));
+                    stringList.AddRange(CodeLookup.FindSpecies(ref allCode, ref allUseCode, Globals.s_currentOrganismsTable, Globals.s_fensatixLab).Split(Conversions.ToChar("\t")));
                 }
                 else if (organismCode == (TorroTec.OrganismGroups.GramPositiveOrganisms.Code ?? "") || organismCode == (TorroTec.OrganismGroups.GramNegativeOrganisms.Code ?? "") || organismCode == (TorroTec.OrganismGroups.Anaerobes.Code ?? "") || organismCode == (TorroTec.OrganismGroups.Mycobacteria.Code ?? "") || organismCode == (TorroTec.OrganismGroups.Fungi.Code ?? "") || organismCode == (TorroTec.OrganismGroups.Parasites.Code ?? "") || organismCode == (TorroTec.OrganismGroups.OtherBacteria.Code ?? "") || organismCode == (TorroTec.OrganismGroups.OtherOrganisms.Code ?? ""))
                 {
-                    stringList.AddRange((IEnumerable<string>)localFindSpeciesOrgType().Split(Conversions.ToChar("\t")));
+                    stringList.AddRange(localFindSpeciesOrgType().Split(Conversions.ToChar("\t")));
                 }
                 else
                 {
@@ -327,31 +327,31 @@ namespace CALNEVIO
                         case "SGM":
                         case "RGM":
                         case "XXX":
-                            stringList.AddRange((IEnumerable<string>)localFindSpeciesGroup().Split(Conversions.ToChar("\t")));
+                            stringList.AddRange(localFindSpeciesGroup().Split(Conversions.ToChar("\t")));
                             break;
                         case "ECO":
                         case "GRA":
                         case "GRB":
                         case "GRC":
                         case "GRD":
-                            stringList.AddRange((IEnumerable<string>)localFindSpeciesSubGroup().Split(Conversions.ToChar("\t")));
+                            stringList.AddRange(localFindSpeciesSubGroup().Split(Conversions.ToChar("\t")));
                             break;
                         case "BSB":
                         case "BSA":
                         case "NME":
                         case "HIN":
                         case "CDF":
-                            stringList.AddRange((IEnumerable<string>)localFindSpeciesSpecies().Split(Conversions.ToChar("\t")));
+                            stringList.AddRange(localFindSpeciesSpecies().Split(Conversions.ToChar("\t")));
                             break;
                         case "CMS":
-                            stringList.AddRange((IEnumerable<string>)localFindSpeciesCommonCommensal().Split(Conversions.ToChar("\t")));
+                            stringList.AddRange(localFindSpeciesCommonCommensal().Split(Conversions.ToChar("\t")));
                             break;
                         default:
                             // A code that changes when lower-cased contains upper-case letters and
                             // is treated as a genus to expand. An all-lower-case code is taken as
                             // a single species and added as it is.
                             if ((organisms[x].Code.NullSafeLowerInvariant() ?? "") != (organisms[x].Code ?? ""))
-                                stringList.AddRange((IEnumerable<string>)localFindSpeciesGenus().Split(Conversions.ToChar("\t")));
+                                stringList.AddRange(localFindSpeciesGenus().Split(Conversions.ToChar("\t")));
                             else
                                 stringList.Add(organisms[x].Code);
                             break;
@@ -361,7 +361,7 @@ namespace CALNEVIO
             }
             // Splitting on tabs can yield empty strings, and overlapping groups can repeat codes,
             // so both are removed here while keeping first-seen order.
-            stringList = stringList.Where<string>((Func<string, bool>)(orgCode => !string.IsNullOrWhiteSpace(orgCode))).Distinct<string>().ToList<string>();
+            stringList = stringList.Where<string>(orgCode => !string.IsNullOrWhiteSpace(orgCode)).Distinct<string>().ToList<string>();
             return stringList;
         }
 
