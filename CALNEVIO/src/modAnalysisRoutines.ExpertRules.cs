@@ -26,17 +26,17 @@ namespace CALNEVIO
                 // The test-method suffix is found anywhere in the code but removed from the end,
                 // so "AMP-DISK" becomes "AMP" with the cutoff set to disk. Only the first suffix
                 // that matches, in the order DISK, MIC, ETEST, is honoured.
-                if ((Strings.InStr(theAntibioticCode.NullSafeUpperInvariant(), "-DISK", CompareMethod.Binary) is var argresult46 && argresult46 > 0))
+                if (Strings.InStr(theAntibioticCode.NullSafeUpperInvariant(), "-DISK", CompareMethod.Binary) > 0)
                 {
                     testConcentrationCutoff = (int)Drug.TestCodes.tstDisk;
                     localNullSafeUpperInvariant3 = Strings.Left(localNullSafeUpperInvariant3, Strings.Len(localNullSafeUpperInvariant3) - Strings.Len("-DISK"));
                 }
-                else if ((Strings.InStr(theAntibioticCode.NullSafeUpperInvariant(), "-MIC", CompareMethod.Binary) is var argresult50 && argresult50 > 0))
+                else if (Strings.InStr(theAntibioticCode.NullSafeUpperInvariant(), "-MIC", CompareMethod.Binary) > 0)
                 {
                     testConcentrationCutoff = (int)Drug.TestCodes.tstMIC;
                     localNullSafeUpperInvariant3 = Strings.Left(localNullSafeUpperInvariant3, Strings.Len(localNullSafeUpperInvariant3) - Strings.Len("-MIC"));
                 }
-                else if ((Strings.InStr(theAntibioticCode.NullSafeUpperInvariant(), "-ETEST", CompareMethod.Binary) is var argresult54 && argresult54 > 0))
+                else if (Strings.InStr(theAntibioticCode.NullSafeUpperInvariant(), "-ETEST", CompareMethod.Binary) > 0)
                 {
                     testConcentrationCutoff = (int)Drug.TestCodes.tstEtest;
                     localNullSafeUpperInvariant3 = Strings.Left(localNullSafeUpperInvariant3, Strings.Len(localNullSafeUpperInvariant3) - Strings.Len("-ETEST"));
