@@ -21,7 +21,7 @@ namespace CALNEVIO
                 // Always starts over with one unused slot, so whatever the caller passed in is
                 // discarded.
                 theAntibioticNumbers = new int[1];
-                string localNullSafeUpperInvariant3 = theAntibioticCode;
+                string baseAntibioticCode = theAntibioticCode;
                 int testConcentrationCutoff = -1;
                 // The test-method suffix is found anywhere in the code but removed from the end,
                 // so "AMP-DISK" becomes "AMP" with the cutoff set to disk. Only the first suffix
@@ -29,26 +29,26 @@ namespace CALNEVIO
                 if (Strings.InStr(theAntibioticCode.NullSafeUpperInvariant(), "-DISK", CompareMethod.Binary) > 0)
                 {
                     testConcentrationCutoff = (int)Drug.TestCodes.tstDisk;
-                    localNullSafeUpperInvariant3 = Strings.Left(localNullSafeUpperInvariant3, Strings.Len(localNullSafeUpperInvariant3) - Strings.Len("-DISK"));
+                    baseAntibioticCode = Strings.Left(baseAntibioticCode, Strings.Len(baseAntibioticCode) - Strings.Len("-DISK"));
                 }
                 else if (Strings.InStr(theAntibioticCode.NullSafeUpperInvariant(), "-MIC", CompareMethod.Binary) > 0)
                 {
                     testConcentrationCutoff = (int)Drug.TestCodes.tstMIC;
-                    localNullSafeUpperInvariant3 = Strings.Left(localNullSafeUpperInvariant3, Strings.Len(localNullSafeUpperInvariant3) - Strings.Len("-MIC"));
+                    baseAntibioticCode = Strings.Left(baseAntibioticCode, Strings.Len(baseAntibioticCode) - Strings.Len("-MIC"));
                 }
                 else if (Strings.InStr(theAntibioticCode.NullSafeUpperInvariant(), "-ETEST", CompareMethod.Binary) > 0)
                 {
                     testConcentrationCutoff = (int)Drug.TestCodes.tstEtest;
-                    localNullSafeUpperInvariant3 = Strings.Left(localNullSafeUpperInvariant3, Strings.Len(localNullSafeUpperInvariant3) - Strings.Len("-ETEST"));
+                    baseAntibioticCode = Strings.Left(baseAntibioticCode, Strings.Len(baseAntibioticCode) - Strings.Len("-ETEST"));
                 }
 
                 int i;
                 // A three-character code is taken as a drug code or one of the keywords ALL or
                 // ANY. Longer or shorter codes are matched against the complete drug code, the
                 // class or the subclass instead.
-                if ((Strings.Len(localNullSafeUpperInvariant3) == 3))
+                if ((Strings.Len(baseAntibioticCode) == 3))
                 {
-                    switch(localNullSafeUpperInvariant3.NullSafeUpperInvariant() ?? "")
+                    switch(baseAntibioticCode.NullSafeUpperInvariant() ?? "")
                     {
                         case "ALL":
                             System.Array.Resize(ref theAntibioticNumbers, Information.UBound(theAntibioticNumbers, 1) + 1 + 1);
@@ -75,7 +75,7 @@ namespace CALNEVIO
                             var loopTo1 = Information.UBound(Globals.s_labDrugs, 1);
                             for (i = 1; (i <= loopTo1); i++)
                             {
-                                if ((localNullSafeUpperInvariant3.NullSafeUpperInvariant() ?? "") == (Globals.s_labDrugs[i].DrugCode.NullSafeUpperInvariant() ?? ""))
+                                if ((baseAntibioticCode.NullSafeUpperInvariant() ?? "") == (Globals.s_labDrugs[i].DrugCode.NullSafeUpperInvariant() ?? ""))
                                 {
                                     // With a suffix, a drug qualifies when s_mic maps its test
                                     // method to the cutoff. Etest drugs also qualify directly when
@@ -99,7 +99,7 @@ namespace CALNEVIO
                         // The non-short-circuit & evaluates all three comparisons. The drug is
                         // skipped only when none of the complete code, class or subclass equals
                         // the requested text.
-                        if (((Globals.s_labDrugs[i].DrugCodeComplete.NullSafeUpperInvariant() ?? "") != (localNullSafeUpperInvariant3.NullSafeUpperInvariant() ?? "") & (Globals.s_labDrugs[i].DrugClass.NullSafeUpperInvariant() ?? "") != (localNullSafeUpperInvariant3.NullSafeUpperInvariant() ?? "") & (Globals.s_labDrugs[i].DrugSubClass.NullSafeUpperInvariant() ?? "") != (localNullSafeUpperInvariant3.NullSafeUpperInvariant() ?? "")))
+                        if (((Globals.s_labDrugs[i].DrugCodeComplete.NullSafeUpperInvariant() ?? "") != (baseAntibioticCode.NullSafeUpperInvariant() ?? "") & (Globals.s_labDrugs[i].DrugClass.NullSafeUpperInvariant() ?? "") != (baseAntibioticCode.NullSafeUpperInvariant() ?? "") & (Globals.s_labDrugs[i].DrugSubClass.NullSafeUpperInvariant() ?? "") != (baseAntibioticCode.NullSafeUpperInvariant() ?? "")))
                         {
                             continue;
                         }
@@ -121,22 +121,22 @@ namespace CALNEVIO
             private static void ParseMacroExpertRuleAntibioticText(ref string theAntibioticDisplayText, ref bool theInvalidAntibioticComparison, ref string theAntibioticTextValues)
             {
                 int l;
-                string[] list2 = System.Array.Empty<string>();
+                string[] antibioticEntries = System.Array.Empty<string>();
                 AntibioticComparisonType aComparisonType = AntibioticComparisonType.Resistant;
                 string sDelimiter = ", ";  // Value for theDelimiter parameter is always the same to make things easier
                 int lStartIndex = 0;
-                // Entries are read from index 1 onward, so slot 0 of list2 is not used.
-                Misc.ParseDelimitedLine(theAntibioticDisplayText, sDelimiter, true, ref lStartIndex, ref list2, 0, true);
+                // Entries are read from index 1 onward, so slot 0 of antibioticEntries is not used.
+                Misc.ParseDelimitedLine(theAntibioticDisplayText, sDelimiter, true, ref lStartIndex, ref antibioticEntries, 0, true);
                 theAntibioticTextValues = string.Empty;
                 theInvalidAntibioticComparison = false;
-                var loopTo = Information.UBound(list2, 1);
+                var loopTo = Information.UBound(antibioticEntries, 1);
                 for (l = 1; (l <= loopTo); l++)
                 {
                     // Category comparisons carry a concentration of 0.
                     float nAntibioticConcentrationInput = 0.0F;
                     // Mid(..., 2) drops the first character, so category tokens are expected to
                     // have one leading character before R, I, S, NS, NR, TESTED or NOT_TESTED.
-                    switch(Strings.Mid(list2[l].NullSafeUpperInvariant(), 2) ?? "")
+                    switch(Strings.Mid(antibioticEntries[l].NullSafeUpperInvariant(), 2) ?? "")
                     {
 
                         // Category based
@@ -164,7 +164,7 @@ namespace CALNEVIO
                         default:
                                 // Two-character operators are checked before single-character ones
                                 // so that ">=" is not read as ">" followed by "=8".
-                                switch(Strings.Left(list2[l], 2) ?? "")
+                                switch(Strings.Left(antibioticEntries[l], 2) ?? "")
                                 {
 
                                     // Concentration based
@@ -174,39 +174,39 @@ namespace CALNEVIO
                                                 // Val reads the leading numeric part and returns 0
                                                 // when there is none, so ">=abc" is stored as a
                                                 // concentration of 0.
-                                                nAntibioticConcentrationInput = (float)Conversion.Val(Strings.Mid(list2[l], 3));
+                                                nAntibioticConcentrationInput = (float)Conversion.Val(Strings.Mid(antibioticEntries[l], 3));
                                                 break;
                                             }
 
                                     case "<=":
                                             {
                                                 aComparisonType = AntibioticComparisonType.LessThanOrEqual;
-                                                nAntibioticConcentrationInput = (float)Conversion.Val(Strings.Mid(list2[l], 3));
+                                                nAntibioticConcentrationInput = (float)Conversion.Val(Strings.Mid(antibioticEntries[l], 3));
                                                 break;
                                             }
 
                                     default:
                                             {
-                                                switch(Strings.Left(list2[l], 1) ?? "")
+                                                switch(Strings.Left(antibioticEntries[l], 1) ?? "")
                                                 {
                                                     case ">":
                                                             {
                                                                 aComparisonType = AntibioticComparisonType.GreaterThan;
-                                                                nAntibioticConcentrationInput = (float)Conversion.Val(Strings.Mid(list2[l], 2));
+                                                                nAntibioticConcentrationInput = (float)Conversion.Val(Strings.Mid(antibioticEntries[l], 2));
                                                                 break;
                                                             }
 
                                                     case "<":
                                                             {
                                                                 aComparisonType = AntibioticComparisonType.LessThan;
-                                                                nAntibioticConcentrationInput = (float)Conversion.Val(Strings.Mid(list2[l], 2));
+                                                                nAntibioticConcentrationInput = (float)Conversion.Val(Strings.Mid(antibioticEntries[l], 2));
                                                                 break;
                                                             }
 
                                                     case "=":
                                                             {
                                                                 aComparisonType = AntibioticComparisonType.Equal;
-                                                                nAntibioticConcentrationInput = (float)Conversion.Val(Strings.Mid(list2[l], 2));
+                                                                nAntibioticConcentrationInput = (float)Conversion.Val(Strings.Mid(antibioticEntries[l], 2));
                                                                 break;
                                                             }
 
@@ -371,8 +371,8 @@ namespace CALNEVIO
                                         bool tmpAntibioticMatches = false;
                                         if (Information.UBound(theExpertRules[theRuleNumber].DrugCriteriaSets[lStatementNum].DrugCriteria, 1) != 0)
                                         {
-                                            bool localUseOrOperator1 = true;
-                                            CheckAntibioticCriteria(ref theCalnevioSection, ref theDrugs, ref theCurrentDrugs, ref theExpertRules[theRuleNumber].DrugCriteriaSets[lStatementNum].DrugCriteria, ref localUseOrOperator1, ref tmpAntibioticMatches, ifRetrieveImplicatedAntibiotics, ref tmpImplicatedAntibiotics, inputReader, recordValues);
+                                            bool useOrOperator = true;
+                                            CheckAntibioticCriteria(ref theCalnevioSection, ref theDrugs, ref theCurrentDrugs, ref theExpertRules[theRuleNumber].DrugCriteriaSets[lStatementNum].DrugCriteria, ref useOrOperator, ref tmpAntibioticMatches, ifRetrieveImplicatedAntibiotics, ref tmpImplicatedAntibiotics, inputReader, recordValues);
                                             if (theExpertRules[theRuleNumber].UseOrOperator)
                                             {
                                                 if (tmpAntibioticMatches)
