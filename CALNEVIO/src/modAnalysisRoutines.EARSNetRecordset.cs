@@ -41,7 +41,7 @@ namespace CALNEVIO
                 string aCQresult_ESBL = string.Empty;
                 string testStandard = string.Empty;
                 string dateofspecimen = string.Empty;
-                string cat3 = string.Empty;
+                string department = string.Empty;
                 string population = string.Empty;
                 string origin = string.Empty;
                 string mrsa = string.Empty;
@@ -769,15 +769,15 @@ namespace CALNEVIO
                         }
 
                         // Select patient location and other variables
-                        cat3 = string.Empty;
+                        department = string.Empty;
                         unit = string.Empty;
                         if (isFieldPresent[15])
                         {
-                            cat3 = modDatabaseTools.SmartLowerCase(reader[TorroTec.CommonFields.Location.Department].NullSafeString()).Trim();
+                            department = modDatabaseTools.SmartLowerCase(reader[TorroTec.CommonFields.Location.Department].NullSafeString()).Trim();
                         }
                         else
                         {
-                            cat3 = string.Empty;
+                            department = string.Empty;
                         }
 
                         // MAP WARD TYPES TO EARSS-NET CLASSIFICATIONS, AND ASSIGN UNKNOWN IF NO DATA
@@ -792,7 +792,7 @@ namespace CALNEVIO
                         // as origin. The emergency ward maps to origin "ED".
                         if (!caesarCountry)
                         {
-                            switch (cat3 ?? "")
+                            switch (department ?? "")
                             {
                                 case "med":
                                 case "INTMED":
@@ -970,7 +970,7 @@ namespace CALNEVIO
                             // cleared by the "8"/"oth"/"hos" mapping.
                             if (string.IsNullOrEmpty(origin) && isFieldPresent[15])
                             {
-                                switch (cat3 ?? "")
+                                switch (department ?? "")
                                 {
                                     case "in":
                                     case "med":
@@ -1032,7 +1032,7 @@ namespace CALNEVIO
                         }
                         else // CAESAR countries
                         {
-                            switch (cat3 ?? "")
+                            switch (department ?? "")
                             {
                                 case "med":
                                 case "INTMED":
@@ -1192,7 +1192,7 @@ namespace CALNEVIO
 
                             if (string.IsNullOrEmpty(origin) && isFieldPresent[15])
                             {
-                                switch (cat3 ?? "")
+                                switch (department ?? "")
                                 {
                                     case "in":
                                     case "med":
@@ -2179,7 +2179,7 @@ namespace CALNEVIO
                                     }
 
                                     // Output antibiotic fields to record
-                                    PrintAntibioticRecordToFile(fs, exportFormat, earsNetCountry, earsNetCaesarDataSource, systemID, protocolVersion, newUpd, surveyType, countryCode, labCountryCode, earssResult_Carbapenemases, laboratory, patientID, specNum, pahoLocalIsolateNumber, age, organism_WHONOTFORMATTED, unit, cat3, population, origin, providedOriginCode, patSex, sex, birthDateStr, admittedToThisHospitalFromDT, patientWard, sPECIMEN, dateofspecimen, serotype, hashSpecimenNumber, testStandard, disk.DiskLoad, drugCode, comp_Zone, sIR_Value_Zone, TestVal_Zone, sIR_Value_MIC, comp_MIC, TestVal_MIC, result, disk.ZoneSIR, disk.ZoneValue, aCQresult_ESBL, cec_PBP2a, cec_mecA, pahoIcIc, pahoInfectionOrigin, pahoFungalIdentificationMethod, pahoFungalIdentificationSoftwareVersion, pahoFungalGeneForIdentification, pahoFungalSusceptibilityTestMethod);
+                                    PrintAntibioticRecordToFile(fs, exportFormat, earsNetCountry, earsNetCaesarDataSource, systemID, protocolVersion, newUpd, surveyType, countryCode, labCountryCode, earssResult_Carbapenemases, laboratory, patientID, specNum, pahoLocalIsolateNumber, age, organism_WHONOTFORMATTED, unit, department, population, origin, providedOriginCode, patSex, sex, birthDateStr, admittedToThisHospitalFromDT, patientWard, sPECIMEN, dateofspecimen, serotype, hashSpecimenNumber, testStandard, disk.DiskLoad, drugCode, comp_Zone, sIR_Value_Zone, TestVal_Zone, sIR_Value_MIC, comp_MIC, TestVal_MIC, result, disk.ZoneSIR, disk.ZoneValue, aCQresult_ESBL, cec_PBP2a, cec_mecA, pahoIcIc, pahoInfectionOrigin, pahoFungalIdentificationMethod, pahoFungalIdentificationSoftwareVersion, pahoFungalGeneForIdentification, pahoFungalSusceptibilityTestMethod);
                                     // totalSaved counts lines written, not isolates. One isolate
                                     // can produce many lines.
                                     TallyRow(ref totalSaved); // Counts the row of data that we're saving
@@ -2234,7 +2234,7 @@ namespace CALNEVIO
                                     organism_WHONOTFORMATTED2 = genusSpecies;
                                 }
 
-                                PrintAntibioticRecordToFile(fs, exportFormat, earsNetCountry, earsNetCaesarDataSource, systemID, protocolVersion, newUpd, surveyType, countryCode, labCountryCode, earssResult_Carbapenemases, laboratory, patientID, specNum, pahoLocalIsolateNumber, age, organism_WHONOTFORMATTED2, unit, cat3, population, origin, providedOriginCode, patSex, sex, birthDateStr, admittedToThisHospitalFromDT, patientWard, sPECIMEN, dateofspecimen, serotype, hashSpecimenNumber, testStandard, string.Empty, drugCode, comp_Zone, sIR_Value_Zone, TestVal_Zone, sIR_Value_MIC, comp_MIC, TestVal_MIC, betaLactamaseSIR_Value, string.Empty, string.Empty, aCQresult_ESBL, cec_PBP2a, cec_mecA, pahoIcIc, pahoInfectionOrigin, pahoFungalIdentificationMethod, pahoFungalIdentificationSoftwareVersion, pahoFungalGeneForIdentification, pahoFungalSusceptibilityTestMethod);
+                                PrintAntibioticRecordToFile(fs, exportFormat, earsNetCountry, earsNetCaesarDataSource, systemID, protocolVersion, newUpd, surveyType, countryCode, labCountryCode, earssResult_Carbapenemases, laboratory, patientID, specNum, pahoLocalIsolateNumber, age, organism_WHONOTFORMATTED2, unit, department, population, origin, providedOriginCode, patSex, sex, birthDateStr, admittedToThisHospitalFromDT, patientWard, sPECIMEN, dateofspecimen, serotype, hashSpecimenNumber, testStandard, string.Empty, drugCode, comp_Zone, sIR_Value_Zone, TestVal_Zone, sIR_Value_MIC, comp_MIC, TestVal_MIC, betaLactamaseSIR_Value, string.Empty, string.Empty, aCQresult_ESBL, cec_PBP2a, cec_mecA, pahoIcIc, pahoInfectionOrigin, pahoFungalIdentificationMethod, pahoFungalIdentificationSoftwareVersion, pahoFungalGeneForIdentification, pahoFungalSusceptibilityTestMethod);
                                 TallyRow(ref totalSaved);
                             }
                         }
