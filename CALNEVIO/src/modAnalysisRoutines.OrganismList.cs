@@ -181,9 +181,9 @@ namespace CALNEVIO
                     default:
                         // A code that is not a group is looked up in the full organism table. Its
                         // type is then resolved from whatever type the match filled in.
-                        bool flag2 = CodeLookup.MatchOrganism(ref organism, Globals.s_allOrganismsTable);
+                        bool matched = CodeLookup.MatchOrganism(ref organism, Globals.s_allOrganismsTable);
                         organism.Name = DynamicTranslator.Organism(organism.Name);
-                        if (flag2)
+                        if (matched)
                         {
                             int typeValue = organism.TypeValue;
                             string typeString = organism.TypeString;
@@ -241,7 +241,7 @@ namespace CALNEVIO
             // Each local function passes the current entry's code, or type string, to FindSpecies
             // by reference and stores the returned value back on the entry. As a result, the
             // caller's array can be changed by this method.
-            string localFindSpecies()
+            string localFindSpeciesOrgType()
             {
                 string typeString = organisms[x].TypeString;
                 string level = "ORGTYPE";
@@ -250,7 +250,7 @@ namespace CALNEVIO
                 return species;
             }
 
-            string localFindSpecies1()
+            string localFindSpeciesGroup()
             {
                 string code = organisms[x].Code;
                 string level = "GROUP";
@@ -259,7 +259,7 @@ namespace CALNEVIO
                 return species;
             }
 
-            string localFindSpecies2()
+            string localFindSpeciesSubGroup()
             {
                 string code = organisms[x].Code;
                 string level = "SUB_GROUP";
@@ -268,7 +268,7 @@ namespace CALNEVIO
                 return species;
             }
 
-            string localFindSpecies3()
+            string localFindSpeciesSpecies()
             {
                 string code = organisms[x].Code;
                 string level = "SPECIES";
@@ -277,7 +277,7 @@ namespace CALNEVIO
                 return species;
             }
 
-            string localFindSpecies4()
+            string localFindSpeciesCommonCommensal()
             {
                 string code = organisms[x].Code;
                 string level = "COMMON_COMMENSAL";
@@ -286,7 +286,7 @@ namespace CALNEVIO
                 return species;
             }
 
-            string localFindSpecies5()
+            string localFindSpeciesGenus()
             {
                 string code = organisms[x].Code;
                 string level = "GENUS";
@@ -295,25 +295,25 @@ namespace CALNEVIO
                 return species;
             }
 
-            int num1 = organisms.Count<TorroTec.Organism>() - 1;
-            while (x <= num1)
+            int lastIndex = organisms.Count<TorroTec.Organism>() - 1;
+            while (x <= lastIndex)
             {
-                string str1 = organisms[x].Code ?? "";
-                if (str1 == "ALL")
+                string organismCode = organisms[x].Code ?? "";
+                if (organismCode == "ALL")
                 {
-                    string str2 = "";
-                    string str3 = "ALL";
+                    string allCode = "";
+                    string allUseCode = "ALL";
                     // ALL passes an empty code with level "ALL" to list every species in the
                     // current organisms table.
-                    stringList.AddRange((IEnumerable<string>)CodeLookup.FindSpecies(ref str2, ref str3, Globals.s_currentOrganismsTable, Globals.s_fensatixLab).Split(Conversions.ToChar("\t")));
+                    stringList.AddRange(CodeLookup.FindSpecies(ref allCode, ref allUseCode, Globals.s_currentOrganismsTable, Globals.s_fensatixLab).Split(Conversions.ToChar("\t")));
                 }
-                else if (str1 == (TorroTec.OrganismGroups.GramPositiveOrganisms.Code ?? "") || str1 == (TorroTec.OrganismGroups.GramNegativeOrganisms.Code ?? "") || str1 == (TorroTec.OrganismGroups.Anaerobes.Code ?? "") || str1 == (TorroTec.OrganismGroups.Mycobacteria.Code ?? "") || str1 == (TorroTec.OrganismGroups.Fungi.Code ?? "") || str1 == (TorroTec.OrganismGroups.Parasites.Code ?? "") || str1 == (TorroTec.OrganismGroups.OtherBacteria.Code ?? "") || str1 == (TorroTec.OrganismGroups.OtherOrganisms.Code ?? ""))
+                else if (organismCode == (TorroTec.OrganismGroups.GramPositiveOrganisms.Code ?? "") || organismCode == (TorroTec.OrganismGroups.GramNegativeOrganisms.Code ?? "") || organismCode == (TorroTec.OrganismGroups.Anaerobes.Code ?? "") || organismCode == (TorroTec.OrganismGroups.Mycobacteria.Code ?? "") || organismCode == (TorroTec.OrganismGroups.Fungi.Code ?? "") || organismCode == (TorroTec.OrganismGroups.Parasites.Code ?? "") || organismCode == (TorroTec.OrganismGroups.OtherBacteria.Code ?? "") || organismCode == (TorroTec.OrganismGroups.OtherOrganisms.Code ?? ""))
                 {
-                    stringList.AddRange((IEnumerable<string>)localFindSpecies().Split(Conversions.ToChar("\t")));
+                    stringList.AddRange(localFindSpeciesOrgType().Split(Conversions.ToChar("\t")));
                 }
                 else
                 {
-                    switch (str1)
+                    switch (organismCode)
                     {
                         case "EBC":
                         case "NFR":
@@ -327,31 +327,31 @@ namespace CALNEVIO
                         case "SGM":
                         case "RGM":
                         case "XXX":
-                            stringList.AddRange((IEnumerable<string>)localFindSpecies1().Split(Conversions.ToChar("\t")));
+                            stringList.AddRange(localFindSpeciesGroup().Split(Conversions.ToChar("\t")));
                             break;
                         case "ECO":
                         case "GRA":
                         case "GRB":
                         case "GRC":
                         case "GRD":
-                            stringList.AddRange((IEnumerable<string>)localFindSpecies2().Split(Conversions.ToChar("\t")));
+                            stringList.AddRange(localFindSpeciesSubGroup().Split(Conversions.ToChar("\t")));
                             break;
                         case "BSB":
                         case "BSA":
                         case "NME":
                         case "HIN":
                         case "CDF":
-                            stringList.AddRange((IEnumerable<string>)localFindSpecies3().Split(Conversions.ToChar("\t")));
+                            stringList.AddRange(localFindSpeciesSpecies().Split(Conversions.ToChar("\t")));
                             break;
                         case "CMS":
-                            stringList.AddRange((IEnumerable<string>)localFindSpecies4().Split(Conversions.ToChar("\t")));
+                            stringList.AddRange(localFindSpeciesCommonCommensal().Split(Conversions.ToChar("\t")));
                             break;
                         default:
                             // A code that changes when lower-cased contains upper-case letters and
                             // is treated as a genus to expand. An all-lower-case code is taken as
                             // a single species and added as it is.
                             if ((organisms[x].Code.NullSafeLowerInvariant() ?? "") != (organisms[x].Code ?? ""))
-                                stringList.AddRange((IEnumerable<string>)localFindSpecies5().Split(Conversions.ToChar("\t")));
+                                stringList.AddRange(localFindSpeciesGenus().Split(Conversions.ToChar("\t")));
                             else
                                 stringList.Add(organisms[x].Code);
                             break;
@@ -361,7 +361,7 @@ namespace CALNEVIO
             }
             // Splitting on tabs can yield empty strings, and overlapping groups can repeat codes,
             // so both are removed here while keeping first-seen order.
-            stringList = stringList.Where<string>((Func<string, bool>)(orgCode => !string.IsNullOrWhiteSpace(orgCode))).Distinct<string>().ToList<string>();
+            stringList = stringList.Where<string>(orgCode => !string.IsNullOrWhiteSpace(orgCode)).Distinct<string>().ToList<string>();
             return stringList;
         }
 
@@ -446,92 +446,92 @@ namespace CALNEVIO
                 int mic = Globals.s_mic[(int)TestMethod];
                 if (mic == 0)
                 {
-                    float num = 0.0f;
+                    float zoneValue = 0.0f;
                     // For a zone, the value is parsed only through om. Anything it rejects ends as
                     // an unusable result.
-                    if (modAnalysisRoutines.om(ref DrugResultString, ref num))
+                    if (modAnalysisRoutines.om(ref DrugResultString, ref zoneValue))
                     {
                         // A zone of 0 is stored as 6. Only zones from 6 to 80 inclusive are
                         // accepted; "90" returns 0 with an empty string.
-                        if ((double)num == 0.0)
-                            num = 6f;
-                        if ((double)num >= 6.0 && (double)num <= 80.0)
+                        if (zoneValue == 0.0)
+                            zoneValue = 6f;
+                        if (zoneValue >= 6.0 && zoneValue <= 80.0)
                         {
-                            DrugResultString = num.ToInvariant();
-                            return num;
+                            DrugResultString = zoneValue.ToInvariant();
+                            return zoneValue;
                         }
                     }
                 }
                 else if (mic == 1)
                 {
-                    float num1;
-                    string str3;
+                    float resultValue;
+                    string valueText;
                     // This is the second character, used to tell "<=" and ">=" apart from a bare
                     // "<" or ">".
-                    string s1 = Strings.Mid(DrugResultString, 2, 1);
+                    string secondCharacter = Strings.Mid(DrugResultString, 2, 1);
                     switch (c)
                     {
                         case '<':
-                            float num2;
-                            if ((s1 ?? "") == "=")
+                            float atMostValue;
+                            if ((secondCharacter ?? "") == "=")
                             {
-                                str3 = Strings.Mid(DrugResultString, 3);
-                                num2 = (float)Conversion.Val(str3);
-                                num1 = (float)Conversion.Val(str3);
+                                valueText = Strings.Mid(DrugResultString, 3);
+                                atMostValue = (float)Conversion.Val(valueText);
+                                resultValue = (float)Conversion.Val(valueText);
                             }
                             else
                             {
                                 // A bare "<x" is treated as one dilution lower. "<0.5" returns
                                 // 0.25 and is rewritten as "<=0.25".
-                                str3 = Strings.Mid(DrugResultString, 2);
-                                num1 = (float)(Conversion.Val(str3) / 2.0);
-                                num2 = (float)(Conversion.Val(str3) / 2.0);
+                                valueText = Strings.Mid(DrugResultString, 2);
+                                resultValue = (float)(Conversion.Val(valueText) / 2.0);
+                                atMostValue = (float)(Conversion.Val(valueText) / 2.0);
                             }
                             // The "#.###" format keeps at most three decimals and drops a leading
                             // zero, so 0.25 is written as "<=.25".
-                            DrugResultString = string.Format((IFormatProvider)CultureInfo.InvariantCulture, "<={0:#.###}", (object)num2);
+                            DrugResultString = string.Format(CultureInfo.InvariantCulture, "<={0:#.###}", atMostValue);
                             break;
                         case '>':
-                            float num4;
-                            if ((s1 ?? "") == "=")
+                            float aboveValue;
+                            if ((secondCharacter ?? "") == "=")
                             {
                                 // ">=x" returns x, but the text is rewritten one dilution down.
                                 // ">=8" returns 8 and becomes ">4", so both forms of the same
                                 // result share one text.
-                                str3 = Strings.Mid(DrugResultString, 3);
-                                num1 = (float)Conversion.Val(str3);
-                                num4 = (float)(Conversion.Val(str3) / 2.0);
+                                valueText = Strings.Mid(DrugResultString, 3);
+                                resultValue = (float)Conversion.Val(valueText);
+                                aboveValue = (float)(Conversion.Val(valueText) / 2.0);
                             }
                             else
                             {
                                 // A bare ">x" returns the next dilution up but keeps x in the
                                 // text. ">8" returns 16 and stays ">8".
-                                str3 = Strings.Mid(DrugResultString, 2);
-                                num1 = (float)(Conversion.Val(str3) * 2.0);
+                                valueText = Strings.Mid(DrugResultString, 2);
+                                resultValue = (float)(Conversion.Val(valueText) * 2.0);
                                 // Doubling 0.12 gives 0.24, which is snapped to the standard 0.25
                                 // dilution step. For example, ">0.12" returns 0.25.
-                                if (num1 == 0.24f)
-                                    num1 = 0.25f;
-                                num4 = (float)Conversion.Val(str3);
+                                if (resultValue == 0.24f)
+                                    resultValue = 0.25f;
+                                aboveValue = (float)Conversion.Val(valueText);
                             }
-                            DrugResultString = string.Format((IFormatProvider)CultureInfo.InvariantCulture, ">{0:#.###}", (object)num4);
+                            DrugResultString = string.Format(CultureInfo.InvariantCulture, ">{0:#.###}", aboveValue);
                             break;
                         case '=':
-                            str3 = Strings.Mid(DrugResultString, 2);
-                            num1 = (float)Conversion.Val(str3);
-                            DrugResultString = num1.ToInvariant();
+                            valueText = Strings.Mid(DrugResultString, 2);
+                            resultValue = (float)Conversion.Val(valueText);
+                            DrugResultString = resultValue.ToInvariant();
                             break;
                         default:
-                            str3 = DrugResultString;
-                            num1 = (float)Conversion.Val(str3);
-                            DrugResultString = num1.ToInvariant();
+                            valueText = DrugResultString;
+                            resultValue = (float)Conversion.Val(valueText);
+                            DrugResultString = resultValue.ToInvariant();
                             break;
                     }
                     // Only a positive parsed number counts. "<=0" and non-numeric tails such as
                     // ">abc" end as an empty string and 0, even though the string was already
                     // rewritten above.
-                    if (Conversion.Val(str3) > 0.0)
-                        return num1;
+                    if (Conversion.Val(valueText) > 0.0)
+                        return resultValue;
                 }
             }
             DrugResultString = string.Empty;
