@@ -10,7 +10,7 @@ using Xunit;
 
 namespace CSharp.Tests
 {
-    // The analysis jobs (issue 9): a laboratory and a data file of twelve isolates made here, analysed
+    // The analysis jobs: a laboratory and a data file of twelve isolates made here, analysed
     // the way the program runs its macros, reports and analyses.
     public class AnalysisTests
     {
@@ -610,7 +610,7 @@ namespace CSharp.Tests
             Assert.Single(each, line => line[0] == each[0][0]);
         }
 
-        // Resistance profiles (listing and summary) of two organisms to one text file (issue 35): each organism's
+        // Resistance profiles (listing and summary) of two organisms to one text file: each organism's
         // summary rows with its own figures; S. aureus, at another ward than E. coli, under a heading of its own
         [Fact]
         public void ProfilesOfSeveralOrganismsKeepEachOrganismsRowsUnderItsHeading()
