@@ -135,7 +135,7 @@ namespace CALNEVIO
                     ["@" + CommonFields.AnalysisOutput.IsolatesPerPatient] = s_thisOrganismPatientCount > 0 ? (object)((double)s_thisOrganismRecordCount / s_thisOrganismPatientCount) : DBNull.Value,
                 };
                 // The summary columns: the patients, or the isolates with the summary by isolate option, of each column
-                for (int column = 0; column <= 200; column++)
+                for (int column = 0; column <= CALNEVIO_Main.NumIsolateListingSummaryMax; column++)
                     values["@COLUMN" + column] = Globals.s_analysisOptions.LineListSummaryByIsolate ? Globals.s_numIsolatesByColumn[column] : Globals.s_numPatientsByColumn[column];
                 foreach (var value in values)
                 {
