@@ -974,7 +974,7 @@ internal class frmConfigFieldsList : TorroTec.FormTemplate
     {
         bool loc_ShowCodeList;
         bool loc_ShowCodeDict = false;
-        bool loc_ShowFeecSetup;
+        bool loc_ShowFreeSetup;
         if (lstLocalDataFields.SelectedIndex + 1 > 0)
         {
             m_CurrentFieldNumber = lstLocalDataFields.SelectedIndex + 1;
@@ -1022,7 +1022,7 @@ internal class frmConfigFieldsList : TorroTec.FormTemplate
         // the free setup (editable description, name, length and type).
         if (loc_ImportExportField.ExportField.dbType == "DATE")
         {
-            loc_ShowFeecSetup = loc_ImportExportField.ExportField.dbName.StartsWith("X_");
+            loc_ShowFreeSetup = loc_ImportExportField.ExportField.dbName.StartsWith("X_");
             loc_ShowCodeList = false;
             _lblCodeListType_0.Text = Resources.Date_;
         }
@@ -1051,7 +1051,7 @@ internal class frmConfigFieldsList : TorroTec.FormTemplate
             {
                 loc_ShowCodeList = false;
                 loc_ShowCodeDict = false;
-                loc_ShowFeecSetup = false;
+                loc_ShowFreeSetup = false;
             }
             else if (dbName == (CommonFields.Microbiology.Organism ?? "") ||
                      dbName == (CommonFields.Specimen.SpecimenType ?? "") ||
@@ -1060,19 +1060,19 @@ internal class frmConfigFieldsList : TorroTec.FormTemplate
             {
                 loc_ShowCodeList = false;
                 loc_ShowCodeDict = true;
-                loc_ShowFeecSetup = false;
+                loc_ShowFreeSetup = false;
             }
             else if (dbName == (CommonFields.Location.Ward ?? ""))
             {
                 loc_ShowCodeList = true;
                 loc_ShowCodeDict = true;
-                loc_ShowFeecSetup = false;
+                loc_ShowFreeSetup = false;
             }
             else
             {
                 loc_ShowCodeList = true;
                 loc_ShowCodeDict = Conversions.ToBoolean(!string.IsNullOrEmpty(loc_ImportExportField.ExportField.CodeList.DictListType));
-                loc_ShowFeecSetup = Strings.Left(loc_ImportExportField.ExportField.dbName, 2) == "X_";
+                loc_ShowFreeSetup = Strings.Left(loc_ImportExportField.ExportField.dbName, 2) == "X_";
             }
 
             // An unrecognised list type leaves the label as it was.
@@ -1184,14 +1184,14 @@ internal class frmConfigFieldsList : TorroTec.FormTemplate
         cmdCodeDict.Enabled = loc_ShowCodeDict;
 
         // ' show appropriate config fields
-        lblFieldDescription.Visible = !loc_ShowFeecSetup;
-        lblFieldName.Visible = !loc_ShowFeecSetup;
-        lblFieldLength.Visible = !loc_ShowFeecSetup && !CommonFields.PartiallyConfigurableStandardFields.Contains(Globals.BacLinkFields[m_CurrentFieldNumber].ExportField.dbName);
-        lblFieldType.Visible = !loc_ShowFeecSetup;
-        txtFieldDescription.Visible = loc_ShowFeecSetup;
-        txtFieldName.Visible = loc_ShowFeecSetup;
-        txtFieldLength.Visible = loc_ShowFeecSetup || CommonFields.PartiallyConfigurableStandardFields.Contains(Globals.BacLinkFields[m_CurrentFieldNumber].ExportField.dbName);
-        cmbFieldType.Visible = loc_ShowFeecSetup;
+        lblFieldDescription.Visible = !loc_ShowFreeSetup;
+        lblFieldName.Visible = !loc_ShowFreeSetup;
+        lblFieldLength.Visible = !loc_ShowFreeSetup && !CommonFields.PartiallyConfigurableStandardFields.Contains(Globals.BacLinkFields[m_CurrentFieldNumber].ExportField.dbName);
+        lblFieldType.Visible = !loc_ShowFreeSetup;
+        txtFieldDescription.Visible = loc_ShowFreeSetup;
+        txtFieldName.Visible = loc_ShowFreeSetup;
+        txtFieldLength.Visible = loc_ShowFreeSetup || CommonFields.PartiallyConfigurableStandardFields.Contains(Globals.BacLinkFields[m_CurrentFieldNumber].ExportField.dbName);
+        cmbFieldType.Visible = loc_ShowFreeSetup;
     }
 
     /// <summary>
