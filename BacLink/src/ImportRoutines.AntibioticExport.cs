@@ -12,8 +12,8 @@ namespace BacLink
         {
             int A;
             string drugName = string.Empty;
-            bool DiskTransformed;
-            bool ComplexZoneSouth, HCMDirect, ZoneQualitative;
+            bool betaLactamaseFlag;
+            bool carbapenemaseFlag, inducibleClindamycinFlag, esblFlag;
             string emptyDecision = string.Empty;
             DictionaryInfoEntry[] EmptyDictionaryEntry = new DictionaryInfoEntry[1];
 
@@ -55,8 +55,8 @@ namespace BacLink
                                     // The local value is stored before the lookup so the field
                                     // keeps the raw text beside the translated text.
                                     Globals.BacLinkFields[Globals.FieldNumber.BetaLactamase].ImportField.CurrentLocalValue = ResultTestResult;
-                                    DiskTransformed = false;
-                                    ComplexZoneSouth = true;
+                                    betaLactamaseFlag = false;
+                                    carbapenemaseFlag = true;
                                     string v_emptyDecision = string.Empty;
                                     string v_emptyDecision1 = string.Empty;
                                     string v_emptyDecision2 = string.Empty;
@@ -69,7 +69,7 @@ namespace BacLink
                                     Globals.BacLinkFields[Globals.FieldNumber.BetaLactamase].ImportField.CurrentCalnevioText = DictionaryCodeLookup(
                                         ResultTestResult,
                                         ref EmptyDictionaryEntry, ref EmptyDictionaryEntry, ref v_emptyDecision, ref Globals.FieldNumber.BetaLactamase, string.Empty, 
-                                        ref v_emptyDecision1, ref v_emptyDecision2, ref v_emptyDecision3, ref DiskTransformed, ref v_emptyDecision4, ref v_emptyDecision5, ComplexZoneSouth);
+                                        ref v_emptyDecision1, ref v_emptyDecision2, ref v_emptyDecision3, ref betaLactamaseFlag, ref v_emptyDecision4, ref v_emptyDecision5, carbapenemaseFlag);
                                 }
                             }
                             break;
@@ -81,8 +81,8 @@ namespace BacLink
                                 if (Globals.FieldNumber.ESBL > 0)
                                 {
                                     Globals.BacLinkFields[Globals.FieldNumber.ESBL].ImportField.CurrentLocalValue = ResultTestResult;
-                                    DiskTransformed = false;
-                                    ComplexZoneSouth = true;
+                                    betaLactamaseFlag = false;
+                                    carbapenemaseFlag = true;
                                     string v_emptyDecision = string.Empty;
                                     string v_emptyDecision1 = string.Empty;
                                     string v_emptyDecision2 = string.Empty;
@@ -92,7 +92,7 @@ namespace BacLink
                                     Globals.BacLinkFields[Globals.FieldNumber.ESBL].ImportField.CurrentCalnevioText = DictionaryCodeLookup(
                                         ResultTestResult,
                                         ref EmptyDictionaryEntry, ref EmptyDictionaryEntry, ref v_emptyDecision, ref Globals.FieldNumber.ESBL, string.Empty,
-                                        ref v_emptyDecision1, ref v_emptyDecision2, ref v_emptyDecision3, ref DiskTransformed, ref v_emptyDecision4, ref v_emptyDecision5, ComplexZoneSouth);
+                                        ref v_emptyDecision1, ref v_emptyDecision2, ref v_emptyDecision3, ref betaLactamaseFlag, ref v_emptyDecision4, ref v_emptyDecision5, carbapenemaseFlag);
 
                                 }
                             }
@@ -104,8 +104,8 @@ namespace BacLink
                                 if (Globals.FieldNumber.InducibleClindamycin > 0)
                                 {
                                     Globals.BacLinkFields[Globals.FieldNumber.InducibleClindamycin].ImportField.CurrentLocalValue = ResultTestResult;
-                                    DiskTransformed = false;
-                                    ComplexZoneSouth = true;
+                                    betaLactamaseFlag = false;
+                                    carbapenemaseFlag = true;
                                     string v_emptyDecision = string.Empty;
                                     string v_emptyDecision1 = string.Empty;
                                     string v_emptyDecision2 = string.Empty;
@@ -115,7 +115,7 @@ namespace BacLink
                                     Globals.BacLinkFields[Globals.FieldNumber.InducibleClindamycin].ImportField.CurrentCalnevioText = DictionaryCodeLookup(
                                         ResultTestResult,
                                         ref EmptyDictionaryEntry, ref EmptyDictionaryEntry, ref v_emptyDecision, ref Globals.FieldNumber.InducibleClindamycin, string.Empty,
-                                        ref v_emptyDecision1, ref v_emptyDecision2, ref v_emptyDecision3, ref DiskTransformed, ref v_emptyDecision4, ref v_emptyDecision5, ComplexZoneSouth);
+                                        ref v_emptyDecision1, ref v_emptyDecision2, ref v_emptyDecision3, ref betaLactamaseFlag, ref v_emptyDecision4, ref v_emptyDecision5, carbapenemaseFlag);
                                 }
                             }
                             break;
@@ -127,8 +127,8 @@ namespace BacLink
                                 if (Globals.FieldNumber.Carbapenemase > 0)
                                 {
                                     Globals.BacLinkFields[Globals.FieldNumber.Carbapenemase].ImportField.CurrentLocalValue = ResultTestResult;
-                                    DiskTransformed = false;
-                                    ComplexZoneSouth = true;
+                                    betaLactamaseFlag = false;
+                                    carbapenemaseFlag = true;
                                     string v_emptyDecision = string.Empty;
                                     string v_emptyDecision1 = string.Empty;
                                     string v_emptyDecision2 = string.Empty;
@@ -138,7 +138,7 @@ namespace BacLink
                                     Globals.BacLinkFields[Globals.FieldNumber.Carbapenemase].ImportField.CurrentCalnevioText = DictionaryCodeLookup(
                                         ResultTestResult,
                                         ref EmptyDictionaryEntry, ref EmptyDictionaryEntry, ref v_emptyDecision, ref Globals.FieldNumber.Carbapenemase, string.Empty,
-                                        ref v_emptyDecision1, ref v_emptyDecision2, ref v_emptyDecision3, ref DiskTransformed, ref v_emptyDecision4, ref v_emptyDecision5, ComplexZoneSouth);
+                                        ref v_emptyDecision1, ref v_emptyDecision2, ref v_emptyDecision3, ref betaLactamaseFlag, ref v_emptyDecision4, ref v_emptyDecision5, carbapenemaseFlag);
                                 }
                             }
                             break;
@@ -173,10 +173,10 @@ namespace BacLink
                     // beta-lactamase, ESBL, inducible clindamycin, carbapenemase. Only then is it
                     // looked up as an ordinary antibiotic.
                     A = 0;
-                    DiskTransformed = false;
-                    HCMDirect = false;
-                    ZoneQualitative = false;
-                    ComplexZoneSouth = false;
+                    betaLactamaseFlag = false;
+                    inducibleClindamycinFlag = false;
+                    esblFlag = false;
+                    carbapenemaseFlag = false;
                     int ubound = s_betaCodes.Length - 1;
                     // Here the flag only marks a match in s_betaCodes. Index 0 of each list is
                     // left empty by CheckValidCalnevioDrugs, and the IsNullOrEmpty test stops an
@@ -185,19 +185,19 @@ namespace BacLink
                     {
                         if (StringComparer.InvariantCultureIgnoreCase.Equals(s_importAntibioticResults[I].ResultDrugCode, s_betaCodes[A]) && !string.IsNullOrEmpty(s_betaCodes[A]))
                         {
-                            DiskTransformed = true;
+                            betaLactamaseFlag = true;
                             break;
                         }
                     }
 
-                    if (DiskTransformed)
+                    if (betaLactamaseFlag)
                     {
                         string ResultTestResult = s_importAntibioticResults[I].ResultTestResult;
                         if (Globals.FieldNumber.BetaLactamase > 0)
                         {
                             Globals.BacLinkFields[Globals.FieldNumber.BetaLactamase].ImportField.CurrentLocalValue = ResultTestResult;
-                            bool v_diskTransformed = false;
-                            bool v_hcmDirect = true;
+                            bool v_nhsnLocationSave = false;
+                            bool v_trackNewCodes = true;
                             string v_emptyDecision = string.Empty;
                             string v_emptyDecision1 = string.Empty;
                             string v_emptyDecision2 = string.Empty;
@@ -207,7 +207,7 @@ namespace BacLink
                             Globals.BacLinkFields[Globals.FieldNumber.BetaLactamase].ImportField.CurrentCalnevioText = DictionaryCodeLookup(
                                 ResultTestResult,
                                 ref EmptyDictionaryEntry, ref EmptyDictionaryEntry, ref v_emptyDecision, ref Globals.FieldNumber.BetaLactamase, string.Empty,
-                                ref v_emptyDecision1, ref v_emptyDecision2, ref v_emptyDecision3, ref v_diskTransformed, ref v_emptyDecision4, ref v_emptyDecision5, v_hcmDirect);
+                                ref v_emptyDecision1, ref v_emptyDecision2, ref v_emptyDecision3, ref v_nhsnLocationSave, ref v_emptyDecision4, ref v_emptyDecision5, v_trackNewCodes);
                         }
                     }
                     else
@@ -216,7 +216,7 @@ namespace BacLink
                         // alias for it.
                         if (StringComparer.InvariantCultureIgnoreCase.Equals(s_importAntibioticResults[I].ResultDrugCode, "ESBL"))
                         {
-                            ZoneQualitative = true;
+                            esblFlag = true;
                         }
                         else
                         {
@@ -225,20 +225,20 @@ namespace BacLink
                             {
                                 if (StringComparer.InvariantCultureIgnoreCase.Equals(s_importAntibioticResults[I].ResultDrugCode, s_esblCodes[A]) && !string.IsNullOrEmpty(s_esblCodes[A]))
                                 {
-                                    ZoneQualitative = true;
+                                    esblFlag = true;
                                     break;
                                 }
                             }
                         }
 
-                        if (ZoneQualitative)
+                        if (esblFlag)
                         {
                             string ResultTestResult = s_importAntibioticResults[I].ResultTestResult;
                             if (Globals.FieldNumber.ESBL > 0)
                             {
                                 Globals.BacLinkFields[Globals.FieldNumber.ESBL].ImportField.CurrentLocalValue = ResultTestResult;
-                                bool v_diskTransformed = false;
-                                bool v_hcmDirect = true;
+                                bool v_nhsnLocationSave = false;
+                                bool v_trackNewCodes = true;
                                 string v_emptyDecision = string.Empty;
                                 string v_emptyDecision1 = string.Empty;
                                 string v_emptyDecision2 = string.Empty;
@@ -248,7 +248,7 @@ namespace BacLink
                                 Globals.BacLinkFields[Globals.FieldNumber.ESBL].ImportField.CurrentCalnevioText=DictionaryCodeLookup(
                                     ResultTestResult,
                                     ref EmptyDictionaryEntry, ref EmptyDictionaryEntry, ref v_emptyDecision, ref Globals.FieldNumber.ESBL, string.Empty,
-                                    ref v_emptyDecision1, ref v_emptyDecision2, ref v_emptyDecision3, ref v_diskTransformed, ref v_emptyDecision4, ref v_emptyDecision5, v_hcmDirect);
+                                    ref v_emptyDecision1, ref v_emptyDecision2, ref v_emptyDecision3, ref v_nhsnLocationSave, ref v_emptyDecision4, ref v_emptyDecision5, v_trackNewCodes);
 
                             }
                         }
@@ -258,7 +258,7 @@ namespace BacLink
                             // alias for it.
                             if (StringComparer.InvariantCultureIgnoreCase.Equals(s_importAntibioticResults[I].ResultDrugCode, "INDUC_CLI"))
                             {
-                                HCMDirect = true;
+                                inducibleClindamycinFlag = true;
                             }
                             else
                             {
@@ -267,20 +267,20 @@ namespace BacLink
                                 {
                                     if (StringComparer.InvariantCultureIgnoreCase.Equals(s_importAntibioticResults[I].ResultDrugCode, s_inducibleClindamycinCodes[A]) && !string.IsNullOrEmpty(s_inducibleClindamycinCodes[A]))
                                     {
-                                        HCMDirect = true;
+                                        inducibleClindamycinFlag = true;
                                         break;
                                     }
                                 }
                             }
 
-                            if (HCMDirect)
+                            if (inducibleClindamycinFlag)
                             {
                                 string ResultTestResult = s_importAntibioticResults[I].ResultTestResult;
                                 if (Globals.FieldNumber.InducibleClindamycin > 0)
                                 {
                                     Globals.BacLinkFields[Globals.FieldNumber.InducibleClindamycin].ImportField.CurrentLocalValue = ResultTestResult;
-                                    bool v_diskTransformed = false;
-                                    bool v_hcmDirect = true;
+                                    bool v_nhsnLocationSave = false;
+                                    bool v_trackNewCodes = true;
                                     string v_emptyDecision = string.Empty;
                                     string v_emptyDecision1 = string.Empty;
                                     string v_emptyDecision2 = string.Empty;
@@ -290,7 +290,7 @@ namespace BacLink
                                     Globals.BacLinkFields[Globals.FieldNumber.InducibleClindamycin].ImportField.CurrentCalnevioText = DictionaryCodeLookup(
                                         ResultTestResult,
                                         ref EmptyDictionaryEntry, ref EmptyDictionaryEntry, ref v_emptyDecision, ref Globals.FieldNumber.InducibleClindamycin, string.Empty,
-                                        ref v_emptyDecision1, ref v_emptyDecision2, ref v_emptyDecision3, ref v_diskTransformed, ref v_emptyDecision4, ref v_emptyDecision5, v_hcmDirect);
+                                        ref v_emptyDecision1, ref v_emptyDecision2, ref v_emptyDecision3, ref v_nhsnLocationSave, ref v_emptyDecision4, ref v_emptyDecision5, v_trackNewCodes);
                                 }
                             }
                             else
@@ -299,7 +299,7 @@ namespace BacLink
                                 // local alias for it.
                                 if (StringComparer.InvariantCultureIgnoreCase.Equals(s_importAntibioticResults[I].ResultDrugCode, "CARBAPENEM"))
                                 {
-                                    ComplexZoneSouth = true;
+                                    carbapenemaseFlag = true;
                                 }
                                 else
                                 {
@@ -308,20 +308,20 @@ namespace BacLink
                                     {
                                         if (StringComparer.InvariantCultureIgnoreCase.Equals(s_importAntibioticResults[I].ResultDrugCode, s_carbapenemaseCodes[A]) && !string.IsNullOrEmpty(s_carbapenemaseCodes[A]))
                                         {
-                                            ComplexZoneSouth = true;
+                                            carbapenemaseFlag = true;
                                             break;
                                         }
                                     }
                                 }
 
-                                if (ComplexZoneSouth)
+                                if (carbapenemaseFlag)
                                 {
                                     string ResultTestResult = s_importAntibioticResults[I].ResultTestResult;
                                     if (Globals.FieldNumber.Carbapenemase > 0)
                                     {
                                         Globals.BacLinkFields[Globals.FieldNumber.Carbapenemase].ImportField.CurrentLocalValue = ResultTestResult;
-                                        bool v_diskTransformed = false;
-                                        bool v_hcmDirect = true;
+                                        bool v_nhsnLocationSave = false;
+                                        bool v_trackNewCodes = true;
                                         string v_emptyDecision = string.Empty;
                                         string v_emptyDecision1 = string.Empty;
                                         string v_emptyDecision2 = string.Empty;
@@ -331,7 +331,7 @@ namespace BacLink
                                         Globals.BacLinkFields[Globals.FieldNumber.Carbapenemase].ImportField.CurrentCalnevioText = DictionaryCodeLookup(
                                             ResultTestResult,
                                             ref EmptyDictionaryEntry, ref EmptyDictionaryEntry, ref v_emptyDecision, ref Globals.FieldNumber.Carbapenemase, string.Empty,
-                                            ref v_emptyDecision1, ref v_emptyDecision2, ref v_emptyDecision3, ref v_diskTransformed, ref v_emptyDecision4, ref v_emptyDecision5, v_hcmDirect);
+                                            ref v_emptyDecision1, ref v_emptyDecision2, ref v_emptyDecision3, ref v_nhsnLocationSave, ref v_emptyDecision4, ref v_emptyDecision5, v_trackNewCodes);
                                     }
                                 }
                                 else
@@ -343,8 +343,8 @@ namespace BacLink
                                     // copied into the export slot.
                                     int Doseset = 0;
                                     string drugField = "ANTIBIOTIC";
-                                    bool v_diskTransformed = false;
-                                    bool v_hcmDirect = true;
+                                    bool v_nhsnLocationSave = false;
+                                    bool v_trackNewCodes = true;
                                     string v_emptyDecision = string.Empty;
                                     string v_emptyDecision1 = string.Empty;
                                     string v_emptyDecision2 = string.Empty;
@@ -352,7 +352,7 @@ namespace BacLink
                                     drugCode = DictionaryCodeLookup(
                                         s_importAntibioticResults[I].ResultDrugCode,
                                         ref s_antibioticDictionaryEntries, ref s_masterAntibioticDictionaryEntries, ref emptyDecision, ref Doseset, drugField,
-                                        ref v_emptyDecision, ref v_emptyDecision1, ref v_emptyDecision2, ref v_diskTransformed, ref v_emptyDecision3, ref drugName, v_hcmDirect);
+                                        ref v_emptyDecision, ref v_emptyDecision1, ref v_emptyDecision2, ref v_nhsnLocationSave, ref v_emptyDecision3, ref drugName, v_trackNewCodes);
 
                                     // An empty translated code means the local code was not
                                     // mapped. In that case no slot is reserved and
