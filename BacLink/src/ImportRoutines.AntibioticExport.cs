@@ -336,12 +336,12 @@ namespace BacLink
                                 }
                                 else
                                 {
-                                    // Doseset is passed by reference as the field number for an
+                                    // antibioticFieldNumber is passed by reference as the field number for an
                                     // ANTIBIOTIC lookup. emptyDecision receives a value that is
                                     // later passed as the potency argument of
                                     // MakeDrugCodeComplete. drugName receives the name that is
                                     // copied into the export slot.
-                                    int Doseset = 0;
+                                    int antibioticFieldNumber = 0;
                                     string drugField = "ANTIBIOTIC";
                                     bool v_nhsnLocationSave = false;
                                     bool v_trackNewCodes = true;
@@ -351,7 +351,7 @@ namespace BacLink
                                     string v_emptyDecision3 = string.Empty;
                                     drugCode = DictionaryCodeLookup(
                                         s_importAntibioticResults[I].ResultDrugCode,
-                                        ref s_antibioticDictionaryEntries, ref s_masterAntibioticDictionaryEntries, ref emptyDecision, ref Doseset, drugField,
+                                        ref s_antibioticDictionaryEntries, ref s_masterAntibioticDictionaryEntries, ref emptyDecision, ref antibioticFieldNumber, drugField,
                                         ref v_emptyDecision, ref v_emptyDecision1, ref v_emptyDecision2, ref v_nhsnLocationSave, ref v_emptyDecision3, ref drugName, v_trackNewCodes);
 
                                     // An empty translated code means the local code was not
