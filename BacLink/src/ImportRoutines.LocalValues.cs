@@ -84,16 +84,16 @@ namespace BacLink
 
             // Assign basic patient and specimen number for ease of referncing them later
 
-            ref TorroTec.Type_StandardFields gramAssignmentRef = ref Globals.FieldNumber;
+            ref TorroTec.Type_StandardFields fieldNumber = ref Globals.FieldNumber;
             // These are read after the fixed values are applied, so a configured fixed patient or
             // specimen number is the one shown in the age warning below.
-            s_currentSpecimenNumber = Globals.BacLinkFields[gramAssignmentRef.SpecimenNumber].ImportField.CurrentLocalValue;
-            s_currentPatientNumber = Globals.BacLinkFields[gramAssignmentRef.PatientNumber].ImportField.CurrentLocalValue;
+            s_currentSpecimenNumber = Globals.BacLinkFields[fieldNumber.SpecimenNumber].ImportField.CurrentLocalValue;
+            s_currentPatientNumber = Globals.BacLinkFields[fieldNumber.PatientNumber].ImportField.CurrentLocalValue;
 
             // ORGANISMS: the local organism is decoded into the CALNEVIO organism code and organism type.
             // Resistance markers that come with the organism are extracted afterwards.
 
-            if (gramAssignmentRef.Organism > 0)
+            if (fieldNumber.Organism > 0)
             {
                 string setOrganismName = "";
                 string placeHolderString = "";
@@ -103,8 +103,8 @@ namespace BacLink
                 string placeHolderString3 = "";
                 bool errorIfTableMissingOrBad = true;
                 // Decode the local organism into CALNEVIO organism
-                Globals.BacLinkFields[gramAssignmentRef.Organism].ImportField.CurrentCalnevioText = DictionaryCodeLookup(
-                    Globals.BacLinkFields[gramAssignmentRef.Organism].ImportField.CurrentLocalValue, ref s_organismDictionaryEntries, ref s_masterOrganismDictionaryEntries, ref calnevioGram, ref gramAssignmentRef.Organism,
+                Globals.BacLinkFields[fieldNumber.Organism].ImportField.CurrentCalnevioText = DictionaryCodeLookup(
+                    Globals.BacLinkFields[fieldNumber.Organism].ImportField.CurrentLocalValue, ref s_organismDictionaryEntries, ref s_masterOrganismDictionaryEntries, ref calnevioGram, ref fieldNumber.Organism,
                     setOrganismName, ref placeHolderString, ref placeHolderString1, ref placeHolderString2, ref placeHolderBool, ref gramOrganism, ref placeHolderString3, errorIfTableMissingOrBad);
 
                 // Extract the resistance marker results listed with the organism
@@ -139,42 +139,42 @@ namespace BacLink
                         {
                             case var @case when @case == (TorroTec.CommonFields.Microbiology.MRSA ?? ""):
                                 {
-                                    Globals.BacLinkFields[gramAssignmentRef.MRSA].ImportField.CurrentLocalValue = gramOrganism;
+                                    Globals.BacLinkFields[fieldNumber.MRSA].ImportField.CurrentLocalValue = gramOrganism;
                                     break;
                                 }
                             case var case1 when case1 == (TorroTec.CommonFields.Microbiology.VRE ?? ""):
                                 {
-                                    Globals.BacLinkFields[gramAssignmentRef.VRE].ImportField.CurrentLocalValue = gramOrganism;
+                                    Globals.BacLinkFields[fieldNumber.VRE].ImportField.CurrentLocalValue = gramOrganism;
                                     break;
                                 }
                             case var case2 when case2 == (TorroTec.CommonFields.Microbiology.BetaLactamase ?? ""):
                                 {
-                                    Globals.BacLinkFields[gramAssignmentRef.BetaLactamase].ImportField.CurrentLocalValue = gramOrganism;
+                                    Globals.BacLinkFields[fieldNumber.BetaLactamase].ImportField.CurrentLocalValue = gramOrganism;
                                     break;
                                 }
                             case var case3 when case3 == (TorroTec.CommonFields.Microbiology.ESBL ?? ""):
                                 {
-                                    Globals.BacLinkFields[gramAssignmentRef.ESBL].ImportField.CurrentLocalValue = gramOrganism;
+                                    Globals.BacLinkFields[fieldNumber.ESBL].ImportField.CurrentLocalValue = gramOrganism;
                                     break;
                                 }
                             case var case4 when case4 == (TorroTec.CommonFields.Microbiology.InducibleClindamycinResistance ?? ""):
                                 {
-                                    Globals.BacLinkFields[gramAssignmentRef.InducibleClindamycin].ImportField.CurrentLocalValue = gramOrganism;
+                                    Globals.BacLinkFields[fieldNumber.InducibleClindamycin].ImportField.CurrentLocalValue = gramOrganism;
                                     break;
                                 }
                             case var case5 when case5 == (TorroTec.CommonFields.Microbiology.CarbapenemResistance ?? ""):
                                 {
-                                    Globals.BacLinkFields[gramAssignmentRef.Carbapenemase].ImportField.CurrentLocalValue = gramOrganism;
+                                    Globals.BacLinkFields[fieldNumber.Carbapenemase].ImportField.CurrentLocalValue = gramOrganism;
                                     break;
                                 }
                             case var case6 when case6 == (TorroTec.CommonFields.Microbiology.BLNAR ?? ""):
                                 {
-                                    Globals.BacLinkFields[gramAssignmentRef.BLNAR].ImportField.CurrentLocalValue = gramOrganism;
+                                    Globals.BacLinkFields[fieldNumber.BLNAR].ImportField.CurrentLocalValue = gramOrganism;
                                     break;
                                 }
                             case var case7 when case7 == (TorroTec.CommonFields.Microbiology.AmpC ?? ""):
                                 {
-                                    Globals.BacLinkFields[gramAssignmentRef.AmpC].ImportField.CurrentLocalValue = gramOrganism;
+                                    Globals.BacLinkFields[fieldNumber.AmpC].ImportField.CurrentLocalValue = gramOrganism;
                                     break;
                                 }
                         }
@@ -184,14 +184,14 @@ namespace BacLink
 
             // The original organism is filled only when it is empty, so a value read directly from
             // the file is kept.
-            if (gramAssignmentRef.OrganismOriginal > 0 && string.IsNullOrEmpty(Globals.BacLinkFields[gramAssignmentRef.OrganismOriginal].ImportField.CurrentLocalValue))
+            if (fieldNumber.OrganismOriginal > 0 && string.IsNullOrEmpty(Globals.BacLinkFields[fieldNumber.OrganismOriginal].ImportField.CurrentLocalValue))
             {
-                Globals.BacLinkFields[gramAssignmentRef.OrganismOriginal].ImportField.CurrentLocalValue = Globals.BacLinkFields[gramAssignmentRef.Organism].ImportField.CurrentLocalValue;
+                Globals.BacLinkFields[fieldNumber.OrganismOriginal].ImportField.CurrentLocalValue = Globals.BacLinkFields[fieldNumber.Organism].ImportField.CurrentLocalValue;
             }
 
             // SPECIMEN TYPE: 
 
-            if (gramAssignmentRef.SpecimenType > 0)
+            if (fieldNumber.SpecimenType > 0)
             {
                 string dummy = string.Empty;
                 bool placeHolderBool = false;
@@ -202,8 +202,8 @@ namespace BacLink
                 string placeHolderString3 = string.Empty;
                 string placeHolderString4 = string.Empty;
                 // Decode the local specimen type into CALNEVIO specimen type and its numeric code
-                Globals.BacLinkFields[gramAssignmentRef.SpecimenType].ImportField.CurrentCalnevioText = DictionaryCodeLookup(
-                    Globals.BacLinkFields[gramAssignmentRef.SpecimenType].ImportField.CurrentLocalValue, ref s_specimenDictionaryEntries, ref s_masterSpecimenDictionaryEntries, ref dummy, ref gramAssignmentRef.SpecimenType,
+                Globals.BacLinkFields[fieldNumber.SpecimenType].ImportField.CurrentCalnevioText = DictionaryCodeLookup(
+                    Globals.BacLinkFields[fieldNumber.SpecimenType].ImportField.CurrentLocalValue, ref s_specimenDictionaryEntries, ref s_masterSpecimenDictionaryEntries, ref dummy, ref fieldNumber.SpecimenType,
                     string.Empty, ref placeHolderString, ref placeHolderString1, ref placeHolderString2, ref placeHolderBool, ref placeHolderString3,
                     ref placeHolderString4, errorIfTableMissingOrBad);
 
@@ -221,15 +221,15 @@ namespace BacLink
 
             // Unlike the original organism, the original specimen type is always overwritten with
             // the local specimen value, even if the file supplied one.
-            if (gramAssignmentRef.SpecimenTypeOriginal > 0)
+            if (fieldNumber.SpecimenTypeOriginal > 0)
             {
-                Globals.BacLinkFields[gramAssignmentRef.SpecimenTypeOriginal].ImportField.CurrentLocalValue = Globals.BacLinkFields[gramAssignmentRef.SpecimenType].ImportField.CurrentLocalValue;
+                Globals.BacLinkFields[fieldNumber.SpecimenTypeOriginal].ImportField.CurrentLocalValue = Globals.BacLinkFields[fieldNumber.SpecimenType].ImportField.CurrentLocalValue;
             }
 
             // WARDS AND LOCATIONS
             // The location lookup also provides department, institution and ward type.
 
-            if (gramAssignmentRef.Location > 0)
+            if (fieldNumber.Location > 0)
             {
                 bool errorIfTableMissingOrBad = true;
                 string placeHolderString = string.Empty;
@@ -237,73 +237,73 @@ namespace BacLink
                 // Besides the ward code, this lookup fills department, institution, wardType,
                 // wardlet and claimed as by-ref outputs. Department, institution and ward type are
                 // used later only when the file's own field for them is empty.
-                Globals.BacLinkFields[gramAssignmentRef.Location].ImportField.CurrentCalnevioText = DictionaryCodeLookup(
-                    Globals.BacLinkFields[gramAssignmentRef.Location].ImportField.CurrentLocalValue, ref s_wardDictionaryEntries, ref emptyDictionaryEntries, ref department, ref gramAssignmentRef.Location,
+                Globals.BacLinkFields[fieldNumber.Location].ImportField.CurrentCalnevioText = DictionaryCodeLookup(
+                    Globals.BacLinkFields[fieldNumber.Location].ImportField.CurrentLocalValue, ref s_wardDictionaryEntries, ref emptyDictionaryEntries, ref department, ref fieldNumber.Location,
                     string.Empty, ref institution, ref wardType, ref wardlet, ref claimed, ref placeHolderString, ref placeHolderString1,
                     errorIfTableMissingOrBad);
             }
 
             // DATES
 
-            if (gramAssignmentRef.SpecimenDate > 0)
+            if (fieldNumber.SpecimenDate > 0)
             {
                 // dBASE files store dates as yyyyMMdd. If TryParseExact fails, specimenDate is
                 // DateTime.MinValue, and the age calculation treats that as a missing date.
                 if ((Globals.BaclinkConfig.ImportFile.FileFormat ?? "") == (TorroTec.BacLinkInputFileFormats.dBASE ?? ""))
                 {
-                    System.DateTime.TryParseExact(Globals.BacLinkFields[gramAssignmentRef.SpecimenDate].ImportField.CurrentLocalValue, "yyyyMMdd", null, System.Globalization.DateTimeStyles.None, out specimenDate);
+                    System.DateTime.TryParseExact(Globals.BacLinkFields[fieldNumber.SpecimenDate].ImportField.CurrentLocalValue, "yyyyMMdd", null, System.Globalization.DateTimeStyles.None, out specimenDate);
                 }
                 else
                 {
-                    specimenDate = DateFormatFix(Globals.BacLinkFields[gramAssignmentRef.SpecimenDate].ImportField.CurrentLocalValue, Globals.BacLinkFields[gramAssignmentRef.SpecimenDate].ImportField.DateField);
+                    specimenDate = DateFormatFix(Globals.BacLinkFields[fieldNumber.SpecimenDate].ImportField.CurrentLocalValue, Globals.BacLinkFields[fieldNumber.SpecimenDate].ImportField.DateField);
                 }
-                Globals.BacLinkFields[gramAssignmentRef.SpecimenDate].ImportField.CurrentCalnevioDate = specimenDate; // Useful later
+                Globals.BacLinkFields[fieldNumber.SpecimenDate].ImportField.CurrentCalnevioDate = specimenDate; // Useful later
             }
 
-            if (gramAssignmentRef.DateOfBirth > 0)
+            if (fieldNumber.DateOfBirth > 0)
             {
                 // Same rule as the specimen date. An unparsed date of birth stays
                 // DateTime.MinValue, which disables the computed age.
                 if ((Globals.BaclinkConfig.ImportFile.FileFormat ?? "") == (TorroTec.BacLinkInputFileFormats.dBASE ?? ""))
                 {
-                    System.DateTime.TryParseExact(Globals.BacLinkFields[gramAssignmentRef.DateOfBirth].ImportField.CurrentLocalValue, "yyyyMMdd", null, System.Globalization.DateTimeStyles.None, out dob);
+                    System.DateTime.TryParseExact(Globals.BacLinkFields[fieldNumber.DateOfBirth].ImportField.CurrentLocalValue, "yyyyMMdd", null, System.Globalization.DateTimeStyles.None, out dob);
                 }
                 else
                 {
-                    dob = DateFormatFix(Globals.BacLinkFields[gramAssignmentRef.DateOfBirth].ImportField.CurrentLocalValue, Globals.BacLinkFields[gramAssignmentRef.DateOfBirth].ImportField.DateField);
+                    dob = DateFormatFix(Globals.BacLinkFields[fieldNumber.DateOfBirth].ImportField.CurrentLocalValue, Globals.BacLinkFields[fieldNumber.DateOfBirth].ImportField.DateField);
                 }
-                Globals.BacLinkFields[gramAssignmentRef.DateOfBirth].ImportField.CurrentCalnevioDate = dob; // Useful later
+                Globals.BacLinkFields[fieldNumber.DateOfBirth].ImportField.CurrentCalnevioDate = dob; // Useful later
             }
 
-            if (gramAssignmentRef.DateAdmission > 0)
+            if (fieldNumber.DateAdmission > 0)
             {
                 if ((Globals.BaclinkConfig.ImportFile.FileFormat ?? "") == (TorroTec.BacLinkInputFileFormats.dBASE ?? ""))
                 {
-                    System.DateTime.TryParseExact(Globals.BacLinkFields[gramAssignmentRef.DateAdmission].ImportField.CurrentLocalValue, "yyyyMMdd", null, System.Globalization.DateTimeStyles.None, out admissionDate);
+                    System.DateTime.TryParseExact(Globals.BacLinkFields[fieldNumber.DateAdmission].ImportField.CurrentLocalValue, "yyyyMMdd", null, System.Globalization.DateTimeStyles.None, out admissionDate);
                 }
                 else
                 {
-                    admissionDate = DateFormatFix(Globals.BacLinkFields[gramAssignmentRef.DateAdmission].ImportField.CurrentLocalValue, Globals.BacLinkFields[gramAssignmentRef.DateAdmission].ImportField.DateField);
+                    admissionDate = DateFormatFix(Globals.BacLinkFields[fieldNumber.DateAdmission].ImportField.CurrentLocalValue, Globals.BacLinkFields[fieldNumber.DateAdmission].ImportField.DateField);
                 }
-                Globals.BacLinkFields[gramAssignmentRef.DateAdmission].ImportField.CurrentCalnevioDate = admissionDate;
+                Globals.BacLinkFields[fieldNumber.DateAdmission].ImportField.CurrentCalnevioDate = admissionDate;
             }
 
-            if (gramAssignmentRef.DateFinalized > 0)
+            if (fieldNumber.DateFinalized > 0)
             {
                 if ((Globals.BaclinkConfig.ImportFile.FileFormat ?? "") == (TorroTec.BacLinkInputFileFormats.dBASE ?? ""))
                 {
-                    System.DateTime.TryParseExact(Globals.BacLinkFields[gramAssignmentRef.DateFinalized].ImportField.CurrentLocalValue, "yyyyMMdd", null, System.Globalization.DateTimeStyles.None, out admissionDate);
+                    System.DateTime.TryParseExact(Globals.BacLinkFields[fieldNumber.DateFinalized].ImportField.CurrentLocalValue, "yyyyMMdd", null, System.Globalization.DateTimeStyles.None, out admissionDate);
                 }
                 else
                 {
-                    admissionDate = DateFormatFix(Globals.BacLinkFields[gramAssignmentRef.DateFinalized].ImportField.CurrentLocalValue, Globals.BacLinkFields[gramAssignmentRef.DateFinalized].ImportField.DateField);
+                    admissionDate = DateFormatFix(Globals.BacLinkFields[fieldNumber.DateFinalized].ImportField.CurrentLocalValue, Globals.BacLinkFields[fieldNumber.DateFinalized].ImportField.DateField);
                 }
-                Globals.BacLinkFields[gramAssignmentRef.DateFinalized].ImportField.CurrentCalnevioDate = admissionDate;
+                Globals.BacLinkFields[fieldNumber.DateFinalized].ImportField.CurrentCalnevioDate = admissionDate;
             }
 
             // Name processing
 
-            if (gramAssignmentRef.FullName > 0)
+            if (fieldNumber.FullName > 0)
             {
                 // If full name is present it is presumed to have all the information
                 components = Globals.BacLinkFields[Globals.FieldNumber.FullName].ImportField.CurrentLocalValue;
