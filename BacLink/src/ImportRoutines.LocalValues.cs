@@ -49,7 +49,7 @@ namespace BacLink
             TorroTec.DictionaryInfoEntry[] emptyDictionaryEntries = // empty dictionaries used for location and generic lookups
                 new TorroTec.DictionaryInfoEntry[0];
             System.DateTime admissionDate = default;
-            string wardlet = string.Empty;
+            string nhsnLocationCode = string.Empty;
 
             // Do the basic field initialization first. Needs to be the first step.
 
@@ -235,11 +235,11 @@ namespace BacLink
                 string placeHolderString = string.Empty;
                 string placeHolderString1 = string.Empty;
                 // Besides the ward code, this lookup fills department, institution, wardType,
-                // wardlet and claimed as by-ref outputs. Department, institution and ward type are
+                // nhsnLocationCode and claimed as by-ref outputs. Department, institution and ward type are
                 // used later only when the file's own field for them is empty.
                 Globals.BacLinkFields[fieldNumber.Location].ImportField.CurrentCalnevioText = DictionaryCodeLookup(
                     Globals.BacLinkFields[fieldNumber.Location].ImportField.CurrentLocalValue, ref s_wardDictionaryEntries, ref emptyDictionaryEntries, ref department, ref fieldNumber.Location,
-                    string.Empty, ref institution, ref wardType, ref wardlet, ref claimed, ref placeHolderString, ref placeHolderString1,
+                    string.Empty, ref institution, ref wardType, ref nhsnLocationCode, ref claimed, ref placeHolderString, ref placeHolderString1,
                     errorIfTableMissingOrBad);
             }
 
