@@ -448,7 +448,7 @@ namespace BacLink
                 var ANTLookup = Array.Empty<DictionaryInfoEntry>();
                 var ANTLookupMaster = Array.Empty<DictionaryInfoEntry>();
                 var tempZoneEq = false;
-                var despatchNote = true;
+                var trackNewCodes = true;
                 var lookupPotency = string.Empty;
                 var tempCode = string.Empty;
                 var tempPotency = string.Empty;
@@ -460,7 +460,7 @@ namespace BacLink
                 // is passed by reference. The lookup for this field therefore works from the
                 // field's own settings, not the antibiotic tables. The field number is passed by
                 // ref, so DictionaryCodeLookup could change Globals.FieldNumber.TestMethod.
-                return DictionaryCodeLookup(localrecordtesttype, ref ANTLookup, ref ANTLookupMaster, ref lookupPotency, ref Globals.FieldNumber.TestMethod, string.Empty, ref tempCode, ref tempPotency, ref tempMatchCodes, ref tempZoneEq, ref interpretationZone, ref matchCodes, despatchNote);
+                return DictionaryCodeLookup(localrecordtesttype, ref ANTLookup, ref ANTLookupMaster, ref lookupPotency, ref Globals.FieldNumber.TestMethod, string.Empty, ref tempCode, ref tempPotency, ref tempMatchCodes, ref tempZoneEq, ref interpretationZone, ref matchCodes, trackNewCodes);
             }
         }
 
@@ -483,14 +483,14 @@ namespace BacLink
                 var ANTLookup = Array.Empty<DictionaryInfoEntry>();
                 var ANTLookupMaster = Array.Empty<DictionaryInfoEntry>();
                 var tempZoneEq = false;
-                var despatchNote = true;
+                var trackNewCodes = true;
                 var lookupPotency = string.Empty;
                 var tempCode = string.Empty;
                 var tempPotency = string.Empty;
                 var tempMatchCodes = string.Empty;
                 var interpretationZone = string.Empty;
                 var matchCodes = string.Empty;
-                locRecordTestGuideline = DictionaryCodeLookup(localrecordguideline, ref ANTLookup, ref ANTLookupMaster, ref lookupPotency, ref Globals.FieldNumber.TestGuideline, string.Empty, ref tempCode, ref tempPotency, ref tempMatchCodes, ref tempZoneEq, ref interpretationZone, ref matchCodes, despatchNote);
+                locRecordTestGuideline = DictionaryCodeLookup(localrecordguideline, ref ANTLookup, ref ANTLookupMaster, ref lookupPotency, ref Globals.FieldNumber.TestGuideline, string.Empty, ref tempCode, ref tempPotency, ref tempMatchCodes, ref tempZoneEq, ref interpretationZone, ref matchCodes, trackNewCodes);
             }
         }
 
