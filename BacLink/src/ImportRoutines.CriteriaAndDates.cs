@@ -111,7 +111,7 @@ namespace BacLink
 							string theGreatherLessIndicator = Strings.Mid(drugResultString, 2, 1);
 							string drugValueStringSlice;
 							float theResult;
-							float theStreak;
+							float theRewrittenValue;
 							string theGreatherLess;
 							switch (drugValueString ?? "")
 							{
@@ -121,7 +121,7 @@ namespace BacLink
 									{
 										drugValueStringSlice = Strings.Mid(drugResultString, 3);
 										theResult = Convert.ToSingle(Conversion.Val(drugValueStringSlice));
-										theStreak = Convert.ToSingle(Conversion.Val(drugValueStringSlice));
+										theRewrittenValue = Convert.ToSingle(Conversion.Val(drugValueStringSlice));
 									}
 									else
 									{
@@ -129,7 +129,7 @@ namespace BacLink
 										// A bare "<" value is reported as one dilution lower: "<8"
 										// returns 4 and is rewritten as "<=4".
 										theResult = Convert.ToSingle(Conversion.Val(drugValueStringSlice)) / 2f;
-										theStreak = Convert.ToSingle(Conversion.Val(drugValueStringSlice)) / 2f;
+										theRewrittenValue = Convert.ToSingle(Conversion.Val(drugValueStringSlice)) / 2f;
 									}
 
 									theGreatherLess = "<=";
@@ -144,7 +144,7 @@ namespace BacLink
 										// For ">=", the returned value is the stated one but the
 										// rewritten string halves it: ">=8" returns 8 and becomes
 										// ">4".
-										theStreak = Convert.ToSingle(Conversion.Val(drugValueStringSlice)) / 2f;
+										theRewrittenValue = Convert.ToSingle(Conversion.Val(drugValueStringSlice)) / 2f;
 									}
 									else
 									{
@@ -153,7 +153,7 @@ namespace BacLink
 										// the written value: ">8" returns 16 and is rewritten as
 										// ">8".
 										theResult = Convert.ToSingle(Conversion.Val(drugValueStringSlice)) * 2f;
-										theStreak = Convert.ToSingle(Conversion.Val(drugValueStringSlice));
+										theRewrittenValue = Convert.ToSingle(Conversion.Val(drugValueStringSlice));
 									}
 
 									theGreatherLess = ">";
@@ -162,17 +162,17 @@ namespace BacLink
 								case "=":
 								{
 									drugValueStringSlice = Strings.Mid(drugResultString, 2);
-									theStreak = Convert.ToSingle(Conversion.Val(drugValueStringSlice));
+									theRewrittenValue = Convert.ToSingle(Conversion.Val(drugValueStringSlice));
 									theGreatherLess = string.Empty;
-									theResult = theStreak;
+									theResult = theRewrittenValue;
 									break;
 								}
 								default:
 								{
 									drugValueStringSlice = drugResultString;
-									theStreak = Convert.ToSingle(Conversion.Val(drugValueStringSlice));
+									theRewrittenValue = Convert.ToSingle(Conversion.Val(drugValueStringSlice));
 									theGreatherLess = string.Empty;
-									theResult = theStreak;
+									theResult = theRewrittenValue;
 									break;
 								}
 							}
@@ -180,23 +180,23 @@ namespace BacLink
 							// Only plain values of 4 or more ending in ".1" or ".5" are turned
 							// into ">" results, e.g. "20.1" becomes ">20" while the returned value
 							// stays 20.1.
-							if (string.IsNullOrEmpty(theGreatherLess) && theStreak >= 4f)
+							if (string.IsNullOrEmpty(theGreatherLess) && theRewrittenValue >= 4f)
 							{
 								// rare results of  "20.1" "15.1" or "45.1 mic values. Sometimes live instrument values have
 								// various offsets complicating life...so we pragmatically simplify to > 45 "15" "20"
 								// and round to "." # to see if they are .1 or .5
 								if (Strings.Right(drugResultString, 2) == ".1" || Strings.Right(drugResultString, 2) == ".5")
 								{
-									theStreak = (int)Math.Round((double)theStreak);
+									theRewrittenValue = (int)Math.Round((double)theRewrittenValue);
 									theGreatherLess = ">";
 								}
 							}
 
-							drugResultString = theGreatherLess + Strings.Trim(TorroTec.NumericExtensions.ToInvariant(theStreak));
+							drugResultString = theGreatherLess + Strings.Trim(TorroTec.NumericExtensions.ToInvariant(theRewrittenValue));
 
 							// The rewritten string is kept even when the value is out of range;
 							// only the return is 0 for values at or below 0 or above 2048.
-							if (theStreak <= 0f || theStreak > 2048f)
+							if (theRewrittenValue <= 0f || theRewrittenValue > 2048f)
 							{
 								return 0f;
 							}
