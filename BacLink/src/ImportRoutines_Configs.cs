@@ -422,12 +422,12 @@ namespace BacLink
                 modDatabaseRoutines.DefineBacLinkField(num, ref Globals.BacLinkFields, "TESTTYPE", "TESTTYPE", CommonFields.Microbiology.TestMethod, "TEXT", 1, string.Empty, ref info, ref info2, false, false, "", "");
                 // There is one drug descriptor, in slot 1 of a two-slot array. It reads the drug
                 // from TEST, the value from RSLT and the interpretation from CONCL on each row.
-                Type_ImportAntibioticFields fieldsKid = Globals.ImportFileDrugs[1];
-                fieldsKid.DrugNameField = "TEST";
-                fieldsKid.DrugResultField = "RSLT";
-                fieldsKid.DrugQualResultField = "CONCL";
-                fieldsKid.DrugTestMethod = -1;
-                Globals.ImportFileDrugs[1] = fieldsKid;
+                Type_ImportAntibioticFields drugs = Globals.ImportFileDrugs[1];
+                drugs.DrugNameField = "TEST";
+                drugs.DrugResultField = "RSLT";
+                drugs.DrugQualResultField = "CONCL";
+                drugs.DrugTestMethod = -1;
+                Globals.ImportFileDrugs[1] = drugs;
 
             }
         }
