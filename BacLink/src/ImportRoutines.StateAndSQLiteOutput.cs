@@ -113,7 +113,7 @@ namespace BacLink
 
             int iOutputColumn = 1;
 
-            var stackedIsolateMerge = new HashSet<string>();
+            var threeCharacterColumns = new HashSet<string>();
 
             // main columns - add to table
             columnDefinitions = new DataField[1 + Globals.BacLinkFields.GetUpperBound(0) + s_exportAntibioticResults.GetUpperBound(0) + 1];
@@ -203,7 +203,7 @@ namespace BacLink
                             // width.
                             case "0":
                                 df.dbLength = 3;
-                                stackedIsolateMerge.Add(df.dbName);
+                                threeCharacterColumns.Add(df.dbName);
                                 break;
 
                             case "1":
@@ -246,9 +246,9 @@ namespace BacLink
 
                 switch (columnName)
                 {
-                    // A column found in stackedIsolateMerge is cut to its first three characters,
+                    // A column found in threeCharacterColumns is cut to its first three characters,
                     // the same width given to method "0" columns above.
-                    case var @case when stackedIsolateMerge.Contains(@case):
+                    case var @case when threeCharacterColumns.Contains(@case):
                         {
                             tempFileSelects[importedColumn] = string.Format(@"SUBSTR([{0}].[{1}], 1, 3) AS [{2}]", TempOutputTableName, importedFieldSchema, columnName);
                             break;
