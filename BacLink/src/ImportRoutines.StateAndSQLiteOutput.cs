@@ -231,10 +231,10 @@ namespace BacLink
             System.Data.DataTable schemaTable = null;
             // The connection is closed right after the schema is read. The insert below opens its
             // own connection so it can attach the output database.
-            using (var winTempConn = new SQLiteConnection(SQLite_Database.GetSQLiteConnectionString(Globals.TemporaryFilesPath + Globals.BacLinkSqlSessionTempFile)))
+            using (var tempConn = new SQLiteConnection(SQLite_Database.GetSQLiteConnectionString(Globals.TemporaryFilesPath + Globals.BacLinkSqlSessionTempFile)))
             {
-                winTempConn.Open();
-                schemaTable = SQLite_Database.Get_SQLiteSchemaDataTable(winTempConn, TempOutputTableName);
+                tempConn.Open();
+                schemaTable = SQLite_Database.Get_SQLiteSchemaDataTable(tempConn, TempOutputTableName);
             }
 
             for (int columnCounter = 1, loopTo11 = columnDefinitions.Count() - 1; columnCounter <= loopTo11; columnCounter++)
