@@ -215,17 +215,17 @@ namespace BacLink
 				{
 					int n = 0;
 					string sourceField = "ANTIBIOTIC RESULT";
-					bool isValidAssay = false;
-					bool importDataByte = true;
-					string MappedCodeSource = string.Empty;
-					string MappedCodeSource2 = string.Empty;
-					string criteriaFieldValue = string.Empty;
-					string textForImport = string.Empty;
-					string attributename = string.Empty;
-					string attributestring = string.Empty;
+					bool nhsnLocationSave = false;
+					bool trackNewCodes = true;
+					string additionalInfo = string.Empty;
+					string institutionCode = string.Empty;
+					string locationType = string.Empty;
+					string nhsnLocationCode = string.Empty;
+					string organismFlag = string.Empty;
+					string antibioticName = string.Empty;
 					// Text results are only looked up in the dictionary; this path always ends by
 					// returning 0.
-					DictionaryCodeLookup(drugResultString, ref theDictionaryEntry, ref theDictionaryEntry, ref MappedCodeSource, ref n, sourceField, ref MappedCodeSource2, ref criteriaFieldValue, ref textForImport, ref isValidAssay, ref attributename, ref attributestring, importDataByte);
+					DictionaryCodeLookup(drugResultString, ref theDictionaryEntry, ref theDictionaryEntry, ref additionalInfo, ref n, sourceField, ref institutionCode, ref locationType, ref nhsnLocationCode, ref nhsnLocationSave, ref organismFlag, ref antibioticName, trackNewCodes);
 					break;
 				}
 			}
