@@ -101,11 +101,11 @@ namespace BacLink
                 string placeHolderString2 = "";
                 bool placeHolderBool = false;
                 string placeHolderString3 = "";
-                bool errorIfTableMissingOrBad = true;
+                bool trackNewCodes = true;
                 // Decode the local organism into CALNEVIO organism
                 Globals.BacLinkFields[fieldNumber.Organism].ImportField.CurrentCalnevioText = DictionaryCodeLookup(
                     Globals.BacLinkFields[fieldNumber.Organism].ImportField.CurrentLocalValue, ref s_organismDictionaryEntries, ref s_masterOrganismDictionaryEntries, ref calnevioGram, ref fieldNumber.Organism,
-                    setOrganismName, ref placeHolderString, ref placeHolderString1, ref placeHolderString2, ref placeHolderBool, ref gramOrganism, ref placeHolderString3, errorIfTableMissingOrBad);
+                    setOrganismName, ref placeHolderString, ref placeHolderString1, ref placeHolderString2, ref placeHolderBool, ref gramOrganism, ref placeHolderString3, trackNewCodes);
 
                 // Extract the resistance marker results listed with the organism
                 gramOrganismArray = new string[1];
@@ -195,7 +195,7 @@ namespace BacLink
             {
                 string dummy = string.Empty;
                 bool placeHolderBool = false;
-                bool errorIfTableMissingOrBad = true;
+                bool trackNewCodes = true;
                 string placeHolderString = string.Empty;
                 string placeHolderString1 = string.Empty;
                 string placeHolderString2 = string.Empty;
@@ -205,7 +205,7 @@ namespace BacLink
                 Globals.BacLinkFields[fieldNumber.SpecimenType].ImportField.CurrentCalnevioText = DictionaryCodeLookup(
                     Globals.BacLinkFields[fieldNumber.SpecimenType].ImportField.CurrentLocalValue, ref s_specimenDictionaryEntries, ref s_masterSpecimenDictionaryEntries, ref dummy, ref fieldNumber.SpecimenType,
                     string.Empty, ref placeHolderString, ref placeHolderString1, ref placeHolderString2, ref placeHolderBool, ref placeHolderString3,
-                    ref placeHolderString4, errorIfTableMissingOrBad);
+                    ref placeHolderString4, trackNewCodes);
 
                 // dummy returns the numeric specimen code from the lookup. An empty code becomes
                 // 0, and the SpecimenTypeNumeric case later writes 0 as empty.
@@ -231,7 +231,7 @@ namespace BacLink
 
             if (fieldNumber.Location > 0)
             {
-                bool errorIfTableMissingOrBad = true;
+                bool trackNewCodes = true;
                 string placeHolderString = string.Empty;
                 string placeHolderString1 = string.Empty;
                 // Besides the ward code, this lookup fills department, institution, wardType,
@@ -240,7 +240,7 @@ namespace BacLink
                 Globals.BacLinkFields[fieldNumber.Location].ImportField.CurrentCalnevioText = DictionaryCodeLookup(
                     Globals.BacLinkFields[fieldNumber.Location].ImportField.CurrentLocalValue, ref s_wardDictionaryEntries, ref emptyDictionaryEntries, ref department, ref fieldNumber.Location,
                     string.Empty, ref institution, ref wardType, ref nhsnLocationCode, ref claimed, ref placeHolderString, ref placeHolderString1,
-                    errorIfTableMissingOrBad);
+                    trackNewCodes);
             }
 
             // DATES
@@ -363,11 +363,11 @@ namespace BacLink
                         string args6Name = "";
                         string args7Name = "";
                         bool claimed1 = false;
-                        bool errorIfTableMissingOrBad = true;
+                        bool trackNewCodes = true;
                         decodedString = DictionaryCodeLookup(
                             bacLinkField.ImportField.CurrentLocalValue, ref emptyDictionaryEntries, ref emptyDictionaryEntries, ref args1Name, ref iLoop, string.Empty,
                             ref args3Name, ref args4Name, ref args5Name, ref claimed1, ref args6Name, ref args7Name,
-                            errorIfTableMissingOrBad);
+                            trackNewCodes);
                     }
                     else
                     {
@@ -849,7 +849,7 @@ namespace BacLink
                                                         // most untreated (tabled) fields come through here
 
                                                         bool placeholderBooleanb = false;
-                                                        bool errorIfTableMissingOrBad = true;
+                                                        bool trackNewCodes = true;
                                                         string placeHolderString = string.Empty;
                                                         string placeHolderString1 = string.Empty;
                                                         string placeHolderString2 = string.Empty;
@@ -863,7 +863,7 @@ namespace BacLink
                                                         bacLinkField.ImportField.CurrentCalnevioText = DictionaryCodeLookup(
                                                             decodedString, ref emptyDictionaryEntries, ref emptyDictionaryEntries, ref placeHolderString, ref iLoop, string.Empty,
                                                             ref placeHolderString1, ref placeHolderString2, ref placeHolderString3, ref placeholderBooleanb, ref placeHolderString4,
-                                                            ref placeHolderString5, errorIfTableMissingOrBad);
+                                                            ref placeHolderString5, trackNewCodes);
                                                         break;
                                                     }
                                                 // Otherwise, it goes into the field, CALNEVIO convention will be used if non-conforming.
