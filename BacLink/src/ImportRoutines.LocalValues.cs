@@ -28,13 +28,13 @@ namespace BacLink
             // read all the information for a single record
 
             int i, age;
-            string[] gramOrganismArray;
+            string[] organismTestsArray;
             int iLastName, iFirstName;
             age = 0;
             string components = null;
             int iLoop;
-            string gramOrganism;
-            gramOrganism = string.Empty;
+            string organismTests;
+            organismTests = string.Empty;
             string component = string.Empty;
             bool claimed = false;
             string patientType = string.Empty;
@@ -105,32 +105,32 @@ namespace BacLink
                 // Decode the local organism into CALNEVIO organism
                 Globals.BacLinkFields[fieldNumber.Organism].ImportField.CurrentCalnevioText = DictionaryCodeLookup(
                     Globals.BacLinkFields[fieldNumber.Organism].ImportField.CurrentLocalValue, ref s_organismDictionaryEntries, ref s_masterOrganismDictionaryEntries, ref calnevioGram, ref fieldNumber.Organism,
-                    setOrganismName, ref placeHolderString, ref placeHolderString1, ref placeHolderString2, ref placeHolderBool, ref gramOrganism, ref placeHolderString3, trackNewCodes);
+                    setOrganismName, ref placeHolderString, ref placeHolderString1, ref placeHolderString2, ref placeHolderBool, ref organismTests, ref placeHolderString3, trackNewCodes);
 
                 // Extract the resistance marker results listed with the organism
-                gramOrganismArray = new string[1];
+                organismTestsArray = new string[1];
                 int argstartPosition = 0;
-                // After the lookup, gramOrganism holds the comma-separated marker list that came
+                // After the lookup, organismTests holds the comma-separated marker list that came
                 // with the organism, not a single code. The loop below starts at 1, so element 0
                 // of the parsed array is not examined.
-                TorroTec.Misc.ParseDelimitedLine(gramOrganism, ",", false, ref argstartPosition, ref gramOrganismArray, 0, true);
-                int iLoop3 = Microsoft.VisualBasic.Information.UBound(gramOrganismArray, 1);
+                TorroTec.Misc.ParseDelimitedLine(organismTests, ",", false, ref argstartPosition, ref organismTestsArray, 0, true);
+                int iLoop3 = Microsoft.VisualBasic.Information.UBound(organismTestsArray, 1);
                 for (iLoop = 1; iLoop <= iLoop3; iLoop++)
                 {
                     // InStr is 1-based and returns 0 when there is no bracket. For "MRSA(+)", i =
                     // 5, the component is "MRSA", and Mid(..., 6, 1) gives "+".
-                    i = Strings.InStr(gramOrganismArray[iLoop], "(", Microsoft.VisualBasic.CompareMethod.Binary);
+                    i = Strings.InStr(organismTestsArray[iLoop], "(", Microsoft.VisualBasic.CompareMethod.Binary);
                     if (i > 0)
                     {
                         // if there is a + or - sign just inside the bracket, take it and process
-                        component = Strings.Left(gramOrganismArray[iLoop], i - 1);
-                        gramOrganism = Strings.Mid(gramOrganismArray[iLoop], i + 1, 1);
+                        component = Strings.Left(organismTestsArray[iLoop], i - 1);
+                        organismTests = Strings.Mid(organismTestsArray[iLoop], i + 1, 1);
                         // Any character other than + or - just inside the bracket becomes empty,
                         // so the marker field is then set to empty rather than left with a stray
                         // value.
-                        if (gramOrganism != "+" && gramOrganism != "-")
+                        if (organismTests != "+" && organismTests != "-")
                         {
-                            gramOrganism = string.Empty;
+                            organismTests = string.Empty;
                         }
                         // A component that matches none of the marker names is ignored. The value
                         // written here is only a local value. The generic pass later decodes these
@@ -139,42 +139,42 @@ namespace BacLink
                         {
                             case var @case when @case == (TorroTec.CommonFields.Microbiology.MRSA ?? ""):
                                 {
-                                    Globals.BacLinkFields[fieldNumber.MRSA].ImportField.CurrentLocalValue = gramOrganism;
+                                    Globals.BacLinkFields[fieldNumber.MRSA].ImportField.CurrentLocalValue = organismTests;
                                     break;
                                 }
                             case var case1 when case1 == (TorroTec.CommonFields.Microbiology.VRE ?? ""):
                                 {
-                                    Globals.BacLinkFields[fieldNumber.VRE].ImportField.CurrentLocalValue = gramOrganism;
+                                    Globals.BacLinkFields[fieldNumber.VRE].ImportField.CurrentLocalValue = organismTests;
                                     break;
                                 }
                             case var case2 when case2 == (TorroTec.CommonFields.Microbiology.BetaLactamase ?? ""):
                                 {
-                                    Globals.BacLinkFields[fieldNumber.BetaLactamase].ImportField.CurrentLocalValue = gramOrganism;
+                                    Globals.BacLinkFields[fieldNumber.BetaLactamase].ImportField.CurrentLocalValue = organismTests;
                                     break;
                                 }
                             case var case3 when case3 == (TorroTec.CommonFields.Microbiology.ESBL ?? ""):
                                 {
-                                    Globals.BacLinkFields[fieldNumber.ESBL].ImportField.CurrentLocalValue = gramOrganism;
+                                    Globals.BacLinkFields[fieldNumber.ESBL].ImportField.CurrentLocalValue = organismTests;
                                     break;
                                 }
                             case var case4 when case4 == (TorroTec.CommonFields.Microbiology.InducibleClindamycinResistance ?? ""):
                                 {
-                                    Globals.BacLinkFields[fieldNumber.InducibleClindamycin].ImportField.CurrentLocalValue = gramOrganism;
+                                    Globals.BacLinkFields[fieldNumber.InducibleClindamycin].ImportField.CurrentLocalValue = organismTests;
                                     break;
                                 }
                             case var case5 when case5 == (TorroTec.CommonFields.Microbiology.CarbapenemResistance ?? ""):
                                 {
-                                    Globals.BacLinkFields[fieldNumber.Carbapenemase].ImportField.CurrentLocalValue = gramOrganism;
+                                    Globals.BacLinkFields[fieldNumber.Carbapenemase].ImportField.CurrentLocalValue = organismTests;
                                     break;
                                 }
                             case var case6 when case6 == (TorroTec.CommonFields.Microbiology.BLNAR ?? ""):
                                 {
-                                    Globals.BacLinkFields[fieldNumber.BLNAR].ImportField.CurrentLocalValue = gramOrganism;
+                                    Globals.BacLinkFields[fieldNumber.BLNAR].ImportField.CurrentLocalValue = organismTests;
                                     break;
                                 }
                             case var case7 when case7 == (TorroTec.CommonFields.Microbiology.AmpC ?? ""):
                                 {
-                                    Globals.BacLinkFields[fieldNumber.AmpC].ImportField.CurrentLocalValue = gramOrganism;
+                                    Globals.BacLinkFields[fieldNumber.AmpC].ImportField.CurrentLocalValue = organismTests;
                                     break;
                                 }
                         }
