@@ -232,8 +232,8 @@ namespace BacLink
             catch (Exception ex)
             {
                 // The handler needs a ref bool, and its value is not used afterwards.
-                bool foo = false;
-                MainModule.SystemErrorHandler(ex, "ImportScreenRecord", ModuleName, false, ref foo);
+                bool cancel = false;
+                MainModule.SystemErrorHandler(ex, "ImportScreenRecord", ModuleName, false, ref cancel);
             }
         }
     }
