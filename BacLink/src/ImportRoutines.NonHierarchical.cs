@@ -35,10 +35,10 @@ namespace BacLink
                 return;
 
             // Multi-row mode: compare this row with PreviousRecord to find the boundary between
-            // isolates. Despite its name, allSame = true means the row starts a new isolate.
+            // isolates. newIsolate = true means the row starts a new isolate.
             if (!Globals.BaclinkConfig.ImportFile.SingleRows)
             {
-                bool allSame = false;
+                bool newIsolate = false;
                 Type_StandardFields fn = Globals.FieldNumber;
                 int[] fdhSkippedFields = { fn.Organism, fn.IsolateNumber, fn.SpecimenType, fn.Serotype, fn.BetaLactamase, fn.ESBL, fn.MRSAScreeningTest, fn.InducibleClindamycin };
                 for (int i = 1; i < Globals.BacLinkFields.Length; i++)
@@ -68,20 +68,20 @@ namespace BacLink
                     if (CurrentRecord.Length > locField && PreviousRecord.Length > locField)
                     {
                         if ((CurrentRecord[locField] ?? string.Empty) != (PreviousRecord[locField] ?? string.Empty))
-                            allSame = true;
+                            newIsolate = true;
                     }
                     else if ((CurrentRecord.Length > locField && !string.IsNullOrEmpty(CurrentRecord[locField]))
                         || (PreviousRecord.Length > locField && !string.IsNullOrEmpty(PreviousRecord[locField])))
                     {
-                        allSame = true;
+                        newIsolate = true;
                     }
-                    if (allSame)
+                    if (newIsolate)
                         break;
                 }
 
                 // A drug code already collected for this isolate means this row begins a new
                 // isolate. With more than one test method, the stored method must also match.
-                if (Globals.BaclinkConfig.IfRepeatAntibioticThenNewIsolate && !allSame)
+                if (Globals.BaclinkConfig.IfRepeatAntibioticThenNewIsolate && !newIsolate)
                 {
                     for (int i = 1; i < Globals.ImportFileDrugs.Length; i++)
                     {
@@ -92,23 +92,23 @@ namespace BacLink
                             {
                                 if (s_numTestMethods == 1)
                                 {
-                                    allSame = true;
+                                    newIsolate = true;
                                 }
                                 else
                                 {
                                     DetermineRecordTestMethod(ref locRecordTestMethod, CurrentRecord);
                                     if (s_importAntibioticResults[drug].ResultTestMethod == locRecordTestMethod.ToInvariant())
-                                        allSame = true;
+                                        newIsolate = true;
                                 }
                             }
-                            // Leaves only the inner loop; allSame stays true for the rest.
-                            if (allSame)
+                            // Leaves only the inner loop; newIsolate stays true for the rest.
+                            if (newIsolate)
                                 break;
                         }
                     }
                 }
 
-                if (allSame)
+                if (newIsolate)
                 {
                     // An all-empty previous row, such as before the first isolate, has nothing to
                     // flush. The finished isolate is flushed before this row's values are stored.
