@@ -365,7 +365,7 @@ namespace BacLink
         /// </summary>
         private static void ReadValidCodes(bool importCodes)
         {
-            bool recompile = false;
+            bool cancel = false;
             try
             {
                 if (importCodes)
@@ -404,8 +404,8 @@ namespace BacLink
             }
             catch (Exception ex)
             {
-                MainModule.SystemErrorHandler(ex, "ReadValidCodes", ModuleName, true, ref recompile);
-                Globals.UserCancelConversion = recompile;
+                MainModule.SystemErrorHandler(ex, "ReadValidCodes", ModuleName, true, ref cancel);
+                Globals.UserCancelConversion = cancel;
             }
         }
 
