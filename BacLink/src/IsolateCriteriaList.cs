@@ -288,8 +288,8 @@ internal class IsolateCriteriaList : FormTemplate
         }
         catch (Exception ex)
         {
-            bool _dataLoss = false;
-            MainModule.SystemErrorHandler(ex, "EditCriterion", ModuleName, false, ref _dataLoss);
+            bool cancel = false;
+            MainModule.SystemErrorHandler(ex, "EditCriterion", ModuleName, false, ref cancel);
         }
     }
 
@@ -405,8 +405,8 @@ internal class IsolateCriteriaList : FormTemplate
         }
         catch (Exception ex)
         {
-            bool _dataLoss = false;
-            MainModule.SystemErrorHandler(ex, "ReloadCriteria", ModuleName, false, ref _dataLoss);
+            bool cancel = false;
+            MainModule.SystemErrorHandler(ex, "ReloadCriteria", ModuleName, false, ref cancel);
         }
     }
 
@@ -502,9 +502,9 @@ internal class IsolateCriteriaList : FormTemplate
         }
         catch
         {
-            bool _dataLoss = false;
+            bool cancel = false;
             MainModule.SystemErrorHandler(Information.Err().Number, Information.Err().Description, "cmdClearAll_Click",
-                ModuleName, false, ref _dataLoss);
+                ModuleName, false, ref cancel);
         }
     }
 
@@ -534,9 +534,9 @@ internal class IsolateCriteriaList : FormTemplate
         }
         catch
         {
-            bool _dataLoss = false;
+            bool cancel = false;
             MainModule.SystemErrorHandler(Information.Err().Number, Information.Err().Description, "cmdClearItem_Click",
-                ModuleName, false, ref _dataLoss);
+                ModuleName, false, ref cancel);
         }
     }
 
@@ -598,8 +598,8 @@ internal class IsolateCriteriaList : FormTemplate
         }
         catch (Exception ex)
         {
-            bool _dataLoss = false;
-            MainModule.SystemErrorHandler(ex, "IsolateCriteriaList_Load", ModuleName, false, ref _dataLoss);
+            bool cancel = false;
+            MainModule.SystemErrorHandler(ex, "IsolateCriteriaList_Load", ModuleName, false, ref cancel);
         }
     }
 
