@@ -652,12 +652,12 @@ namespace BacLink
         {
             ListBox List = lstLocalDataFields;
             List.Items.Clear();
-            int SolutionFields = Information.UBound(Globals.BacLinkFields, 1);      // List all the export fields that should be displayed.
+            int lastFieldNumber = Information.UBound(Globals.BacLinkFields, 1);      // List all the export fields that should be displayed.
 
-            for (int i = 1, loopTo = SolutionFields; i <= loopTo; i++)
+            for (int i = 1, loopTo = lastFieldNumber; i <= loopTo; i++)
                 List.Items.Add(DynamicTranslator.DataField(Globals.BacLinkFields[i].ExportField.Description));
             // UBound is 0 when only the unused slot 0 exists, so there is nothing to select.
-            if (SolutionFields > 0)
+            if (lastFieldNumber > 0)
             {
                 List.SelectedIndex = 0;
             }
