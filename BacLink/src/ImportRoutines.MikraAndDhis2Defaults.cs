@@ -15,8 +15,8 @@ namespace BacLink
             public static void CroatiaMikra(string TheFileSubFormat)
             {
                 int k, ku;
-                DictionaryInfo TheState = new DictionaryInfo();
-                DictionaryInfo TheSerotype = new DictionaryInfo();
+                DictionaryInfo blankDictInfo1 = new DictionaryInfo();
+                DictionaryInfo blankDictInfo2 = new DictionaryInfo();
 
                 // Two elements are allocated, but only index 1 is used, as the single drug row
                 // (row-per-drug layout). Index 0 is left unused, in the 1-based style carried over
@@ -135,19 +135,19 @@ namespace BacLink
                     // objects, which are passed by reference as DefineBacLinkField requires.
                     modDatabaseRoutines.DefineBacLinkField(PlusPlus(ref ku), ref Globals.BacLinkFields,
                         "Komentar rezultata", "Komentar rezultata", "KOMENT_REZ",
-                        "TEXT", 40, "", ref TheState, ref TheSerotype,
+                        "TEXT", 40, "", ref blankDictInfo1, ref blankDictInfo2,
                         true, true, "", "");
                     // The date of birth is stored as DATE, 8 characters long, in YYYYMMDD form.
                     // For example, 4 March 1975 is stored as 19750304.
                     modDatabaseRoutines.DefineBacLinkField(PlusPlus(ref ku), ref Globals.BacLinkFields,
                         "Datum rodj", "Datum rodj", "DATUM_RODJ",
-                        "DATE", 8, "YYYYMMDD", ref TheState, ref TheSerotype,
+                        "DATE", 8, "YYYYMMDD", ref blankDictInfo1, ref blankDictInfo2,
                         true, true, "", "");
                     // The isolate number uses the shared hidden field code, so it lines up with
                     // the standard isolate column and does not introduce a new name.
                     modDatabaseRoutines.DefineBacLinkField(PlusPlus(ref ku), ref Globals.BacLinkFields,
                         "ID Izolata", "ID Izolata", CommonFields.Hidden.IsolateNumber,
-                        "TEXT", 20, "", ref TheState, ref TheSerotype,
+                        "TEXT", 20, "", ref blankDictInfo1, ref blankDictInfo2,
                         true, true, "", "");
                 }
 
@@ -192,15 +192,15 @@ namespace BacLink
                 // --- Additional standard fields ---
 
                 // State
-                DictionaryInfo TheState = new DictionaryInfo();
-                DictionaryInfo TheSerotype = new DictionaryInfo();
+                DictionaryInfo blankDictInfo1 = new DictionaryInfo();
+                DictionaryInfo blankDictInfo2 = new DictionaryInfo();
                 // k is the last index, so k + ku + 1 adds exactly one slot, at k + 1, for State.
                 // Unlike the Mikra block there is no size check here, so every call grows the
                 // array by one more field.
                 Array.Resize(ref Globals.BacLinkFields, k + ku + 1);
                 // The State field is TEXT, 100 characters long, and holds the county values from
                 // this source.
-                modDatabaseRoutines.DefineBacLinkField(PlusPlus(ref k), ref Globals.BacLinkFields, "State", "State", "STATE", "TEXT", 100, "", ref TheState, ref TheSerotype, true, true, "", "");
+                modDatabaseRoutines.DefineBacLinkField(PlusPlus(ref k), ref Globals.BacLinkFields, "State", "State", "STATE", "TEXT", 100, "", ref blankDictInfo1, ref blankDictInfo2, true, true, "", "");
 
 
 
