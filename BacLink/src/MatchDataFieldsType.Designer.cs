@@ -2414,7 +2414,7 @@ namespace BacLink
 			bool ReadNextRecord = false;
 			int i;
 			string input_string;
-			bool compoundName = false;
+			bool checkQuotes = false;
 			string[] tempSampleField = new string[0];
 			try
 			{
@@ -2424,12 +2424,12 @@ namespace BacLink
 					input_string = SampleTextFileReader.ReadLine();
 					if (Globals.BaclinkConfig.ImportFile.FieldDelimiter == ",")
 					{
-						compoundName = true;
+						checkQuotes = true;
 					}
 
 					// parse a line of CSV into fields
 					int ic = 0;
-					Misc.ParseDelimitedLine(input_string, Globals.BaclinkConfig.ImportFile.FieldDelimiter, compoundName, ref ic, ref tempSampleField, 0, true);
+					Misc.ParseDelimitedLine(input_string, Globals.BaclinkConfig.ImportFile.FieldDelimiter, checkQuotes, ref ic, ref tempSampleField, 0, true);
 				}
 				else
 				{
