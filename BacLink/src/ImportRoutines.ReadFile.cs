@@ -55,7 +55,7 @@ namespace BacLink
             long sourceFileRead = 0;
             string testFileOriginal = string.Empty;
             string queryString = null;
-            string evaluateString = null;
+            string rowCountSql = null;
             string format = Globals.BaclinkConfig.ImportFile.FileFormat ?? string.Empty;
 
             // Only this country and laboratory start a new isolate when an antibiotic repeats.
@@ -133,7 +133,7 @@ namespace BacLink
             else if (format == BacLinkInputFileFormats.MIKRA_Croatia)
             {
                 string subFormat = string.Empty;
-                if (!OpenCroatiaMikraFile(TheInputFilePath, TheInputFileName, ref TheInputStartDate, ref TheInputEndDate, ref subFormat, ref evaluateString, ref queryString))
+                if (!OpenCroatiaMikraFile(TheInputFilePath, TheInputFileName, ref TheInputStartDate, ref TheInputEndDate, ref subFormat, ref rowCountSql, ref queryString))
                     Globals.SystemCancelConversion = true;
 
                 // The database variant is read like an Access file, the text variant as text
@@ -230,7 +230,7 @@ namespace BacLink
                         // NARMS and the database variant of MIKRA keep the queries they have.
                         if (format != BacLinkInputFileFormats.NARMS && format != "CROATIA-MIKRA-MDB")
                         {
-                            evaluateString = $"SELECT COUNT(1) FROM [{EscapeSqlIdentifier(TheInputTableName)}]";
+                            rowCountSql = $"SELECT COUNT(1) FROM [{EscapeSqlIdentifier(TheInputTableName)}]";
                             queryString = $"SELECT * FROM [{EscapeSqlIdentifier(TheInputTableName)}]";
                         }
 
@@ -274,7 +274,7 @@ namespace BacLink
                                 using (var db = new OleDbConnection(inputConnString))
                                 {
                                     db.Open();
-                                    using (var cmdCount = new OleDbCommand(evaluateString, db))
+                                    using (var cmdCount = new OleDbCommand(rowCountSql, db))
                                         sourceFileSize = DatabaseHelper.NullSafeInt(cmdCount.ExecuteScalar(), -1);
                                     using (var cmdData = new OleDbCommand(queryString, db))
                                     using (OleDbDataReader dt = cmdData.ExecuteReader())
