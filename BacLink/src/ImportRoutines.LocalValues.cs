@@ -36,7 +36,7 @@ namespace BacLink
             string organismTests;
             organismTests = string.Empty;
             string component = string.Empty;
-            bool claimed = false;
+            bool matchFlag = false;
             string patientType = string.Empty;
             System.DateTime dob = default;
             string department = string.Empty;
@@ -235,11 +235,11 @@ namespace BacLink
                 string placeHolderString = string.Empty;
                 string placeHolderString1 = string.Empty;
                 // Besides the ward code, this lookup fills department, institution, wardType,
-                // nhsnLocationCode and claimed as by-ref outputs. Department, institution and ward type are
+                // nhsnLocationCode and matchFlag as by-ref outputs. Department, institution and ward type are
                 // used later only when the file's own field for them is empty.
                 Globals.BacLinkFields[fieldNumber.Location].ImportField.CurrentCalnevioText = DictionaryCodeLookup(
                     Globals.BacLinkFields[fieldNumber.Location].ImportField.CurrentLocalValue, ref s_wardDictionaryEntries, ref emptyDictionaryEntries, ref department, ref fieldNumber.Location,
-                    string.Empty, ref institution, ref wardType, ref nhsnLocationCode, ref claimed, ref placeHolderString, ref placeHolderString1,
+                    string.Empty, ref institution, ref wardType, ref nhsnLocationCode, ref matchFlag, ref placeHolderString, ref placeHolderString1,
                     trackNewCodes);
             }
 
@@ -362,11 +362,11 @@ namespace BacLink
                         string args5Name = "";
                         string args6Name = "";
                         string args7Name = "";
-                        bool claimed1 = false;
+                        bool nhsnLocationSave = false;
                         bool trackNewCodes = true;
                         decodedString = DictionaryCodeLookup(
                             bacLinkField.ImportField.CurrentLocalValue, ref emptyDictionaryEntries, ref emptyDictionaryEntries, ref args1Name, ref iLoop, string.Empty,
-                            ref args3Name, ref args4Name, ref args5Name, ref claimed1, ref args6Name, ref args7Name,
+                            ref args3Name, ref args4Name, ref args5Name, ref nhsnLocationSave, ref args6Name, ref args7Name,
                             trackNewCodes);
                     }
                     else
@@ -720,18 +720,18 @@ namespace BacLink
                                                     for (iLoop5 = 1; iLoop5 <= iLoop11; iLoop5++)
                                                     {
                                                         component = Strings.Mid(decodedString, iLoop5, 1);
-                                                        claimed = false;
+                                                        matchFlag = false;
                                                         switch ((Strings.LCase(component) ?? ""))
                                                         {
                                                             case var case26 when s_lowercaseAtoZ.IsMatch(case26):
                                                                 {
                                                                     components = Strings.LCase(component);
-                                                                    claimed = true;
+                                                                    matchFlag = true;
                                                                     break;
                                                                 }
                                                         }
 
-                                                        if (claimed)
+                                                        if (matchFlag)
                                                         {
                                                             break;
                                                         }
