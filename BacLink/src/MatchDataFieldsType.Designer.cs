@@ -918,7 +918,7 @@ namespace BacLink
 			string defAbxPotency;
 			defDrugCode = string.Empty;
 			string drugCode = string.Empty;
-			string abxTransPot = string.Empty;
+			string abxPotency = string.Empty;
 			var defMethod = Drug.TestCodes.DD;
 			try
 			{
@@ -950,7 +950,7 @@ namespace BacLink
 							defMethod = (Drug.TestCodes)defThisMethod;
 							drugCode = DatabaseHelper.NullSafeString(defAntResult.Rows[0][BacLinkDefineAntibiotic.ColumnNames.AbxCodeColumnHeader]);
 							defDrugCode = drugCode.Substring(0, 3);
-							abxTransPot = Strings.Mid(drugCode, 4);
+							abxPotency = Strings.Mid(drugCode, 4);
 							defDrugName = DatabaseHelper.NullSafeString(defAntResult.Rows[0][BacLinkDefineAntibiotic.ColumnNames.AbxNameColumnHeader]);
 						}
 						else
@@ -1036,7 +1036,7 @@ namespace BacLink
 				}
 				else
 				{
-					defAbxPotency = defDrugCode + abxTransPot;
+					defAbxPotency = defDrugCode + abxPotency;
 				}
 
 				// see if in use already as an antibiotic
@@ -1101,7 +1101,7 @@ namespace BacLink
 						// Store as an antibiotic
 						ref var accum_drug = ref Globals.ImportFileDrugs[antibioticNumber];
 						accum_drug.DrugCalnevioCode = defDrugCode;
-						accum_drug.DrugCalnevioPotency = abxTransPot;
+						accum_drug.DrugCalnevioPotency = abxPotency;
 
 						if (Globals.BaclinkConfig.ImportFile.MultipleMethodsPerLine)
 						{
