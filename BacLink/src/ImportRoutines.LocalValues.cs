@@ -28,15 +28,15 @@ namespace BacLink
             // read all the information for a single record
 
             int i, age;
-            string[] gramOrganismArray;
+            string[] organismTestsArray;
             int iLastName, iFirstName;
             age = 0;
             string components = null;
             int iLoop;
-            string gramOrganism;
-            gramOrganism = string.Empty;
+            string organismTests;
+            organismTests = string.Empty;
             string component = string.Empty;
-            bool claimed = false;
+            bool matchFlag = false;
             string patientType = string.Empty;
             System.DateTime dob = default;
             string department = string.Empty;
@@ -49,7 +49,7 @@ namespace BacLink
             TorroTec.DictionaryInfoEntry[] emptyDictionaryEntries = // empty dictionaries used for location and generic lookups
                 new TorroTec.DictionaryInfoEntry[0];
             System.DateTime admissionDate = default;
-            string wardlet = string.Empty;
+            string nhsnLocationCode = string.Empty;
 
             // Do the basic field initialization first. Needs to be the first step.
 
@@ -84,16 +84,16 @@ namespace BacLink
 
             // Assign basic patient and specimen number for ease of referncing them later
 
-            ref TorroTec.Type_StandardFields gramAssignmentRef = ref Globals.FieldNumber;
+            ref TorroTec.Type_StandardFields fieldNumber = ref Globals.FieldNumber;
             // These are read after the fixed values are applied, so a configured fixed patient or
             // specimen number is the one shown in the age warning below.
-            s_currentSpecimenNumber = Globals.BacLinkFields[gramAssignmentRef.SpecimenNumber].ImportField.CurrentLocalValue;
-            s_currentPatientNumber = Globals.BacLinkFields[gramAssignmentRef.PatientNumber].ImportField.CurrentLocalValue;
+            s_currentSpecimenNumber = Globals.BacLinkFields[fieldNumber.SpecimenNumber].ImportField.CurrentLocalValue;
+            s_currentPatientNumber = Globals.BacLinkFields[fieldNumber.PatientNumber].ImportField.CurrentLocalValue;
 
             // ORGANISMS: the local organism is decoded into the CALNEVIO organism code and organism type.
             // Resistance markers that come with the organism are extracted afterwards.
 
-            if (gramAssignmentRef.Organism > 0)
+            if (fieldNumber.Organism > 0)
             {
                 string setOrganismName = "";
                 string placeHolderString = "";
@@ -101,36 +101,36 @@ namespace BacLink
                 string placeHolderString2 = "";
                 bool placeHolderBool = false;
                 string placeHolderString3 = "";
-                bool errorIfTableMissingOrBad = true;
+                bool trackNewCodes = true;
                 // Decode the local organism into CALNEVIO organism
-                Globals.BacLinkFields[gramAssignmentRef.Organism].ImportField.CurrentCalnevioText = DictionaryCodeLookup(
-                    Globals.BacLinkFields[gramAssignmentRef.Organism].ImportField.CurrentLocalValue, ref s_organismDictionaryEntries, ref s_masterOrganismDictionaryEntries, ref calnevioGram, ref gramAssignmentRef.Organism,
-                    setOrganismName, ref placeHolderString, ref placeHolderString1, ref placeHolderString2, ref placeHolderBool, ref gramOrganism, ref placeHolderString3, errorIfTableMissingOrBad);
+                Globals.BacLinkFields[fieldNumber.Organism].ImportField.CurrentCalnevioText = DictionaryCodeLookup(
+                    Globals.BacLinkFields[fieldNumber.Organism].ImportField.CurrentLocalValue, ref s_organismDictionaryEntries, ref s_masterOrganismDictionaryEntries, ref calnevioGram, ref fieldNumber.Organism,
+                    setOrganismName, ref placeHolderString, ref placeHolderString1, ref placeHolderString2, ref placeHolderBool, ref organismTests, ref placeHolderString3, trackNewCodes);
 
                 // Extract the resistance marker results listed with the organism
-                gramOrganismArray = new string[1];
+                organismTestsArray = new string[1];
                 int argstartPosition = 0;
-                // After the lookup, gramOrganism holds the comma-separated marker list that came
+                // After the lookup, organismTests holds the comma-separated marker list that came
                 // with the organism, not a single code. The loop below starts at 1, so element 0
                 // of the parsed array is not examined.
-                TorroTec.Misc.ParseDelimitedLine(gramOrganism, ",", false, ref argstartPosition, ref gramOrganismArray, 0, true);
-                int iLoop3 = Microsoft.VisualBasic.Information.UBound(gramOrganismArray, 1);
+                TorroTec.Misc.ParseDelimitedLine(organismTests, ",", false, ref argstartPosition, ref organismTestsArray, 0, true);
+                int iLoop3 = Microsoft.VisualBasic.Information.UBound(organismTestsArray, 1);
                 for (iLoop = 1; iLoop <= iLoop3; iLoop++)
                 {
                     // InStr is 1-based and returns 0 when there is no bracket. For "MRSA(+)", i =
                     // 5, the component is "MRSA", and Mid(..., 6, 1) gives "+".
-                    i = Strings.InStr(gramOrganismArray[iLoop], "(", Microsoft.VisualBasic.CompareMethod.Binary);
+                    i = Strings.InStr(organismTestsArray[iLoop], "(", Microsoft.VisualBasic.CompareMethod.Binary);
                     if (i > 0)
                     {
                         // if there is a + or - sign just inside the bracket, take it and process
-                        component = Strings.Left(gramOrganismArray[iLoop], i - 1);
-                        gramOrganism = Strings.Mid(gramOrganismArray[iLoop], i + 1, 1);
+                        component = Strings.Left(organismTestsArray[iLoop], i - 1);
+                        organismTests = Strings.Mid(organismTestsArray[iLoop], i + 1, 1);
                         // Any character other than + or - just inside the bracket becomes empty,
                         // so the marker field is then set to empty rather than left with a stray
                         // value.
-                        if (gramOrganism != "+" && gramOrganism != "-")
+                        if (organismTests != "+" && organismTests != "-")
                         {
-                            gramOrganism = string.Empty;
+                            organismTests = string.Empty;
                         }
                         // A component that matches none of the marker names is ignored. The value
                         // written here is only a local value. The generic pass later decodes these
@@ -139,42 +139,42 @@ namespace BacLink
                         {
                             case var @case when @case == (TorroTec.CommonFields.Microbiology.MRSA ?? ""):
                                 {
-                                    Globals.BacLinkFields[gramAssignmentRef.MRSA].ImportField.CurrentLocalValue = gramOrganism;
+                                    Globals.BacLinkFields[fieldNumber.MRSA].ImportField.CurrentLocalValue = organismTests;
                                     break;
                                 }
                             case var case1 when case1 == (TorroTec.CommonFields.Microbiology.VRE ?? ""):
                                 {
-                                    Globals.BacLinkFields[gramAssignmentRef.VRE].ImportField.CurrentLocalValue = gramOrganism;
+                                    Globals.BacLinkFields[fieldNumber.VRE].ImportField.CurrentLocalValue = organismTests;
                                     break;
                                 }
                             case var case2 when case2 == (TorroTec.CommonFields.Microbiology.BetaLactamase ?? ""):
                                 {
-                                    Globals.BacLinkFields[gramAssignmentRef.BetaLactamase].ImportField.CurrentLocalValue = gramOrganism;
+                                    Globals.BacLinkFields[fieldNumber.BetaLactamase].ImportField.CurrentLocalValue = organismTests;
                                     break;
                                 }
                             case var case3 when case3 == (TorroTec.CommonFields.Microbiology.ESBL ?? ""):
                                 {
-                                    Globals.BacLinkFields[gramAssignmentRef.ESBL].ImportField.CurrentLocalValue = gramOrganism;
+                                    Globals.BacLinkFields[fieldNumber.ESBL].ImportField.CurrentLocalValue = organismTests;
                                     break;
                                 }
                             case var case4 when case4 == (TorroTec.CommonFields.Microbiology.InducibleClindamycinResistance ?? ""):
                                 {
-                                    Globals.BacLinkFields[gramAssignmentRef.InducibleClindamycin].ImportField.CurrentLocalValue = gramOrganism;
+                                    Globals.BacLinkFields[fieldNumber.InducibleClindamycin].ImportField.CurrentLocalValue = organismTests;
                                     break;
                                 }
                             case var case5 when case5 == (TorroTec.CommonFields.Microbiology.CarbapenemResistance ?? ""):
                                 {
-                                    Globals.BacLinkFields[gramAssignmentRef.Carbapenemase].ImportField.CurrentLocalValue = gramOrganism;
+                                    Globals.BacLinkFields[fieldNumber.Carbapenemase].ImportField.CurrentLocalValue = organismTests;
                                     break;
                                 }
                             case var case6 when case6 == (TorroTec.CommonFields.Microbiology.BLNAR ?? ""):
                                 {
-                                    Globals.BacLinkFields[gramAssignmentRef.BLNAR].ImportField.CurrentLocalValue = gramOrganism;
+                                    Globals.BacLinkFields[fieldNumber.BLNAR].ImportField.CurrentLocalValue = organismTests;
                                     break;
                                 }
                             case var case7 when case7 == (TorroTec.CommonFields.Microbiology.AmpC ?? ""):
                                 {
-                                    Globals.BacLinkFields[gramAssignmentRef.AmpC].ImportField.CurrentLocalValue = gramOrganism;
+                                    Globals.BacLinkFields[fieldNumber.AmpC].ImportField.CurrentLocalValue = organismTests;
                                     break;
                                 }
                         }
@@ -184,28 +184,28 @@ namespace BacLink
 
             // The original organism is filled only when it is empty, so a value read directly from
             // the file is kept.
-            if (gramAssignmentRef.OrganismOriginal > 0 && string.IsNullOrEmpty(Globals.BacLinkFields[gramAssignmentRef.OrganismOriginal].ImportField.CurrentLocalValue))
+            if (fieldNumber.OrganismOriginal > 0 && string.IsNullOrEmpty(Globals.BacLinkFields[fieldNumber.OrganismOriginal].ImportField.CurrentLocalValue))
             {
-                Globals.BacLinkFields[gramAssignmentRef.OrganismOriginal].ImportField.CurrentLocalValue = Globals.BacLinkFields[gramAssignmentRef.Organism].ImportField.CurrentLocalValue;
+                Globals.BacLinkFields[fieldNumber.OrganismOriginal].ImportField.CurrentLocalValue = Globals.BacLinkFields[fieldNumber.Organism].ImportField.CurrentLocalValue;
             }
 
             // SPECIMEN TYPE: 
 
-            if (gramAssignmentRef.SpecimenType > 0)
+            if (fieldNumber.SpecimenType > 0)
             {
                 string dummy = string.Empty;
                 bool placeHolderBool = false;
-                bool errorIfTableMissingOrBad = true;
+                bool trackNewCodes = true;
                 string placeHolderString = string.Empty;
                 string placeHolderString1 = string.Empty;
                 string placeHolderString2 = string.Empty;
                 string placeHolderString3 = string.Empty;
                 string placeHolderString4 = string.Empty;
                 // Decode the local specimen type into CALNEVIO specimen type and its numeric code
-                Globals.BacLinkFields[gramAssignmentRef.SpecimenType].ImportField.CurrentCalnevioText = DictionaryCodeLookup(
-                    Globals.BacLinkFields[gramAssignmentRef.SpecimenType].ImportField.CurrentLocalValue, ref s_specimenDictionaryEntries, ref s_masterSpecimenDictionaryEntries, ref dummy, ref gramAssignmentRef.SpecimenType,
+                Globals.BacLinkFields[fieldNumber.SpecimenType].ImportField.CurrentCalnevioText = DictionaryCodeLookup(
+                    Globals.BacLinkFields[fieldNumber.SpecimenType].ImportField.CurrentLocalValue, ref s_specimenDictionaryEntries, ref s_masterSpecimenDictionaryEntries, ref dummy, ref fieldNumber.SpecimenType,
                     string.Empty, ref placeHolderString, ref placeHolderString1, ref placeHolderString2, ref placeHolderBool, ref placeHolderString3,
-                    ref placeHolderString4, errorIfTableMissingOrBad);
+                    ref placeHolderString4, trackNewCodes);
 
                 // dummy returns the numeric specimen code from the lookup. An empty code becomes
                 // 0, and the SpecimenTypeNumeric case later writes 0 as empty.
@@ -221,89 +221,89 @@ namespace BacLink
 
             // Unlike the original organism, the original specimen type is always overwritten with
             // the local specimen value, even if the file supplied one.
-            if (gramAssignmentRef.SpecimenTypeOriginal > 0)
+            if (fieldNumber.SpecimenTypeOriginal > 0)
             {
-                Globals.BacLinkFields[gramAssignmentRef.SpecimenTypeOriginal].ImportField.CurrentLocalValue = Globals.BacLinkFields[gramAssignmentRef.SpecimenType].ImportField.CurrentLocalValue;
+                Globals.BacLinkFields[fieldNumber.SpecimenTypeOriginal].ImportField.CurrentLocalValue = Globals.BacLinkFields[fieldNumber.SpecimenType].ImportField.CurrentLocalValue;
             }
 
             // WARDS AND LOCATIONS
             // The location lookup also provides department, institution and ward type.
 
-            if (gramAssignmentRef.Location > 0)
+            if (fieldNumber.Location > 0)
             {
-                bool errorIfTableMissingOrBad = true;
+                bool trackNewCodes = true;
                 string placeHolderString = string.Empty;
                 string placeHolderString1 = string.Empty;
                 // Besides the ward code, this lookup fills department, institution, wardType,
-                // wardlet and claimed as by-ref outputs. Department, institution and ward type are
+                // nhsnLocationCode and matchFlag as by-ref outputs. Department, institution and ward type are
                 // used later only when the file's own field for them is empty.
-                Globals.BacLinkFields[gramAssignmentRef.Location].ImportField.CurrentCalnevioText = DictionaryCodeLookup(
-                    Globals.BacLinkFields[gramAssignmentRef.Location].ImportField.CurrentLocalValue, ref s_wardDictionaryEntries, ref emptyDictionaryEntries, ref department, ref gramAssignmentRef.Location,
-                    string.Empty, ref institution, ref wardType, ref wardlet, ref claimed, ref placeHolderString, ref placeHolderString1,
-                    errorIfTableMissingOrBad);
+                Globals.BacLinkFields[fieldNumber.Location].ImportField.CurrentCalnevioText = DictionaryCodeLookup(
+                    Globals.BacLinkFields[fieldNumber.Location].ImportField.CurrentLocalValue, ref s_wardDictionaryEntries, ref emptyDictionaryEntries, ref department, ref fieldNumber.Location,
+                    string.Empty, ref institution, ref wardType, ref nhsnLocationCode, ref matchFlag, ref placeHolderString, ref placeHolderString1,
+                    trackNewCodes);
             }
 
             // DATES
 
-            if (gramAssignmentRef.SpecimenDate > 0)
+            if (fieldNumber.SpecimenDate > 0)
             {
                 // dBASE files store dates as yyyyMMdd. If TryParseExact fails, specimenDate is
                 // DateTime.MinValue, and the age calculation treats that as a missing date.
                 if ((Globals.BaclinkConfig.ImportFile.FileFormat ?? "") == (TorroTec.BacLinkInputFileFormats.dBASE ?? ""))
                 {
-                    System.DateTime.TryParseExact(Globals.BacLinkFields[gramAssignmentRef.SpecimenDate].ImportField.CurrentLocalValue, "yyyyMMdd", null, System.Globalization.DateTimeStyles.None, out specimenDate);
+                    System.DateTime.TryParseExact(Globals.BacLinkFields[fieldNumber.SpecimenDate].ImportField.CurrentLocalValue, "yyyyMMdd", null, System.Globalization.DateTimeStyles.None, out specimenDate);
                 }
                 else
                 {
-                    specimenDate = DateFormatFix(Globals.BacLinkFields[gramAssignmentRef.SpecimenDate].ImportField.CurrentLocalValue, Globals.BacLinkFields[gramAssignmentRef.SpecimenDate].ImportField.DateField);
+                    specimenDate = DateFormatFix(Globals.BacLinkFields[fieldNumber.SpecimenDate].ImportField.CurrentLocalValue, Globals.BacLinkFields[fieldNumber.SpecimenDate].ImportField.DateField);
                 }
-                Globals.BacLinkFields[gramAssignmentRef.SpecimenDate].ImportField.CurrentCalnevioDate = specimenDate; // Useful later
+                Globals.BacLinkFields[fieldNumber.SpecimenDate].ImportField.CurrentCalnevioDate = specimenDate; // Useful later
             }
 
-            if (gramAssignmentRef.DateOfBirth > 0)
+            if (fieldNumber.DateOfBirth > 0)
             {
                 // Same rule as the specimen date. An unparsed date of birth stays
                 // DateTime.MinValue, which disables the computed age.
                 if ((Globals.BaclinkConfig.ImportFile.FileFormat ?? "") == (TorroTec.BacLinkInputFileFormats.dBASE ?? ""))
                 {
-                    System.DateTime.TryParseExact(Globals.BacLinkFields[gramAssignmentRef.DateOfBirth].ImportField.CurrentLocalValue, "yyyyMMdd", null, System.Globalization.DateTimeStyles.None, out dob);
+                    System.DateTime.TryParseExact(Globals.BacLinkFields[fieldNumber.DateOfBirth].ImportField.CurrentLocalValue, "yyyyMMdd", null, System.Globalization.DateTimeStyles.None, out dob);
                 }
                 else
                 {
-                    dob = DateFormatFix(Globals.BacLinkFields[gramAssignmentRef.DateOfBirth].ImportField.CurrentLocalValue, Globals.BacLinkFields[gramAssignmentRef.DateOfBirth].ImportField.DateField);
+                    dob = DateFormatFix(Globals.BacLinkFields[fieldNumber.DateOfBirth].ImportField.CurrentLocalValue, Globals.BacLinkFields[fieldNumber.DateOfBirth].ImportField.DateField);
                 }
-                Globals.BacLinkFields[gramAssignmentRef.DateOfBirth].ImportField.CurrentCalnevioDate = dob; // Useful later
+                Globals.BacLinkFields[fieldNumber.DateOfBirth].ImportField.CurrentCalnevioDate = dob; // Useful later
             }
 
-            if (gramAssignmentRef.DateAdmission > 0)
+            if (fieldNumber.DateAdmission > 0)
             {
                 if ((Globals.BaclinkConfig.ImportFile.FileFormat ?? "") == (TorroTec.BacLinkInputFileFormats.dBASE ?? ""))
                 {
-                    System.DateTime.TryParseExact(Globals.BacLinkFields[gramAssignmentRef.DateAdmission].ImportField.CurrentLocalValue, "yyyyMMdd", null, System.Globalization.DateTimeStyles.None, out admissionDate);
+                    System.DateTime.TryParseExact(Globals.BacLinkFields[fieldNumber.DateAdmission].ImportField.CurrentLocalValue, "yyyyMMdd", null, System.Globalization.DateTimeStyles.None, out admissionDate);
                 }
                 else
                 {
-                    admissionDate = DateFormatFix(Globals.BacLinkFields[gramAssignmentRef.DateAdmission].ImportField.CurrentLocalValue, Globals.BacLinkFields[gramAssignmentRef.DateAdmission].ImportField.DateField);
+                    admissionDate = DateFormatFix(Globals.BacLinkFields[fieldNumber.DateAdmission].ImportField.CurrentLocalValue, Globals.BacLinkFields[fieldNumber.DateAdmission].ImportField.DateField);
                 }
-                Globals.BacLinkFields[gramAssignmentRef.DateAdmission].ImportField.CurrentCalnevioDate = admissionDate;
+                Globals.BacLinkFields[fieldNumber.DateAdmission].ImportField.CurrentCalnevioDate = admissionDate;
             }
 
-            if (gramAssignmentRef.DateFinalized > 0)
+            if (fieldNumber.DateFinalized > 0)
             {
                 if ((Globals.BaclinkConfig.ImportFile.FileFormat ?? "") == (TorroTec.BacLinkInputFileFormats.dBASE ?? ""))
                 {
-                    System.DateTime.TryParseExact(Globals.BacLinkFields[gramAssignmentRef.DateFinalized].ImportField.CurrentLocalValue, "yyyyMMdd", null, System.Globalization.DateTimeStyles.None, out admissionDate);
+                    System.DateTime.TryParseExact(Globals.BacLinkFields[fieldNumber.DateFinalized].ImportField.CurrentLocalValue, "yyyyMMdd", null, System.Globalization.DateTimeStyles.None, out admissionDate);
                 }
                 else
                 {
-                    admissionDate = DateFormatFix(Globals.BacLinkFields[gramAssignmentRef.DateFinalized].ImportField.CurrentLocalValue, Globals.BacLinkFields[gramAssignmentRef.DateFinalized].ImportField.DateField);
+                    admissionDate = DateFormatFix(Globals.BacLinkFields[fieldNumber.DateFinalized].ImportField.CurrentLocalValue, Globals.BacLinkFields[fieldNumber.DateFinalized].ImportField.DateField);
                 }
-                Globals.BacLinkFields[gramAssignmentRef.DateFinalized].ImportField.CurrentCalnevioDate = admissionDate;
+                Globals.BacLinkFields[fieldNumber.DateFinalized].ImportField.CurrentCalnevioDate = admissionDate;
             }
 
             // Name processing
 
-            if (gramAssignmentRef.FullName > 0)
+            if (fieldNumber.FullName > 0)
             {
                 // If full name is present it is presumed to have all the information
                 components = Globals.BacLinkFields[Globals.FieldNumber.FullName].ImportField.CurrentLocalValue;
@@ -362,12 +362,12 @@ namespace BacLink
                         string args5Name = "";
                         string args6Name = "";
                         string args7Name = "";
-                        bool claimed1 = false;
-                        bool errorIfTableMissingOrBad = true;
+                        bool nhsnLocationSave = false;
+                        bool trackNewCodes = true;
                         decodedString = DictionaryCodeLookup(
                             bacLinkField.ImportField.CurrentLocalValue, ref emptyDictionaryEntries, ref emptyDictionaryEntries, ref args1Name, ref iLoop, string.Empty,
-                            ref args3Name, ref args4Name, ref args5Name, ref claimed1, ref args6Name, ref args7Name,
-                            errorIfTableMissingOrBad);
+                            ref args3Name, ref args4Name, ref args5Name, ref nhsnLocationSave, ref args6Name, ref args7Name,
+                            trackNewCodes);
                     }
                     else
                     {
@@ -720,18 +720,18 @@ namespace BacLink
                                                     for (iLoop5 = 1; iLoop5 <= iLoop11; iLoop5++)
                                                     {
                                                         component = Strings.Mid(decodedString, iLoop5, 1);
-                                                        claimed = false;
+                                                        matchFlag = false;
                                                         switch ((Strings.LCase(component) ?? ""))
                                                         {
                                                             case var case26 when s_lowercaseAtoZ.IsMatch(case26):
                                                                 {
                                                                     components = Strings.LCase(component);
-                                                                    claimed = true;
+                                                                    matchFlag = true;
                                                                     break;
                                                                 }
                                                         }
 
-                                                        if (claimed)
+                                                        if (matchFlag)
                                                         {
                                                             break;
                                                         }
@@ -849,7 +849,7 @@ namespace BacLink
                                                         // most untreated (tabled) fields come through here
 
                                                         bool placeholderBooleanb = false;
-                                                        bool errorIfTableMissingOrBad = true;
+                                                        bool trackNewCodes = true;
                                                         string placeHolderString = string.Empty;
                                                         string placeHolderString1 = string.Empty;
                                                         string placeHolderString2 = string.Empty;
@@ -863,7 +863,7 @@ namespace BacLink
                                                         bacLinkField.ImportField.CurrentCalnevioText = DictionaryCodeLookup(
                                                             decodedString, ref emptyDictionaryEntries, ref emptyDictionaryEntries, ref placeHolderString, ref iLoop, string.Empty,
                                                             ref placeHolderString1, ref placeHolderString2, ref placeHolderString3, ref placeholderBooleanb, ref placeHolderString4,
-                                                            ref placeHolderString5, errorIfTableMissingOrBad);
+                                                            ref placeHolderString5, trackNewCodes);
                                                         break;
                                                     }
                                                 // Otherwise, it goes into the field, CALNEVIO convention will be used if non-conforming.

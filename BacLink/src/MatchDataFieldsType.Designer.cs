@@ -918,7 +918,7 @@ namespace BacLink
 			string defAbxPotency;
 			defDrugCode = string.Empty;
 			string drugCode = string.Empty;
-			string abxTransPot = string.Empty;
+			string abxPotency = string.Empty;
 			var defMethod = Drug.TestCodes.DD;
 			try
 			{
@@ -950,7 +950,7 @@ namespace BacLink
 							defMethod = (Drug.TestCodes)defThisMethod;
 							drugCode = DatabaseHelper.NullSafeString(defAntResult.Rows[0][BacLinkDefineAntibiotic.ColumnNames.AbxCodeColumnHeader]);
 							defDrugCode = drugCode.Substring(0, 3);
-							abxTransPot = Strings.Mid(drugCode, 4);
+							abxPotency = Strings.Mid(drugCode, 4);
 							defDrugName = DatabaseHelper.NullSafeString(defAntResult.Rows[0][BacLinkDefineAntibiotic.ColumnNames.AbxNameColumnHeader]);
 						}
 						else
@@ -1036,7 +1036,7 @@ namespace BacLink
 				}
 				else
 				{
-					defAbxPotency = defDrugCode + abxTransPot;
+					defAbxPotency = defDrugCode + abxPotency;
 				}
 
 				// see if in use already as an antibiotic
@@ -1101,7 +1101,7 @@ namespace BacLink
 						// Store as an antibiotic
 						ref var accum_drug = ref Globals.ImportFileDrugs[antibioticNumber];
 						accum_drug.DrugCalnevioCode = defDrugCode;
-						accum_drug.DrugCalnevioPotency = abxTransPot;
+						accum_drug.DrugCalnevioPotency = abxPotency;
 
 						if (Globals.BaclinkConfig.ImportFile.MultipleMethodsPerLine)
 						{
@@ -2414,7 +2414,7 @@ namespace BacLink
 			bool ReadNextRecord = false;
 			int i;
 			string input_string;
-			bool compoundName = false;
+			bool checkQuotes = false;
 			string[] tempSampleField = new string[0];
 			try
 			{
@@ -2424,12 +2424,12 @@ namespace BacLink
 					input_string = SampleTextFileReader.ReadLine();
 					if (Globals.BaclinkConfig.ImportFile.FieldDelimiter == ",")
 					{
-						compoundName = true;
+						checkQuotes = true;
 					}
 
 					// parse a line of CSV into fields
 					int ic = 0;
-					Misc.ParseDelimitedLine(input_string, Globals.BaclinkConfig.ImportFile.FieldDelimiter, compoundName, ref ic, ref tempSampleField, 0, true);
+					Misc.ParseDelimitedLine(input_string, Globals.BaclinkConfig.ImportFile.FieldDelimiter, checkQuotes, ref ic, ref tempSampleField, 0, true);
 				}
 				else
 				{
