@@ -20,7 +20,7 @@ Public Class FileName
             Return _FilePath
         End Get
     End Property
-    Public ReadOnly Property acm As String
+    Public ReadOnly Property FileName As String
         Get
             Return _FileName
         End Get
@@ -28,7 +28,7 @@ Public Class FileName
 
     Public ReadOnly Property FullPath As String
         Get
-            Return FilePath & acm
+            Return FilePath & FileName
         End Get
     End Property
 
