@@ -255,13 +255,13 @@ namespace TorroTec
             string[] newbuild_parts = newBuildNumber.Split('.');
             for (int i = 0; i <= 2; i++)  // Numbers: Major.Minor.Patch
             {
-                if (int.TryParse(version_parts[i],  out int nut) && int.TryParse(newbuild_parts[i], out int newver))
+                if (int.TryParse(version_parts[i],  out int ver) && int.TryParse(newbuild_parts[i], out int newver))
                 {
-                    if (nut < newver)
+                    if (ver < newver)
                     {
                         return true;      // Update is available
                     }
-                    else if (nut > newver)
+                    else if (ver > newver)
                     {
                         return false;     // The current version is greater
                     }
