@@ -63,7 +63,7 @@ ErrorHandler:
         Dim tempDatabase As DAO.Database = Nothing
         Dim tempRecordset As DAO.Recordset = Nothing
         Dim tempReportCounter As Integer
-        Dim tempAmslateSpecimen As String = String.Empty
+        Dim tempSampleSpecimen As String = String.Empty
         Dim tempSampleOrganism As String = String.Empty
         Dim tempSampleSex As String = String.Empty
         Dim tempSampleSpecID As String = String.Empty
@@ -93,25 +93,25 @@ ErrorHandler:
                                     Case 1
                                         tempSampleOrganism = "eco"
                                         tempSampleSex = "m"
-                                        tempAmslateSpecimen = "bl"
+                                        tempSampleSpecimen = "bl"
                                         tempSampleSpecID = "12"
                                         tempSampleAge = 5
                                     Case 2
                                         tempSampleOrganism = "sau"
                                         tempSampleSex = "f"
-                                        tempAmslateSpecimen = "ur"
+                                        tempSampleSpecimen = "ur"
                                         tempSampleSpecID = "11"
                                         tempSampleAge = 0 ' = "Neonato"
                                     Case 3
                                         tempSampleOrganism = "pae"
                                         tempSampleSex = "m"
-                                        tempAmslateSpecimen = "qc"
+                                        tempSampleSpecimen = "qc"
                                         tempSampleSpecID = "99"
                                         tempSampleAge = 8
                                     Case Else
                                         tempSampleOrganism = "eco"
                                         tempSampleSex = "f"
-                                        tempAmslateSpecimen = "bl"
+                                        tempSampleSpecimen = "bl"
                                         tempSampleSpecID = "12"
                                         tempSampleAge = 5
                                 End Select
@@ -123,7 +123,7 @@ ErrorHandler:
                                             Case "ORGANISM"
                                                 .Fields(clsFd).Value = tempSampleOrganism
                                             Case "SPEC_TYPE"
-                                                .Fields(clsFd).Value = tempAmslateSpecimen
+                                                .Fields(clsFd).Value = tempSampleSpecimen
                                             Case "SPEC_CODE"
                                                 .Fields(clsFd).Value = tempSampleSpecID
                                             Case "SEX"
