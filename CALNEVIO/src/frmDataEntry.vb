@@ -44,7 +44,7 @@ Namespace CALNEVIO
 #Region "Form Definition Variables"
     Dim m_DataEntryClinicalReportFormat As ClinicalReportFormat
 
-    Dim m_DataEntryDrugPanels(,) As Integer                  'This is the array for ddatamanagementrug panels for all test methods
+    Dim m_DataEntryDrugPanels(,) As Integer                  'This is the array for drug panels for all test methods
     Dim m_DataEntryDrugPanelsSelective(,) As Integer          'This is entire drug panel for selective antibiotic reporting
     ''' <summary>
     ''' Holds the subset of m_DataEntryDrugPanelsSelective currently shown, so it changes whenever
