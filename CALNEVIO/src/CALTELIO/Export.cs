@@ -352,7 +352,6 @@ namespace CALNEVIO.CALTELIO
                                                                           f => (f.dbName ?? "") == (TorroTec.CommonFields.Specimen.SpecimenDate ?? "")) + 1
                                 };
 
-                TorroTec.Criteria[] uuFilterInfo = filterInfo;
                 string argfilterName = "QUICK_ANALYSIS";
                 string argSummaryReportTemplatePath = Globals.ApplicationEGASP_MacroTemplatePath;
                 string argSummaryReportTemplateName = EgaspMacroName;
@@ -363,7 +362,7 @@ namespace CALNEVIO.CALTELIO
                 string argfileFormat = string.Empty;
 
                 modAnalysisRoutines.MacroAnalyses.ReadRunMacro(ref argfilterName, ref argSummaryReportTemplatePath, ref argSummaryReportTemplateName, ref argSummaryReportPresent, ref argfileFormat,
-                                                               ref argdefaultOutputFilePath, ref batchMode, ref inputFiles, ref uuFilterInfo, ref argOutputMode, ref outputFileInfo,
+                                                               ref argdefaultOutputFilePath, ref batchMode, ref inputFiles, ref filterInfo, ref argOutputMode, ref outputFileInfo,
                                                                -1, false, -1, 20, 20);
 
                 // Success is judged only by whether the export file exists once the macro has
