@@ -86,12 +86,12 @@ namespace CALNEVIO.INFECT_AMR
                 float higestAcceptableMIC = 2048;    // 21st dilution
                 // The defaults shown apply unless DefineAcceptableMicValues changes them.
                 DefineAcceptableMicValues(ref lowestAcceptableMIC, ref higestAcceptableMIC);
-                using (var pathogenLabConfigList = new SQLiteConnection(SQLite_Database.GetSQLiteConnectionString(outputFileInfo.FirstExportFilePath + outputFileInfo.FirstExportFileName)))
+                using (var analysisOutputConnection = new SQLiteConnection(SQLite_Database.GetSQLiteConnectionString(outputFileInfo.FirstExportFilePath + outputFileInfo.FirstExportFileName)))
                 {
-                    pathogenLabConfigList.Open();
+                    analysisOutputConnection.Open();
                     // Table "1 -" is read through the first reader, whose values the record treats
                     // as measurements. Both tables are ordered by ROW_IDX so that rows pair up.
-                    using (var ldtReader = new SQLiteCommand($"SELECT * FROM [1 - {Resources.IsolateListing}] ORDER BY [ROW_IDX]", pathogenLabConfigList))
+                    using (var ldtReader = new SQLiteCommand($"SELECT * FROM [1 - {Resources.IsolateListing}] ORDER BY [ROW_IDX]", analysisOutputConnection))
                     using (var ldtResults = ldtReader.ExecuteReader())
                     {
                         var measurementFields = new System.Collections.Generic.Dictionary<string, int>();
@@ -136,7 +136,7 @@ namespace CALNEVIO.INFECT_AMR
                             // The header is always written, even when no record qualifies.
                             outputFile.WriteLine(INFECT_AMR.INFECT_AMR_Record.GetHeader().ToLine(Constants.Delimiter.ToString(), false, "\"\""));
 
-                            using (var ldtReaderMeasurements = new SQLiteCommand($"SELECT * FROM [2 - {Resources.IsolateListing}] ORDER BY [ROW_IDX]", pathogenLabConfigList))
+                            using (var ldtReaderMeasurements = new SQLiteCommand($"SELECT * FROM [2 - {Resources.IsolateListing}] ORDER BY [ROW_IDX]", analysisOutputConnection))
                             using (var ldtResultsMeasurements = ldtReaderMeasurements.ExecuteReader())
                             {
                                 long recordCount = 0;
