@@ -97,7 +97,7 @@ namespace CALNEVIO
         /// Reads a zone diameter as a number: a leading relation sign (&lt;, &gt;, =) is dropped.
         /// False when no number remains.
         /// </summary>
-        internal static bool om(ref string theResultString, ref float theValue)
+        internal static bool TryParseZoneDiameter(ref string theResultString, ref float theValue)
         {
             string text = (theResultString ?? string.Empty).Trim().TrimStart('<', '>', '=').Trim();
             return float.TryParse(text, NumberStyles.Float, CultureInfo.InvariantCulture, out theValue);

@@ -447,9 +447,9 @@ namespace CALNEVIO
                 if (mic == 0)
                 {
                     float zoneValue = 0.0f;
-                    // For a zone, the value is parsed only through om. Anything it rejects ends as
+                    // For a zone, the value is parsed only through TryParseZoneDiameter. Anything it rejects ends as
                     // an unusable result.
-                    if (modAnalysisRoutines.om(ref DrugResultString, ref zoneValue))
+                    if (modAnalysisRoutines.TryParseZoneDiameter(ref DrugResultString, ref zoneValue))
                     {
                         // A zone of 0 is stored as 6. Only zones from 6 to 80 inclusive are
                         // accepted; "90" returns 0 with an empty string.
