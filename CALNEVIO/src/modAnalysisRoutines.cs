@@ -46,7 +46,7 @@ namespace CALNEVIO
             // Passed by reference to the tabulation and one-per-patient routines, which may move
             // it. The first-episode interval test and the EARSNet same-date test compare against
             // it.
-            DateTime uniqSpecimenDateOnsalDrugFirstTestR = DateTime.MinValue;
+            DateTime firstSpecimenDate = DateTime.MinValue;
             // Once set, further isolates of specimen type "12" (this flag) or "13" (the next one)
             // are not counted in the EARSNet branch. TallyIsolateOnePerPatient receives both flags
             // by reference.
@@ -834,16 +834,16 @@ namespace CALNEVIO
                                                     // curOrg and the prev values still hold the previous
                                                     // group at this point, since they are updated only
                                                     // after the record is handled.
-                                                    TabulatePreviousOrganismOrSummaryValue(conn, summary, thisSpecDateCurPri, ref thisSpecimenBaseline, itemFieldValue, itemFieldValue2, itemFieldValue3, firstRecord, ref uniqSpecimenDateOnsalDrugFirstTestR, curOrg, ref prevLabNumber, ref prevPatientNumber, ref prevResPheno, prevSummaryValue1, prevSummaryValue2, prevSummaryValue3, organismCodeCurR, sortFieldName2, sortFieldName3);
+                                                    TabulatePreviousOrganismOrSummaryValue(conn, summary, thisSpecDateCurPri, ref thisSpecimenBaseline, itemFieldValue, itemFieldValue2, itemFieldValue3, firstRecord, ref firstSpecimenDate, curOrg, ref prevLabNumber, ref prevPatientNumber, ref prevResPheno, prevSummaryValue1, prevSummaryValue2, prevSummaryValue3, organismCodeCurR, sortFieldName2, sortFieldName3);
                                                 }
                                                 else if (summaryRowLimits && thisOrganism.DynamicGroupCode != curOrg)
                                                 {
-                                                    TabulatePreviousOrganismOrSummaryValue(conn, summary, thisSpecDateCurPri, ref thisSpecimenBaseline, itemFieldValue, itemFieldValue2, itemFieldValue3, firstRecord, ref uniqSpecimenDateOnsalDrugFirstTestR, curOrg, ref prevLabNumber, ref prevPatientNumber, ref prevResPheno, prevSummaryValue1, prevSummaryValue2, prevSummaryValue3, organismCodeCurR, sortFieldName2, sortFieldName3);
+                                                    TabulatePreviousOrganismOrSummaryValue(conn, summary, thisSpecDateCurPri, ref thisSpecimenBaseline, itemFieldValue, itemFieldValue2, itemFieldValue3, firstRecord, ref firstSpecimenDate, curOrg, ref prevLabNumber, ref prevPatientNumber, ref prevResPheno, prevSummaryValue1, prevSummaryValue2, prevSummaryValue3, organismCodeCurR, sortFieldName2, sortFieldName3);
 
                                                 }
                                                 else if ((modDatabaseTools.SmartLowerCase(itemFieldValue) ?? "") != (modDatabaseTools.SmartLowerCase(prevSummaryValue1) ?? "") || (modDatabaseTools.SmartLowerCase(itemFieldValue2) ?? "") != (modDatabaseTools.SmartLowerCase(prevSummaryValue2) ?? "") || (modDatabaseTools.SmartLowerCase(itemFieldValue3) ?? "") != (modDatabaseTools.SmartLowerCase(prevSummaryValue3) ?? ""))
                                                 {
-                                                    TabulatePreviousOrganismOrSummaryValue(conn, summary, thisSpecDateCurPri, ref thisSpecimenBaseline, itemFieldValue, itemFieldValue2, itemFieldValue3, firstRecord, ref uniqSpecimenDateOnsalDrugFirstTestR, curOrg, ref prevLabNumber, ref prevPatientNumber, ref prevResPheno, prevSummaryValue1, prevSummaryValue2, prevSummaryValue3, organismCodeCurR, sortFieldName2, sortFieldName3);
+                                                    TabulatePreviousOrganismOrSummaryValue(conn, summary, thisSpecDateCurPri, ref thisSpecimenBaseline, itemFieldValue, itemFieldValue2, itemFieldValue3, firstRecord, ref firstSpecimenDate, curOrg, ref prevLabNumber, ref prevPatientNumber, ref prevResPheno, prevSummaryValue1, prevSummaryValue2, prevSummaryValue3, organismCodeCurR, sortFieldName2, sortFieldName3);
                                                 }
 
                                                 break;
@@ -856,7 +856,7 @@ namespace CALNEVIO
                                                 // sort.
                                                 if ((modDatabaseTools.SmartLowerCase(itemFieldValue) ?? "") != (modDatabaseTools.SmartLowerCase(prevSummaryValue1) ?? "") || (modDatabaseTools.SmartLowerCase(itemFieldValue2) ?? "") != (modDatabaseTools.SmartLowerCase(prevSummaryValue2) ?? "") || (modDatabaseTools.SmartLowerCase(itemFieldValue3) ?? "") != (modDatabaseTools.SmartLowerCase(prevSummaryValue3) ?? ""))
                                                 {
-                                                    TabulatePreviousOrganismOrSummaryValue(conn, summary, thisSpecDateCurPri, ref thisSpecimenBaseline, itemFieldValue, itemFieldValue2, itemFieldValue3, firstRecord, ref uniqSpecimenDateOnsalDrugFirstTestR, curOrg, ref prevLabNumber, ref prevPatientNumber, ref prevResPheno, prevSummaryValue1, prevSummaryValue2, prevSummaryValue3, organismCodeCurR, sortFieldName2, sortFieldName3);
+                                                    TabulatePreviousOrganismOrSummaryValue(conn, summary, thisSpecDateCurPri, ref thisSpecimenBaseline, itemFieldValue, itemFieldValue2, itemFieldValue3, firstRecord, ref firstSpecimenDate, curOrg, ref prevLabNumber, ref prevPatientNumber, ref prevResPheno, prevSummaryValue1, prevSummaryValue2, prevSummaryValue3, organismCodeCurR, sortFieldName2, sortFieldName3);
 
                                                 }
 
@@ -870,7 +870,7 @@ namespace CALNEVIO
                                         // organism, or of group code when a group file is used.
                                         if (!summaryRowLimits && thisOrganism.Code != curOrg || summaryRowLimits && thisOrganism.DynamicGroupCode != curOrg)
                                         {
-                                            TabulatePreviousOrganismOrSummaryValue(conn, summary, thisSpecDateCurPri, ref thisSpecimenBaseline, itemFieldValue, itemFieldValue2, itemFieldValue3, firstRecord, ref uniqSpecimenDateOnsalDrugFirstTestR, curOrg, ref prevLabNumber, ref prevPatientNumber, ref prevResPheno, prevSummaryValue1, prevSummaryValue2, prevSummaryValue3, organismCodeCurR, sortFieldName2, sortFieldName3);
+                                            TabulatePreviousOrganismOrSummaryValue(conn, summary, thisSpecDateCurPri, ref thisSpecimenBaseline, itemFieldValue, itemFieldValue2, itemFieldValue3, firstRecord, ref firstSpecimenDate, curOrg, ref prevLabNumber, ref prevPatientNumber, ref prevResPheno, prevSummaryValue1, prevSummaryValue2, prevSummaryValue3, organismCodeCurR, sortFieldName2, sortFieldName3);
                                         }
 
                                         // Date and column index are cleared for each record here,
@@ -1206,7 +1206,7 @@ namespace CALNEVIO
                                                 // A specimen type that is not a number gives species
                                                 // type 0.
                                                 int.TryParse(tempStrLngP, out speciesType);
-                                                TallyIsolateOnePerPatient(conn, selectReader, thisOrganism, summaryColumnIndexNum, analysisExpertRules_ThisOrg, speciesType, thisSpecDateCurPri, ref uniqSpecimenDateOnsalDrugFirstTestR, ref firstPrimaryIsolateFound, ref firstTherapyIsolateFound, AnalysisRequiresAntibioticInterpretations, newPatientOnSort);
+                                                TallyIsolateOnePerPatient(conn, selectReader, thisOrganism, summaryColumnIndexNum, analysisExpertRules_ThisOrg, speciesType, thisSpecDateCurPri, ref firstSpecimenDate, ref firstPrimaryIsolateFound, ref firstTherapyIsolateFound, AnalysisRequiresAntibioticInterpretations, newPatientOnSort);
                                             }
                                             else if (Globals.s_analysisOptions.AnalysisDuplicateUnit == AnalysisOptions.AnalysisDuplicateUnitModes.ByTimeIntervalOrPhenotype)
                                             {
@@ -1234,7 +1234,7 @@ namespace CALNEVIO
                                                         }
                                                         else
                                                         {
-                                                            if (thisSpecDateCurPri != DateTime.MinValue && uniqSpecimenDateOnsalDrugFirstTestR != DateTime.MinValue && Microsoft.VisualBasic.DateAndTime.DateDiff(Microsoft.VisualBasic.DateInterval.Day, uniqSpecimenDateOnsalDrugFirstTestR, thisSpecDateCurPri, Microsoft.VisualBasic.FirstDayOfWeek.Sunday, Microsoft.VisualBasic.FirstWeekOfYear.Jan1) >= Globals.s_analysisOptions.EpisodeIntervalFirst)
+                                                            if (thisSpecDateCurPri != DateTime.MinValue && firstSpecimenDate != DateTime.MinValue && Microsoft.VisualBasic.DateAndTime.DateDiff(Microsoft.VisualBasic.DateInterval.Day, firstSpecimenDate, thisSpecDateCurPri, Microsoft.VisualBasic.FirstDayOfWeek.Sunday, Microsoft.VisualBasic.FirstWeekOfYear.Jan1) >= Globals.s_analysisOptions.EpisodeIntervalFirst)
                                                                 newIsolateDuringEpisode = true;
                                                         }
                                                     }
@@ -1253,7 +1253,7 @@ namespace CALNEVIO
                                                     {
                                                         int speciesType;
                                                         int.TryParse(tempStrLngP, out speciesType);
-                                                        TallyIsolateOnePerPatient(conn, selectReader, thisOrganism, summaryColumnIndexNum, analysisExpertRules_ThisOrg, speciesType, thisSpecDateCurPri, ref uniqSpecimenDateOnsalDrugFirstTestR, ref firstPrimaryIsolateFound, ref firstTherapyIsolateFound, AnalysisRequiresAntibioticInterpretations, newPatientOnSort);
+                                                        TallyIsolateOnePerPatient(conn, selectReader, thisOrganism, summaryColumnIndexNum, analysisExpertRules_ThisOrg, speciesType, thisSpecDateCurPri, ref firstSpecimenDate, ref firstPrimaryIsolateFound, ref firstTherapyIsolateFound, AnalysisRequiresAntibioticInterpretations, newPatientOnSort);
                                                     }
                                                 }
                                                 else // EARSNet
@@ -1262,7 +1262,7 @@ namespace CALNEVIO
                                                     // are considered. Of those, the first of specimen
                                                     // type "12" and the first of type "13" are counted
                                                     // and processed; other types are not.
-                                                    if (thisSpecDateCurPri != DateTime.MinValue && thisSpecDateCurPri == uniqSpecimenDateOnsalDrugFirstTestR)
+                                                    if (thisSpecDateCurPri != DateTime.MinValue && thisSpecDateCurPri == firstSpecimenDate)
                                                     {
                                                         bool newIsolateBasedOnType = false;
 
