@@ -1242,11 +1242,11 @@ namespace CALNEVIO
                                                     // New isolate based on phenotype
                                                     if (Globals.s_analysisOptions.PhenotypeDefinitionUse)
                                                     {
-                                                        bool testUceslfC = false, testcpid = false;
+                                                        bool updateMissings = false, updateIntermediates = false;
                                                         // ThisPhenotypeSame compares the previous and
-                                                        // current phenotypes, with both test flags passed in
+                                                        // current phenotypes, with both update flags passed in
                                                         // as false.
-                                                        newIsolateBasedOnPhenotype = !ThisPhenotypeSame(ref prevResPheno, ref currentResistancePhenotype, ref testUceslfC, ref testcpid);
+                                                        newIsolateBasedOnPhenotype = !ThisPhenotypeSame(ref prevResPheno, ref currentResistancePhenotype, ref updateMissings, ref updateIntermediates);
                                                     }
 
                                                     if (newIsolateDuringEpisode || newIsolateBasedOnPhenotype)
