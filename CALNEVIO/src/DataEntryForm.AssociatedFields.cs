@@ -563,7 +563,7 @@ namespace CALNEVIO
 				int _CurrentDataEntryField = CurrentDataEntryField;
 				DataField[] _DataEntryFields = DataEntryFields;
 				string _Description = DynamicTranslator.DataField(field.Description);
-				string OripinType = OriginType;
+				string originType = OriginType;
 				bool _forMakingGlassResCode = false;
 				string OrgCode = _dataEntryOrg.Code;
 				DoubleBufferedDataGridView dummyGridView = null;
@@ -577,7 +577,7 @@ namespace CALNEVIO
 					CodeValueListBox,
 					Conversions.ToString(ListLengthBox.SelectedItem),
 					ref field.dbLength,
-					ref OripinType,
+					ref originType,
 					ref _forMakingGlassResCode,
 					ref OrgCode,
 					standardTextBoxLabels,
@@ -588,7 +588,7 @@ namespace CALNEVIO
 				// changes made by UpdateValueList reach the form state.
 				CurrentDataEntryField = _CurrentDataEntryField;
 				DataEntryFields = _DataEntryFields;
-				OriginType = OripinType;
+				OriginType = originType;
 				_dataEntryOrg.Code = OrgCode;
 
 				IsolateDisplayGrid.BeginEdit(true);
