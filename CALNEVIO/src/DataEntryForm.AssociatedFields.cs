@@ -428,10 +428,10 @@ namespace CALNEVIO
 				case var _ when (fieldName ?? "") == (CommonFields.Microbiology.ESBL ?? ""):
 					DataEntryElretiaEsbl = string.Empty;
 
-					int _cmpLen = Information.UBound(DataEntryFields, 1);
+					int fieldsToScanForBlee = Information.UBound(DataEntryFields, 1);
 					// The scan starts at index 1 and runs up to UBound inclusive, so the entry at
 					// index 0 is never examined.
-					for (int countx = 1; countx <= _cmpLen; countx++)
+					for (int countx = 1; countx <= fieldsToScanForBlee; countx++)
 					{
 						bool ForceExit = false;
 						switch ((DataEntryFields[countx].dbName ?? ""))
@@ -486,8 +486,8 @@ namespace CALNEVIO
 				case "X_BLEE":
 					DataEntryElretiaEsbl = gridText;
 
-					int bleeFieldCount = Information.UBound(DataEntryFields, 1);
-					for (int countx = 1; countx <= bleeFieldCount; countx++)
+					int fieldsToScanForEsbl = Information.UBound(DataEntryFields, 1);
+					for (int countx = 1; countx <= fieldsToScanForEsbl; countx++)
 					{
 						bool ForceExit = false;
 						switch ((DataEntryFields[countx].dbName ?? ""))
