@@ -843,15 +843,15 @@ namespace CALNEVIO
 							var locType = DataEntryLocationType;
 							var specCode = DataEntrySpecimenCodeNumber;
 							var cvLB = CodeValueListBox;
-							var cddgv = CodeDataGridView;
-							bool result = modAnalysisRoutines.CheckValidEntry(ref currentCellContents, ref dataFieldNumber, ref valid, ref editCode, ref rejectEntry, ref df, ref inst, ref dept, ref locType, ref specCode, ref _dataEntryOrg, startDate, endDate, ref cvLB, ref cddgv);
+							var codeDataGrid = CodeDataGridView;
+							bool result = modAnalysisRoutines.CheckValidEntry(ref currentCellContents, ref dataFieldNumber, ref valid, ref editCode, ref rejectEntry, ref df, ref inst, ref dept, ref locType, ref specCode, ref _dataEntryOrg, startDate, endDate, ref cvLB, ref codeDataGrid);
 							DataEntryFields = df;
 							DataEntryInstitution = inst;
 							DataEntryDepartment = dept;
 							DataEntryLocationType = locType;
 							DataEntrySpecimenCodeNumber = specCode;
 							CodeValueListBox = cvLB;
-							CodeDataGridView = cddgv;
+							CodeDataGridView = codeDataGrid;
 							return result;
 						}
 
