@@ -133,8 +133,8 @@ namespace CALNEVIO
 				int y = 0;
 				int count = 0;
 				string[] values = System.Array.Empty<string>();
-				string th = string.Empty;
-				string thtwo = string.Empty;
+				string strVerb = string.Empty;
+				string strInterpretation = string.Empty;
 				{
 					Int32 tempLoopVar_x = Information.UBound(TheDrugCriteriaAbridged, 1);
 					x = 1;
@@ -147,7 +147,7 @@ namespace CALNEVIO
 						// With UBound 6, count is (6-2)/2 = 2, so the pairs sit at 2,3 and 4,5.
 						// Integer division drops an unpaired trailing field.
 						count = (Information.UBound(values, 1) - 2) / 2;
-						string strdl = string.Empty;
+						string strCriterion = string.Empty;
 						{
 							Int32 tempLoopVar_y = count;
 							y = 1;
@@ -160,69 +160,69 @@ namespace CALNEVIO
 								switch (crit)
 								{
 									case 0:
-										th = "=";
-										thtwo = "R";
+										strVerb = "=";
+										strInterpretation = "R";
 										break;
 									case 1:
-										th = "=";
-										thtwo = "I";
+										strVerb = "=";
+										strInterpretation = "I";
 										break;
 									case 2:
-										th = "=";
-										thtwo = "S";
+										strVerb = "=";
+										strInterpretation = "S";
 										break;
 									case 3:
-										th = "=";
-										thtwo = "NS";
+										strVerb = "=";
+										strInterpretation = "NS";
 										break;
 									case 4:
-										th = "=";
-										thtwo = "NR";
+										strVerb = "=";
+										strInterpretation = "NR";
 										break;
 									case 5:
-										th = ">";
+										strVerb = ">";
 										// ToString follows the current culture. Commas are swapped
 										// for dots so that "0,5" is written as "0.5".
-										thtwo = n.ToString().Replace(",", ".");
+										strInterpretation = n.ToString().Replace(",", ".");
 										break;
 									case 6:
-										th = "<";
-										thtwo = n.ToString().Replace(",", ".");
+										strVerb = "<";
+										strInterpretation = n.ToString().Replace(",", ".");
 										break;
 									case 7:
-										th = "=";
-										thtwo = n.ToString().Replace(",", ".");
+										strVerb = "=";
+										strInterpretation = n.ToString().Replace(",", ".");
 										break;
 									case 8:
-										th = ">=";
-										thtwo = n.ToString().Replace(",", ".");
+										strVerb = ">=";
+										strInterpretation = n.ToString().Replace(",", ".");
 										break;
 									case 9:
-										th = "<=";
-										thtwo = n.ToString().Replace(",", ".");
+										strVerb = "<=";
+										strInterpretation = n.ToString().Replace(",", ".");
 										break;
 									case 10:
-										th = "=";
-										thtwo = "TESTED";
+										strVerb = "=";
+										strInterpretation = "TESTED";
 										break;
 									case 11:
-										th = "=";
-										thtwo = "NOT_TESTED";
+										strVerb = "=";
+										strInterpretation = "NOT_TESTED";
 										break;
 								}
-								strdl = string.Concat(strdl, th, thtwo);
+								strCriterion = string.Concat(strCriterion, strVerb, strInterpretation);
 								// Pairs are joined with commas and no comma is added at the end,
 								// e.g. "=R,<=2".
 								if (y < count)
 								{
-									strdl += ",";
+									strCriterion += ",";
 								}
 								y += 1;
 							}
 						}
 						// The criteria text follows the drug code directly with no separator.
 						// AntibioticNumber must be a valid index into s_labDrugs.
-						outputStream.WriteLine(string.Concat("Antibiotics: ", Globals.s_labDrugs[theCriteria.AntibioticNumber].DrugCodeComplete, strdl));
+						outputStream.WriteLine(string.Concat("Antibiotics: ", Globals.s_labDrugs[theCriteria.AntibioticNumber].DrugCodeComplete, strCriterion));
 						x += 1;
 					}
 				}
