@@ -127,7 +127,6 @@ namespace CALNEVIO
         public static bool s_twoByteSystem;
         public static bool s_arabicSystem;
         public static bool s_narmsLab;
-        public static bool s_fensatixLab;
 
         #endregion
 

@@ -245,7 +245,7 @@ namespace CALNEVIO
             {
                 string typeString = organisms[x].TypeString;
                 string level = "ORGTYPE";
-                string species = CodeLookup.FindSpecies(ref typeString, ref level, Globals.s_currentOrganismsTable, Globals.s_fensatixLab);
+                string species = CodeLookup.FindSpecies(ref typeString, ref level, Globals.s_currentOrganismsTable, Globals.s_narmsLab);
                 organisms[x].TypeString = typeString;
                 return species;
             }
@@ -254,7 +254,7 @@ namespace CALNEVIO
             {
                 string code = organisms[x].Code;
                 string level = "GROUP";
-                string species = CodeLookup.FindSpecies(ref code, ref level, Globals.s_currentOrganismsTable, Globals.s_fensatixLab);
+                string species = CodeLookup.FindSpecies(ref code, ref level, Globals.s_currentOrganismsTable, Globals.s_narmsLab);
                 organisms[x].Code = code;
                 return species;
             }
@@ -263,7 +263,7 @@ namespace CALNEVIO
             {
                 string code = organisms[x].Code;
                 string level = "SUB_GROUP";
-                string species = CodeLookup.FindSpecies(ref code, ref level, Globals.s_currentOrganismsTable, Globals.s_fensatixLab);
+                string species = CodeLookup.FindSpecies(ref code, ref level, Globals.s_currentOrganismsTable, Globals.s_narmsLab);
                 organisms[x].Code = code;
                 return species;
             }
@@ -272,7 +272,7 @@ namespace CALNEVIO
             {
                 string code = organisms[x].Code;
                 string level = "SPECIES";
-                string species = CodeLookup.FindSpecies(ref code, ref level, Globals.s_currentOrganismsTable, Globals.s_fensatixLab);
+                string species = CodeLookup.FindSpecies(ref code, ref level, Globals.s_currentOrganismsTable, Globals.s_narmsLab);
                 organisms[x].Code = code;
                 return species;
             }
@@ -281,7 +281,7 @@ namespace CALNEVIO
             {
                 string code = organisms[x].Code;
                 string level = "COMMON_COMMENSAL";
-                string species = CodeLookup.FindSpecies(ref code, ref level, Globals.s_currentOrganismsTable, Globals.s_fensatixLab);
+                string species = CodeLookup.FindSpecies(ref code, ref level, Globals.s_currentOrganismsTable, Globals.s_narmsLab);
                 organisms[x].Code = code;
                 return species;
             }
@@ -290,7 +290,7 @@ namespace CALNEVIO
             {
                 string code = organisms[x].Code;
                 string level = "GENUS";
-                string species = CodeLookup.FindSpecies(ref code, ref level, Globals.s_currentOrganismsTable, Globals.s_fensatixLab);
+                string species = CodeLookup.FindSpecies(ref code, ref level, Globals.s_currentOrganismsTable, Globals.s_narmsLab);
                 organisms[x].Code = code;
                 return species;
             }
@@ -305,7 +305,7 @@ namespace CALNEVIO
                     string allUseCode = "ALL";
                     // ALL passes an empty code with level "ALL" to list every species in the
                     // current organisms table.
-                    stringList.AddRange(CodeLookup.FindSpecies(ref allCode, ref allUseCode, Globals.s_currentOrganismsTable, Globals.s_fensatixLab).Split(Conversions.ToChar("\t")));
+                    stringList.AddRange(CodeLookup.FindSpecies(ref allCode, ref allUseCode, Globals.s_currentOrganismsTable, Globals.s_narmsLab).Split(Conversions.ToChar("\t")));
                 }
                 else if (organismCode == (TorroTec.OrganismGroups.GramPositiveOrganisms.Code ?? "") || organismCode == (TorroTec.OrganismGroups.GramNegativeOrganisms.Code ?? "") || organismCode == (TorroTec.OrganismGroups.Anaerobes.Code ?? "") || organismCode == (TorroTec.OrganismGroups.Mycobacteria.Code ?? "") || organismCode == (TorroTec.OrganismGroups.Fungi.Code ?? "") || organismCode == (TorroTec.OrganismGroups.Parasites.Code ?? "") || organismCode == (TorroTec.OrganismGroups.OtherBacteria.Code ?? "") || organismCode == (TorroTec.OrganismGroups.OtherOrganisms.Code ?? ""))
                 {
