@@ -22,7 +22,7 @@ namespace CALNEVIO
 			NewIsolateExpertRule.Initialize();
 			ExpertRule DataEntryIsolateExpertRule = default;
 			DataEntryIsolateExpertRule.Initialize();
-			var expertAntiepileptics = Array.Empty<string>();
+			var interpretationChanges = Array.Empty<string>();
 			var expertAntibiotics = Array.Empty<bool>();
 
 			EntryAvailable = false;
@@ -84,15 +84,15 @@ namespace CALNEVIO
 			{
 				if (Globals.s_ifUseExpertRulesDataEntry)
 				{
-					expertAntiepileptics = new string[1];
+					interpretationChanges = new string[1];
 
 					for (int C = 1, loopTo = Microsoft.VisualBasic.Information.UBound(DataEntryDrugs, 1); C <= loopTo; C++)
 					{
 						ref CurrentDrug CurDrg = ref DataEntryCurrentDrugs[C];
 						if ((CurDrg.TestInterpretationRaw ?? "") != (CurDrg.TestInterpretationExpert ?? ""))
 						{
-							Array.Resize(ref expertAntiepileptics, expertAntiepileptics.Length + 1);
-							expertAntiepileptics[expertAntiepileptics.Length - 1] = $"{DataEntryDrugs[C].DrugNameComplete}: {CurDrg.TestInterpretationRaw} -> {CurDrg.TestInterpretationExpert}";
+							Array.Resize(ref interpretationChanges, interpretationChanges.Length + 1);
+							interpretationChanges[interpretationChanges.Length - 1] = $"{DataEntryDrugs[C].DrugNameComplete}: {CurDrg.TestInterpretationRaw} -> {CurDrg.TestInterpretationExpert}";
 						}
 					}
 
@@ -135,7 +135,7 @@ namespace CALNEVIO
 					}
 				}
 
-				using var savedIsolateOptions = new SaveIsolateOptions(DataEntryOrigin, ok, expertAntiepileptics, expertRulesDataEntry);
+				using var savedIsolateOptions = new SaveIsolateOptions(DataEntryOrigin, ok, interpretationChanges, expertRulesDataEntry);
 
 				if (FormHelper.ShowModalChild(this, savedIsolateOptions, false, FormStartPosition.CenterParent) == DialogResult.OK)
 				{
