@@ -423,7 +423,7 @@ namespace CALNEVIO
         /// <summary>
         /// Prints the drug table two results per line, left and right column. When not printing
         /// from screen, results come from the reader. Penicillin for spn and oxacillin for sau,
-        /// sep, scn and sap get special handling. em_d marks the drugs to print.
+        /// sep, scn and sap get special handling. printAntibiotic marks the drugs to print.
         /// </summary>
         private static void PrintAntibioticResultsFromDataReader(PrintDataContainer printerData, bool ifSelectiveAntibioticReporting, bool thePrintFromScreen, Drug[] theClinicalReportDrugs, ref int[] applicableExpertRules, ExpertRule[] theExpertRulesAlerts, ExpertRule[] theExpertRulesAbxInterpretation, ExpertRule[] theExpertRulesAbxReporting, DataField[] theClinicalReportFields, DataFieldOtherInfo[] theClinicalReportFieldsOtherInfo, CurrentDrug[] theClinicalReportCurrentDrugs, IDataReader reader, Organism organism, int theCurrentPanelNumber, int[,] theDrugPanelsSelective)
         {
@@ -460,14 +460,14 @@ namespace CALNEVIO
             bool[] IfIncludeAntibioticInReport = Array.Empty<bool>();
 
             // By default every drug prints. Selective reporting below can clear entries.
-            bool[] em_d = new bool[Information.UBound(theClinicalReportDrugs, 1) + 1];
+            bool[] printAntibiotic = new bool[Information.UBound(theClinicalReportDrugs, 1) + 1];
 
             // By default, don't exclude any drug from being printed in the report
             {
                 int loopTo = Information.UBound(theClinicalReportDrugs, 1);
                 for (x = 1; x <= loopTo; x++)
                 {
-                    em_d[x] = true;
+                    printAntibiotic[x] = true;
                 }
             }
 
@@ -521,7 +521,7 @@ namespace CALNEVIO
             // Otherwise every drug with a result prints.
             if (Globals.s_ifUseExpertRulesDataEntry & ifSelectiveAntibioticReporting)
             {
-                GetSelectiveAntibioticsForReportFromDataReader(ref theExpertRulesAbxReporting, ref em_d, ref thePrintFromScreen, ref theClinicalReportFields, ref theClinicalReportFieldsOtherInfo, reader, null, ref organism, ref theClinicalReportDrugs, ref theClinicalReportCurrentDrugs, ref theCurrentPanelNumber, ref theDrugPanelsSelective);
+                GetSelectiveAntibioticsForReportFromDataReader(ref theExpertRulesAbxReporting, ref printAntibiotic, ref thePrintFromScreen, ref theClinicalReportFields, ref theClinicalReportFieldsOtherInfo, reader, null, ref organism, ref theClinicalReportDrugs, ref theClinicalReportCurrentDrugs, ref theCurrentPanelNumber, ref theDrugPanelsSelective);
             }
 
             ResultCount = 0;
@@ -546,7 +546,7 @@ namespace CALNEVIO
                 int loopTo2 = Information.UBound(theClinicalReportDrugs, 1);
                 for (nPtz = 1; nPtz <= loopTo2; nPtz++)
                 {
-                    if (em_d[nPtz])
+                    if (printAntibiotic[nPtz])
                     {
                         string TheResult;
                         string TheInterpretation;
