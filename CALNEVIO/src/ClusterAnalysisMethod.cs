@@ -42,7 +42,7 @@ namespace CALNEVIO
         Spatial = SpaceTimePoisson,
         Prospective = TemporalPoisson,
         TemporalSpatial = SpaceTimeUniform,
-        PrositoryTemporal = TemporalUniform,
+        ProspectiveTemporal = TemporalUniform,
         Purely_Temporal = SpatialMultinomial,
         NormalProb = TemporalMultinomial,
         BernoulliDistModel = SpaceTimeMultinomial,

@@ -388,7 +388,7 @@ namespace CALNEVIO
                             case ClusterAnalysisMethod.Spatial:
                             case ClusterAnalysisMethod.Prospective:
                             case ClusterAnalysisMethod.TemporalSpatial:
-                            case ClusterAnalysisMethod.PrositoryTemporal:
+                            case ClusterAnalysisMethod.ProspectiveTemporal:
                             case ClusterAnalysisMethod.Purely_Temporal:
                             case ClusterAnalysisMethod.SpaceTimePermutation:
                             case ClusterAnalysisMethod.NormalProb:
@@ -420,9 +420,9 @@ namespace CALNEVIO
                                                 break;
                                             }
 
-                                        case var case3 when case3 == Globals.s_clusterDetectionAlgorithms[(int)ClusterAnalysisMethod.PrositoryTemporal]:
+                                        case var case3 when case3 == Globals.s_clusterDetectionAlgorithms[(int)ClusterAnalysisMethod.ProspectiveTemporal]:
                                             {
-                                                strTmp = Globals.s_clusterDetectionAlgorithms[(int)ClusterAnalysisMethod.PrositoryTemporal];
+                                                strTmp = Globals.s_clusterDetectionAlgorithms[(int)ClusterAnalysisMethod.ProspectiveTemporal];
                                                 break;
                                             }
 
