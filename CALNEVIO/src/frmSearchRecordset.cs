@@ -90,20 +90,20 @@ namespace CALNEVIO
 
         private void frmSearchRecordset_Load(object eventSender, EventArgs eventArgs)
         {
-            var saThis = SearchTextBox;
-            saThis.Text = PreviousSearch;
+            var searchTextBox = SearchTextBox;
+            searchTextBox.Text = PreviousSearch;
             // Caret at the end so typing extends the remembered text.
-            saThis.SelectionStart = Strings.Len(saThis.Text);
+            searchTextBox.SelectionStart = Strings.Len(searchTextBox.Text);
             this.Text = Resources.Search + ":  " + _fieldCaption;
-            var ldThis = cmbMatchCriteria1;
-            ldThis.Items.Add(Resources.SearchInTheCurrentFieldOnly);
-            ldThis.Items.Add(Resources.SearchInAllFields);
-            ldThis.SelectedIndex = 1;
-            var leThis = cmbMatchCriteria2;
+            var matchCriteria1 = cmbMatchCriteria1;
+            matchCriteria1.Items.Add(Resources.SearchInTheCurrentFieldOnly);
+            matchCriteria1.Items.Add(Resources.SearchInAllFields);
+            matchCriteria1.SelectedIndex = 1;
+            var matchCriteria2 = cmbMatchCriteria2;
 
-            leThis.Items.Add(Resources.MatchWithPartOfTheField);
-            leThis.Items.Add(Resources.MatchWithTheCompleteField);
-            leThis.SelectedIndex = 0;
+            matchCriteria2.Items.Add(Resources.MatchWithPartOfTheField);
+            matchCriteria2.Items.Add(Resources.MatchWithTheCompleteField);
+            matchCriteria2.SelectedIndex = 0;
         }
 
         private void frmSearchRecordset_FormClosed(object eventSender, FormClosedEventArgs eventArgs)
