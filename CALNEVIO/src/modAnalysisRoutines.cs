@@ -976,25 +976,25 @@ namespace CALNEVIO
                                             // has exactly one entry.
                                             analysisExpertRules_ThisOrg = new ExpertRule[Microsoft.VisualBasic.Information.UBound((System.Array)analysisExpertRules, 1) + 1];
                                             analysisExpertRulesCount = 0;
-                                            var until5 = Microsoft.VisualBasic.Information.UBound((System.Array)analysisExpertRules, 1);
-                                            for (i = 1; i <= until5; i++)
+                                            var lastRule = Microsoft.VisualBasic.Information.UBound((System.Array)analysisExpertRules, 1);
+                                            for (i = 1; i <= lastRule; i++)
                                             {
                                                 ref ExpertRule thisER = ref analysisExpertRules[i];
-                                                int elc;
+                                                int criterionIndex;
                                                 bool expertRuleOrg = ExpertRules.CheckExpertRuleOrganism(analysisExpertRules[i], thisOrganism);
 
                                                 // Each criterion is compared with every reader
                                                 // column name, so the work grows with criteria times
                                                 // columns on every organism change.
-                                                for (elc = 1; elc <= analysisExpertRules[i].Criteria.Count() - 1; elc++)
+                                                for (criterionIndex = 1; criterionIndex <= analysisExpertRules[i].Criteria.Count() - 1; criterionIndex++)
                                                 {
                                                     int fieldIndex;
-                                                    int quickTest = (selectReader.FieldCount - 1);
-                                                    for (fieldIndex = 0; fieldIndex <= quickTest; fieldIndex++)
+                                                    int lastFieldIndex = (selectReader.FieldCount - 1);
+                                                    for (fieldIndex = 0; fieldIndex <= lastFieldIndex; fieldIndex++)
                                                     {
-                                                        if ((Globals.s_labDataFields[analysisExpertRules[i].Criteria[elc].VariableFieldNumber].dbName ?? "") == (selectReader.GetName(fieldIndex) ?? ""))
+                                                        if ((Globals.s_labDataFields[analysisExpertRules[i].Criteria[criterionIndex].VariableFieldNumber].dbName ?? "") == (selectReader.GetName(fieldIndex) ?? ""))
                                                         {
-                                                            analysisExpertRules[i].Criteria[elc].CriteriaFoundInFile = true;
+                                                            analysisExpertRules[i].Criteria[criterionIndex].CriteriaFoundInFile = true;
                                                             break;
                                                         }
                                                     }
@@ -1048,13 +1048,13 @@ namespace CALNEVIO
                                             if (processThisIsolate)
                                             {
                                                 bool drugHasResult = false;
-                                                int fdr;
-                                                int quickTest = Globals.s_labDrugs.Count() - 1;
+                                                int drugIndex;
+                                                int lastDrugIndex = Globals.s_labDrugs.Count() - 1;
                                                 // Drug columns are read by their complete drug code,
                                                 // from index 1 to the last entry.
-                                                for (fdr = 1; fdr <= quickTest; fdr++)
+                                                for (drugIndex = 1; drugIndex <= lastDrugIndex; drugIndex++)
                                                 {
-                                                    string columnName = Globals.s_labDrugs[fdr].DrugCodeComplete;
+                                                    string columnName = Globals.s_labDrugs[drugIndex].DrugCodeComplete;
                                                     string drugResult = DatabaseHelper.NullSafeString(selectReader[columnName]);
                                                     if (!string.IsNullOrEmpty(drugResult))
                                                     {
