@@ -179,10 +179,10 @@ namespace CALNEVIO
                         // result value is 0 has no entry and keeps its existing interpretation.
                         for (int ii = 1; ii <= Information.UBound(DataEntryCurrentDrugs, 1); ii++)
                         {
-                            // gg refers to the array element itself, so assignments through gg and
+                            // resultBp refers to the array element itself, so assignments through resultBp and
                             // through DataEntryCurrentDrugs[ii] change the same entry.
-                            ref var gg = ref DataEntryCurrentDrugs[ii];
-                            if (gg.TestResultValue != 0f)
+                            ref var resultBp = ref DataEntryCurrentDrugs[ii];
+                            if (resultBp.TestResultValue != 0f)
                             {
                                 // For human origin, only breakpoints of type Human are evaluated,
                                 // both the drug's own and any additional ones. Other origins
@@ -190,27 +190,27 @@ namespace CALNEVIO
                                 if (DataEntryOrigin == "h")
                                 {
                                     // use other method to get raw interpretation when appropriate and when available 
-                                    if (gg.BreakpointType.Equals("Human", StringComparison.InvariantCultureIgnoreCase))
-                                        gg.TestInterpretationRaw = modAnalysisRoutines.GetRawInterpretation(ref gg.TestResultValue, ref gg.TestResultString, DataEntryDrugs[ii].TestMethod, ref gg.LowBreakPoint, ref gg.HighBreakPoint, gg.BreakpointType, !string.IsNullOrEmpty(gg.SDD_Range));
+                                    if (resultBp.BreakpointType.Equals("Human", StringComparison.InvariantCultureIgnoreCase))
+                                        resultBp.TestInterpretationRaw = modAnalysisRoutines.GetRawInterpretation(ref resultBp.TestResultValue, ref resultBp.TestResultString, DataEntryDrugs[ii].TestMethod, ref resultBp.LowBreakPoint, ref resultBp.HighBreakPoint, resultBp.BreakpointType, !string.IsNullOrEmpty(resultBp.SDD_Range));
                                     for (int jj = 1; jj <= Information.UBound(DataEntryAdditionalBreakpoints, 1); jj++)
                                     {
                                         // Each additional breakpoint for this drug adds its result
                                         // to the raw interpretation after a comma. A base result A
                                         // plus one extra breakpoint result B gives "A,B".
                                         if (DataEntryAdditionalBreakpoints[jj].BreakpointType.Equals("Human", StringComparison.InvariantCultureIgnoreCase) && DataEntryAdditionalBreakpoints[jj].DrugNumber == ii)
-                                            DataEntryCurrentDrugs[ii].TestInterpretationRaw = $"{DataEntryCurrentDrugs[ii].TestInterpretationRaw},{modAnalysisRoutines.GetRawInterpretation(ref gg.TestResultValue, ref gg.TestResultString, DataEntryDrugs[ii].TestMethod, ref DataEntryAdditionalBreakpoints[jj].LowBreakPoint, ref DataEntryAdditionalBreakpoints[jj].HighBreakPoint, gg.BreakpointType, !string.IsNullOrEmpty(DataEntryAdditionalBreakpoints[jj].SDD_Range))}";
+                                            DataEntryCurrentDrugs[ii].TestInterpretationRaw = $"{DataEntryCurrentDrugs[ii].TestInterpretationRaw},{modAnalysisRoutines.GetRawInterpretation(ref resultBp.TestResultValue, ref resultBp.TestResultString, DataEntryDrugs[ii].TestMethod, ref DataEntryAdditionalBreakpoints[jj].LowBreakPoint, ref DataEntryAdditionalBreakpoints[jj].HighBreakPoint, resultBp.BreakpointType, !string.IsNullOrEmpty(DataEntryAdditionalBreakpoints[jj].SDD_Range))}";
                                     }
                                 }
                                 else
                                 {
-                                    gg.TestInterpretationRaw = modAnalysisRoutines.GetRawInterpretation(ref gg.TestResultValue, ref gg.TestResultString, DataEntryDrugs[ii].TestMethod, ref gg.LowBreakPoint, ref gg.HighBreakPoint, gg.BreakpointType, !string.IsNullOrEmpty(gg.SDD_Range));
+                                    resultBp.TestInterpretationRaw = modAnalysisRoutines.GetRawInterpretation(ref resultBp.TestResultValue, ref resultBp.TestResultString, DataEntryDrugs[ii].TestMethod, ref resultBp.LowBreakPoint, ref resultBp.HighBreakPoint, resultBp.BreakpointType, !string.IsNullOrEmpty(resultBp.SDD_Range));
 
                                     for (int jj = 1; jj <= Information.UBound(DataEntryAdditionalBreakpoints, 1); jj++)
                                     {
                                         // Additional breakpoints are matched on DrugNumber, which
                                         // uses the same 1-based index as the current drug array.
                                         if (DataEntryAdditionalBreakpoints[jj].DrugNumber == ii)
-                                            DataEntryCurrentDrugs[ii].TestInterpretationRaw = $"{DataEntryCurrentDrugs[ii].TestInterpretationRaw},{modAnalysisRoutines.GetRawInterpretation(ref gg.TestResultValue, ref gg.TestResultString, DataEntryDrugs[ii].TestMethod, ref DataEntryAdditionalBreakpoints[jj].LowBreakPoint, ref DataEntryAdditionalBreakpoints[jj].HighBreakPoint, gg.BreakpointType, !string.IsNullOrEmpty(DataEntryAdditionalBreakpoints[jj].SDD_Range))}";
+                                            DataEntryCurrentDrugs[ii].TestInterpretationRaw = $"{DataEntryCurrentDrugs[ii].TestInterpretationRaw},{modAnalysisRoutines.GetRawInterpretation(ref resultBp.TestResultValue, ref resultBp.TestResultString, DataEntryDrugs[ii].TestMethod, ref DataEntryAdditionalBreakpoints[jj].LowBreakPoint, ref DataEntryAdditionalBreakpoints[jj].HighBreakPoint, resultBp.BreakpointType, !string.IsNullOrEmpty(DataEntryAdditionalBreakpoints[jj].SDD_Range))}";
                                     }
                                 }
                             }
