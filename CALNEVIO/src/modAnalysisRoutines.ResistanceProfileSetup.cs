@@ -434,7 +434,7 @@ namespace CALNEVIO
             // record counters and writes the record to the profile listing table.
             public static void ResistanceProfileListing(SQLiteConnection connection, SQLiteDataReader inputReader, bool newPatient, Organism currentRecordOrg)
             {
-                int CountResistant, niesIndex, CountUntested, drugNumberAsDrug, CountClassesTested, CountClassesNonsusceptible;
+                int CountResistant, i, CountUntested, drugNumberAsDrug, CountClassesTested, CountClassesNonsusceptible;
 
                 var mdr = string.Empty;
                 var xdr = string.Empty;
@@ -454,14 +454,14 @@ namespace CALNEVIO
                 // reading labData
                 {
                     int drugs = m1_ProfileDrugsTotalCurrent.Length - 1;
-                    for (niesIndex = 1; niesIndex <= drugs; niesIndex++)
+                    for (i = 1; i <= drugs; i++)
                     {
-                        drugNumberAsDrug = m1_ProfileDrugsTotalCurrent[niesIndex];
+                        drugNumberAsDrug = m1_ProfileDrugsTotalCurrent[i];
                         var cur = Globals.s_analysisCurrentLabDrugs[drugNumberAsDrug];
 
                         // Only primary drugs add to the classes, the short and long profile codes
                         // and the resistant and missing counts.
-                        if (niesIndex <= m1_ProfileDrugsPrimaryCurrent.Length - 1)
+                        if (i <= m1_ProfileDrugsPrimaryCurrent.Length - 1)
                         {
                             var testResult = !Globals.s_analysisOptions.UseExpertInterpretations
                                 ? cur.TestInterpretationRaw
@@ -530,10 +530,10 @@ namespace CALNEVIO
                     profileClasses = modDatabaseTools.SortOneBasedStringArray(profileClasses);
                     testedClassesString = string.Empty;
                     int ub = Information.UBound(profileClasses, 1);
-                    for (niesIndex = 1; niesIndex <= ub; niesIndex++)
+                    for (i = 1; i <= ub; i++)
                     {
-                        testedClassesString += profileClasses[niesIndex];
-                        if (niesIndex != Information.UBound(profileClasses, 1))
+                        testedClassesString += profileClasses[i];
+                        if (i != Information.UBound(profileClasses, 1))
                             testedClassesString += ", ";
                     }
                 }
@@ -545,10 +545,10 @@ namespace CALNEVIO
 
                     profileStudy = string.Empty;
                     int ub = Information.UBound(resistantClasses, 1);
-                    for (niesIndex = 1; niesIndex <= ub; niesIndex++)
+                    for (i = 1; i <= ub; i++)
                     {
-                        profileStudy += resistantClasses[niesIndex];
-                        if (niesIndex != Information.UBound(resistantClasses, 1))
+                        profileStudy += resistantClasses[i];
+                        if (i != Information.UBound(resistantClasses, 1))
                             profileStudy += ", ";
                     }
                 }
@@ -593,10 +593,10 @@ namespace CALNEVIO
                 // TestInterpretationExpert, TestInterpretationRaw or TestResultString.
                 {
                     int ubProfile = m1_ProfileDrugsTotalCurrent.Length - 1;
-                    for (niesIndex = 1; niesIndex <= ubProfile; niesIndex++)
+                    for (i = 1; i <= ubProfile; i++)
                     {
 
-                        CurrentDrug currentProfileDrugsTotal = Globals.s_analysisCurrentLabDrugs[m1_ProfileDrugsTotalCurrent[niesIndex]];
+                        CurrentDrug currentProfileDrugsTotal = Globals.s_analysisCurrentLabDrugs[m1_ProfileDrugsTotalCurrent[i]];
 
                         string colName = $"@{Globals.s_labDrugs[currentProfileDrugsTotal.DrugNumber].DrugCodeComplete}";
                         // Skip drugs that have no column in the output table.
