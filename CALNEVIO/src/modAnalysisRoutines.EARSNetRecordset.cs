@@ -555,7 +555,7 @@ namespace CALNEVIO
                             dateofspecimen = string.Empty;
                         }
                         string birthDateStr = string.Empty;
-                        string dophStr = string.Empty;
+                        string ageFromBirthDateStr = string.Empty;
                         if (patientID_DateOfBirth)
                         {
                             DateTime selectedBirthDate = reader[TorroTec.CommonFields.Origin.DateOfBirth].NullSafeSQLiteDate();
@@ -566,7 +566,7 @@ namespace CALNEVIO
                                 // = 9.998, which rounds to "10". testDate comes from the specimen
                                 // date read earlier on this row. If that column is missing,
                                 // testDate keeps its value from an earlier row.
-                                dophStr = Convert.ToInt32(testDate.Subtract(selectedBirthDate).TotalDays / 365.25).ToString();
+                                ageFromBirthDateStr = Convert.ToInt32(testDate.Subtract(selectedBirthDate).TotalDays / 365.25).ToString();
 
                                 if (exportFormat == TorroTec.DataFileFormats.PAHO_ReLAVRA)
                                 {
@@ -578,7 +578,7 @@ namespace CALNEVIO
                         // A typed-in age always takes priority over one worked out from the date
                         // of birth.
                         if (string.IsNullOrWhiteSpace(age))
-                        { age = dophStr; } // Insert the age from the date of birth, if we got one.
+                        { age = ageFromBirthDateStr; } // Insert the age from the date of birth, if we got one.
                         else
                         {
                             // A non-numeric age is only converted when it ends in d, w or m. Days
