@@ -358,9 +358,9 @@ namespace CALNEVIO
                                 // phenoMatchFlag.
                                 for (var s = 1; s <= loopTo1; s++)
                                 {
-                                    bool thisphenoexpression = false;
-                                    bool thephenoncategories = false;
-                                    if (ThisPhenotypeSame(ref s_currentEpisodePhenotypes[s], ref myUniquePhenotypes[i], ref thisphenoexpression, ref thephenoncategories) && ((phenoMatchFlag[s] == false)))
+                                    bool updateMissings = false;
+                                    bool updateIntermediates = false;
+                                    if (ThisPhenotypeSame(ref s_currentEpisodePhenotypes[s], ref myUniquePhenotypes[i], ref updateMissings, ref updateIntermediates) && ((phenoMatchFlag[s] == false)))
                                     {
                                         theAnalysisPhenotype = s_currentEpisodePhenotypes[s];
                                         GetRISResultsFromPhenotype(theAnalysisPhenotype);
