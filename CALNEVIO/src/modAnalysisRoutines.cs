@@ -46,7 +46,7 @@ namespace CALNEVIO
             // Passed by reference to the tabulation and one-per-patient routines, which may move
             // it. The first-episode interval test and the EARSNet same-date test compare against
             // it.
-            DateTime uniqSpecimenDateOnsalDrugFirstTestR = DateTime.MinValue;
+            DateTime firstSpecimenDate = DateTime.MinValue;
             // Once set, further isolates of specimen type "12" (this flag) or "13" (the next one)
             // are not counted in the EARSNet branch. TallyIsolateOnePerPatient receives both flags
             // by reference.
@@ -834,16 +834,16 @@ namespace CALNEVIO
                                                     // curOrg and the prev values still hold the previous
                                                     // group at this point, since they are updated only
                                                     // after the record is handled.
-                                                    TabulatePreviousOrganismOrSummaryValue(conn, summary, thisSpecDateCurPri, ref thisSpecimenBaseline, itemFieldValue, itemFieldValue2, itemFieldValue3, firstRecord, ref uniqSpecimenDateOnsalDrugFirstTestR, curOrg, ref prevLabNumber, ref prevPatientNumber, ref prevResPheno, prevSummaryValue1, prevSummaryValue2, prevSummaryValue3, organismCodeCurR, sortFieldName2, sortFieldName3);
+                                                    TabulatePreviousOrganismOrSummaryValue(conn, summary, thisSpecDateCurPri, ref thisSpecimenBaseline, itemFieldValue, itemFieldValue2, itemFieldValue3, firstRecord, ref firstSpecimenDate, curOrg, ref prevLabNumber, ref prevPatientNumber, ref prevResPheno, prevSummaryValue1, prevSummaryValue2, prevSummaryValue3, organismCodeCurR, sortFieldName2, sortFieldName3);
                                                 }
                                                 else if (summaryRowLimits && thisOrganism.DynamicGroupCode != curOrg)
                                                 {
-                                                    TabulatePreviousOrganismOrSummaryValue(conn, summary, thisSpecDateCurPri, ref thisSpecimenBaseline, itemFieldValue, itemFieldValue2, itemFieldValue3, firstRecord, ref uniqSpecimenDateOnsalDrugFirstTestR, curOrg, ref prevLabNumber, ref prevPatientNumber, ref prevResPheno, prevSummaryValue1, prevSummaryValue2, prevSummaryValue3, organismCodeCurR, sortFieldName2, sortFieldName3);
+                                                    TabulatePreviousOrganismOrSummaryValue(conn, summary, thisSpecDateCurPri, ref thisSpecimenBaseline, itemFieldValue, itemFieldValue2, itemFieldValue3, firstRecord, ref firstSpecimenDate, curOrg, ref prevLabNumber, ref prevPatientNumber, ref prevResPheno, prevSummaryValue1, prevSummaryValue2, prevSummaryValue3, organismCodeCurR, sortFieldName2, sortFieldName3);
 
                                                 }
                                                 else if ((modDatabaseTools.SmartLowerCase(itemFieldValue) ?? "") != (modDatabaseTools.SmartLowerCase(prevSummaryValue1) ?? "") || (modDatabaseTools.SmartLowerCase(itemFieldValue2) ?? "") != (modDatabaseTools.SmartLowerCase(prevSummaryValue2) ?? "") || (modDatabaseTools.SmartLowerCase(itemFieldValue3) ?? "") != (modDatabaseTools.SmartLowerCase(prevSummaryValue3) ?? ""))
                                                 {
-                                                    TabulatePreviousOrganismOrSummaryValue(conn, summary, thisSpecDateCurPri, ref thisSpecimenBaseline, itemFieldValue, itemFieldValue2, itemFieldValue3, firstRecord, ref uniqSpecimenDateOnsalDrugFirstTestR, curOrg, ref prevLabNumber, ref prevPatientNumber, ref prevResPheno, prevSummaryValue1, prevSummaryValue2, prevSummaryValue3, organismCodeCurR, sortFieldName2, sortFieldName3);
+                                                    TabulatePreviousOrganismOrSummaryValue(conn, summary, thisSpecDateCurPri, ref thisSpecimenBaseline, itemFieldValue, itemFieldValue2, itemFieldValue3, firstRecord, ref firstSpecimenDate, curOrg, ref prevLabNumber, ref prevPatientNumber, ref prevResPheno, prevSummaryValue1, prevSummaryValue2, prevSummaryValue3, organismCodeCurR, sortFieldName2, sortFieldName3);
                                                 }
 
                                                 break;
@@ -856,7 +856,7 @@ namespace CALNEVIO
                                                 // sort.
                                                 if ((modDatabaseTools.SmartLowerCase(itemFieldValue) ?? "") != (modDatabaseTools.SmartLowerCase(prevSummaryValue1) ?? "") || (modDatabaseTools.SmartLowerCase(itemFieldValue2) ?? "") != (modDatabaseTools.SmartLowerCase(prevSummaryValue2) ?? "") || (modDatabaseTools.SmartLowerCase(itemFieldValue3) ?? "") != (modDatabaseTools.SmartLowerCase(prevSummaryValue3) ?? ""))
                                                 {
-                                                    TabulatePreviousOrganismOrSummaryValue(conn, summary, thisSpecDateCurPri, ref thisSpecimenBaseline, itemFieldValue, itemFieldValue2, itemFieldValue3, firstRecord, ref uniqSpecimenDateOnsalDrugFirstTestR, curOrg, ref prevLabNumber, ref prevPatientNumber, ref prevResPheno, prevSummaryValue1, prevSummaryValue2, prevSummaryValue3, organismCodeCurR, sortFieldName2, sortFieldName3);
+                                                    TabulatePreviousOrganismOrSummaryValue(conn, summary, thisSpecDateCurPri, ref thisSpecimenBaseline, itemFieldValue, itemFieldValue2, itemFieldValue3, firstRecord, ref firstSpecimenDate, curOrg, ref prevLabNumber, ref prevPatientNumber, ref prevResPheno, prevSummaryValue1, prevSummaryValue2, prevSummaryValue3, organismCodeCurR, sortFieldName2, sortFieldName3);
 
                                                 }
 
@@ -870,7 +870,7 @@ namespace CALNEVIO
                                         // organism, or of group code when a group file is used.
                                         if (!summaryRowLimits && thisOrganism.Code != curOrg || summaryRowLimits && thisOrganism.DynamicGroupCode != curOrg)
                                         {
-                                            TabulatePreviousOrganismOrSummaryValue(conn, summary, thisSpecDateCurPri, ref thisSpecimenBaseline, itemFieldValue, itemFieldValue2, itemFieldValue3, firstRecord, ref uniqSpecimenDateOnsalDrugFirstTestR, curOrg, ref prevLabNumber, ref prevPatientNumber, ref prevResPheno, prevSummaryValue1, prevSummaryValue2, prevSummaryValue3, organismCodeCurR, sortFieldName2, sortFieldName3);
+                                            TabulatePreviousOrganismOrSummaryValue(conn, summary, thisSpecDateCurPri, ref thisSpecimenBaseline, itemFieldValue, itemFieldValue2, itemFieldValue3, firstRecord, ref firstSpecimenDate, curOrg, ref prevLabNumber, ref prevPatientNumber, ref prevResPheno, prevSummaryValue1, prevSummaryValue2, prevSummaryValue3, organismCodeCurR, sortFieldName2, sortFieldName3);
                                         }
 
                                         // Date and column index are cleared for each record here,
@@ -976,25 +976,25 @@ namespace CALNEVIO
                                             // has exactly one entry.
                                             analysisExpertRules_ThisOrg = new ExpertRule[Microsoft.VisualBasic.Information.UBound((System.Array)analysisExpertRules, 1) + 1];
                                             analysisExpertRulesCount = 0;
-                                            var until5 = Microsoft.VisualBasic.Information.UBound((System.Array)analysisExpertRules, 1);
-                                            for (i = 1; i <= until5; i++)
+                                            var lastRule = Microsoft.VisualBasic.Information.UBound((System.Array)analysisExpertRules, 1);
+                                            for (i = 1; i <= lastRule; i++)
                                             {
                                                 ref ExpertRule thisER = ref analysisExpertRules[i];
-                                                int elc;
+                                                int criterionIndex;
                                                 bool expertRuleOrg = ExpertRules.CheckExpertRuleOrganism(analysisExpertRules[i], thisOrganism);
 
                                                 // Each criterion is compared with every reader
                                                 // column name, so the work grows with criteria times
                                                 // columns on every organism change.
-                                                for (elc = 1; elc <= analysisExpertRules[i].Criteria.Count() - 1; elc++)
+                                                for (criterionIndex = 1; criterionIndex <= analysisExpertRules[i].Criteria.Count() - 1; criterionIndex++)
                                                 {
                                                     int fieldIndex;
-                                                    int quickTest = (selectReader.FieldCount - 1);
-                                                    for (fieldIndex = 0; fieldIndex <= quickTest; fieldIndex++)
+                                                    int lastFieldIndex = (selectReader.FieldCount - 1);
+                                                    for (fieldIndex = 0; fieldIndex <= lastFieldIndex; fieldIndex++)
                                                     {
-                                                        if ((Globals.s_labDataFields[analysisExpertRules[i].Criteria[elc].VariableFieldNumber].dbName ?? "") == (selectReader.GetName(fieldIndex) ?? ""))
+                                                        if ((Globals.s_labDataFields[analysisExpertRules[i].Criteria[criterionIndex].VariableFieldNumber].dbName ?? "") == (selectReader.GetName(fieldIndex) ?? ""))
                                                         {
-                                                            analysisExpertRules[i].Criteria[elc].CriteriaFoundInFile = true;
+                                                            analysisExpertRules[i].Criteria[criterionIndex].CriteriaFoundInFile = true;
                                                             break;
                                                         }
                                                     }
@@ -1048,13 +1048,13 @@ namespace CALNEVIO
                                             if (processThisIsolate)
                                             {
                                                 bool drugHasResult = false;
-                                                int fdr;
-                                                int quickTest = Globals.s_labDrugs.Count() - 1;
+                                                int drugIndex;
+                                                int lastDrugIndex = Globals.s_labDrugs.Count() - 1;
                                                 // Drug columns are read by their complete drug code,
                                                 // from index 1 to the last entry.
-                                                for (fdr = 1; fdr <= quickTest; fdr++)
+                                                for (drugIndex = 1; drugIndex <= lastDrugIndex; drugIndex++)
                                                 {
-                                                    string columnName = Globals.s_labDrugs[fdr].DrugCodeComplete;
+                                                    string columnName = Globals.s_labDrugs[drugIndex].DrugCodeComplete;
                                                     string drugResult = DatabaseHelper.NullSafeString(selectReader[columnName]);
                                                     if (!string.IsNullOrEmpty(drugResult))
                                                     {
@@ -1206,7 +1206,7 @@ namespace CALNEVIO
                                                 // A specimen type that is not a number gives species
                                                 // type 0.
                                                 int.TryParse(tempStrLngP, out speciesType);
-                                                TallyIsolateOnePerPatient(conn, selectReader, thisOrganism, summaryColumnIndexNum, analysisExpertRules_ThisOrg, speciesType, thisSpecDateCurPri, ref uniqSpecimenDateOnsalDrugFirstTestR, ref firstPrimaryIsolateFound, ref firstTherapyIsolateFound, AnalysisRequiresAntibioticInterpretations, newPatientOnSort);
+                                                TallyIsolateOnePerPatient(conn, selectReader, thisOrganism, summaryColumnIndexNum, analysisExpertRules_ThisOrg, speciesType, thisSpecDateCurPri, ref firstSpecimenDate, ref firstPrimaryIsolateFound, ref firstTherapyIsolateFound, AnalysisRequiresAntibioticInterpretations, newPatientOnSort);
                                             }
                                             else if (Globals.s_analysisOptions.AnalysisDuplicateUnit == AnalysisOptions.AnalysisDuplicateUnitModes.ByTimeIntervalOrPhenotype)
                                             {
@@ -1234,7 +1234,7 @@ namespace CALNEVIO
                                                         }
                                                         else
                                                         {
-                                                            if (thisSpecDateCurPri != DateTime.MinValue && uniqSpecimenDateOnsalDrugFirstTestR != DateTime.MinValue && Microsoft.VisualBasic.DateAndTime.DateDiff(Microsoft.VisualBasic.DateInterval.Day, uniqSpecimenDateOnsalDrugFirstTestR, thisSpecDateCurPri, Microsoft.VisualBasic.FirstDayOfWeek.Sunday, Microsoft.VisualBasic.FirstWeekOfYear.Jan1) >= Globals.s_analysisOptions.EpisodeIntervalFirst)
+                                                            if (thisSpecDateCurPri != DateTime.MinValue && firstSpecimenDate != DateTime.MinValue && Microsoft.VisualBasic.DateAndTime.DateDiff(Microsoft.VisualBasic.DateInterval.Day, firstSpecimenDate, thisSpecDateCurPri, Microsoft.VisualBasic.FirstDayOfWeek.Sunday, Microsoft.VisualBasic.FirstWeekOfYear.Jan1) >= Globals.s_analysisOptions.EpisodeIntervalFirst)
                                                                 newIsolateDuringEpisode = true;
                                                         }
                                                     }
@@ -1242,18 +1242,18 @@ namespace CALNEVIO
                                                     // New isolate based on phenotype
                                                     if (Globals.s_analysisOptions.PhenotypeDefinitionUse)
                                                     {
-                                                        bool testUceslfC = false, testcpid = false;
+                                                        bool updateMissings = false, updateIntermediates = false;
                                                         // ThisPhenotypeSame compares the previous and
-                                                        // current phenotypes, with both test flags passed in
+                                                        // current phenotypes, with both update flags passed in
                                                         // as false.
-                                                        newIsolateBasedOnPhenotype = !ThisPhenotypeSame(ref prevResPheno, ref currentResistancePhenotype, ref testUceslfC, ref testcpid);
+                                                        newIsolateBasedOnPhenotype = !ThisPhenotypeSame(ref prevResPheno, ref currentResistancePhenotype, ref updateMissings, ref updateIntermediates);
                                                     }
 
                                                     if (newIsolateDuringEpisode || newIsolateBasedOnPhenotype)
                                                     {
                                                         int speciesType;
                                                         int.TryParse(tempStrLngP, out speciesType);
-                                                        TallyIsolateOnePerPatient(conn, selectReader, thisOrganism, summaryColumnIndexNum, analysisExpertRules_ThisOrg, speciesType, thisSpecDateCurPri, ref uniqSpecimenDateOnsalDrugFirstTestR, ref firstPrimaryIsolateFound, ref firstTherapyIsolateFound, AnalysisRequiresAntibioticInterpretations, newPatientOnSort);
+                                                        TallyIsolateOnePerPatient(conn, selectReader, thisOrganism, summaryColumnIndexNum, analysisExpertRules_ThisOrg, speciesType, thisSpecDateCurPri, ref firstSpecimenDate, ref firstPrimaryIsolateFound, ref firstTherapyIsolateFound, AnalysisRequiresAntibioticInterpretations, newPatientOnSort);
                                                     }
                                                 }
                                                 else // EARSNet
@@ -1262,7 +1262,7 @@ namespace CALNEVIO
                                                     // are considered. Of those, the first of specimen
                                                     // type "12" and the first of type "13" are counted
                                                     // and processed; other types are not.
-                                                    if (thisSpecDateCurPri != DateTime.MinValue && thisSpecDateCurPri == uniqSpecimenDateOnsalDrugFirstTestR)
+                                                    if (thisSpecDateCurPri != DateTime.MinValue && thisSpecDateCurPri == firstSpecimenDate)
                                                     {
                                                         bool newIsolateBasedOnType = false;
 
