@@ -243,7 +243,7 @@ namespace CALNEVIO
                         antibioticNumber = 0;
                         // "RIGHT" steps one place along the panel sequence and a down move steps
                         // four places.
-                        int loopForTo = AntibioticDownRight == "RIGHT" ? 1 : 4;
+                        int loopForTo = AntibioticDownRight == "RIGHT" ? 1 : AbxPerRow;
                         var loopTo2 = Information.UBound(DataEntryDrugs) - 1;
                         for (int s = 1; s <= loopTo2; s++)
                         {
