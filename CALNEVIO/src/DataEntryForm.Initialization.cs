@@ -104,13 +104,13 @@ namespace CALNEVIO
 
                             case "M":
                                 {
-                                    radiatedZone = (int)TorroTec.Drug.TestCodes.CondLessThan_Broth;
+                                    radiatedZone = (int)TorroTec.Drug.TestCodes.MIC;
                                     break;
                                 }
 
                             case "E":
                                 {
-                                    radiatedZone = (int)TorroTec.Drug.TestCodes.CondLessThan_Disk;
+                                    radiatedZone = (int)TorroTec.Drug.TestCodes.ETest;
                                     break;
                                 }
                         }
@@ -252,13 +252,13 @@ namespace CALNEVIO
 
                                 case "M":
                                     {
-                                        DataEntryDrugs[k].TestMethod = TorroTec.Drug.TestCodes.CondLessThan_Broth;
+                                        DataEntryDrugs[k].TestMethod = TorroTec.Drug.TestCodes.MIC;
                                         break;
                                     }
 
                                 case "E":
                                     {
-                                        DataEntryDrugs[k].TestMethod = TorroTec.Drug.TestCodes.CondLessThan_Disk;
+                                        DataEntryDrugs[k].TestMethod = TorroTec.Drug.TestCodes.ETest;
                                         break;
                                     }
                             }
