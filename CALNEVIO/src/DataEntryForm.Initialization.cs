@@ -75,7 +75,7 @@ namespace CALNEVIO
 
 
             // Now handle rogue AntibioticFields
-            int radiatedZone = 0;
+            int testMethodNumber = 0;
             int loopTo3 = DataEntryFields.GetUpperBound(0);
             for (int j = 1; j <= loopTo3; j++)
             {
@@ -87,7 +87,7 @@ namespace CALNEVIO
                         // The dbName is read by position: characters 1-3 are the drug code,
                         // character 5 the guideline letter, character 6 the test method letter and
                         // anything from character 7 on is the disk potency. Shorter names give
-                        // empty parts, and an unknown method letter leaves radiatedZone as set by
+                        // empty parts, and an unknown method letter leaves testMethodNumber as set by
                         // the previous field.
                         string shortDrugName = Strings.Left(DataEntryFields[j].dbName, 3);
                         string drugGuideline = Strings.Mid(DataEntryFields[j].dbName, 5, 1);
@@ -97,20 +97,20 @@ namespace CALNEVIO
                         {
                             case "D":
                                 {
-                                    radiatedZone = (int)TorroTec.Drug.TestCodes.DiskDiffusion;
+                                    testMethodNumber = (int)TorroTec.Drug.TestCodes.DiskDiffusion;
                                     diskPotency = Strings.Mid(DataEntryFields[j].dbName, 7);
                                     break;
                                 }
 
                             case "M":
                                 {
-                                    radiatedZone = (int)TorroTec.Drug.TestCodes.MIC;
+                                    testMethodNumber = (int)TorroTec.Drug.TestCodes.MIC;
                                     break;
                                 }
 
                             case "E":
                                 {
-                                    radiatedZone = (int)TorroTec.Drug.TestCodes.ETest;
+                                    testMethodNumber = (int)TorroTec.Drug.TestCodes.ETest;
                                     break;
                                 }
                         }
@@ -126,7 +126,7 @@ namespace CALNEVIO
                             DataEntryDrugs[k].DrugCodeCalnevio4 = DataEntryDrugs[k].DrugCode;
                             DataEntryDrugs[k].DrugCodeDisplay = DataEntryDrugs[k].DrugCode;
                             DataEntryDrugs[k].DiskPotency = diskPotency;
-                            DataEntryDrugs[k].TestMethod = (TorroTec.Drug.TestCodes)radiatedZone;
+                            DataEntryDrugs[k].TestMethod = (TorroTec.Drug.TestCodes)testMethodNumber;
                             DataEntryDrugs[k].DrugCodeComplete = DataEntryFields[j].dbName;
                             DataEntryDrugs[k].DrugCodeCompleteDisplay = DataEntryDrugs[k].DrugCodeComplete;
                             DataEntryDrugs[k].WhoListPosition = 0;
@@ -167,7 +167,7 @@ namespace CALNEVIO
                                     }
                                     DataEntryDrugs[k].DiskPotency = diskPotency;
                                     DataEntryDrugs[k].DrugGuideline = TorroTec.Drug.GetGuidelines(ref drugGuideline);
-                                    DataEntryDrugs[k].TestMethod = (TorroTec.Drug.TestCodes)radiatedZone;
+                                    DataEntryDrugs[k].TestMethod = (TorroTec.Drug.TestCodes)testMethodNumber;
 
                                     DataEntryDrugs[k].DrugCodeComplete = DataEntryFields[j].dbName;
                                     DataEntryDrugs[k].DrugCodeCompleteDisplay = modConfigurationRoutines.MakeDrugCodeComplete(DataEntryDrugs[k].DrugCodeDisplay, DataEntryDrugs[k].DrugGuideline, DataEntryDrugs[k].TestMethod, DataEntryDrugs[k].DiskPotency, false);
