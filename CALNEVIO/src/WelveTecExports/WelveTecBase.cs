@@ -426,9 +426,9 @@ namespace CALNEVIO.WelveTecExports
                 ANTIBIOTIC = antibioticCode;
 
                 //Etest
-                if(antibioticLookup.ContainsKey(guideline) && antibioticLookup[guideline].ContainsKey(antibioticCode) && antibioticLookup[guideline][antibioticCode].ContainsKey(TorroTec.Drug.TestCodes.MIC_Disk_Images))
+                if(antibioticLookup.ContainsKey(guideline) && antibioticLookup[guideline].ContainsKey(antibioticCode) && antibioticLookup[guideline][antibioticCode].ContainsKey(TorroTec.Drug.TestCodes.ETest))
                 {
-                    var etKey = antibioticLookup[guideline][antibioticCode][TorroTec.Drug.TestCodes.MIC_Disk_Images].First();
+                    var etKey = antibioticLookup[guideline][antibioticCode][TorroTec.Drug.TestCodes.ETest].First();
                     var etResult = measurementsReader[etKey].NullSafeString();
                     // Blank results and values in IgnoredMeasurements leave value and sign unset.
                     if(!string.IsNullOrWhiteSpace(etResult) && !ExportLibrary.IgnoredMeasurements.Contains(etResult))
@@ -455,9 +455,9 @@ namespace CALNEVIO.WelveTecExports
                 }
 
                 //MIC
-                if (antibioticLookup.ContainsKey(guideline) && antibioticLookup[guideline].ContainsKey(antibioticCode) && antibioticLookup[guideline][antibioticCode].ContainsKey(TorroTec.Drug.TestCodes.AntiMicrobial_Measurement))
+                if (antibioticLookup.ContainsKey(guideline) && antibioticLookup[guideline].ContainsKey(antibioticCode) && antibioticLookup[guideline][antibioticCode].ContainsKey(TorroTec.Drug.TestCodes.MIC))
                 {
-                    var micKey = antibioticLookup[guideline][antibioticCode][TorroTec.Drug.TestCodes.AntiMicrobial_Measurement].First();
+                    var micKey = antibioticLookup[guideline][antibioticCode][TorroTec.Drug.TestCodes.MIC].First();
                     var micResult = measurementsReader[micKey].NullSafeString();
                     if(!string.IsNullOrWhiteSpace(micResult) && !ExportLibrary.IgnoredMeasurements.Contains(micResult))
                     {
