@@ -134,7 +134,7 @@ namespace CALNEVIO.EARS_Net
 
                 // There are 118 slots because index 0 is left unused (arrays here are 1-based).
                 // 117 is the upper bound on rows generated below: 39 antibiotics times three test
-                // methods. In practice only 84 are used: 39 SIR + 39 variable + 6 fixed.
+                // methods. In practice only 84 are used: 39 disk + 39 MIC + 6 Etest.
                 Globals.s_labDrugs = new Drug[118];
                 for (int i = 1; i <= 117; i++)
                 {
@@ -168,10 +168,10 @@ namespace CALNEVIO.EARS_Net
                 }
 
                 DataView abxTable = new DataView(Globals.s_antibioticsTable);
-                // The outer loop fixes the order of s_labDrugs: all SIR entries first (AMK is drug
-                // 1), then the variable selective entries, then the fixed ones. Line 570 relies on
-                // drug 1 being the first SIR entry.
-                foreach (Drug.TestCodes testMethod in new Drug.TestCodes[] { Drug.TestCodes.SIRTest, Drug.TestCodes.SelectiveReportVariable, Drug.TestCodes.SelectiveReportFixed })
+                // The outer loop fixes the order of s_labDrugs: all disk entries first (AMK is drug
+                // 1), then the MIC entries, then the Etest ones. Line 570 relies on
+                // drug 1 being the first disk entry.
+                foreach (Drug.TestCodes testMethod in new Drug.TestCodes[] { Drug.TestCodes.Zone, Drug.TestCodes.MIC, Drug.TestCodes.ETest })
                 {
                     // Every flag is reset per antibiotic so that no setting carries over from the
                     // previous case. Each case sets only the flags that apply to it.
@@ -408,10 +408,10 @@ namespace CALNEVIO.EARS_Net
                         }
 
                         // Get potency
-                        if (testMethod == Drug.TestCodes.SIRTest && !string.IsNullOrEmpty(guideline))
+                        if (testMethod == Drug.TestCodes.Zone && !string.IsNullOrEmpty(guideline))
                         {
                             potency = "";
-                            // Potency is looked up only for SIR tests; selective-report entries
+                            // Potency is looked up only for disk tests; MIC and Etest entries
                             // keep an empty potency. The code is escaped for the row filter, but
                             // the guideline is inserted as a bracketed column name.
                             abxTable.RowFilter = $"[CALNEVIO_ABX_CODE] = '{testCode.EscapeRowFilterTerm()}' AND [{guideline}] = 1";
@@ -437,10 +437,10 @@ namespace CALNEVIO.EARS_Net
                             potency = "";
                         }
 
-                        // SIR and variable selective entries are always added. A fixed selective
+                        // Disk and MIC entries are always added. An Etest
                         // entry is added only for drugs marked ReportFixed (CTX, CRO, CIP, OXA,
                         // PEN, VAN), giving 39 + 39 + 6 = 84 drugs.
-                        if (testMethod != Drug.TestCodes.SelectiveReportFixed | ReportFixed)
+                        if (testMethod != Drug.TestCodes.ETest | ReportFixed)
                         {
                             drugCount = drugCount + 1;
                             // The ref local writes straight into the array element. Assigning
@@ -539,8 +539,8 @@ namespace CALNEVIO.EARS_Net
                             Drug breakpointTarget = new Drug();
                             breakpointTarget.DrugCode = "FOX";
                             breakpointTarget.DrugGuideline = guideline;
-                            breakpointTarget.TestMethod = Drug.TestCodes.SIRTest;
-                            // The cefoxitin breakpoint always targets an SIR FOX entry under the
+                            breakpointTarget.TestMethod = Drug.TestCodes.Zone;
+                            // The cefoxitin breakpoint always targets a disk FOX entry under the
                             // lab's guideline, with the potency chosen here. In each pair,
                             // LowSpecial is one above HighSpecial; for example, MH30 gives 20 and
                             // 19.
@@ -574,7 +574,7 @@ namespace CALNEVIO.EARS_Net
                             bool add = true;
                             breakpointTarget.DrugCodeComplete = modConfigurationRoutines.MakeDrugCodeComplete(breakpointTarget.DrugCode, breakpointTarget.DrugGuideline, breakpointTarget.TestMethod, breakpointTarget.DiskPotency, add);
                             // A result of 0 means no lab drug has this complete code. This happens
-                            // when the SIR FOX entry built earlier has a different potency from
+                            // when the disk FOX entry built earlier has a different potency from
                             // the one chosen here.
                             targetOXArow_a = modAnalysisRoutines.GetAntibioticNumber(ref breakpointTarget.DrugCodeComplete);
                             // To append a drug, s_labDrugs, both panel arrays and the expert-rule
@@ -661,7 +661,7 @@ namespace CALNEVIO.EARS_Net
                 if (Information.UBound(Globals.s_labDrugs, 1) >= 1)
                 {
                     // The lab's default guideline and test method are taken from drug 1, which is
-                    // the first SIR entry because of the loop order above. If no drugs exist, the
+                    // the first disk entry because of the loop order above. If no drugs exist, the
                     // default falls back to CLSI.
                     Globals.Laboratory.BreakpointReference = Globals.s_labDrugs[1].DrugGuideline;
                     Globals.Laboratory.DefaultTestMethod = (int)Globals.s_labDrugs[1].TestMethod;
