@@ -179,17 +179,17 @@ namespace CALNEVIO.GLASS.Library
 
                 // One view is reused for every lookup; only its RowFilter changes between drugs.
                 var view = new DataView(Globals.s_antibioticsTable);
-                // Runs the whole drug list once per test code, from TestCodeAll up to the code
-                // whose value is 2. This produces the per-method copies that the array size of
+                // Runs the whole drug list once per test code, from Zone (disk) up to ETest.
+                // This produces the per-method copies that the array size of
                 // guidelineCount * 3 allows for.
-                for (testCode = Drug.TestCodes.TestCodeAll; (int)testCode <= 2; testCode++)
+                for (testCode = Drug.TestCodes.Zone; testCode <= Drug.TestCodes.ETest; testCode++)
                 {
                     var numdrugs = guidelineCount;
                     for (var i = 1; i <= numdrugs; i++)
                     {
                         // Each flag marks membership in one panel row written below. isTABagent
                         // does not pick a panel; it decides whether the drug is also added under
-                        // StandardDisk.
+                        // Zone (disk).
                         var isTABagent = false;
                         var isIDagent = false;
                         var isEBagent = false;
@@ -427,9 +427,9 @@ namespace CALNEVIO.GLASS.Library
 
                         switch (testCode)
                         {
-                            case Drug.TestCodes.TestCodeAll:
+                            case Drug.TestCodes.Zone:
 
-                                // Potency is only looked up for TestCodeAll. It is taken from the
+                                // Potency is only looked up for Zone (disk). It is taken from the
                                 // first antibiotics row that has this code and is marked 1 in the
                                 // chosen guideline's column.
                                 potency = string.Empty;
@@ -466,11 +466,11 @@ namespace CALNEVIO.GLASS.Library
                                 break;
                         }
 
-                        // Every drug is added for test codes other than StandardDisk, but only
-                        // CTX, CRO and PEN are added for StandardDisk. If StandardDisk is one of
-                        // the three codes, that gives 31 + 31 + 3 = 65 entries. The single |
+                        // Every drug is added for test codes other than Zone (disk), but only
+                        // CTX, CRO and PEN are added for Zone. That gives
+                        // 31 + 31 + 3 = 65 entries. The single |
                         // operator evaluates both sides but gives the same result as ||.
-                        if ((testCode != Drug.TestCodes.StandardDisk) | isTABagent)
+                        if ((testCode != Drug.TestCodes.Zone) | isTABagent)
                         {
                             // numAbx is incremented before it is used, so the first drug lands in
                             // slot 1 and slot 0 stays unused.
