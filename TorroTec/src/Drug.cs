@@ -19,9 +19,9 @@ namespace TorroTec
 			ETest = 2,
 
 			// Other names the callers use for the same three methods (disk/zone, MIC/dilution, Etest/gradient)
-			Disk = Zone, DISK = Zone, tstDisk = Zone, DD = Zone, B = Zone, DiskDiffusion = Zone, Disk_Diffusion = Zone, Disc_Diffusion = Zone, NCCLS_Disk = Zone, KirbyBauer = Zone, MethodDisk = Zone,
-			Mic = MIC, Micro = MIC, tstMIC = MIC, M = MIC, MD = MIC, NCCLS_MIC = MIC, Dilution = MIC, BrothDilution = MIC, MethodDilution = MIC, BrothMicrodilutionTest = MIC,
-			Etest = ETest, ETEST = ETest, tstEtest = ETest, E = ETest, ET = ETest, GD = ETest, GradientDiffusion = ETest, GradientConcentrationTest = ETest,
+			Disk = Zone, DISK = Zone, tstDisk = Zone, DD = Zone, DiskDiffusion = Zone, Disk_Diffusion = Zone, Disc_Diffusion = Zone, NCCLS_Disk = Zone, KirbyBauer = Zone, MethodDisk = Zone,
+			Mic = MIC, Micro = MIC, tstMIC = MIC, MD = MIC, NCCLS_MIC = MIC, Dilution = MIC, BrothDilution = MIC, MethodDilution = MIC, BrothMicrodilutionTest = MIC,
+			Etest = ETest, ETEST = ETest, tstEtest = ETest, ET = ETest, GD = ETest, GradientDiffusion = ETest, GradientConcentrationTest = ETest,
 			MIC_Disk_Diffusion = ETest, ETESTMIC = ETest, EtestAgar = ETest,
 
 			// Method names of the animal and national exports, on the same three slots: EARS-Vet labs test by dilution, disk

@@ -37,8 +37,8 @@ namespace CALNEVIO.GARRARIX
         }
 
         /// <summary>
-        /// Maps a test code to a method code and adds it to the lookup; B gives "Zone", M gives
-        /// "MIC", E gives "ETest".
+        /// Maps a test code to a method code and adds it to the lookup; Zone gives "Zone", MIC gives
+        /// "MIC", ETest gives "ETest".
         /// </summary>
         public static string Read(Drug.TestCodes thisTestCode)
         {
@@ -50,15 +50,15 @@ namespace CALNEVIO.GARRARIX
             // added to the lookup and written as a row.
             switch (thisTestCode)
             {
-                case Drug.TestCodes.B:
+                case Drug.TestCodes.Zone:
                     outTestMethod_code = "Zone";
                     outTestMethod_name = TorroTec.Properties.Resources.NonTranslatedResources.DiskDiffusion;
                     break;
-                case Drug.TestCodes.M:
+                case Drug.TestCodes.MIC:
                     outTestMethod_code = "MIC";
                     outTestMethod_name = TorroTec.Properties.Resources.NonTranslatedResources.MIC;
                     break;
-                case Drug.TestCodes.E:
+                case Drug.TestCodes.ETest:
                     outTestMethod_code = "ETest";
                     outTestMethod_name = TorroTec.Properties.Resources.NonTranslatedResources.GradientDiffusion;
                     break;
