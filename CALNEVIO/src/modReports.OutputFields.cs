@@ -421,15 +421,15 @@ namespace CALNEVIO
                         // ============= ZONE_ AND MIC_ COLUMNS ==============
                         var loopTo = Microsoft.VisualBasic.Information.UBound(Globals.s_labDrugs, 1);
                         // Scans the lab drugs from index 1 to learn whether any disk diffusion
-                        // test exists (NPerformed) and whether any MIC test or combined MIC and
-                        // disk test exists (RPerformed). The loop stops once both are found, since
+                        // test exists (NPerformed) and whether any MIC or Etest
+                        // test exists (RPerformed). The loop stops once both are found, since
                         // nothing later can change them.
                         for (int i = 1; i <= loopTo; i++)
                         {
                             if (Globals.s_labDrugs[i].TestMethod == TorroTec.Drug.TestCodes.Disk_Diffusion)
                                 NPerformed = true;
 
-                            if (Globals.s_labDrugs[i].TestMethod == TorroTec.Drug.TestCodes.MIC || Globals.s_labDrugs[i].TestMethod == TorroTec.Drug.TestCodes.MIC_Disk_Diffusion)
+                            if (Globals.s_labDrugs[i].TestMethod == TorroTec.Drug.TestCodes.MIC || Globals.s_labDrugs[i].TestMethod == TorroTec.Drug.TestCodes.ETest)
                                 RPerformed = true;
                             // The single & on two bools evaluates both sides and gives their
                             // logical AND.
