@@ -22,7 +22,6 @@ namespace TorroTec
 			Disk = Zone, DISK = Zone, tstDisk = Zone, DD = Zone, DiskDiffusion = Zone, Disk_Diffusion = Zone, Disc_Diffusion = Zone, NCCLS_Disk = Zone, KirbyBauer = Zone, MethodDisk = Zone,
 			Mic = MIC, Micro = MIC, tstMIC = MIC, MD = MIC, NCCLS_MIC = MIC, Dilution = MIC, BrothDilution = MIC, MethodDilution = MIC, BrothMicrodilutionTest = MIC,
 			Etest = ETest, ETEST = ETest, tstEtest = ETest, ET = ETest, GD = ETest, GradientDiffusion = ETest, GradientConcentrationTest = ETest,
-			ETESTMIC = ETest, EtestAgar = ETest,
 
 			// Method names of the animal and national exports, on the same three slots: EARS-Vet labs test by dilution, disk
 			// and agar (the third slot, whose results ED leaves out of the export); GARRARIX reports the quantitative MIC (MQ)
