@@ -32,12 +32,6 @@ namespace CALNEVIO
         ExactOBrienFlemingIsolateOrderIndependent,
         ExactOBrienFlemingDateIsolateOrderDependentModel,
         ExactOBrienFlemingDateIsolateOrderIndependentModel,
-        // Names under which callers list the space-time permutation method beside the other SaTScan methods
-        None = SpaceTimePermutation,
-        Cusum = SpaceTimePermutation,
-        Bernoulli = SpaceTimePermutation,
-        Purely_Spatial = SpaceTimePermutation,
-        Method_Circular_Spatial = SpaceTimePermutation,
         // The Excel heading (modReports.ExcelOutputHeading) names the other SaTScan methods of the list so
         Spatial = SpaceTimePoisson,
         Prospective = TemporalPoisson,

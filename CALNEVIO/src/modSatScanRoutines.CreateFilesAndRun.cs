@@ -934,7 +934,7 @@ namespace CALNEVIO
                                             // The variation checks apply only to methods with a
                                             // spatial component. Purely temporal methods go
                                             // straight to the run.
-                                            if (Globals.s_analysisClusterDetectionOptions.AnalysisMethod == ClusterAnalysisMethod.Purely_Spatial || Globals.s_analysisClusterDetectionOptions.AnalysisMethod == ClusterAnalysisMethod.SpaceTimePoisson || Globals.s_analysisClusterDetectionOptions.AnalysisMethod == ClusterAnalysisMethod.SpaceTimeUniform || Globals.s_analysisClusterDetectionOptions.AnalysisMethod == ClusterAnalysisMethod.SpaceTimeMultinomial)
+                                            if (Globals.s_analysisClusterDetectionOptions.AnalysisMethod == ClusterAnalysisMethod.SpaceTimePermutation || Globals.s_analysisClusterDetectionOptions.AnalysisMethod == ClusterAnalysisMethod.SpaceTimePoisson || Globals.s_analysisClusterDetectionOptions.AnalysisMethod == ClusterAnalysisMethod.SpaceTimeUniform || Globals.s_analysisClusterDetectionOptions.AnalysisMethod == ClusterAnalysisMethod.SpaceTimeMultinomial)
                                             {
                                                 // A day with no cases on its end date is skipped for
                                                 // these methods.
@@ -965,9 +965,9 @@ namespace CALNEVIO
                                                         }
                                                     }
 
-                                                    if (Globals.s_analysisClusterDetectionOptions.AnalysisMethod == ClusterAnalysisMethod.Purely_Spatial)
+                                                    if (Globals.s_analysisClusterDetectionOptions.AnalysisMethod == ClusterAnalysisMethod.SpaceTimePermutation)
                                                     {
-                                                        // A purely spatial scan needs at least two locations
+                                                        // A space-time permutation scan needs at least two locations
                                                         // in the window, otherwise the day is skipped.
                                                         hasNoSpatialVariation = !foundVariation;
                                                     }

@@ -102,7 +102,7 @@ namespace CALNEVIO
                 SaTScanCluster[] theClusters = Array.Empty<SaTScanCluster>();
                 SaTScanSignal[] theClusters_Signals = Array.Empty<SaTScanSignal>();
 
-                if (m1_AnalysisClusterAlgorithm == ClusterAnalysisMethod.Cusum ||
+                if (m1_AnalysisClusterAlgorithm == ClusterAnalysisMethod.SpaceTimePermutation ||
                     m1_AnalysisClusterAlgorithm == ClusterAnalysisMethod.SpaceTimePoisson ||
                     m1_AnalysisClusterAlgorithm == ClusterAnalysisMethod.TemporalPoisson ||
                     m1_AnalysisClusterAlgorithm == ClusterAnalysisMethod.SpaceTimeUniform ||
@@ -154,7 +154,7 @@ namespace CALNEVIO
                 bool isSummaryOutput = locationSelectionType == 2;
                 var unitRenaming = new Dictionary<string, Dictionary<string, HashSet<string>>>();
 
-                if (m1_AnalysisClusterAlgorithm == ClusterAnalysisMethod.Cusum ||
+                if (m1_AnalysisClusterAlgorithm == ClusterAnalysisMethod.SpaceTimePermutation ||
                     m1_AnalysisClusterAlgorithm == ClusterAnalysisMethod.SpaceTimePoisson ||
                     m1_AnalysisClusterAlgorithm == ClusterAnalysisMethod.TemporalPoisson ||
                     m1_AnalysisClusterAlgorithm == ClusterAnalysisMethod.SpaceTimeUniform ||

@@ -180,7 +180,7 @@ namespace CALNEVIO
                                 var isolateCount = 0;
                                 // These checks use the method actually applied to this run, which
                                 // can differ from the method configured in Globals.
-                                if (effectiveAnalysisMethod == ClusterAnalysisMethod.Bernoulli || effectiveAnalysisMethod == ClusterAnalysisMethod.SpaceTimePoisson ||
+                                if (effectiveAnalysisMethod == ClusterAnalysisMethod.SpaceTimePermutation || effectiveAnalysisMethod == ClusterAnalysisMethod.SpaceTimePoisson ||
                                     effectiveAnalysisMethod == ClusterAnalysisMethod.SpaceTimeUniform || effectiveAnalysisMethod == ClusterAnalysisMethod.SpaceTimeMultinomial)
                                 {
                                     // Only perform this check (i.e. retrieve the number of isolates associated with a particular location identifier) if we are performing a space-time analysis
@@ -383,7 +383,7 @@ namespace CALNEVIO
                                 // over and the first higher number ends the search. With cluster
                                 // numbers 1,1,2,2,3 and clustNum 2, the two cluster-2 entries are
                                 // joined with ', ' and the loop stops at 3.
-                                if (effectiveAnalysisMethod == ClusterAnalysisMethod.Bernoulli || effectiveAnalysisMethod == ClusterAnalysisMethod.SpaceTimePoisson ||
+                                if (effectiveAnalysisMethod == ClusterAnalysisMethod.SpaceTimePermutation || effectiveAnalysisMethod == ClusterAnalysisMethod.SpaceTimePoisson ||
                                     effectiveAnalysisMethod == ClusterAnalysisMethod.SpaceTimeUniform || effectiveAnalysisMethod == ClusterAnalysisMethod.SpaceTimeMultinomial)
                                 {
                                     var clusterExceeded = false;

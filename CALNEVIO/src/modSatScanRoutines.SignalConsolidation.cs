@@ -186,7 +186,7 @@ namespace CALNEVIO
 
                 // For the Space-Time analysis method, we need to make sure that the two signals share the 
                 // same location
-                if (Globals.s_analysisClusterDetectionOptions.AnalysisMethod == ClusterAnalysisMethod.None ||
+                if (Globals.s_analysisClusterDetectionOptions.AnalysisMethod == ClusterAnalysisMethod.SpaceTimePermutation ||
                     Globals.s_analysisClusterDetectionOptions.AnalysisMethod == ClusterAnalysisMethod.SpaceTimePoisson ||
                     Globals.s_analysisClusterDetectionOptions.AnalysisMethod == ClusterAnalysisMethod.SpaceTimeUniform ||
                     Globals.s_analysisClusterDetectionOptions.AnalysisMethod == ClusterAnalysisMethod.SpaceTimeMultinomial)
