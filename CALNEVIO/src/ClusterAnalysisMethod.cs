@@ -32,13 +32,5 @@ namespace CALNEVIO
         ExactOBrienFlemingIsolateOrderIndependent,
         ExactOBrienFlemingDateIsolateOrderDependentModel,
         ExactOBrienFlemingDateIsolateOrderIndependentModel,
-        // The Excel heading (modReports.ExcelOutputHeading) names the other SaTScan methods of the list so
-        Spatial = SpaceTimePoisson,
-        Prospective = TemporalPoisson,
-        TemporalSpatial = SpaceTimeUniform,
-        ProspectiveTemporal = TemporalUniform,
-        Purely_Temporal = SpatialMultinomial,
-        NormalProb = TemporalMultinomial,
-        BernoulliDistModel = SpaceTimeMultinomial,
     }
 }

@@ -385,14 +385,14 @@ namespace CALNEVIO
                         // leaves the cluster block empty.
                         switch (clusterOptions.AnalysisMethod)
                         {
-                            case ClusterAnalysisMethod.Spatial:
-                            case ClusterAnalysisMethod.Prospective:
-                            case ClusterAnalysisMethod.TemporalSpatial:
-                            case ClusterAnalysisMethod.ProspectiveTemporal:
-                            case ClusterAnalysisMethod.Purely_Temporal:
+                            case ClusterAnalysisMethod.SpaceTimePoisson:
+                            case ClusterAnalysisMethod.TemporalPoisson:
+                            case ClusterAnalysisMethod.SpaceTimeUniform:
+                            case ClusterAnalysisMethod.TemporalUniform:
+                            case ClusterAnalysisMethod.SpatialMultinomial:
                             case ClusterAnalysisMethod.SpaceTimePermutation:
-                            case ClusterAnalysisMethod.NormalProb:
-                            case ClusterAnalysisMethod.BernoulliDistModel:
+                            case ClusterAnalysisMethod.TemporalMultinomial:
+                            case ClusterAnalysisMethod.SpaceTimeMultinomial:
                                 {
                                     string strTmp = string.Empty;
                                     // The chosen method's algorithm name is compared with each
@@ -402,33 +402,33 @@ namespace CALNEVIO
                                     // matches.
                                     switch (Globals.s_clusterDetectionAlgorithms[(int)Globals.s_analysisClusterDetectionOptions.AnalysisMethod])
                                     {
-                                        case var @case when @case == Globals.s_clusterDetectionAlgorithms[(int)ClusterAnalysisMethod.Spatial]:
+                                        case var @case when @case == Globals.s_clusterDetectionAlgorithms[(int)ClusterAnalysisMethod.SpaceTimePoisson]:
                                             {
-                                                strTmp = Globals.s_clusterDetectionAlgorithms[(int)ClusterAnalysisMethod.Spatial];
+                                                strTmp = Globals.s_clusterDetectionAlgorithms[(int)ClusterAnalysisMethod.SpaceTimePoisson];
                                                 break;
                                             }
 
-                                        case var case1 when case1 == Globals.s_clusterDetectionAlgorithms[(int)ClusterAnalysisMethod.Prospective]:
+                                        case var case1 when case1 == Globals.s_clusterDetectionAlgorithms[(int)ClusterAnalysisMethod.TemporalPoisson]:
                                             {
-                                                strTmp = Globals.s_clusterDetectionAlgorithms[(int)ClusterAnalysisMethod.Prospective];
+                                                strTmp = Globals.s_clusterDetectionAlgorithms[(int)ClusterAnalysisMethod.TemporalPoisson];
                                                 break;
                                             }
 
-                                        case var case2 when case2 == Globals.s_clusterDetectionAlgorithms[(int)ClusterAnalysisMethod.TemporalSpatial]:
+                                        case var case2 when case2 == Globals.s_clusterDetectionAlgorithms[(int)ClusterAnalysisMethod.SpaceTimeUniform]:
                                             {
-                                                strTmp = Globals.s_clusterDetectionAlgorithms[(int)ClusterAnalysisMethod.TemporalSpatial];
+                                                strTmp = Globals.s_clusterDetectionAlgorithms[(int)ClusterAnalysisMethod.SpaceTimeUniform];
                                                 break;
                                             }
 
-                                        case var case3 when case3 == Globals.s_clusterDetectionAlgorithms[(int)ClusterAnalysisMethod.ProspectiveTemporal]:
+                                        case var case3 when case3 == Globals.s_clusterDetectionAlgorithms[(int)ClusterAnalysisMethod.TemporalUniform]:
                                             {
-                                                strTmp = Globals.s_clusterDetectionAlgorithms[(int)ClusterAnalysisMethod.ProspectiveTemporal];
+                                                strTmp = Globals.s_clusterDetectionAlgorithms[(int)ClusterAnalysisMethod.TemporalUniform];
                                                 break;
                                             }
 
-                                        case var case4 when case4 == Globals.s_clusterDetectionAlgorithms[(int)ClusterAnalysisMethod.Purely_Temporal]:
+                                        case var case4 when case4 == Globals.s_clusterDetectionAlgorithms[(int)ClusterAnalysisMethod.SpatialMultinomial]:
                                             {
-                                                strTmp = Globals.s_clusterDetectionAlgorithms[(int)ClusterAnalysisMethod.Purely_Temporal];
+                                                strTmp = Globals.s_clusterDetectionAlgorithms[(int)ClusterAnalysisMethod.SpatialMultinomial];
                                                 break;
                                             }
 
@@ -438,15 +438,15 @@ namespace CALNEVIO
                                                 break;
                                             }
 
-                                        case var case6 when case6 == Globals.s_clusterDetectionAlgorithms[(int)ClusterAnalysisMethod.NormalProb]:
+                                        case var case6 when case6 == Globals.s_clusterDetectionAlgorithms[(int)ClusterAnalysisMethod.TemporalMultinomial]:
                                             {
-                                                strTmp = Globals.s_clusterDetectionAlgorithms[(int)ClusterAnalysisMethod.NormalProb];
+                                                strTmp = Globals.s_clusterDetectionAlgorithms[(int)ClusterAnalysisMethod.TemporalMultinomial];
                                                 break;
                                             }
 
-                                        case var case7 when case7 == Globals.s_clusterDetectionAlgorithms[(int)ClusterAnalysisMethod.BernoulliDistModel]:
+                                        case var case7 when case7 == Globals.s_clusterDetectionAlgorithms[(int)ClusterAnalysisMethod.SpaceTimeMultinomial]:
                                             {
-                                                strTmp = Globals.s_clusterDetectionAlgorithms[(int)ClusterAnalysisMethod.BernoulliDistModel];
+                                                strTmp = Globals.s_clusterDetectionAlgorithms[(int)ClusterAnalysisMethod.SpaceTimeMultinomial];
                                                 break;
                                             }
                                     }
