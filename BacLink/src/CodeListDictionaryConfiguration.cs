@@ -642,7 +642,7 @@ namespace BacLink
                 {
                     DataField[] FieldsInfo = new DataField[0];
                     IsOk = dBASE_Library.IsValid_dBASE(_dictionaryInformation.DictFilePath + _dictionaryInformation.DictFileName, ref FieldsInfo, false) ==
-                        dBASE_Library.dBASE_FileStatus.ValidUnknown && FieldsInfo.Count() > 1;
+                        dBASE_Library.dBASE_FileStatus.Valid && FieldsInfo.Count() > 1;
                     if (IsOk)
                     {
                         Fields = new string[FieldsInfo.Count()];

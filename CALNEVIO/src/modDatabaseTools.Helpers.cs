@@ -404,7 +404,7 @@ namespace CALNEVIO
                 DataField[] FieldArray = null;
                 // The field list read during the check is discarded; the path is joined directly,
                 // so it needs a trailing separator.
-                return dBASE_Library.IsValid_dBASE(TheDataFilePath + TheDataFileName, ref FieldArray, true) == dBASE_Library.dBASE_FileStatus.Current;
+                return dBASE_Library.IsValid_dBASE(TheDataFilePath + TheDataFileName, ref FieldArray, true) == dBASE_Library.dBASE_FileStatus.Valid;
             }
         }
 
