@@ -976,7 +976,7 @@ namespace BacLink
 					}
 
 					// get the method that the antibiotic tests from the test method column
-					var abxMethodOpts = new List<Tuple<string, string>>() { new Tuple<string, string>(Drug.TestCodes.DD.ToString(), TorroTec_Resources.Resources.DiskDiffusion), new Tuple<string, string>(Drug.TestCodes.MIC.ToString(), TorroTec_Resources.Resources.MIC), new Tuple<string, string>(Drug.TestCodes.ETEST.ToString(), TorroTec_Resources.Resources.Etest) };
+					var abxMethodOpts = new List<Tuple<string, string>>() { new Tuple<string, string>(nameof(Drug.TestCodes.DD), TorroTec_Resources.Resources.DiskDiffusion), new Tuple<string, string>(nameof(Drug.TestCodes.MIC), TorroTec_Resources.Resources.MIC), new Tuple<string, string>(nameof(Drug.TestCodes.ETEST), TorroTec_Resources.Resources.Etest) };
 					using (var defineAntibioitc = new BacLinkDefineGenericCode(new List<string>() { antibioticResultField }, abxMethodOpts, TestMethod))
 					{
 						if (FormHelper.ShowModalChild(this, defineAntibioitc, false, FormStartPosition.CenterParent) == DialogResult.OK)
@@ -986,19 +986,19 @@ namespace BacLink
 							var defMethodText = DatabaseHelper.NullSafeString(defAntResult.Rows[0][BacLinkDefineGenericCode.ColumnNames.DescriptionColumnHeader]);
 							switch (defDrugCode ?? "")
 							{
-								case object _ when defDrugCode == Drug.TestCodes.DD.ToString():
+								case object _ when defDrugCode == nameof(Drug.TestCodes.DD):
 									{
 										defMethod = Drug.TestCodes.DD;
 										break;
 									}
 
-								case object _ when defDrugCode == Drug.TestCodes.MIC.ToString():
+								case object _ when defDrugCode == nameof(Drug.TestCodes.MIC):
 									{
 										defMethod = Drug.TestCodes.MIC;
 										break;
 									}
 
-								case object _ when defDrugCode == Drug.TestCodes.ETEST.ToString():
+								case object _ when defDrugCode == nameof(Drug.TestCodes.ETEST):
 									{
 										defMethod = Drug.TestCodes.ETEST;
 										break;
