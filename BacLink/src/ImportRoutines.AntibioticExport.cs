@@ -55,8 +55,8 @@ namespace BacLink
                                     // The local value is stored before the lookup so the field
                                     // keeps the raw text beside the translated text.
                                     Globals.BacLinkFields[Globals.FieldNumber.BetaLactamase].ImportField.CurrentLocalValue = ResultTestResult;
-                                    betaLactamaseFlag = false;
-                                    carbapenemaseFlag = true;
+                                    bool v_nhsnLocationSave = false;
+                                    bool v_trackNewCodes = true;
                                     string v_emptyDecision = string.Empty;
                                     string v_emptyDecision1 = string.Empty;
                                     string v_emptyDecision2 = string.Empty;
@@ -69,7 +69,7 @@ namespace BacLink
                                     Globals.BacLinkFields[Globals.FieldNumber.BetaLactamase].ImportField.CurrentCalnevioText = DictionaryCodeLookup(
                                         ResultTestResult,
                                         ref EmptyDictionaryEntry, ref EmptyDictionaryEntry, ref v_emptyDecision, ref Globals.FieldNumber.BetaLactamase, string.Empty, 
-                                        ref v_emptyDecision1, ref v_emptyDecision2, ref v_emptyDecision3, ref betaLactamaseFlag, ref v_emptyDecision4, ref v_emptyDecision5, carbapenemaseFlag);
+                                        ref v_emptyDecision1, ref v_emptyDecision2, ref v_emptyDecision3, ref v_nhsnLocationSave, ref v_emptyDecision4, ref v_emptyDecision5, v_trackNewCodes);
                                 }
                             }
                             break;
@@ -81,8 +81,8 @@ namespace BacLink
                                 if (Globals.FieldNumber.ESBL > 0)
                                 {
                                     Globals.BacLinkFields[Globals.FieldNumber.ESBL].ImportField.CurrentLocalValue = ResultTestResult;
-                                    betaLactamaseFlag = false;
-                                    carbapenemaseFlag = true;
+                                    bool v_nhsnLocationSave = false;
+                                    bool v_trackNewCodes = true;
                                     string v_emptyDecision = string.Empty;
                                     string v_emptyDecision1 = string.Empty;
                                     string v_emptyDecision2 = string.Empty;
@@ -92,7 +92,7 @@ namespace BacLink
                                     Globals.BacLinkFields[Globals.FieldNumber.ESBL].ImportField.CurrentCalnevioText = DictionaryCodeLookup(
                                         ResultTestResult,
                                         ref EmptyDictionaryEntry, ref EmptyDictionaryEntry, ref v_emptyDecision, ref Globals.FieldNumber.ESBL, string.Empty,
-                                        ref v_emptyDecision1, ref v_emptyDecision2, ref v_emptyDecision3, ref betaLactamaseFlag, ref v_emptyDecision4, ref v_emptyDecision5, carbapenemaseFlag);
+                                        ref v_emptyDecision1, ref v_emptyDecision2, ref v_emptyDecision3, ref v_nhsnLocationSave, ref v_emptyDecision4, ref v_emptyDecision5, v_trackNewCodes);
 
                                 }
                             }
@@ -104,8 +104,8 @@ namespace BacLink
                                 if (Globals.FieldNumber.InducibleClindamycin > 0)
                                 {
                                     Globals.BacLinkFields[Globals.FieldNumber.InducibleClindamycin].ImportField.CurrentLocalValue = ResultTestResult;
-                                    betaLactamaseFlag = false;
-                                    carbapenemaseFlag = true;
+                                    bool v_nhsnLocationSave = false;
+                                    bool v_trackNewCodes = true;
                                     string v_emptyDecision = string.Empty;
                                     string v_emptyDecision1 = string.Empty;
                                     string v_emptyDecision2 = string.Empty;
@@ -115,7 +115,7 @@ namespace BacLink
                                     Globals.BacLinkFields[Globals.FieldNumber.InducibleClindamycin].ImportField.CurrentCalnevioText = DictionaryCodeLookup(
                                         ResultTestResult,
                                         ref EmptyDictionaryEntry, ref EmptyDictionaryEntry, ref v_emptyDecision, ref Globals.FieldNumber.InducibleClindamycin, string.Empty,
-                                        ref v_emptyDecision1, ref v_emptyDecision2, ref v_emptyDecision3, ref betaLactamaseFlag, ref v_emptyDecision4, ref v_emptyDecision5, carbapenemaseFlag);
+                                        ref v_emptyDecision1, ref v_emptyDecision2, ref v_emptyDecision3, ref v_nhsnLocationSave, ref v_emptyDecision4, ref v_emptyDecision5, v_trackNewCodes);
                                 }
                             }
                             break;
@@ -127,8 +127,8 @@ namespace BacLink
                                 if (Globals.FieldNumber.Carbapenemase > 0)
                                 {
                                     Globals.BacLinkFields[Globals.FieldNumber.Carbapenemase].ImportField.CurrentLocalValue = ResultTestResult;
-                                    betaLactamaseFlag = false;
-                                    carbapenemaseFlag = true;
+                                    bool v_nhsnLocationSave = false;
+                                    bool v_trackNewCodes = true;
                                     string v_emptyDecision = string.Empty;
                                     string v_emptyDecision1 = string.Empty;
                                     string v_emptyDecision2 = string.Empty;
@@ -138,7 +138,7 @@ namespace BacLink
                                     Globals.BacLinkFields[Globals.FieldNumber.Carbapenemase].ImportField.CurrentCalnevioText = DictionaryCodeLookup(
                                         ResultTestResult,
                                         ref EmptyDictionaryEntry, ref EmptyDictionaryEntry, ref v_emptyDecision, ref Globals.FieldNumber.Carbapenemase, string.Empty,
-                                        ref v_emptyDecision1, ref v_emptyDecision2, ref v_emptyDecision3, ref betaLactamaseFlag, ref v_emptyDecision4, ref v_emptyDecision5, carbapenemaseFlag);
+                                        ref v_emptyDecision1, ref v_emptyDecision2, ref v_emptyDecision3, ref v_nhsnLocationSave, ref v_emptyDecision4, ref v_emptyDecision5, v_trackNewCodes);
                                 }
                             }
                             break;
