@@ -427,7 +427,7 @@ namespace CALNEVIO
         /// </summary>
         private static void PrintAntibioticResultsFromDataReader(PrintDataContainer printerData, bool ifSelectiveAntibioticReporting, bool thePrintFromScreen, Drug[] theClinicalReportDrugs, ref int[] applicableExpertRules, ExpertRule[] theExpertRulesAlerts, ExpertRule[] theExpertRulesAbxInterpretation, ExpertRule[] theExpertRulesAbxReporting, DataField[] theClinicalReportFields, DataFieldOtherInfo[] theClinicalReportFieldsOtherInfo, CurrentDrug[] theClinicalReportCurrentDrugs, IDataReader reader, Organism organism, int theCurrentPanelNumber, int[,] theDrugPanelsSelective)
         {
-            int DrugNumber;
+            int drugNumber;
             int ResultCount;
             int x;
             string MICString = string.Empty;
@@ -501,17 +501,17 @@ namespace CALNEVIO
                 // Take antibiotic results (test results and interpretations from database)
                 {
                     int loopTo1 = Information.UBound(theClinicalReportDrugs, 1);
-                    for (DrugNumber = 1; DrugNumber <= loopTo1; DrugNumber++)
+                    for (drugNumber = 1; drugNumber <= loopTo1; drugNumber++)
                     {
-                        ref CurrentDrug arg_TheDrug = ref theClinicalReportCurrentDrugs[DrugNumber];
-                        arg_TheDrug.TestResultString = DatabaseHelper.NullSafeString(reader[theClinicalReportDrugs[DrugNumber].DrugCodeComplete]);
-                        arg_TheDrug.TestResultValue = modAnalysisRoutines.GetDrugResultValue(ref arg_TheDrug.TestResultString, theClinicalReportDrugs[DrugNumber].TestMethod);
+                        ref CurrentDrug arg_TheDrug = ref theClinicalReportCurrentDrugs[drugNumber];
+                        arg_TheDrug.TestResultString = DatabaseHelper.NullSafeString(reader[theClinicalReportDrugs[drugNumber].DrugCodeComplete]);
+                        arg_TheDrug.TestResultValue = modAnalysisRoutines.GetDrugResultValue(ref arg_TheDrug.TestResultString, theClinicalReportDrugs[drugNumber].TestMethod);
                         // The SDD flag is true only when the drug has an SDD range.
-                        arg_TheDrug.TestInterpretationRaw = modAnalysisRoutines.GetRawInterpretation(ref arg_TheDrug.TestResultValue, ref arg_TheDrug.TestResultString, theClinicalReportDrugs[DrugNumber].TestMethod, ref arg_TheDrug.LowBreakPoint, ref arg_TheDrug.HighBreakPoint, arg_TheDrug.BreakpointType, !string.IsNullOrEmpty(arg_TheDrug.SDD_Range));
+                        arg_TheDrug.TestInterpretationRaw = modAnalysisRoutines.GetRawInterpretation(ref arg_TheDrug.TestResultValue, ref arg_TheDrug.TestResultString, theClinicalReportDrugs[drugNumber].TestMethod, ref arg_TheDrug.LowBreakPoint, ref arg_TheDrug.HighBreakPoint, arg_TheDrug.BreakpointType, !string.IsNullOrEmpty(arg_TheDrug.SDD_Range));
 
                         if (Globals.s_ifUseExpertRulesDataEntry)
                         {
-                            arg_TheDrug.TestInterpretationExpert = modAnalysisRoutines.ExpertRules.GetExpertInterpretation(theExpertRulesAbxInterpretation, TheApplicableExpertRulesInterpretation, theClinicalReportDrugs, theClinicalReportCurrentDrugs, DrugNumber);
+                            arg_TheDrug.TestInterpretationExpert = modAnalysisRoutines.ExpertRules.GetExpertInterpretation(theExpertRulesAbxInterpretation, TheApplicableExpertRulesInterpretation, theClinicalReportDrugs, theClinicalReportCurrentDrugs, drugNumber);
                         }
                     }
                 }
@@ -544,22 +544,22 @@ namespace CALNEVIO
 
             {
                 int loopTo2 = Information.UBound(theClinicalReportDrugs, 1);
-                for (DrugNumber = 1; DrugNumber <= loopTo2; DrugNumber++)
+                for (drugNumber = 1; drugNumber <= loopTo2; drugNumber++)
                 {
-                    if (printAntibiotic[DrugNumber])
+                    if (printAntibiotic[drugNumber])
                     {
                         string TheResult;
                         string TheInterpretation;
 
-                        ref CurrentDrug arg_TheDrug = ref theClinicalReportCurrentDrugs[DrugNumber];
+                        ref CurrentDrug arg_TheDrug = ref theClinicalReportCurrentDrugs[drugNumber];
 
                         // Steptococcus pneumoniae, penicillin report: EUCAST and R+S+I in academic institution.
 
                         // "Penicillin":
-                        if (organism.Code == "spn" && theClinicalReportDrugs[DrugNumber].DrugCode == "PEN")
+                        if (organism.Code == "spn" && theClinicalReportDrugs[drugNumber].DrugCode == "PEN")
                         {
                             // Penicillin with TestMethod 0 is never printed in this loop.
-                            if (theClinicalReportDrugs[DrugNumber].TestMethod == 0)
+                            if (theClinicalReportDrugs[drugNumber].TestMethod == 0)
                             {
                                 continue;
                             }
@@ -568,11 +568,11 @@ namespace CALNEVIO
                                      || !Globals.s_ifUseExpertRulesDataEntry
                                      & !string.IsNullOrEmpty(arg_TheDrug.TestInterpretationRaw))
                             {
-                                if (theClinicalReportDrugs[DrugNumber].DrugGuideline == "CLSI")
+                                if (theClinicalReportDrugs[drugNumber].DrugGuideline == "CLSI")
                                 {
                                     isPeniciFound_CLSI = true;
                                 }
-                                else if (theClinicalReportDrugs[DrugNumber].DrugGuideline == "EUCAST")
+                                else if (theClinicalReportDrugs[drugNumber].DrugGuideline == "EUCAST")
                                 {
                                     isPeniciFound_EUCAST = true;
                                 }
@@ -580,9 +580,9 @@ namespace CALNEVIO
                         }
 
                         // (non, non, E) x ("Oxacillin")
-                        else if (interpretationCategoryPosSep.Contains(organism.Code) & theClinicalReportDrugs[DrugNumber].DrugCode == "OXA")
+                        else if (interpretationCategoryPosSep.Contains(organism.Code) & theClinicalReportDrugs[drugNumber].DrugCode == "OXA")
                         {
-                            if (theClinicalReportDrugs[DrugNumber].TestMethod == 0)
+                            if (theClinicalReportDrugs[drugNumber].TestMethod == 0)
                             {
                                 continue;
                             }
@@ -593,11 +593,11 @@ namespace CALNEVIO
                                     || !Globals.s_ifUseExpertRulesDataEntry
                                     && !string.IsNullOrEmpty(arg_TheDrug.TestInterpretationRaw))
                                 {
-                                    if (theClinicalReportDrugs[DrugNumber].DrugGuideline == "CLSI")
+                                    if (theClinicalReportDrugs[drugNumber].DrugGuideline == "CLSI")
                                     {
                                         isOxacFound_CLSI = true;
                                     }
-                                    else if (theClinicalReportDrugs[DrugNumber].DrugGuideline == "EUCAST")
+                                    else if (theClinicalReportDrugs[drugNumber].DrugGuideline == "EUCAST")
                                     {
                                         isOxacFound_EUCAST = true;
                                     }
@@ -630,7 +630,7 @@ namespace CALNEVIO
                             // The percentages 1, 34 and 37 give the x position inside the column
                             // chosen by ResultCount's parity.
                             float percentage = PrintDataContainer.TwoColumnPagePercentage(1f, ResultCount);
-                            printerData.AddStringAtPercentPageWidth(theClinicalReportDrugs[DrugNumber].DrugName, percentage, null, printColumn);
+                            printerData.AddStringAtPercentPageWidth(theClinicalReportDrugs[drugNumber].DrugName, percentage, null, printColumn);
 
                             percentage = PrintDataContainer.TwoColumnPagePercentage(34f, ResultCount);
                             printerData.AddStringAtPercentPageWidth(TheInterpretation, percentage, null, printColumn2);
@@ -666,7 +666,7 @@ namespace CALNEVIO
                                             // Globals.s_mic, indexed by test method, picks the
                                             // unit: 0 gives a zone in mm, anything else gives
                                             // mcg/ml.
-                                            if (Globals.s_mic[(int)theClinicalReportDrugs[DrugNumber].TestMethod] == 0)
+                                            if (Globals.s_mic[(int)theClinicalReportDrugs[drugNumber].TestMethod] == 0)
                                             {
                                                 MICString += " mm";
                                             }
@@ -695,14 +695,14 @@ namespace CALNEVIO
             {
                 {
                     int loopTo3 = Information.UBound(theClinicalReportDrugs, 1);
-                    for (DrugNumber = 1; DrugNumber <= loopTo3; DrugNumber++) // Search only those drugs that might NOT have been found before
+                    for (drugNumber = 1; drugNumber <= loopTo3; drugNumber++) // Search only those drugs that might NOT have been found before
                     {
                         string TheInterpretation = string.Empty;
                         string TheDrug = string.Empty;
 
                         if (organism.Code == "spn") // Steptococcus pneumoniae, penicillin
                         {
-                            ref CurrentDrug arg_TheClinicalReportCurrentDrug = ref theClinicalReportCurrentDrugs[DrugNumber];
+                            ref CurrentDrug arg_TheClinicalReportCurrentDrug = ref theClinicalReportCurrentDrugs[drugNumber];
 
                             // Steptococcus pneumoniae; "Penicillin"; total absence of: EUCAST and (R+S+I)
 
@@ -726,7 +726,7 @@ namespace CALNEVIO
                         }
                         else // Staphylococcus aureus and Staphylococcus epidermidis; oxacillin
                         {
-                            ref CurrentDrug arg_TheClinicalReportCurrentDrug1 = ref theClinicalReportCurrentDrugs[DrugNumber];
+                            ref CurrentDrug arg_TheClinicalReportCurrentDrug1 = ref theClinicalReportCurrentDrugs[drugNumber];
                             if ((!isOxacFound_CLSI
                                  && theClinicalReportDrugs[arg_TheClinicalReportCurrentDrug1.DrugNumber].DrugCodeComplete == "FOX_ND30")
                                 ||
