@@ -124,7 +124,7 @@ _optAntibioticResults_1.Checked = Not .HasAntibioticResults And Not .Proprietary
 _optAntibioticResults_0.Enabled = Not .Proprietary
 _optAntibioticResults_1.Enabled = Not .Proprietary
 
-_fraFrame_1.Visible = .HasAntibioticResults
+_fraFrame_1.Visible = .HasAntibioticResults Or .Proprietary
 _fraFrame_2.Visible = .HasAntibioticResults
 _fraFrame_3.Visible = .HasAntibioticResults
 
