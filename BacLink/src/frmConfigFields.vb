@@ -149,7 +149,7 @@ Friend Class frmConfigFields
             End With
 
         Else
-            _cmdModifyAntibioticList_0.Enabled = True
+            _cmdModifyAntibioticList_0.Enabled = ImportFileDrugs.Length < 105
             _cmdModifyAntibioticList_1.Enabled = True
 
             With BaclinkConfig.ImportFile
@@ -738,6 +738,7 @@ ProcError:
 
         ' ReadNextRecord increments before reading, so -1 makes the first call show row 0.
         CurrentRowIndex = -1
+        FirstFewRows.Clear()
         SampleCsvRecord = ""
 
         'Ask for the file name
@@ -937,7 +938,7 @@ ProcError:
                             ReDim ConfigSampleFileFields(fieldInfo.Rows.Count)
                             For fieldIndex As Integer = 0 To fieldInfo.Rows.Count - 1
                                 ' Actually Fields start with 1, however 0 will be used for comparison if Not defined
-                                ConfigSampleFileFields(CInt(DatabaseHelper.NullSafeLong(fieldInfo.Rows(fieldIndex)(6), 0L) + 1)).LocalFieldName = DatabaseHelper.NullSafeString(fieldInfo.Rows(fieldIndex)(3))
+                                ConfigSampleFileFields(CInt(DatabaseHelper.NullSafeLong(fieldInfo.Rows(fieldIndex)(6), 0L))).LocalFieldName = DatabaseHelper.NullSafeString(fieldInfo.Rows(fieldIndex)(3))
                             Next
 
                             ' Doubling "]" keeps a name containing it inside the brackets, so
@@ -1489,6 +1490,11 @@ ProcError:
 
                         Next
                     End If
+                Case BacLinkInputFileFormats.Vitek_Observa
+                    SampleCsvRecord = SampleTextFileReader.ReadLine
+
+                    IsCsv = BaclinkConfig.ImportFile.FieldDelimiter = ","
+                    ParseDelimitedLine(SampleCsvRecord, BaclinkConfig.ImportFile.FieldDelimiter, IsCsv, 0, ParseFixedLineCopy, 0, True)
                 Case Else
 
             End Select
@@ -1742,6 +1748,7 @@ ProcError:
                                            ConvertPixelsToXTwips(formGraphics, hscParseFixedLine.Width)) * newScrollValue /
                                          (hscParseFixedLine.Maximum - hscParseFixedLine.LargeChange + 1)))
         End With
+        formGraphics.Dispose()
 
     End Sub
 
@@ -1791,6 +1798,7 @@ ProcError:
         Dim formGraphics As Graphics = CreateGraphics()
         Dim X As Single = ConvertPixelsToXTwips(formGraphics, eventArgs.X)
         Dim Y As Single = ConvertPixelsToYTwips(formGraphics, eventArgs.Y)
+        formGraphics.Dispose()
 
         Dim iPosition As Integer
         Dim lngBlockWidth As Integer
