@@ -124,8 +124,8 @@ Form_Load_Error:
 	End Sub
 
     ''' <summary>
-    ''' This runs both when the format changes and when the file-name box loses focus, so both
-    ''' events reset the table-name box as well as the extension.
+    ''' This runs both when the format changes and when the file-name box loses focus. Both
+    ''' events reset the extension, while only a format change clears the table-name box.
     ''' </summary>
     Private Sub cmbOutputFileFormat_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmbOutputFileFormat.SelectedIndexChanged, OutputFileNameTemplateTextBox.Leave
 
@@ -136,7 +136,7 @@ Form_Load_Error:
                 Case BacLinkOutputFileFormats.Access, BacLinkOutputFileFormats.NARMS
                     .BackColor = System.Drawing.SystemColors.Window
                     .Enabled = True
-                    .Text = ""
+                    If eventSender Is cmbOutputFileFormat Then .Text = ""
                 Case Else
                     .Enabled = False
                     .Text = ForAccessFilesOnly
