@@ -264,6 +264,7 @@ ErrorHandler:
         Select Case TheMode
           Case "PARSEWORD"
             For Counter1 = 1 To Len(TheWord)
+              StoreNum = CByte(Asc(Mid(TheWord, Counter1, 1)))
               FilePut(FileNum, StoreNum)
             Next
           Case "PRINTBYTES"
