@@ -244,7 +244,9 @@ Partial Module modImportRoutines
     'D = Disk Diffusion
     'M = MIC
     'E = eTest
-    Select Case Mid(m_ExportAntibioticResults(l_DrugIndex).ResultDrugCode, 1)
+    ' The stored code is the drug code, "_", the guideline letter and then the method letter, so
+    ' "AMP_NM" gives "M".
+    Select Case Mid(m_ExportAntibioticResults(l_DrugIndex).ResultDrugCode, InStr(m_ExportAntibioticResults(l_DrugIndex).ResultDrugCode, "_") + 2, 1)
       Case "D"
         l_NarmsPlateCfg = "Disk"
       Case "M"
