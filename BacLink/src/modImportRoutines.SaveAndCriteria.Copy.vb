@@ -217,6 +217,8 @@ Partial Module modImportRoutines
                     Else
                         l_DataFieldText = String.Empty
                     End If
+                Case Else
+                    l_DataFieldText = TheDataFields(l_TempCriteria.VariableFieldNumber).ImportField.CurrentCalnevioText
             End Select
 
             If String.IsNullOrEmpty(l_DataFieldText) Then
@@ -267,7 +269,7 @@ Partial Module modImportRoutines
                                         If l_Section(J) <> "" Then
                                             If InStr(l_Section(J), "*") <> 1 AndAlso InStr(l_Section(J), "*") <> Len(l_Section(J)) Then
                                                 'Case: St*tion
-                                                If InStr(UCase(l_Section(J)), UCase(l_DataFieldText)) Then
+                                                If UCase(l_DataFieldText) Like LikePattern(UCase(l_Section(J))) Then
                                                     l_CriteriaExistsInDataField = True
                                                     Exit For
                                                 End If
@@ -286,7 +288,7 @@ Partial Module modImportRoutines
                                                 ' ignoring case.
                                                 If StartOfString = True Then
                                                     If EndOfString = True Then
-                                                        l_SubStr = Mid(l_Section(J), 2, Len(l_Section(J)) - 2)
+                                                        l_SubStr = Mid(l_Section(J), 2, Math.Max(Len(l_Section(J)) - 2, 0))
                                                         If InStr(UCase(l_DataFieldText), UCase(l_SubStr)) Then
                                                             l_CriteriaExistsInDataField = True
                                                             Exit For
@@ -373,6 +375,13 @@ Partial Module modImportRoutines
         '====================================
         IfMeetsTextAndDateCriteria = l_MeetsMySQLCriteriaVaries
     End Sub
+
+    ''' <summary>
+    ''' Builds a Like pattern in which only * is a wildcard; [, ? and # match themselves.
+    ''' </summary>
+    Private Function LikePattern(ByVal item As String) As String
+        Return item.Replace("[", "[[]").Replace("?", "[?]").Replace("#", "[#]")
+    End Function
 
 
 End Module
