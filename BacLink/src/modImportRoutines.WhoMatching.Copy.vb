@@ -304,7 +304,7 @@ Partial Module modImportRoutines
                     Dim CalnevioPatientNull As Object = m_UnmatchedCodesAllFieldsPatientNumbers(TheFieldNumber)
                     Dim CalnevioSpecimenNull As Object = m_UnmatchedCodesAllFieldsSpecimenNumbers(TheFieldNumber)
                     ReDim Preserve WhoCodeNull(UBound(WhoCodeNull) + 1)
-                    ReDim Preserve CalnevioNumberNull(UBound(WhoCodeNull) + 1)
+                    ReDim Preserve CalnevioNumberNull(UBound(WhoCodeNull))
                     ReDim Preserve CalnevioPatientNull(UBound(WhoCodeNull))
                     ReDim Preserve CalnevioSpecimenNull(UBound(WhoCodeNull))
                     WhoCodeNull(UBound(WhoCodeNull)) = TheLocalCode
