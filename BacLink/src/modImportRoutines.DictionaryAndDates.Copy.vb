@@ -135,6 +135,7 @@ Partial Module modImportRoutines
                                 .DictCalnevioCode = TheMasterDictionaryCodes(codeIndex).DictCalnevioCode
                                 .DictFullText = TheMasterDictionaryCodes(codeIndex).DictFullText
                                 .DictCalnevioOrganismType = TheMasterDictionaryCodes(codeIndex).DictCalnevioOrganismType
+                                .DictCalnevioOrganismFlags = TheMasterDictionaryCodes(codeIndex).DictCalnevioOrganismFlags
                             End With
                             l_LocalCodeFound = True
                         End With
