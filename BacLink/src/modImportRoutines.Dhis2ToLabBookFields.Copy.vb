@@ -339,11 +339,11 @@ Partial Module modImportRoutines
             g_BacLinkFields(.Age).ImportField.LocalFieldName = "Age"
             g_BacLinkFields(.Sex).ImportField.LocalFieldName = "Sexe"
             g_BacLinkFields(.DateAdmission).ImportField.LocalFieldName = "Date d'admission"
-            g_BacLinkFields(.SpecimenNumber).ImportField.LocalFieldName = "Isolate number"
+            g_BacLinkFields(.SpecimenNumber).ImportField.LocalFieldName = "Numéro de prélèvement"
             ' As with the patient number, the import and export widths are kept equal at 20.
             g_BacLinkFields(.IsolateNumber).ImportField.LocalFieldLength = 20
             g_BacLinkFields(.IsolateNumber).ExportField.dbLength = 20
-            g_BacLinkFields(.IsolateNumber).ImportField.LocalFieldName = "Numéro de prélèvement"
+            g_BacLinkFields(.IsolateNumber).ImportField.LocalFieldName = "Isolate number"
             g_BacLinkFields(.SpecimenDate).ImportField.LocalFieldName = "Date de prélèvement"
             g_BacLinkFields(.SpecimenType).ImportField.LocalFieldName = "Type de prélèvement"
             g_BacLinkFields(.Organism).ImportField.LocalFieldName = "Micro-organisme"
