@@ -374,7 +374,7 @@ Partial Module modImportRoutines
 
                                     Case "NHSN LABORATORY"
                                         Dim isNHSNlab As String = UCase(codeText)
-                                        .NhsnLaboratory = False
+                                        .NhsnLaboratory = (isNHSNlab = "YES")
 
                                     Case "SPECIMEN DATE FORMAT"
                                         DefineDateFormat(codeText, .SpecimenDate, True)
@@ -829,6 +829,7 @@ Partial Module modImportRoutines
                                         defineStandardFields = False
                                     End If
                                     fieldName = firstListItem
+                                    baclinkFieldNumber = 0
                                     With g_FieldNumber
                                         ' Unlike the keyword match above, this match is on
                                         ' firstListItem as written, so letter case must agree
@@ -898,7 +899,7 @@ Partial Module modImportRoutines
                                     End If
 
                                     Select Case UBound(codeLists)
-                                        Case 2, 4
+                                        Case 3
                                             ReDim Preserve codeLists(5)
                                             Select Case codeLists(1)
                                                 Case CommonFields.Hidden.Country_A, CommonFields.Hidden.Laboratory,
