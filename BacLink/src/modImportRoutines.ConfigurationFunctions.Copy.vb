@@ -444,7 +444,7 @@ BAD_MACRO_CRITERIA:
 
     End Function
 
-    Public Sub CheckDateText(ByRef TheTextBox As Microsoft.Office.Interop.Excel.TextBox)
+    Public Sub CheckDateText(ByRef TheTextBox As System.Windows.Forms.TextBox)
 
         On Error GoTo BAD_DATEBOX
 
