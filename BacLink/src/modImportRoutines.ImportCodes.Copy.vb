@@ -135,6 +135,8 @@ Partial Module modImportRoutines
                     FindCodeFields(TheDictionaryHeaders, TheDictionary,
                            TheCodeListOrDictionary, 0, l_BadDictionary, IfUpdateDictionary)
 
+                    If l_BadDictionary Then Exit Select
+
                     ' Index 0 holds an empty entry so that codes are numbered from 1, as in the
                     ' text import.
                     Dim theResults = New List(Of DictionaryInfoEntry) From {New DictionaryInfoEntry()}
@@ -446,8 +448,8 @@ Partial Module modImportRoutines
         Dim firstLine As String
 
         Using dictionaryReader = New StreamReader(dictionaryFile, System.Text.Encoding.GetEncoding(g_BaclinkConfig.DictionaryFileCodePage))
-            ' An empty file makes ReadLine return Nothing, and the counts below then throw.
-            firstLine = dictionaryReader.ReadLine
+            ' An empty file makes ReadLine return Nothing, which is treated as an empty line.
+            firstLine = If(dictionaryReader.ReadLine, String.Empty)
 
             'Return the most likely dictionary delimiter
             If firstLine.Count(Function(c As Char) c = ","c) > firstLine.Count(Function(c As Char) c = vbTab.First) Then
