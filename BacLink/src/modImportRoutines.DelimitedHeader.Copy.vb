@@ -115,10 +115,9 @@ Partial Module modImportRoutines
                                      StringComparison.InvariantCultureIgnoreCase) Then
 
                         locLocalDrugCodeAddedToArray = True
-                        ' Names and results are counted separately. The nth matched name and the
-                        ' nth matched result share a slot by the order they are found, not by
-                        ' which configured drug they belong to.
-                        l_DrugCount = l_DrugCount + 1
+                        ' The name and result of one configured drug share the next free slot,
+                        ' which is kept only when that drug's result column is found.
+                        l_DrugCount = l_DrugResultCount + 1
                         With l_newimportfiledrugs(l_DrugCount)
                             .DrugNameField = l_HeaderFieldList(l_LocLine)
                             .DrugTestMethod = g_ImportFileDrugs(c_locDrugCount).DrugTestMethod
@@ -127,8 +126,7 @@ Partial Module modImportRoutines
                                          StringComparison.InvariantCultureIgnoreCase) Then
 
                         locLcoalDrugResultAddedToArray = True
-                        l_DrugResultCount = l_DrugResultCount + 1
-                        With l_newimportfiledrugs(l_DrugResultCount)
+                        With l_newimportfiledrugs(l_DrugResultCount + 1)
                             .DrugResultField = l_HeaderFieldList(l_LocLine)
                         End With
                     End If
@@ -136,6 +134,11 @@ Partial Module modImportRoutines
                     ' this drug stops once both are found.
                     If locLocalDrugCodeAddedToArray AndAlso locLcoalDrugResultAddedToArray Then Exit For
                 Next
+                If locLcoalDrugResultAddedToArray Then
+                    l_DrugResultCount = l_DrugResultCount + 1
+                Else
+                    l_newimportfiledrugs(l_DrugResultCount + 1) = Nothing
+                End If
             Next
             'copy all matched entries from l_newimportfiledrugs
             For l_LocLine = 1 To l_DrugResultCount
@@ -566,6 +569,9 @@ PROC_ERR:
                 TorroTec_Resources.Resources.ReviewTheAntibioticConfigurationAndMakeAnyNeededCorrections &
                 vbCr & vbCr
 
+        End If
+        If Not String.IsNullOrEmpty(l_ErrorCode) Then
+            If Not g_BatchMode Then MsgBox(l_DefaultMessage & l_ErrorCode, MsgBoxStyle.Exclamation) Else Console.WriteLine(l_DefaultMessage & l_ErrorCode)
         End If
         ' After a version "A" run the dictionary codes are WHON5 codes. The flag switches to "B"
         ' so a later call checks them as WHON5 instead of mapping them again. This runs on both
