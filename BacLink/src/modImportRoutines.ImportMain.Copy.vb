@@ -60,6 +60,9 @@ Partial Module modImportRoutines
             g_SystemCancelConversion = False
             g_UserCancelConversion = False
 
+            Erase m_UnmatchedCodesAllFields
+            Erase m_NewSpecimensFromMasterDictionary, m_NewOrganismsFromMasterDictionary, m_NewAntibioticsFromMasterDictionary
+
             m_OutputFileFormat = TheOutputFileFormat
 
             If Not ReadBaclinkConfigurationFile(False, False, "IMPORT") Then
@@ -91,7 +94,7 @@ Partial Module modImportRoutines
             g_Criteria.CopyTo(m_ImportCriteria, 0)
 
             'Forget the previous set of non-matching values
-            ReDim m_UnmatchedCodesAllFieldsNumberOfIsolates(UBound(m_UnmatchedCodesAllFields))
+            Erase m_UnmatchedCodesAllFieldsNumberOfIsolates
 
             'Get the new age criteria
             CalculateStartEndAge(m_ImportCriteria, g_BacLinkFields, m_AgeStartValue, m_AgeEndValue)
@@ -342,7 +345,7 @@ Partial Module modImportRoutines
         Finally
             'UNMATCHED CODES - Filter for any array entry that has an array entry at index 1, i.e. not just the field name
             '(in this case, we do not care about the field name)
-            AtLeastOneFields = m_UnmatchedCodesAllFields.Skip(1).Any(Function(singleFieldList) singleFieldList IsNot Nothing AndAlso singleFieldList.Skip(1).Any())
+            AtLeastOneFields = m_UnmatchedCodesAllFields IsNot Nothing AndAlso m_UnmatchedCodesAllFields.Skip(1).Any(Function(singleFieldList) singleFieldList IsNot Nothing AndAlso singleFieldList.Skip(1).Any())
 
             ' Codes taken from the master dictionaries during reading are saved into the local
             ' dictionaries even when the conversion was cancelled or failed. Index 0 is a
