@@ -342,6 +342,7 @@ Partial Module modImportRoutines
                                 ' keys, so rows of one isolate arrive together.
                                 TheInputTableName = "_CalnevioExport"
                                 QueryString = $"SELECT * FROM [{TheInputTableName}] ORDER BY System, Study, Year, Lab_section, Sample_number, Isolate_number"
+                                EvaluateString = $"SELECT COUNT(1) FROM [{TheInputTableName}]"
 
                                 ' Determine indexes of "sys", "stud", "year", etc.
                                 For j = 1 To UBound(g_BacLinkFields)
@@ -858,10 +859,10 @@ Partial Module modImportRoutines
                                         End If
 
                                         If g_SystemCancelConversion OrElse g_UserCancelConversion Then Exit For
-                                        ' Progress here uses the sheet row number, which includes
-                                        ' the start-row offset, instead of a count of rows
+                                        ' Progress here uses the sheet row number less the
+                                        ' start-row offset, which is the count of rows
                                         ' processed.
-                                        PercentSoFar = CInt(Col * 100 \ SourceFileSize)
+                                        PercentSoFar = CInt((Col - g_BaclinkConfig.ImportFile.ExcelStartRow) * 100 \ SourceFileSize)
 
                                         If PercentSoFar <> PercentComplete Then
                                             PercentComplete = PercentSoFar
@@ -998,7 +999,7 @@ Partial Module modImportRoutines
                                     End If
 
                                     If g_SystemCancelConversion OrElse g_UserCancelConversion Then Exit For
-                                    PercentSoFar = CInt(Col * 100 \ SourceFileSize)
+                                    PercentSoFar = CInt((Col - g_BaclinkConfig.ImportFile.ExcelStartRow + 1) * 100 \ (SourceFileSize + 1))
 
                                     If PercentSoFar <> PercentComplete Then
                                         PercentComplete = PercentSoFar
