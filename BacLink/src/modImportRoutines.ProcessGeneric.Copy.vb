@@ -40,8 +40,14 @@ Partial Module modImportRoutines
         End If
 
         Dim J As Integer
-        Dim l_Specimen As String = String.Empty
-        Dim l_Isolate As String = String.Empty
+        Static l_Specimen As String = String.Empty
+        Static l_Isolate As String = String.Empty
+        ' The last specimen and isolate are kept from line to line of one file and forgotten
+        ' while the file's first isolate is still open, so a new file does not match the last one.
+        If l_FirstIsolate Then
+            l_Specimen = String.Empty
+            l_Isolate = String.Empty
+        End If
 
         Select Case Parse
             Case "DELIMITED"
@@ -178,12 +184,12 @@ Partial Module modImportRoutines
                         ' Diameter and RIS lines have no drug name of their own. They fill the
                         ' slot opened by the last Antibiotic line, so they must follow it.
                         Case "Antibiotic Result.Diameter", "Résultats des mesures.Diamètre" 'ANTIBIOTIC RESULT DIAMETER
-                            If LOCALDRUGCOUNT < UBound(m_ImportAntibioticResults) Then
+                            If LOCALDRUGCOUNT <= UBound(m_ImportAntibioticResults) Then
                                 m_ImportAntibioticResults(LOCALDRUGCOUNT).ResultTestResult = LOCALVALUE(2)
                                 m_ImportAntibioticResults(LOCALDRUGCOUNT).ResultTestMethod = 0
                             End If
                         Case "Antibiotic Result.Raw RIS", "Résultats des mesures.RIS brut" 'ANTIBIOTIC RESULT QUALITATIVE
-                            If LOCALDRUGCOUNT < UBound(m_ImportAntibioticResults) Then
+                            If LOCALDRUGCOUNT <= UBound(m_ImportAntibioticResults) Then
                                 m_ImportAntibioticResults(LOCALDRUGCOUNT).ResultTestQualResult = LOCALVALUE(2)
                                 m_ImportAntibioticResults(LOCALDRUGCOUNT).ResultTestMethod = 0
                             End If
@@ -354,6 +360,7 @@ Partial Module modImportRoutines
                             If LOCALVALUE(3) <> l_Isolate Then
                                 CheckProcessIsolate(RECORDHIERARCHY, l_FirstIsolate, l_NewPatient, l_NewSpecimen, LOCALDRUGCOUNT, locRecordTestMethod, l_CancelConversion, sqliteInsertCmd)
                                 l_FirstIsolate = False
+                                l_Isolate = LOCALVALUE(3)
                             End If
                             g_BacLinkFields(g_FieldNumber.Organism).ImportField.CurrentLocalValue = LOCALVALUE(13)
                             g_BacLinkFields(g_FieldNumber.BetaLactamase).ImportField.CurrentLocalValue = LOCALVALUE(15)
