@@ -81,7 +81,7 @@ Partial Module modImportRoutines
                 '          one test method per line
                 If I = g_FieldNumber.TestMethod Then Continue For
                 locField = g_BacLinkFields(I).ImportField.LocalFieldNumber
-                If locField = 0 Then Continue For
+                If locField <= 0 Then Continue For
                 l_Importhierarchy = g_BaclinkConfig.ImportFile.FileFormat
 
                 If l_Importhierarchy = BacLinkInputFileFormats.MEDITECH Then
@@ -141,7 +141,7 @@ Partial Module modImportRoutines
                             'V5.8.0.5. Skip drug processing if not a valid record
                             If g_ImportFileDrugs(I).DrugNameFieldNumber <> 0 AndAlso
                                     CurrentRecord.Length > g_ImportFileDrugs(I).DrugNameFieldNumber Then
-                                If .ResultDrugCode = CurrentRecord(g_ImportFileDrugs(I).DrugNameFieldNumber) Then
+                                If .ResultDrugCode = If(g_BaclinkConfig.ImportFile.FileFormat = BacLinkInputFileFormats.MEDITECH, CurrentRecord(g_ImportFileDrugs(I).DrugNameFieldNumber).Replace("*", String.Empty), CurrentRecord(g_ImportFileDrugs(I).DrugNameFieldNumber)) Then
                                     If m_NumTestMethods = 1 Then
                                         ALLSAME = True
                                     Else
@@ -277,6 +277,7 @@ Partial Module modImportRoutines
                     locAge = Trim(LCase(locAge).Replace("jour", "d"))
                     locAge = locAge.Replace("/", "")
                     locAge = locAge.Replace("?", "")
+                    g_BacLinkFields(g_FieldNumber.Age).ImportField.CurrentLocalValue = locAge
                 End If
 
         End Select
