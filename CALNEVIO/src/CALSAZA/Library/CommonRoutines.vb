@@ -178,7 +178,7 @@ Namespace CALNEVIO.CALSAZA.Library
             Dim CALSAZA_CustomerId As Integer = TestFacilityCode
             Dim patientId As String = String.Empty
             Dim collectionDate As Date = Nothing
-            Dim CALSAZA_SpecimenCode As Integer = -1
+            Dim CALSAZA_SpecimenCode As Integer = 0
             Dim specimenType As String
             Dim specimenNumber As String = String.Empty
             Dim sampleKey As String
