@@ -24,7 +24,7 @@ Namespace CALNEVIO.CALSAZA.Library
         Public Const DefaultCALSAZACode As Integer = -1
         ''' <summary>
         ''' This is the fallback key for unmapped codes. The table must contain a row whose
-        ''' CALNEVIO_Code is exactly "unk", or every unmapped lookup throws KeyNotFoundException.
+        ''' CALNEVIO_Code is "unk" in any letter case, or every unmapped lookup throws KeyNotFoundException.
         ''' </summary>
         Private Const UnknownCALNEVIODepartment As String = "unk"
 
@@ -40,8 +40,8 @@ Namespace CALNEVIO.CALSAZA.Library
         End Sub
 
         ''' <summary>
-        ''' The input is lowercased, but table keys are stored as read, so only lowercase table
-        ''' entries can match. Unknown codes return the "unk" row's value rather than
+        ''' The input is lowercased, and table keys are stored lowercased, so matching ignores
+        ''' letter case. Unknown codes return the "unk" row's value rather than
         ''' DefaultCALSAZACode. The code must not be Nothing.
         ''' </summary>
         Public Shared Function MapDepartment(ByVal CALNEVIO_Code As String) As Integer
@@ -90,11 +90,10 @@ Namespace CALNEVIO.CALSAZA.Library
                     Using reader As OleDbDataReader = cmd.ExecuteReader()
 
                         While (reader.Read())
-                            CALNEVIO_Code = reader("CALNEVIO_Code").ToString()
+                            CALNEVIO_Code = reader("CALNEVIO_Code").ToString().ToLowerInvariant()
                             CALSAZA_Code = CInt(reader("CALSAZA_Code"))
                             ' For a repeated CALNEVIO code, the first row wins. Codes that differ
-                            ' only in case are kept as separate keys, but only the lowercase one
-                            ' is reachable.
+                            ' only in case are treated as the same key.
                             If (Not departmentDictionary.ContainsKey(CALNEVIO_Code)) Then
                                 departmentDictionary.Add(CALNEVIO_Code, CALSAZA_Code)
                             End If
