@@ -294,9 +294,9 @@ Partial Class CombineExportOrEncryptFilesForm
 
         AddHandler WorkerThread.DoWork, AddressOf RunProcess
         AddHandler WorkerThread.RunWorkerCompleted, AddressOf WorkerThreadCompleted
-        ' The UI culture is passed to the worker so that dates and numbers there are formatted the
-        ' same way as on the form.
-        WorkerThread.RunWorkerAsync(Application.CurrentCulture)
+        ' The culture and UI culture are passed to the worker so that dates, numbers and resource
+        ' strings there match the form.
+        WorkerThread.RunWorkerAsync(New Globalization.CultureInfo() {Application.CurrentCulture, System.Threading.Thread.CurrentThread.CurrentUICulture})
     End Sub
 
     ''' <summary>
@@ -308,8 +308,9 @@ Partial Class CombineExportOrEncryptFilesForm
 
             ' Both culture and UI culture are set, so resource strings used in file names (for
             ' example SampleStatistics) are in the form's language.
-            System.Threading.Thread.CurrentThread.CurrentCulture = CType(e.Argument, Globalization.CultureInfo)
-            System.Threading.Thread.CurrentThread.CurrentUICulture = CType(e.Argument, Globalization.CultureInfo)
+            Dim Cultures = CType(e.Argument, Globalization.CultureInfo())
+            System.Threading.Thread.CurrentThread.CurrentCulture = Cultures(0)
+            System.Threading.Thread.CurrentThread.CurrentUICulture = Cultures(1)
 
             Select Case m_CombineFileFormat
                 Case DataFileFormats.EARSNetCAESAR, DataFileFormats.PAHO_BloodCultureStudy
