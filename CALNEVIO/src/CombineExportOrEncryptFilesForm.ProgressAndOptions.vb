@@ -323,11 +323,12 @@ Partial Friend Class CombineExportOrEncryptFilesForm
 
         i = FreeFile()
 
+        If IO.File.Exists(NewFilePath & NewFileName) Then IO.File.Delete(NewFilePath & NewFileName)
         FileOpen(i, NewFilePath & NewFileName, OpenMode.Binary)
 
         Do While Not EOF(FileNumber)
             TemporaryField = LineInput(FileNumber)
-            TemporaryField = TemporaryField.Replace(vbLf, vbCrLf)
+            TemporaryField = TemporaryField.Replace(vbLf, vbCrLf) & vbCrLf
             FilePut(i, TemporaryField, , False)
         Loop
 
@@ -342,6 +343,8 @@ Partial Friend Class CombineExportOrEncryptFilesForm
 ' Any error shows a message box and returns False instead of raising.
 ErrorHandler:
         MsgBox("Error:  " & Err.Description & vbCrLf & "Number: " & CStr(Err.Number))
+        If i > 0 Then FileClose(i)
+        If FileNumber > 0 Then FileClose(FileNumber)
         ConvertFile_CarriageReturns = False
 
     End Function
