@@ -118,12 +118,13 @@ LoadFormMain_Error:
                 'suggest user defined path first
                 TheFilePath = m_QuickAnalysisReportFile.FilePath
                 g_CommonDialogPath = m_QuickAnalysisReportFile.FilePath
-                TheFileName = m_QuickAnalysisReportFile.Name
+                If m_QuickAnalysisReportFile.Name <> String.Empty Then TheFileName = m_QuickAnalysisReportFile.Name
                 With SaveFileDialog1
                     .InitialDirectory = m_CurrentReportComponentPath
                     .Filter = "rpt files (*.rpt)|*.rpt|All files (*.*)|*.*"
                     .FilterIndex = 1
                     .Title = "Save"
+                    .FileName = TheFileName
                     If .ShowDialog = Windows.Forms.DialogResult.OK Then
                         Dim FileNameFromFullDialog As String = .FileName
                         'save the new file path and name
@@ -471,8 +472,10 @@ cmdAction_Click_Error:
 				Case MsgBoxResult.Yes
                     'save the report file
                     SaveReportFile(False)
-                    'now close the form
-                    Me.Close()
+                    'now close the form if the save went through
+                    If Not m_ReportFileChanges Then
+                        Me.Close()
+                    End If
 				Case MsgBoxResult.No
                     'now close the form
                     Me.Close()
