@@ -78,9 +78,9 @@ Class Hashing
         ' Keeps the last outputLength characters; "1715093" at length 5 becomes "15093".
         result = result.Substring(result.Length - outputLength)
 
-        If includeUnderscores Then
+        If includeUnderscores AndAlso outputLength >= 2 Then
             ' Keeps the first outputLength - 2 characters, so the result with underscores is still
-            ' outputLength long; outputLength 1 makes Remove throw.
+            ' outputLength long; outputLength 1 has no room for underscores.
             Return $"_{result.Remove(outputLength - 2)}_"
         Else
             Return result
