@@ -134,17 +134,6 @@ Partial Friend Class MDICalnevio
                 If countryCodeFound Then Exit For
             Next drugNum
 
-            'Extra room for up to 3 drug methods
-            lastDrugNum = 36
-            ' 36 drugs times 3 methods gives 108 slots as an upper bound; the array is trimmed to
-            ' the real count after the loop. Index 0 is not used.
-            ReDim g_LabDrugs(lastDrugNum * 3)
-
-            ReDim g_DrugPanels(g_NumPanels, lastDrugNum * 3)
-            ReDim g_DrugPanelsSelective(g_NumPanels, lastDrugNum * 3)
-            ReDim g_ExpertRulesAbxPanels(g_NumPanels)
-
-
             Using dlg As New frmGetConfigurationDetail
                 dlg.LoadForm("GUIDELINES", Guideline)
                 FormHelper.ShowModalChild(Me, dlg)
@@ -155,7 +144,18 @@ Partial Friend Class MDICalnevio
                 Guideline = GetGuidelines(Guideline)
             Else
                 userCancelled = True
+                Return False
             End If
+
+            'Extra room for up to 3 drug methods
+            lastDrugNum = 36
+            ' 36 drugs times 3 methods gives 108 slots as an upper bound; the array is trimmed to
+            ' the real count after the loop. Index 0 is not used.
+            ReDim g_LabDrugs(lastDrugNum * 3)
+
+            ReDim g_DrugPanels(g_NumPanels, lastDrugNum * 3)
+            ReDim g_DrugPanelsSelective(g_NumPanels, lastDrugNum * 3)
+            ReDim g_ExpertRulesAbxPanels(g_NumPanels)
 
             'UPDATED 10/26/01 - For each method
             '   Updated to load all default antibiotics
