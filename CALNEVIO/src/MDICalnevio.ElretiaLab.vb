@@ -135,10 +135,9 @@ Partial Friend Class MDICalnevio
             Next
 
             'Hides some of the standard fields
-            For i = f To UBound(g_LabDataFields)
-                ' f is UBound(labDataFields) + 1 here, left over from the loop above, so this scan
-                ' starts at that index. Only X_SCO and X_SCV move to category HIDDEN; their other
-                ' attributes are kept.
+            For i = 1 To UBound(g_LabDataFields)
+                ' This scan covers every configured field. Only X_SCO and X_SCV move to category
+                ' HIDDEN; their other attributes are kept.
                 With g_LabDataFields(i)
                     Select Case .dbName
                         Case "X_SCO", "X_SCV"
