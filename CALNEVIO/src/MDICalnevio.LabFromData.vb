@@ -396,7 +396,7 @@ Partial Friend Class MDICalnevio
                 Kill(g_TemporaryFilesPath & g_TempFileCalnevioSession)
             End If
             If Not CreateAccessFile(g_TemporaryFilesPath, g_TempFileCalnevioSession, False) Then
-                Exit Function
+                GoTo Exit_Function
             End If
             If Not OpenAccessFile(g_TemporaryFilesPath, g_TempFileCalnevioSession, dbWKSP, False) Then
                 GoTo Exit_Function
@@ -438,9 +438,9 @@ Partial Friend Class MDICalnevio
                     Next j
                 End If
             End If
-            SortDrug_rs.Close()
+            If Not SortDrug_rs Is Nothing Then SortDrug_rs.Close()
             SortDrug_rs = Nothing
-            SortedDrug_rs.Close()
+            If Not SortedDrug_rs Is Nothing Then SortedDrug_rs.Close()
             SortedDrug_rs = Nothing
             ' The temporary table and session file are removed so the next run starts clean.
             DeleteTableName(dbWKSP, SortDataFile)
@@ -463,12 +463,24 @@ Partial Friend Class MDICalnevio
 ' This is reached on cancel, on a rejected file and on success. It removes the file made by
 ' CreateDbfFileMapping.
 Exit_Function:
+        On Error Resume Next
+        If Not dbSource Is Nothing Then
+            dbSource.Close()
+            dbSource = Nothing
+        End If
+        If Not dbWKSP Is Nothing Then
+            dbWKSP.Close()
+            dbWKSP = Nothing
+            If FileExists(g_TemporaryFilesPath, g_TempFileCalnevioSession, True, False) Then
+                Kill(g_TemporaryFilesPath & g_TempFileCalnevioSession)
+            End If
+        End If
         'Remove shared data file created if necessary
         FileHelper.RemoveTempFile(fileSourceName.DisplayPath & fileSourceName.DisplayName)
         Exit Function
 ErrorHandler:
         errMsg(Err, "CreateNewLabFromData", MODULE_NAME, False, False)
-        Exit Function
+        Resume Exit_Function
         Resume
     End Function
 
