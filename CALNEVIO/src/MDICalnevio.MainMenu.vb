@@ -86,6 +86,7 @@ Partial Friend Class MDICalnevio
             ' remains.
             ReDim Preserve TheCodeArray(NumCodes)
         End With
+        rs.Close()
         Exit Sub
 
 ErrorHandler:
@@ -94,6 +95,7 @@ ErrorHandler:
         If Err.Number <> 3061 Then
             errMsg(Err, "GetCodesFromDataFile", MODULE_NAME)
         End If
+        If rs IsNot Nothing Then rs.Close()
         Exit Sub
         Resume
     End Sub
