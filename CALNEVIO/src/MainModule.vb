@@ -1007,9 +1007,13 @@ EndOfIf1:
         ' CloseApplication.
         While True
             'Search and open code files
+            If g_CalnevioCodesConnectionADO IsNot Nothing AndAlso g_CalnevioCodesConnectionADO.State <> ADODB.ObjectStateEnum.adStateClosed Then
+                g_CalnevioCodesConnectionADO.Close()
+            End If
+            FileNotFound = False
             FoundOrganismCodeFiles = ReadCodeFiles(FileNotFound) 'Read code database files
-            ' FileNotFound is set only when the file is missing and is never reset inside this
-            ' loop.
+            ' FileNotFound is set only when the file is missing and is reset at the start of
+            ' each pass.
             If FoundOrganismCodeFiles = True Then Exit While 'codes successfully read in - proceed
             If FileNotFound = True Then
                 TempString = "CalnevioCodes.mdb" & vbCr & ivDictTranslate("Do you want to indicate the location of the code files?")
