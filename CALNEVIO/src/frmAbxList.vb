@@ -935,7 +935,7 @@ Friend Class frmAbxList
                                             Case Is < TheRuleDrugNumber
                                                 .DrugCriteriaSets(RowNumber).DrugCriteria(TempCriteriaNumber).AntibioticNumber = .DrugCriteriaSets(RowNumber).DrugCriteria(TempCriteriaNumber + 1).AntibioticNumber
                                             Case Is > TheRuleDrugNumber
-                                                .DrugCriteriaSets(RowNumber).DrugCriteria(TempCriteriaNumber).AntibioticNumber = .DrugCriteriaSets(RowNumber).DrugCriteria(TempCriteriaNumber + 1).AntibioticNumber - 1
+                                                .DrugCriteriaSets(RowNumber).DrugCriteria(TempCriteriaNumber).AntibioticNumber = .DrugCriteriaSets(RowNumber).DrugCriteria(TempCriteriaNumber + 1).AntibioticNumber
                                         End Select
                                     Next
                                     'Blank the last criteria in the array
@@ -967,7 +967,7 @@ Friend Class frmAbxList
                                             Case Is < TheRuleDrugNumber
                                                 .DrugCriteriaSets(RowNumber).DrugCriteriaAbridged(TempCriteriaNumber).AntibioticNumber = .DrugCriteriaSets(RowNumber).DrugCriteriaAbridged(TempCriteriaNumber + 1).AntibioticNumber
                                             Case Is > TheRuleDrugNumber
-                                                .DrugCriteriaSets(RowNumber).DrugCriteriaAbridged(TempCriteriaNumber).AntibioticNumber = .DrugCriteriaSets(RowNumber).DrugCriteriaAbridged(TempCriteriaNumber + 1).AntibioticNumber - 1
+                                                .DrugCriteriaSets(RowNumber).DrugCriteriaAbridged(TempCriteriaNumber).AntibioticNumber = .DrugCriteriaSets(RowNumber).DrugCriteriaAbridged(TempCriteriaNumber + 1).AntibioticNumber
                                         End Select
                                     Next
                                     'Blank the last criteria in the array
@@ -1001,7 +1001,7 @@ Friend Class frmAbxList
                                         Case Is < TheRuleDrugNumber
                                             .AbxSelectiveReporting(TempRowNumber) = .AbxSelectiveReporting(TempRowNumber + 1)
                                         Case Is > TheRuleDrugNumber
-                                            .AbxSelectiveReporting(TempRowNumber) = .AbxSelectiveReporting(TempRowNumber + 1) - 1
+                                            .AbxSelectiveReporting(TempRowNumber) = .AbxSelectiveReporting(TempRowNumber + 1)
                                     End Select
                                 Next
                                 'Blank the last selective reporting in the array
@@ -1035,7 +1035,7 @@ Friend Class frmAbxList
                                         Case Is < TheRuleDrugNumber
                                             .AbxChangeInterpretation(TempRowNumber) = .AbxChangeInterpretation(TempRowNumber + 1)
                                         Case Is > TheRuleDrugNumber
-                                            .AbxChangeInterpretation(TempRowNumber) = .AbxChangeInterpretation(TempRowNumber + 1) - 1
+                                            .AbxChangeInterpretation(TempRowNumber) = .AbxChangeInterpretation(TempRowNumber + 1)
                                     End Select
                                 Next
                                 'Blank the last change interpretation in the array
@@ -1161,8 +1161,9 @@ Friend Class frmAbxList
         'Find the position NCCLS antibiotic position at which to move the selected antibiotics
         'in the panels matrix
         MinimumSelectionIndex = lstLocalAbxList.Items.Count - 1
-        ' The last unselected item from the bottom; only selected items above it can move.
-        TargetNCCLSNumber = lstLocalAbxList.Items.Count - 1
+        ' The last unselected item from the bottom; only selected items above it can move. If every
+        ' item is selected, nothing moves.
+        TargetNCCLSNumber = -1
         For DrugNumber = lstLocalAbxList.Items.Count - 1 To 0 Step -1
             If Not lstLocalAbxList.GetSelected(DrugNumber) Then
                 TargetNCCLSNumber = DrugNumber
@@ -1517,7 +1518,7 @@ Friend Class frmAbxList
                                     GenericTypographic.FormatFlags = GenericTypographic.FormatFlags Or StringFormatFlags.MeasureTrailingSpaces
 
                                     'Assign page setup and measurements to a print container
-                                    Dim PrintContainer As New PrintDataContainer(GraphicsTemp, PrintingDocument.DefaultPageSettings.Bounds, PreliminaryPrintFont, GenericTypographic, PrintingDocument.DefaultPageSettings.Margins.Top, PrintingDocument.DefaultPageSettings.Margins.Bottom, PrintingDocument.DefaultPageSettings.Margins.Left, PrintingDocument.DefaultPageSettings.Margins.Left, ClinicalReportFormat.LogoFile)
+                                    Dim PrintContainer As New PrintDataContainer(GraphicsTemp, PrintingDocument.DefaultPageSettings.Bounds, PreliminaryPrintFont, GenericTypographic, PrintingDocument.DefaultPageSettings.Margins.Top, PrintingDocument.DefaultPageSettings.Margins.Bottom, PrintingDocument.DefaultPageSettings.Margins.Left, PrintingDocument.DefaultPageSettings.Margins.Right, ClinicalReportFormat.LogoFile)
 
                                     GetTestMethods(DiskBreakpoints, MicBreakpoints, IncludeHost)
                                     'Add data to the printer buffer
@@ -1528,7 +1529,7 @@ Friend Class frmAbxList
                                     PrintContainer.NewLine()
 
                                     'Column widths
-                                    Dim PrintRow As Single = PrintingDocument.DefaultPageSettings.Bounds.Width - PrintingDocument.DefaultPageSettings.Margins.Left - PrintingDocument.DefaultPageSettings.Margins.Left
+                                    Dim PrintRow As Single = PrintingDocument.DefaultPageSettings.Bounds.Width - PrintingDocument.DefaultPageSettings.Margins.Left - PrintingDocument.DefaultPageSettings.Margins.Right
                                     ' Column widths as parts of the row: 1/6, 1/4, 1/3, and 1/3 +
                                     ' 1/4 - 1/6 = 5/12 for the name. For a row of 750 these are
                                     ' 125, 187.5, 250 and 312.5.
@@ -1712,6 +1713,7 @@ Friend Class frmAbxList
                                     End If
 
                                     PrintingDocument.Print()
+                                    GraphicsTemp.Dispose()
                                 End If
                             End Using
                         End If
