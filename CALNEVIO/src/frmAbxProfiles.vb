@@ -213,7 +213,13 @@ errHandler:
             g_ProfileNames(i) = g_ProfileNames(i + 1)
             g_NumProfileDrugsPrimary(i) = g_NumProfileDrugsPrimary(i + 1)
             g_NumProfileDrugsTotal(i) = g_NumProfileDrugsTotal(i + 1)
+            For d As Integer = 0 To UBound(g_ProfileDrugs, 2)
+                g_ProfileDrugs(i, d) = g_ProfileDrugs(i + 1, d)
+            Next d
         Next i
+        g_ProfileNames(g_ProfileNames.Count - 1) = String.Empty
+        g_NumProfileDrugsPrimary(g_ProfileNames.Count - 1) = 0
+        g_NumProfileDrugsTotal(g_ProfileNames.Count - 1) = 0
 
     End Sub
 End Class
