@@ -23,6 +23,9 @@ Friend Class frmAbxSelectiveMain
 
   Private m_CurrentPanelNumber As Integer
 
+  ' Panel number for each combo position, in the order the names were added.
+  Private m_ComboPanelNumbers As New List(Of Integer)
+
   Private m_rstGridListName As String
 
   'Cancel flag
@@ -274,6 +277,7 @@ ErrHandler:
       For k = 1 To UBound(g_DrugPanels)
         If g_ProfileNames(k) <> "" Then
           .Items.Add(g_ProfileNames(k))
+          m_ComboPanelNumbers.Add(k)
         End If
       Next k
       ' This raises SelectedIndexChanged, which loads panel 1. If no names were added, this line
@@ -334,9 +338,8 @@ ErrHandler:
 
   Private Sub cmbAntibioticPanel_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmbAntibioticPanel.SelectedIndexChanged
 
-    ' Combo position 0 maps to panel 1. This lines up with g_ProfileNames only while no earlier
-    ' name was blank and skipped in LoadForm.
-    m_CurrentPanelNumber = cmbAntibioticPanel.SelectedIndex + 1
+    ' Each combo position maps to the panel number recorded when its name was added in LoadForm.
+    m_CurrentPanelNumber = m_ComboPanelNumbers(cmbAntibioticPanel.SelectedIndex)
     LoadDrugPanel(m_CurrentPanelNumber, m_DrugPanels, m_DrugPanelsSelective)
     If cmbAntibioticPanel.Visible = True Then
       cmbAntibioticPanel.Focus()
