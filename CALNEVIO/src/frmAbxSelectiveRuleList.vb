@@ -386,6 +386,11 @@ ErrHand:
 
                         ' The grid rows are removed first, then the table is written back into the
                         ' recordset, so both match before the global array is compacted.
+                        For Each GridRow As DataRow In m_Table.Rows
+                            If GridRow.RowState <> DataRowState.Deleted AndAlso Val(GridRow(m_Table.Columns.Count - 1)) > RuleNumber Then
+                                GridRow(m_Table.Columns.Count - 1) = CStr(Val(GridRow(m_Table.Columns.Count - 1)) - 1)
+                            End If
+                        Next
                         ConvertDataTableToDAORS(m_Table, m_rstGridList)
 
                         ' Shifts every later rule down one slot and lowers its RuleNumber by one,
