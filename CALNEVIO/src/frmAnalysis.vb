@@ -922,6 +922,8 @@ errHandler:
         ' the form closes.
         On Error Resume Next
 
+        RemoveHandler modAnalysisRoutines.ReportProgress, AddressOf HandleProgress
+
         If FileExists(g_TemporaryFilesPath, g_TempFileCalnevioSession, True, False) Then
             Kill(g_TemporaryFilesPath & g_TempFileCalnevioSession)
         End If
