@@ -107,6 +107,11 @@ ErrorHandler:
 
             Case 0
 
+                Dim nPerct(UBound(g_AnalysisAlerts.BacTrackUncommonPerct)) As Short
+                For lCtr = 1 To UBound(nPerct)
+                    nPerct(lCtr) = CShort(txtBacTrackPerct(lCtr).Text)
+                Next
+
                 With g_AnalysisAlerts
                     ' CheckState 1 is Checked, so an Indeterminate box is stored as False.
                     .ShowMicrobiologicalAlerts = (chkShowMicrobiologicalAlerts.CheckState = 1)
@@ -128,9 +133,9 @@ ErrorHandler:
                     ' of this array must stay at 3 or below.
                     For lCtr = 1 To UBound(.BacTrackUncommonPerct)
                         ' CShort rounds half to even, so "4.5" stores 4 and "5.5" stores 6. Empty
-                        ' or non-numeric text, or a value over 32767, raises an error after the
-                        ' flags above are already stored, and the form stays open.
-                        .BacTrackUncommonPerct(lCtr) = CShort(txtBacTrackPerct(lCtr).Text)
+                        ' or non-numeric text, or a value over 32767, raises an error in the loop
+                        ' before this block, before any setting is stored, and the form stays open.
+                        .BacTrackUncommonPerct(lCtr) = nPerct(lCtr)
                     Next
 
                 End With
