@@ -251,7 +251,11 @@ ProcErr:
 			' GetAnalysisOptions sets them.
 			.UseExpertInterpretations = chkUseExpertInterpretations.CheckState = System.Windows.Forms.CheckState.Checked
 			' CShort needs numeric text within the Short range.
-			.ProfilesOmitNumMissingAbx = CShort(txtNumMissingAbxInProfile.Text)
+			Try
+				.ProfilesOmitNumMissingAbx = CShort(txtNumMissingAbxInProfile.Text)
+			Catch ex As System.InvalidCastException
+			Catch ex As System.OverflowException
+			End Try
 			.EncryptPatientInfo = chkEncryptPatientInfo.CheckState = System.Windows.Forms.CheckState.Checked
 			.RegressionLine = chkRegressionLine.CheckState = System.Windows.Forms.CheckState.Checked
 			
