@@ -81,7 +81,7 @@ Partial Friend NotInheritable Class frmAnalysisSelect
                     chkTablesGraphs(1).Enabled = False
 
                     If g_SaTScan Then
-                        chkClusterAlertOptions(1).Enabled = Index <> 0 And m_LabHasDateFields
+                        chkClusterAlertOptions(1).Enabled = Index <> 4 And m_LabHasDateFields
                         cmdClusterAlertType(1).Enabled = (chkClusterAlertOptions(1).CheckState = CheckState.Checked) And m_LabHasDateFields AndAlso chkClusterAlertOptions(1).Enabled
                         lblSummary(1).Enabled = Index <> 4 And m_LabHasDateFields
                         lblClusterAlertMethod(1).Text = s_clusterDetectionAlgorithms(s_analysisClusterDetectionOptions.AnalysisMethod)
@@ -203,6 +203,7 @@ Partial Friend NotInheritable Class frmAnalysisSelect
                         ' Analyses 0 and 4 default to format 6, the third button in panel 1.
                         SwitchOff = 6
                         fraListingSummaryOptions.Visible = (m_AnalysisButton = 0)
+                        fraListingSummaryOptions.Text = ivDictTranslate("Options")
                         If m_AnalysisButton = 0 Then
                             chkClusterAlertOptions(0).Visible = True
                             cmdClusterAlertType(0).Visible = True
@@ -402,7 +403,7 @@ Partial Friend NotInheritable Class frmAnalysisSelect
                             .Items.Add(ivDictTranslate("File name")) 'groupby
                         Case 1 'breakdownby
                             Select Case m_FormatButton
-                                Case 8 'summary
+                                Case 1 'summary
                                     strFieldList = "SUSCOPTIONS" 'groupby1/2
                             End Select
                     End Select
