@@ -59,13 +59,15 @@ Friend Class frmBrowseAlertRules
 		Next i
 		
 		
-		' Selected entries are read from index 1. A name that matches no known set is not shown.
+		' Selected entries are read from index 1. A name that matches no known set is shown as it is.
 		For i = 1 To UBound(m_ExpertRuleSetsSelected)
 			
 			For j = 1 To UBound(m_ExpertRuleSets)
                 If m_ExpertRuleSetsSelected(i) = m_ExpertRuleSets(j) Then
                     lstLocalAlertRules.Items.Add(m_ExpertRuleSetsDisplay(j))
                     Exit For
+                ElseIf j = UBound(m_ExpertRuleSets) Then
+                    lstLocalAlertRules.Items.Add(m_ExpertRuleSetsSelected(i))
                 End If
 
 			Next 
@@ -132,9 +134,16 @@ ErrorHandler:
 		
 		' Does nothing when no rule set is selected.
 		If lstAlertRules.SelectedIndex < 0 Then Exit Sub
+		Dim j As Integer
         ReDim Preserve m_ExpertRuleSetsSelected(UBound(m_ExpertRuleSetsSelected) + 1)
 		m_ExpertRuleSetsSelected(UBound(m_ExpertRuleSetsSelected)) = lstAlertRules.Text
-        lstLocalAlertRules.Items.Add(m_ExpertRuleSetsSelected(UBound(m_ExpertRuleSetsSelected)))
+		For j = 1 To UBound(m_ExpertRuleSetsDisplay)
+			If m_ExpertRuleSetsDisplay(j) = lstAlertRules.Text Then
+				m_ExpertRuleSetsSelected(UBound(m_ExpertRuleSetsSelected)) = m_ExpertRuleSets(j)
+				Exit For
+			End If
+		Next j
+        lstLocalAlertRules.Items.Add(lstAlertRules.Text)
 
     End Sub
 
