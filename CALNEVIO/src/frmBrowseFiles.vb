@@ -301,7 +301,7 @@ ErrHandler:
 
     'When file list clicked, change the file or path name.
     Private Sub filFileList_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles filFileList.SelectedIndexChanged
-        Dim TheFirstFileSelected As Integer
+        Dim TheFirstFileSelected As Integer = -1
         Dim icnt As Integer
         Dim TheFilesSelected As Integer
 
@@ -312,7 +312,7 @@ ErrHandler:
                 If .GetSelected(icnt) Then
                     ' Counting stops at two, which is enough to tell a single selection from a
                     ' multiple one.
-                    If TheFirstFileSelected = 0 Then TheFirstFileSelected = icnt
+                    If TheFirstFileSelected = -1 Then TheFirstFileSelected = icnt
                     TheFilesSelected = TheFilesSelected + 1
                     If TheFilesSelected > 1 Then
                         Exit For
@@ -322,7 +322,7 @@ ErrHandler:
         End With
 
         ' A multiple selection cannot be shown as one name, so the box is emptied.
-        If TheFilesSelected > 1 Then
+        If TheFilesSelected <> 1 Then
             txtAnalysisFile.Text = String.Empty
         Else
             txtAnalysisFile.Text = filFileList.Items(TheFirstFileSelected)
@@ -624,7 +624,7 @@ ErrHandler:
 
     End Sub
 
-    Private Sub AddFileToListAndDisplay(ByRef fileInfo As FileName, ByVal TheFileFormat As String, ByVal IfMultiFile As Boolean, ByVal IfCancelReading As Boolean)
+    Private Sub AddFileToListAndDisplay(ByRef fileInfo As FileName, ByVal TheFileFormat As String, ByVal IfMultiFile As Boolean, ByRef IfCancelReading As Boolean)
 
         ' Reset for every file, because only a failure in this file may block its entry.
         m_invalid = False
@@ -651,7 +651,7 @@ ErrHandler:
     End Sub
 
     'Select one or more files and move them to the list box of files to be analyzed.
-    Private Function AddFileToList(ByRef fileInfo As FileName, ByVal TheFileFormat As String, ByVal IfMultiFiles As Boolean, ByVal IfCancelReading As Boolean) As String
+    Private Function AddFileToList(ByRef fileInfo As FileName, ByVal TheFileFormat As String, ByVal IfMultiFiles As Boolean, ByRef IfCancelReading As Boolean) As String
 
         Dim FileListCsv(-1) As String
         Dim FileListPaths(-1) As String
@@ -679,8 +679,6 @@ ErrHandler:
                             AddFileListFiles(fileInfo.FilePath, fileInfo.DbFile, (filFileList.Path), FileListCsv, FileListPaths, True, lstAnalysisFiles, lstAnalysisPaths, IfCancelReading, True)
                             txtAnalysisFile.Text = String.Empty
                         Else
-                            ' An empty DbFile tells AddFileToListAndDisplay not to list this file.
-                            fileInfo.DbFile = String.Empty
                             If IfMultiFiles Then
                                 Select Case MsgBox("File name = " & fileInfo.FilePath & fileInfo.DbFile & "" & vbCr & "" & vbCr & "This is not a valid CALNEVIO data file." & vbCr & ivDictTranslate("Do you want to continue reading the data files?"), MsgBoxStyle.YesNo, Nothing)
                                     Case MsgBoxResult.Yes
@@ -694,6 +692,8 @@ ErrHandler:
                                 "  " & ivDictTranslate("Please re-enter."), MsgBoxStyle.OkOnly + MsgBoxStyle.OkOnly, _
                                 Nothing)
                             End If
+                            ' An empty DbFile tells AddFileToListAndDisplay not to list this file.
+                            fileInfo.DbFile = String.Empty
                         End If
 
 
