@@ -219,7 +219,7 @@ Partial Friend Class frmClusterAlertType
                     ' Date summary format
                     If ((m_ClusterAlgorithm = 0) Or (m_ClusterAlgorithm = 1)) Then
                         ' Kuldorff or EpiJASE
-                        Select Case cmbDateSummaryFormat.Text
+                        Select Case cmbDateSummaryFormat.SelectedIndex
                             Case 0 'Day
                                 .AnalysisTimeUnit = "d"
                             Case 1 'Month
@@ -229,7 +229,7 @@ Partial Friend Class frmClusterAlertType
                         End Select
                     Else
                         ' Others
-                        Select Case cmbDateSummaryFormat.Text
+                        Select Case cmbDateSummaryFormat.SelectedIndex
                             Case 0 'Day
                                 .AnalysisTimeUnit = "d"
                             Case 1 'Week
@@ -249,12 +249,12 @@ Partial Friend Class frmClusterAlertType
 
                     Case 0 'OK
                         With g_AnalysisClusterDetectionOptions
-                            Select Case .AnalysisMethod
+                            ' Val reads only "." as a decimal point and stops at the first
+                            ' other character, so "0,05" would give 0 without this
+                            ' Replace; with it the value becomes 0.05.
+                            fThresholdValue = Val(Replace(txtThresholdValue.Text, ",", "."))
+                            Select Case m_ClusterAlgorithm
                                 Case 0, 1 'Kuldorff (p-value) or EpiJASE (recurrence interval)
-                                    ' Val reads only "." as a decimal point and stops at the first
-                                    ' other character, so "0,05" would give 0 without this
-                                    ' Replace; with it the value becomes 0.05.
-                                    fThresholdValue = Val(Replace(txtThresholdValue.Text, ",", "."))
                                     Select Case .AnalysisType
                                         Case 0 'Retrospective
                                             ' P-values outside 0 to 1 are replaced by 0.01. The
@@ -295,10 +295,12 @@ Partial Friend Class frmClusterAlertType
                             ' date into 1 and an unchecked one into 0.
                             .EndDateType = System.Math.Abs(CInt(optEndDateType(1).Checked))
                             If IsDate(txtEndDate.Text) Then .EndDate = CDate(txtEndDate.Text)
-                            .NumberOfBaselineDays = CInt(Val(txtNumberOfBaselineDays.Text))
-                            ' Zero, negative or non-numeric input falls back to 365 baseline days.
-                            ' For example, "abc" gives Val 0 and is stored as 365.
-                            If .NumberOfBaselineDays <= 0 Then .NumberOfBaselineDays = 365
+                            If txtNumberOfBaselineDays.Enabled Then
+                                .NumberOfBaselineDays = CInt(Val(txtNumberOfBaselineDays.Text))
+                                ' Zero, negative or non-numeric input falls back to 365 baseline days.
+                                ' For example, "abc" gives Val 0 and is stored as 365.
+                                If .NumberOfBaselineDays <= 0 Then .NumberOfBaselineDays = 365
+                            End If
                             .MaxClusterLength = CInt(Val(txtMaximumClusterLength.Text))
                             ' Zero, negative or non-numeric input falls back to a maximum cluster
                             ' length of 7.
