@@ -214,7 +214,7 @@ DisplayFieldDifferences_Error:
                 outfile.Write(sb.ToString)
             End Using
             Using sr As New IO.StreamReader(DataEntryFileInfo.FilePath & "mytemp.txt")
-                Using printFont As New System.Drawing.Font("Arial", 8)
+                Using printFont As New System.Drawing.Font("Courier New", 8)
                     Using pd As New Printing.PrintDocument
                         Dim myPrinter As New PrintHelper(printFont, sr)
                         AddHandler pd.PrintPage, AddressOf myPrinter.Print_This_Page
@@ -439,6 +439,8 @@ DisplayFieldDifferences_Error:
                                                             ' Dates are written as their formatted string rather
                                                             ' than as the raw value.
                                                             AddedFileRecordset.Fields(LastName).Value = String.Format("{0}", .Fields(LastName).Value)
+                                                        ElseIf .Fields(LastName).Type <> DAO.DataTypeEnum.dbText Then
+                                                            AddedFileRecordset.Fields(LastName).Value = .Fields(LastName).Value
                                                         Else
                                                             ' Text is cut to the new field's Size, so shortened
                                                             ' fields keep only their leading characters. For
@@ -512,6 +514,15 @@ cmdModifyFieldList_Click_Resume:
 cmdModifyFieldList_Click_Error:
 
         Call errMsg(Err, "cmdModifyFieldList", MODULE_NAME, False, False)
+        Resume cmdModifyFieldList_Click_Cleanup
+
+cmdModifyFieldList_Click_Cleanup:
+        On Error Resume Next
+        If AddedFileRecordset IsNot Nothing Then AddedFileRecordset.Close()
+        If AddedFileDB IsNot Nothing Then AddedFileDB.Close()
+        If DataFileRecordset(0) IsNot Nothing Then DataFileRecordset(0).Close()
+        If DataFileDB IsNot Nothing Then DataFileDB.Close()
+        If TemporaryFileName <> String.Empty AndAlso System.IO.File.Exists(m_DataFilePath & m_DataFileName) Then System.IO.File.Delete(m_DataFilePath & TemporaryFileName)
 
     End Sub
 
