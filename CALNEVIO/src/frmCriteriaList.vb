@@ -498,7 +498,7 @@ ErrorHandler:
 		Criteria = Criteria & ":  " & modMiscellaneous.ivDictTranslate("Specimen type")
 		Criteria = Criteria & " = '" & Specimens(SpecimenTypeNumberListPositions(99)).SpecimenCode & "' , '"
 		Criteria = Criteria & Specimens(SpecimenTypeNumberListPositions(74)).SpecimenCode & "' , '"
-		Criteria = Criteria & Specimens(SpecimenTypeNumberListPositions(75)).SpecimenCode & "' , '"
+		Criteria = Criteria & Specimens(SpecimenTypeNumberListPositions(75)).SpecimenCode & "' ; "
 		Criteria = Criteria & modMiscellaneous.ivDictTranslate("Department") & " = 'lab'"
 		With chkExcludeQC
 			' Both exclusion boxes are hidden in the laboratory configuration section.
