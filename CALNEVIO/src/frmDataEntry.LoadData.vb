@@ -60,6 +60,8 @@ Partial Friend Class frmDataEntry
             'flag error if we failed to know the structure of the file
             If UBound(DataEntryFileFields) = -1 Then
                 ' No columns were read, so there is nothing to map.
+                rdbADOGlobal.Close()
+                WorkingADOConnection.Close()
                 Cancel = True
                 Exit Sub
             Else
@@ -299,6 +301,7 @@ errHandler:
         Dim iAntibioticCriteriaNumAgainst As Integer '20010523
         For I = 1 To UBound(TheExpertRules)
             With TheExpertRules(I)
+                bStillValidCriteria = False
 
                 'first, we check to see if the fields used in the rule are in the data file
                 'we'll do all the multiple criteria at once
@@ -330,6 +333,7 @@ errHandler:
                     Next K
 
                     If Not .OrCriteria And Not fFoundCriteria Then Exit For
+                    If .OrCriteria And fFoundCriteria Then Exit For
 
                 Next J 'run through each variable criteria  in the rule
 
@@ -371,7 +375,7 @@ errHandler:
 
                                 'If its OR Criteria, only one amongst all the drugs need to be found.
                                 '20030507 #476 respondent enhancement changes
-                                If .OrCriteria AndAlso (Not fFoundDrugCriteria) Then Exit For
+                                If (.OrCriteria AndAlso fFoundDrugCriteria) OrElse ((Not .OrCriteria) AndAlso (Not fFoundDrugCriteria)) Then Exit For
                             Next K 'Run through all the drug Criteria in the Criteria set
                             'if only 1 drug criteria set, and no drug criteria then set valid criteria to true
                             '20010310 Added OR
@@ -469,7 +473,7 @@ errHandler:
                                     If Not (.DrugCriteriaSets(J).DrugCriteria(I_Ab_index).AntibioticNumbers(iAntibioticCriteriaNum) > 0) Then
                                         m = m + 1
                                         TheExpertRulesAdjusted(RuleNumberAdjusted).DrugCriteriaSets(J).DrugCriteria(K).AntibioticNumbers(m) = _
-                                            .DrugCriteriaSets(J).DrugCriteria(I_Ab_index).AntibioticNumber
+                                            .DrugCriteriaSets(J).DrugCriteria(I_Ab_index).AntibioticNumbers(iAntibioticCriteriaNum)
                                         Exit For
                                     End If
                                     If g_LabDrugs(.DrugCriteriaSets(J).DrugCriteria(I_Ab_index).AntibioticNumbers(iAntibioticCriteriaNum)).DrugCodeComplete = _
