@@ -302,7 +302,7 @@ Partial Friend Class frmDataEntry
                         MinColWidth = 6
                     End If
                 Case 7 To 10
-                    MinColWidth = DataEntryFields(UBound(DataEntryFields)).dbLength
+                    MinColWidth = DataEntryFields(m_GridColumnsFieldNumber(GridColIndex)).dbLength
                 Case Else
                     MinColWidth = 10
             End Select
@@ -355,8 +355,7 @@ Partial Friend Class frmDataEntry
 
                         m_tabIdx = m_tabIdx + 1
 
-                        FieldValues(CShort(idx)).TabIndex = m_tabIdx
-                        FieldValues(CShort(idx)).Text = m_tabIdx.ToString
+                        thisControl.TabIndex = m_tabIdx
                     End If
                 Next
             Next
