@@ -75,10 +75,11 @@ ErrHandler:
             Case Else
 
                 errMsg(Err, "SaveData", MODULE_NAME, False, False)
+                Exit Function
 
         End Select
-        ' Any other error is reported and the next statement runs. InitializeRecord and SaveData =
-        ' True can therefore still run after a failed write.
+        ' Any other error is reported and SaveData returns False, leaving the record and the
+        ' modified flag as they were.
         Resume Next
 
     End Function
@@ -419,7 +420,7 @@ ErrHandler:
 
         l_VisibleDrugsCountByMethod(l_TestMethod) = l_VisibleDrugsCountByMethod(l_TestMethod) + 1
 
-        Dim i As Integer
+        Static i As Integer
         i = i + 1
 
         txtAntibiotics(CInt(l_CurrentDrugIndex - 1)).TabIndex = optTestMethod(2).TabIndex + i
