@@ -106,6 +106,7 @@ Partial Friend Class frmDataEntry
 								HighPriorityAlertString = ivDictTranslate("This is an important finding.") & "  " & ivDictTranslate("Confirm that this is not a laboratory error.") & vbCr & vbCr
 								HighPriorityAlertString = HighPriorityAlertString & ivOrganismDictTranslate(.OrganismNames) & vbCr
 								HighPriorityAlertString = HighPriorityAlertString & .RuleDescriptionDisplay
+								MsgBox(HighPriorityAlertString, MsgBoxStyle.Exclamation)
 								m_HighPriorityAlert(.RuleNumber) = True
 							End If
 						End If
