@@ -291,8 +291,10 @@ Partial Friend Class frmDataEntry
             errMsg(Err, "cmdPrintIsolate", MODULE_NAME, False, False)
 
         Finally
+            If qdsTempQuery IsNot Nothing Then qdsTempQuery.Close()
+            If dbAccess IsNot Nothing Then dbAccess.Close()
             'mytemp
-            If File.Exists(DataEntryFileInfo.FilePath & "~mytemp.txt") Then File.Delete(DataEntryFileInfo.FilePath & "~mytemp.txt")
+            If File.Exists(DataEntryFileInfo.FilePath & "~myrptTemp.txt") Then File.Delete(DataEntryFileInfo.FilePath & "~myrptTemp.txt")
         End Try
 
     End Sub
@@ -365,7 +367,9 @@ Cleanup:
         ' Both files are closed before the rename so the new file is not held open while it is
         ' moved.
         rsTempFile.Close()
+        rsTempFile = Nothing
         dbTempFile.Close()
+        dbTempFile = Nothing
 
 
         'Rename the temporary file and the corresponding CDX file
@@ -381,6 +385,8 @@ Cleanup:
 
 ErrHand:
         errMsg(Err, "ExportAccessRecordsetToDbase", MODULE_NAME, False, False)
+        If rsTempFile IsNot Nothing Then rsTempFile.Close()
+        If dbTempFile IsNot Nothing Then dbTempFile.Close()
         Return False
         Resume
 
