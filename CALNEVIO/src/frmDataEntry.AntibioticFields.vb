@@ -314,7 +314,7 @@ ErrorHandler:
             fraSelectiveAntibioticReporting.Visible = True
         Else
             fraSelectiveAntibioticReporting.Visible = False
-            If lstValueList.Items.Count >= 1 And VB6.GetItemString(lstValueList, 0) <> String.Empty Then
+            If lstValueList.Items.Count >= 1 AndAlso VB6.GetItemString(lstValueList, 0) <> String.Empty Then
                 pnlSearch.Visible = True
                 pnlSearch.BringToFront()
             Else
