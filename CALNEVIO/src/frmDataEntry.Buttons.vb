@@ -14,7 +14,7 @@ Partial Friend Class frmDataEntry
     ''' array is indexed (test method, sequence position) and holds drug positions in the panel.
     ''' TheAntibioticNumber comes back as 0 when there is no neighbour.
     ''' </summary>
-    Private Sub GetPreviousAntibioticNumber(ByVal AntibioticUpLeft As String, ByRef TheAntibioticNumber As Integer, ByRef TheNextTextBoxNumber As Integer, ByVal IfFoundTextBox As Boolean, ByVal IfSetFocusToAntibioticBox As Boolean)
+    Private Sub GetPreviousAntibioticNumber(ByVal AntibioticUpLeft As String, ByRef TheAntibioticNumber As Integer, ByRef TheNextTextBoxNumber As Integer, ByRef IfFoundTextBox As Boolean, ByRef IfSetFocusToAntibioticBox As Boolean)
         'allows more than one antibiotic panel (4-21-04)
 
         Dim DrugPositionInPanel As Integer
