@@ -176,7 +176,7 @@ txtAntibiotics_GotFocus:
 				With m_DataEntryAdditionalBreakpoints(AddBreaks)
 					If .DrugNumber = DrugNumber Then
 						'UPGRADE_WARNING: Couldn't resolve default property of object GetRawInterpretation(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						strInterpretation = strInterpretation & GetRawInterpretation(theResult, .TestResultString, m_DataEntryDrugs(DrugNumber).TestMethod, .LowBreakPoint, .HighBreakPoint)
+						strInterpretation = strInterpretation & GetRawInterpretation(theResult, m_DataEntryCurrentDrugs(DrugNumber).TestResultString, m_DataEntryDrugs(DrugNumber).TestMethod, .LowBreakPoint, .HighBreakPoint)
 					End If
 				End With
 			Next 
