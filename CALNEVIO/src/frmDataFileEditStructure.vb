@@ -99,7 +99,7 @@ Friend Class frmDataFileEditStructure
         '---
 
         'Read the file structure
-        If (Not OpenDatabaseFile(dbTemp, rstTemp, 1, m_DataFilePath, m_DataFileName, DataFileFormats.DBASEIII, False)) = True Then Exit Sub
+        If (Not OpenDatabaseFile(dbTemp, rstTemp, 1, m_DataFilePath, m_DataFileName, DataFileFormats.DBASEIII, False)) = True Then GoTo ExitSub
         GetDBaseFileStructure(rstTemp, m_DataFieldsOriginal, NumFields)
         rstTemp.Close()
         dbTemp.Close()
@@ -462,6 +462,13 @@ Friend Class frmDataFileEditStructure
         dbNewFile.Close()
 
         ExitSub:
+        ' Make sure every file is closed, also after an error; closing one that is already closed
+        ' is ignored.
+        On Error Resume Next
+        If Not rstOriginalFile Is Nothing Then rstOriginalFile.Close()
+        If Not dbOriginalFile Is Nothing Then dbOriginalFile.Close()
+        If Not rstNewFile Is Nothing Then rstNewFile.Close()
+        If Not dbNewFile Is Nothing Then dbNewFile.Close()
         Exit Sub
 
         'Errors
