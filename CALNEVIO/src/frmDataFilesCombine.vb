@@ -32,8 +32,8 @@ Friend Class frmDataFilesCombine
 
     ''' <summary>
     ''' Must be called before the form loads, because Load builds the format list from
-    ''' m_InputDataFileFormat. Each call adds another handler to the shared progress event, and this
-    ''' form never removes it.
+    ''' m_InputDataFileFormat. Each call adds another handler to the shared progress event, which the
+    ''' form removes when it closes.
     ''' </summary>
     Public Sub LoadForm(ByRef Index As Integer)
         ' if Index = 0 then the combine is called from the main menu; if Index = 1 then it is called
@@ -58,6 +58,7 @@ Friend Class frmDataFilesCombine
     ''' Runs on Closing, so temporary analysis files are removed after success, cancel or failure.
     ''' </summary>
     Private Sub CleanupTempFiles(ByVal s As Object, ByVal e As EventArgs) Handles Me.Closing
+        RemoveHandler modAnalysisRoutines.ReportProgress, New modAnalysisRoutines.ReportProgressEventHandler(AddressOf HandleAnalysisProgress)
         FileHelper.CleanUpTemporaryAnalysisFiles()
     End Sub
 
@@ -363,11 +364,13 @@ Friend Class frmDataFilesCombine
                         AdjustNumberOfFields(WorkFileFields, WorkFileFields2)
                         If Not CreateDatabaseFile( _
                             m_OutputFilePath, m_OutputFileName, DataFileFormats.DBASEIII, WorkFileFields2, True) Then
+                            m_ABORT = True
                             GoTo NormalExit
                         End If
 
                         If Not OpenDatabaseFile( _
                             CalnevioDB, CalnevioRS, 1, m_OutputFilePath, m_OutputFileName, DataFileFormats.DBASEIII, False) Then
+                            m_ABORT = True
                             GoTo NormalExit
                         End If
                     ' Any other format is staged in a temporary Access table first.
@@ -377,19 +380,23 @@ Friend Class frmDataFilesCombine
                         TempTable = AdjustOutputRecordsetName("IsolateListing", 1, 1)
 
                         If Not CreateAccessFile(g_TemporaryFilesPath, g_TempFileCalnevioSession, False) Then
+                            m_ABORT = True
                             GoTo NormalExit
                         End If
 
                         If Not OpenAccessFile(g_TemporaryFilesPath, g_TempFileCalnevioSession, CalnevioDB, False) Then
+                            m_ABORT = True
                             GoTo NormalExit
                         End If
 
                         AdjustNumberOfFields(WorkFileFields, WorkFileFields2)
                         If Not CreateAccessTableDef(CalnevioDB, TempTable, WorkFileFields2) Then
+                            m_ABORT = True
                             GoTo NormalExit
                         End If
 
                         If Not OpenAccessRecordset(CalnevioDB, CalnevioRS, TempTable, 1) Then
+                            m_ABORT = True
                             GoTo NormalExit
                         End If
 
@@ -456,14 +463,14 @@ Friend Class frmDataFilesCombine
 
                             ' compare directly against the recordset field names
                             With RS
-                                ' A field is copied only if its raw name exists in the output
-                                ' recordset. The write then addresses the output field by its
-                                ' validated name from CalnevioFieldNames. The array has one slot
+                                ' A field is copied only if its validated name from
+                                ' CalnevioFieldNames exists in the output recordset. The write then
+                                ' addresses the output field by that name. The array has one slot
                                 ' more than needed; only 0 to Count-1 are used.
                                 ReDim FieldsMatch(RS.Fields.Count)
                                 For j = 0 To .Fields.Count - 1
                                     For k = 0 To CalnevioRS.Fields.Count - 1
-                                        If .Fields(j).Name = CalnevioRS.Fields(k).Name Then FieldsMatch(j) = True : Exit For
+                                        If CalnevioFieldNames(j) = CalnevioRS.Fields(k).Name Then FieldsMatch(j) = True : Exit For
                                     Next k
                                 Next j
 
@@ -570,9 +577,27 @@ NormalExit:
         Exit Sub
 ErrorHandler:
         g_GLASSExportRunning = False
+        m_ABORT = True
         errMsg(Err, "MergeCalnevioDataFiles", MODULE_NAME, False, False)
+        CloseMergeResourcesQuietly(RS, DBase, myFile)
+        CloseMergeResourcesQuietly(CalnevioRS, CalnevioDB, outputFile)
         Exit Sub
         Resume
+    End Sub
+
+    Private Sub CloseMergeResourcesQuietly(ByVal rs As DAO.Recordset, ByVal db As DAO.Database, ByVal fileNumber As Integer)
+        Try
+            If rs IsNot Nothing Then rs.Close()
+        Catch
+        End Try
+        Try
+            If db IsNot Nothing Then db.Close()
+        Catch
+        End Try
+        Try
+            If fileNumber > 0 Then FileClose(fileNumber)
+        Catch
+        End Try
     End Sub
 
     ''' <summary>
@@ -712,11 +737,11 @@ ErrorHandler:
             ' converting.
             txtLine = LineInput(defFile)
 
-            hasCRLF = InStr(txtLine, vbCr) > 0
+            hasCRLF = InStr(txtLine, vbLf) = 0
             FileClose(defFile)
 
-            ' When no CR was found in the first line, only that line's text goes to a temporary
-            ' file, which is converted and then read in place of the original.
+            ' When the first line read still holds an LF, its text goes to a temporary file, which
+            ' is converted and then read in place of the original.
             If Not hasCRLF Then
                 tempFile = FreeFile()
                 ' Fixed names in the application folder, so each run overwrites the files of the
@@ -783,6 +808,8 @@ ErrorHandler:
                 admission_date = String.Empty
                 esbl_code = String.Empty
                 disk_load = String.Empty
+                pbp2a_code = String.Empty
+                serotype_code = String.Empty
                 etestFlag = 0
                 micFlag = 0
                 zoneFlag = 0
@@ -909,8 +936,8 @@ ErrorHandler:
                         ResultZoneValue = zone_result.ToUpperInvariant()
                 End Select
 
-                ResultMICValue = mic_result
-                ResultZoneValue = zone_result
+                If ResultMICValue = String.Empty Then ResultMICValue = mic_result
+                If ResultZoneValue = String.Empty Then ResultZoneValue = zone_result
                 Serotype = serotype_code
 
                 resultFlags = zoneFlag + micFlag + etestFlag
@@ -1080,6 +1107,7 @@ ErrorHandler:
         ' With no arguments, FileClose closes every file opened with FileOpen, including the
         ' output file.
         FileClose()
+        m_ABORT = True
         errMsg(Err, "MergeEarssDataFiles", MODULE_NAME, False, False)
         Exit Sub
         Resume
