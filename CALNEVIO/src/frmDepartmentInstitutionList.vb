@@ -10,6 +10,7 @@ Friend Class frmDepartmentInstitutionList
     '********************************************************************************
     '*
     Private CancelChanges As Boolean
+    Private m_SaveFailed As Boolean
     Public Enum EditorModes
         Institution = 0
         Department = 1
@@ -271,6 +272,7 @@ ErrHandler:
 
     Private Sub saveData()
         Dim lTextLength As Integer
+        m_SaveFailed = False
         Try
             ConvertDataTableToDAORS(m_dTable, rstGridList)      'get data back
 
@@ -278,7 +280,7 @@ ErrHandler:
                 Dim sName As String, sCode As String
                 ' MoveLast is needed before reading RecordCount, because a DAO recordset counts
                 ' only the records it has visited so far.
-                .MoveLast(0)
+                If Not (.BOF And .EOF) Then .MoveLast(0)
 
                 If EditorMode = EditorModes.Institution Then
                     ' Sized for every row for now, with element 0 left unused as elsewhere. The
@@ -341,6 +343,7 @@ NothingToSave:
             End If
 
         Catch ex As Exception
+            m_SaveFailed = True
             MessageBox.Show(ex.Message.ToString & Environment.NewLine & "Source:  " & ex.Source.ToString)
 
             ErrMsg(Err, "saveData", MODULE_NAME, False, False)
@@ -351,7 +354,7 @@ NothingToSave:
     Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOK.Click
         On Error GoTo ErrHandler
         saveData()
-        Me.Close()
+        If Not m_SaveFailed Then Me.Close()
 ErrHandlerExit:
         Exit Sub
 ErrHandler:
