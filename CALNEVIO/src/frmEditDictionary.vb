@@ -34,12 +34,15 @@ Friend Class frmEditDictionary
         Dim sCodes() As String
         Dim sDelimiter As String
         Dim bErr As Boolean
+        Dim dbDBASE As Database = Nothing
+        Dim rsDBASE As Recordset = Nothing
 
         bErr = False
 
         'Check if the file is still there
         If FileExists(TheFilePath, TheFileName, False, True) = False Then
             m_Table = CreateEmptyGrid()
+            ReDim m_GridDataFields(0)
             bErr = True
         End If
 
@@ -101,8 +104,6 @@ Friend Class frmEditDictionary
                     Loop
                     FileClose(hInputFile)
                 Case DataFileFormats.DBASE
-                    Dim dbDBASE As Database = Nothing
-                    Dim rsDBASE As Recordset = Nothing
                     OpenDatabaseFile(dbDBASE, rsDBASE, 2, TheFilePath, TheFileName, DataFileFormats.DBASEIII, True)
 
                     'DAO rs has a fields collection; 1st element starts with 0
@@ -129,6 +130,8 @@ Friend Class frmEditDictionary
                         Loop
                         .Close()
                         dbDBASE.Close()
+                        rsDBASE = Nothing
+                        dbDBASE = Nothing
                     End With
             End Select
 
@@ -171,6 +174,8 @@ LoadTextFileToGrid_err:
         ' A nonzero handle means FreeFile ran, so the text file is closed before the error is
         ' reported.
         If hInputFile <> 0 Then FileClose(hInputFile)
+        If Not rsDBASE Is Nothing Then rsDBASE.Close()
+        If Not dbDBASE Is Nothing Then dbDBASE.Close()
         errMsg(Err, "LoadTextFileToGrid", MODULE_NAME, False, False)
     End Function
 
@@ -278,9 +283,12 @@ LoadTextFileToGrid_err:
         ' stays set and the parent form is not told to requery.
         m_Dirty = False
         RecordsetChanged = True
+        SaveFileFromGrid = True
         Exit Function
 SaveTextFileFromGrid_err:
         If fileNum <> 0 Then FileClose(fileNum)
+        If Not rsDBASE Is Nothing Then rsDBASE.Close()
+        If Not dbDBASE Is Nothing Then dbDBASE.Close()
         errMsg(Err, "SaveTextFileFromGrid", MODULE_NAME, False, False)
     End Function
 
@@ -330,6 +338,7 @@ cmdAction_Click_err:
                             ' The removed grid rows are mirrored into the recordset so the later
                             ' save does not see them.
                             ConvertDataTableToDAORS(m_Table, m_rstGridList)
+                            m_Dirty = True
                             ' Cell selection is restored after the deletion.
                             .SelectionMode = DataGridViewSelectionMode.CellSelect
                             .Refresh()
@@ -403,8 +412,8 @@ Form_Load_err:
         If m_Dirty Then
             Select Case MsgBox(ivDictTranslate("Do you want to save the changes?"), MsgBoxStyle.YesNoCancel)
                 Case MsgBoxResult.Yes
-                    ' After Yes, the form closes once the save routine returns.
-                    SaveFileFromGrid()
+                    ' After Yes, the form closes only if the save succeeds.
+                    If Not SaveFileFromGrid() Then Cancel = True
                 Case MsgBoxResult.No
                     'do nothing
                 Case MsgBoxResult.Cancel
