@@ -220,6 +220,7 @@ Friend Class frmExpertRulesList
     Private Sub chkActiveRule_CheckStateChanged(eventSender As System.Object, eventArgs As System.EventArgs) Handles chkActiveRule.CheckStateChanged
 		Dim Enabled As Boolean
 
+		If m_CurrentExpertRuleNumberCombined = 0 Then Exit Sub
 		Enabled = (chkActiveRule.CheckState = System.Windows.Forms.CheckState.Checked)
 		' The flag is kept in the combined array and in the source array alike. Exactly one of the
 		' user-defined and pre-defined numbers is non-zero when a rule is selected.
@@ -270,6 +271,9 @@ Friend Class frmExpertRulesList
         lstIsolatesCriteria.Items.Clear()
         lstAlerts.Items.Clear()
         lstMessages.Items.Clear()
+        m_CurrentExpertRuleNumberCombined = 0
+        m_CurrentExpertRuleNumberUserDefined = 0
+        m_CurrentExpertRuleNumberPreDefined = 0
         chkActiveRule.Checked = False
 
         ' Rebuilding the grid raises SelectionChanged, so this stops details from loading until
@@ -439,7 +443,7 @@ cmdExpertRules_Click_Error:
 
         Using frmAlert As New frmBrowseAlertRules
             frmAlert.LoadForm(l_Cancel)
-            If Not m_Cancel Then
+            If Not l_Cancel Then
                 Laboratory.PredefinedExpertRuleSets = frmAlert.m_ExpertRuleSetsSelected.ToArray()
             End If
         End Using
