@@ -55,7 +55,7 @@ Err_cmdCancel_Click:
         Dim DotPosition As Integer
 
         On Error GoTo Err_LoadList
-        TheString = Space(27)
+        TheString = Space(29)
         filConfigFiles.Path = ThePathName
         filConfigFiles.Pattern = "lab???.*"
         filConfigFiles.Refresh()
@@ -68,7 +68,7 @@ Err_cmdCancel_Click:
             FileOpen(TheFileNumber, ThePathName & TheFileName, OpenMode.Binary)
             ' solo validar archivos que tengan contenido (longitud >0)...
             If LOF(TheFileNumber) <> 0 Then
-                ' FileGet fills the string only to its current length, so only the first 27 bytes
+                ' FileGet fills the string only to its current length, so only the first 29 bytes
                 ' are read. The file is then reopened for Input so that LineInput starts again
                 ' from the first line.
                 FileGet(TheFileNumber, TheString, 1, False)
@@ -216,6 +216,7 @@ Err_LoadConfigFile:
                 Call LoadConfigFile()
                 Me.Close()
                 If MainModule.Laboratory.ConfigurationFile = String.Empty Then
+                    Me.Cursor = Cursors.Arrow
                     Exit Sub
                 End If
                 Using new_form As frmLaboratoryConfiguration = New frmLaboratoryConfiguration
@@ -225,6 +226,7 @@ Err_LoadConfigFile:
             Case 3 ' Copiar
                 Call LoadConfigFile()
                 If MainModule.Laboratory.ConfigurationFile = String.Empty Then
+                    Me.Cursor = Cursors.Arrow
                     Exit Sub
                 End If
                 Using frmLabCopyCreate As frmLaboratoryCopyCreate = New frmLaboratoryCopyCreate
@@ -295,7 +297,7 @@ Err_LoadConfigFile:
                         ' This keeps the same row when one is left there, and otherwise moves to
                         ' the row above. For example, deleting the last of 5 rows (index 4)
                         ' selects index 3, and deleting the only row leaves the selection at -1.
-                        If CurrentItem < lstConfigFiles.Items.Count - 1 Then
+                        If CurrentItem < lstConfigFiles.Items.Count Then
                             lstConfigFiles.SelectedIndex = CurrentItem
                         Else
                             lstConfigFiles.SelectedIndex = CurrentItem - 1
@@ -322,6 +324,7 @@ Err_LoadConfigFile:
         Me.Cursor = Cursors.Arrow
         Exit Sub
 Err_cmdLaboratoryAction:
+        Me.Cursor = Cursors.Arrow
         errMsg(Err, "cmdLaboratoryAction", MODULE_NAME, False, False)
         Exit Sub
         Resume
