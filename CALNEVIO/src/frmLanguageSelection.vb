@@ -143,7 +143,7 @@ ErrHandler:
     End With
 
     For idx = 0 To cmbLanguages.Count - 1
-      cmbLanguages(idx).SelectedIndex = 0
+      If cmbLanguages(idx).SelectedIndex < 0 Then cmbLanguages(idx).SelectedIndex = 0
     Next
 
     Exit Sub
