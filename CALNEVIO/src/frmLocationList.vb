@@ -114,12 +114,11 @@ Friend Class frmLocationList
                     sb.Append(Environment.NewLine)
                     sb.Append(Environment.NewLine)
 
-                    sb.Append(ivDictTranslate("Code") & ControlChars.Tab & _
-                    ivDictTranslate("Location name") & ControlChars.Tab & _
+                    sb.Append(ivDictTranslate("Location name") & ControlChars.Tab & _
+                    ivDictTranslate("Code") & ControlChars.Tab & _
                     ivDictTranslate("Institution") & ControlChars.Tab & _
                     ivDictTranslate("Department") & ControlChars.Tab & _
-                    ivDictTranslate("Location type") & ControlChars.Tab & _
-                    ivDictTranslate("Age category"))
+                    ivDictTranslate("Location type"))
                     sb.Append(Environment.NewLine)
                     sb.Append(New String("-"c, 200))
                     sb.Append(Environment.NewLine)
@@ -130,7 +129,7 @@ Friend Class frmLocationList
                             For Each r As DataGridViewRow In LocationDataGrid.Rows
                                 ' Rows with an empty location name, including the new-row
                                 ' placeholder, are left out of the printout.
-                                If r.Cells(0).Value <> String.Empty Then
+                                If String.Format("{0}", r.Cells(0).Value) <> String.Empty Then
                                     For J = 0 To .Columns.Count - 1
                                         sb.Append(r.Cells(J).Value & ControlChars.Tab)
                                     Next
@@ -258,6 +257,7 @@ Friend Class frmLocationList
 		' values must match those indices.
 		Dim LocationDefinitionEditMode As frmDepartmentInstitutionList.EditorModes = cmdEditDepartmentInstitutionList.GetIndex(eventSender)
 		Dim i As Integer, count As Integer
+		Dim dtCombo As DataTable
 		FixListBoxColors(LocationDefinitionEditMode)
 		Using frmDIList As New CALNEVIO.frmDepartmentInstitutionList(LocationDefinitionEditMode)
             FormHelper.ShowModalChild(Me, frmDIList)
@@ -271,14 +271,18 @@ Friend Class frmLocationList
 				Case frmDepartmentInstitutionList.EditorModes.Institution
 					' Count - 1 is the last index, so entries 1 to that index are listed and slot
 					' 0 is skipped.
+					dtCombo = CType(CType(LocationDataGrid.Columns(2), DataGridViewComboBoxColumn).DataSource, DataTable)
 					count = Institutions.Count - 1
 					For i = 1 To count
 						.Items.Add(Institutions(i).Code & ControlChars.Tab & Institutions(i).Text)
+						If Not dtCombo.Rows.Contains(Institutions(i).Code) Then dtCombo.Rows.Add(Institutions(i).Code, Institutions(i).Text)
 					Next 
 				Case frmDepartmentInstitutionList.EditorModes.Department
+					dtCombo = CType(CType(LocationDataGrid.Columns(3), DataGridViewComboBoxColumn).DataSource, DataTable)
 					count = Departments.Count - 1
 					For i = 1 To count
 						.Items.Add(Departments(i).Code & ControlChars.Tab & Departments(i).TextDisplay)
+						If Not dtCombo.Rows.Contains(Departments(i).Code) Then dtCombo.Rows.Add(Departments(i).Code, Departments(i).TextDisplay)
 					Next 
 			End Select
 		End With
