@@ -158,6 +158,7 @@ Friend Class frmMacroMain
 
     Private Sub lstMacroList_SelectedIndexChanged(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles MacroListBox.SelectedIndexChanged
 
+        If MacroListBox.SelectedIndex < 0 Then Exit Sub
         lblMacroFileName.Text = Resources.FileName & " = " & m_MacroFileNames(MacroListBox.SelectedIndex + 1).FileName
     End Sub
 
@@ -232,7 +233,7 @@ Friend Class frmMacroMain
         If lastNdx < 0 Then Exit Sub
 
         ' Confirm that the user wants to delete this macro.
-        msgAns = MsgBox(MacroListBox.Text & vbCr & vbCr & Resources.DoYouWantToDeleteThisMacro, MsgBoxStyle.OkCancel Or MsgBoxStyle.Critical Or MsgBoxStyle.Question)
+        msgAns = MsgBox(MacroListBox.Text & vbCr & vbCr & Resources.DoYouWantToDeleteThisMacro, MsgBoxStyle.OkCancel Or MsgBoxStyle.Question)
         If msgAns = MsgBoxResult.Cancel Then
             Exit Sub
         End If
@@ -251,7 +252,7 @@ Friend Class frmMacroMain
         Else
             ' The last entry was deleted, so the one before it is selected. If the list is now
             ' empty this sets -1, meaning no selection.
-            MacroListBox.SelectedIndex = lastNdx - 1
+            MacroListBox.SelectedIndex = Math.Min(lastNdx - 1, MacroListBox.Items.Count - 1)
         End If
 
     End Sub
