@@ -41,7 +41,7 @@ LoadFormError:
                 CF_path = m_MacroPath
                 ' Case-insensitive extension check: "Weekly" becomes "Weekly.mcr", while
                 ' "Weekly.MCR" is kept as typed.
-                If Strings.Right(LCase(txtMacroName.Text), 4) <> ".mcr" Then
+                If Strings.Right(LCase(Trim(txtMacroName.Text)), 4) <> ".mcr" Then
                     filename = Trim(txtMacroName.Text) & ".mcr"
                 Else
                     filename = Trim(txtMacroName.Text)
