@@ -298,9 +298,15 @@ Friend Class frmOnePerPatient
 		
 		' Values over 1000 are capped at 1000 when focus leaves the box.
 		If Val(txtEpisodeInterval(ControlIndex).Text) > 1000 Then txtEpisodeInterval(ControlIndex).Text = "1000"
-		m_AnalysisOptions.EpisodeIntervalPrevious = CInt(Val(txtEpisodeInterval(ControlIndex).Text))
-		If m_AnalysisOptions.EpisodeIntervalPrevious < 0 Then m_AnalysisOptions.EpisodeIntervalPrevious = 7
-		txtEpisodeInterval(ControlIndex).Text = CStr(m_AnalysisOptions.EpisodeIntervalPrevious)
+		If ControlIndex = 0 Then
+			m_AnalysisOptions.EpisodeIntervalPrevious = CInt(Val(txtEpisodeInterval(ControlIndex).Text))
+			If m_AnalysisOptions.EpisodeIntervalPrevious < 0 Then m_AnalysisOptions.EpisodeIntervalPrevious = 7
+			txtEpisodeInterval(ControlIndex).Text = CStr(m_AnalysisOptions.EpisodeIntervalPrevious)
+		Else
+			m_AnalysisOptions.EpisodeIntervalFirst = CInt(Val(txtEpisodeInterval(ControlIndex).Text))
+			If m_AnalysisOptions.EpisodeIntervalFirst < 0 Then m_AnalysisOptions.EpisodeIntervalFirst = 7
+			txtEpisodeInterval(ControlIndex).Text = CStr(m_AnalysisOptions.EpisodeIntervalFirst)
+		End If
 		
 	End Sub
 
