@@ -148,6 +148,7 @@ ErrHandler:
                     graphicalOutput.SaveImage(strm, ChartImageFormat.Bmp)
                     bm = New System.Drawing.Bitmap(strm)
                     Clipboard.SetImage(bm)
+                    bm.Dispose()
                 End Using
         End Select
 
@@ -172,7 +173,7 @@ ErrHandler:
 
         drCells = sourceData.Columns.GetFirstColumn(DataGridViewElementStates.Visible)
         Do
-            data.AppendFormat("{0}{1}", drCells.HeaderText.Replace(vbCr, " ").Replace(vbCrLf, " "), vbTab)
+            data.AppendFormat("{0}{1}", drCells.HeaderText.Replace(vbCrLf, " ").Replace(vbCr, " "), vbTab)
             drCells = sourceData.Columns.GetNextColumn(drCells, DataGridViewElementStates.Visible, DataGridViewElementStates.None)
         Loop While drCells IsNot Nothing
 
@@ -431,6 +432,7 @@ ErrHandler:
         Exit Sub
 
 ErrHandler:
+        Me.Cursor = Cursors.Arrow
         Call errMsg(Err, "SaveToFile", MODULE_NAME, False, False)
         Exit Sub
         Resume
