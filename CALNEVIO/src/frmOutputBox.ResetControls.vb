@@ -42,7 +42,7 @@ Partial Friend Class frmOutputBox
 
         lblOrganismName.Top = cmdContinue.Top + 1
         chkShowHiddenColumns.Top = cmdContinue.Top + 1
-        chkShowHiddenColumns.Left = Me.Right - chkShowHiddenColumns.Width - 5
+        chkShowHiddenColumns.Left = Me.ClientSize.Width - chkShowHiddenColumns.Width - 5
         lblOrganismName.Left = cmdContinue.Right
         ' The label fills the gap between Continue and the checkbox. For example, Continue.Right
         ' 100 and checkbox Left 400 give a width of 299.
