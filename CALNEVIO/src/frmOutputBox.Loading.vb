@@ -279,10 +279,10 @@ Partial Friend Class frmOutputBox
                                 m_RisStats(Counter).DrugName = String.Format("{0}", .Fields.Item("DRUG_NAME").Value)
                                 m_RisStats(Counter).Code1 = String.Format("{0}", .Fields.Item("CODE1").Value)
                                 m_RisStats(Counter).Code2 = String.Format("{0}", .Fields.Item("CODE2").Value)
-                                m_RisStats(Counter).Code2 = String.Format("{0}", .Fields.Item("CODE3").Value)
+                                Dim Code3Text As String = String.Format("{0}", .Fields.Item("CODE3").Value)
                                 m_RisStats(Counter).Description1 = String.Format("{0}", .Fields.Item("DESCRIPT1").Value)
                                 m_RisStats(Counter).Description2 = String.Format("{0}", .Fields.Item("DESCRIPT2").Value)
-                                m_RisStats(Counter).Description2 = String.Format("{0}", .Fields.Item("DESCRIPT3").Value)
+                                Dim Description3Text As String = String.Format("{0}", .Fields.Item("DESCRIPT3").Value)
                                 m_RisStats(Counter).NumTested = Val(String.Format("{0}", .Fields.Item("NUM_TESTED").Value))
                                 m_RisStats(Counter).NumQuantTested = Val(String.Format("{0}", .Fields.Item("NUM_QUANT").Value))
 
@@ -292,8 +292,8 @@ Partial Friend Class frmOutputBox
                                     Dim p As Integer = InStr(.DrugCode, "_")
                                     Dim CodeBase As String
                                     If p = 0 Then CodeBase = .DrugCode Else CodeBase = Left(.DrugCode, p - 1)
-                                    .CodesCombined = CodeBase & IIf(.Code1 <> "", " - " & .Code1, "") & IIf(.Code2 <> "", " - " & .Code2, "")
-                                    .DescriptionsCombined = .DrugName & IIf(.Description1 <> "", " - " & .Description1, "") & IIf(.Description2 <> "", " - " & .Description2, "")
+                                    .CodesCombined = CodeBase & IIf(.Code1 <> "", " - " & .Code1, "") & IIf(.Code2 <> "", " - " & .Code2, "") & IIf(Code3Text <> "", " - " & Code3Text, "")
+                                    .DescriptionsCombined = .DrugName & IIf(.Description1 <> "", " - " & .Description1, "") & IIf(.Description2 <> "", " - " & .Description2, "") & IIf(Description3Text <> "", " - " & Description3Text, "")
                                 End With
 
                                 ' Percentages and confidence limits are read only when counts are
