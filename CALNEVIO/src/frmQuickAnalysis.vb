@@ -424,13 +424,13 @@ ErrHandler:
                 End If
 
             Case "TESSY-EARSS"
-                If iIndex = 3 Then 'Only open form, when output is to the screen
-                    Using dlg As New DataFields
-                        ' Only the first selected data file is scanned.
-                        ScanTessyDataFile(Me, dlg, m_QuickAnalysisFiles(1).FilePath, m_QuickAnalysisFiles(1).FileNam, iIndex, ExportFiles.FirstExportFilePath, ExportFiles.FirstExportFileName, True, True, True, True, True, True, True, True)
+                Using dlg As New DataFields
+                    ' Only the first selected data file is scanned.
+                    ScanTessyDataFile(Me, dlg, m_QuickAnalysisFiles(1).FilePath, m_QuickAnalysisFiles(1).FileNam, iIndex, ExportFiles.FirstExportFilePath, ExportFiles.FirstExportFileName, True, True, True, True, True, True, True, True)
+                    If iIndex = 3 Then 'Only open form, when output is to the screen
                         FormHelper.ShowModalChild(Me, dlg)
-                    End Using
-                End If
+                    End If
+                End Using
 
 
             Case Else 'Otherwise, find the promt string and perform that analysis
@@ -658,7 +658,7 @@ ErrHandler:
                     End Using
                 End If
             Case 2 'Delete an existing report
-                Select Case MsgBox(lstReports.Text & vbCr & vbCr & ivDictTranslate("Do you want to delete this report?"), MsgBoxStyle.Critical + MsgBoxStyle.OkCancel + MsgBoxStyle.Question)
+                Select Case MsgBox(lstReports.Text & vbCr & vbCr & ivDictTranslate("Do you want to delete this report?"), MsgBoxStyle.OkCancel + MsgBoxStyle.Question)
                     Case MsgBoxResult.Ok
                         Kill(m_ReportFileNames(iReportFileIndex).FilePath & m_ReportFileNames(iReportFileIndex).FileNam)
                         ' After a delete, the following report is selected, or the preceding one
@@ -926,6 +926,9 @@ ErrHandler:
                 Case Else 'Report
                     cmdReports(1).Enabled = True
                     iReportIndexNumber = lstReports.SelectedIndex - 1
+                    If InStr(UCase(lstReports.Text), "CDA") > 0 Then
+                        m_OutputFileFormat = DataFileFormats.CDC_CDA_MDRO
+                    End If
             End Select
         End If
 		
