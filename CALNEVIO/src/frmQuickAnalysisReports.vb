@@ -128,8 +128,8 @@ LoadFormMainError:
 
         ' With an empty name box the name falls back to the file name minus its four-character
         ' extension: "Weekly.rpt" gives "Weekly".
-        If m_ReportName = String.Empty And Len(ReportFileName) > 4 Then
-            m_ReportName = VB.Left(ReportFileName, Len(ReportFileName) - 4)
+        If m_ReportName = String.Empty And Len(m_QuickAnalysisReportFile.FileName) > 4 Then
+            m_ReportName = VB.Left(m_QuickAnalysisReportFile.FileName, Len(m_QuickAnalysisReportFile.FileName) - 4)
         End If
 
         ' Writing needs both a report name and a file name; otherwise nothing is saved and the
@@ -396,7 +396,7 @@ UpdateReportComponentsSelectedListError:
         Dim ComponentIndex As Integer
         Dim I As Integer
 
-        Last_Selected = lstReportComponentsSelected.Items.Count - 1
+        Last_Selected = 0
         Save_first_selected = lstReportComponentsSelected.Items.Count - 1
         ' Scanning upward for the lowest unselected row: selected rows below it already sit at the
         ' bottom and cannot move down, so they stay put. With five rows and rows 1 and 4 selected,
@@ -467,7 +467,7 @@ UpdateReportComponentsSelectedListError:
 
         ' Reselects the row now filling the first removed position, or the last row if that is
         ' past the end. With four rows and rows 1 and 3 removed, two remain and row 1 is selected.
-        If lstReportComponentsSelected.Items.Count > 0 Then
+        If lstReportComponentsSelected.Items.Count > 0 And First_Selected >= 0 Then
             If First_Selected + 1 <= lstReportComponentsSelected.Items.Count Then
                 lstReportComponentsSelected.SetSelected(First_Selected, True)
             Else
@@ -549,7 +549,7 @@ cmdMoveRight_Error:
         ' still 0.
         If Save_first_selected >= 1 Then
             lstReportComponentsSelected.SelectedIndex = Save_first_selected - 1
-        Else
+        ElseIf lstReportComponentsSelected.Items.Count > 0 Then
             lstReportComponentsSelected.SelectedIndex = 0
         End If
 
