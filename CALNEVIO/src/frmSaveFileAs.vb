@@ -121,6 +121,13 @@ PROC_ERR:
                     m_OutputFileFormat = "PNG"
                     fileDefaultExtension = "png"
             End Select
+        ElseIf m_OutputFileType = DataFileFormats.CALNEVIO Then
+            m_OutputFileFormat = DataFileFormats.CALNEVIO
+            If cmbFileFormats.SelectedIndex = 0 Then
+                fileDefaultExtension = Laboratory.LaboratoryCode
+            Else
+                fileDefaultExtension = String.Empty
+            End If
         Else
             'UPGRADE_ISSUE: Control cmbFileFormats.ListIndex was not upgraded. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="1040E41C-9BCB-47DF-9669-8FE1E8E824D8"'
             Select Case cmbFileFormats.SelectedIndex
