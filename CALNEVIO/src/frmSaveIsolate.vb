@@ -74,6 +74,7 @@ Friend Class frmSaveIsolate
 		
 ErrHandler: 
         errMsg(Err, "LoadForm", MODULE_NAME, False, False)
+		dw = False
 		Exit Sub
 		Resume
 		
