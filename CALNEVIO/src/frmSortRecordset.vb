@@ -69,9 +69,11 @@ Friend Class frmSortRecordset
             m_SortFieldAscending(i) = True
         Next i
 
-        ' The ascending flags are replaced by a copy of the caller's array, so that array must
-        ' reach index 3 before the Sort button writes slots 1 to 3.
-        m_SortFieldAscending = TheSortFieldAscending.ToArray
+        ' The caller's ascending flags are copied over the defaults, up to index 3, so the
+        ' slots 1 to 3 that the Sort button writes always exist.
+        For i = 0 To Math.Min(3, UBound(TheSortFieldAscending))
+            m_SortFieldAscending(i) = TheSortFieldAscending(i)
+        Next i
 
 BYE:
         m_ReentrancyFlag = False
