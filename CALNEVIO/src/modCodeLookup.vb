@@ -78,7 +78,7 @@ ErrHandler:
                 End Select
         End Select
 
-        If sType <> "SPECIES" Then              'Genus or group
+        If UCase(sType) <> "SPECIES" Then              'Genus or group
             g_rstOrganismTable.Filter = filterClause
             With g_rstOrganismTable
                 .MoveFirst()
