@@ -135,7 +135,7 @@ Partial Friend Class DataFields
                 m_NumberOfQuickSections = 8   'V7.1.2200
                 lblReportName.Text = "TESSy file summary"  'V7.1.2200
             Case Else
-                Exit Sub
+                GoTo ExitSub
         End Select
 
         ' Boxes are appended to the list, and indices 0 to n-1 assume the list starts empty.
