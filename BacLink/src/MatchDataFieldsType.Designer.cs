@@ -881,7 +881,7 @@ namespace BacLink
 			}
 			else
 			{
-				_cmdModifyAntibioticList_0.Enabled = true;
+				_cmdModifyAntibioticList_0.Enabled = Globals.ImportFileDrugs.Length < 105;
 				_cmdModifyAntibioticList_1.Enabled = true;
 				var regFileInfo = Globals.BaclinkConfig.ImportFile;
 				if (regFileInfo.VariableSequence == false || regFileInfo.MultipleMethodsPerLine)
