@@ -2178,11 +2178,11 @@ namespace BacLink
 
 								using (var columnNames = Connection.GetSchema(OleDbMetaDataCollectionNames.Columns, restrictions))
 								{
-									// Set to zero-base indexing (not 1-base index)
+									// ORDINAL_POSITION starts at 1, so slot 0 stays unused.
 									_configSampleFileFields = new Type_ImportNormalFields[columnNames.Rows.Count + 1];
 									for (int i = 0, loopTo1 = columnNames.Rows.Count - 1; i <= loopTo1; i++)
 									{
-										_configSampleFileFields[(int)(DatabaseHelper.NullSafeLong(columnNames.Rows[i][6], 0L) + 1L)].LocalFieldName = DatabaseHelper.NullSafeString(columnNames.Rows[i][3]);
+										_configSampleFileFields[(int)DatabaseHelper.NullSafeLong(columnNames.Rows[i][6], 0L)].LocalFieldName = DatabaseHelper.NullSafeString(columnNames.Rows[i][3]);
 									}
 
 									var quotedTableName = (Globals.BaclinkConfig.ImportFile.DataTableName ?? "").Replace("]", "]]");
