@@ -2460,6 +2460,15 @@ namespace BacLink
 								break;
 							}
 
+						case object _ when (Globals.BaclinkConfig.ImportFile.FileFormat ?? "") == (BacLinkInputFileFormats.Vitek_Observa ?? ""):
+							{
+								input_string = SampleTextFileReader.ReadLine();
+								checkQuotes = Globals.BaclinkConfig.ImportFile.FieldDelimiter == ",";
+								int ic = 0;
+								Misc.ParseDelimitedLine(input_string, Globals.BaclinkConfig.ImportFile.FieldDelimiter, checkQuotes, ref ic, ref tempSampleField, 0, true);
+								break;
+							}
+
 						case object _ when (Globals.BaclinkConfig.ImportFile.FileFormat ?? "") == (BacLinkInputFileFormats.dBASE ?? "") || (Globals.BaclinkConfig.ImportFile.FileFormat ?? "") == (BacLinkInputFileFormats.Access ?? "") || (Globals.BaclinkConfig.ImportFile.FileFormat ?? "") == (BacLinkInputFileFormats.NARMS ?? "") || (Globals.BaclinkConfig.ImportFile.FileFormat ?? "") == (BacLinkInputFileFormats.Excel ?? "") || (Globals.BaclinkConfig.ImportFile.FileFormat ?? "") == (BacLinkInputFileFormats.QUARIVAN_Excel ?? "") || (Globals.BaclinkConfig.ImportFile.FileFormat ?? "") == (BacLinkInputFileFormats.ALIS ?? "") || (Globals.BaclinkConfig.ImportFile.FileFormat ?? "") == (BacLinkInputFileFormats.PrilaLia_Excel ?? "") || (Globals.BaclinkConfig.ImportFile.FileFormat ?? "") == (BacLinkInputFileFormats.SILAB_Excel ?? ""):
 							{
 								CurrentRowIndex += 1;
