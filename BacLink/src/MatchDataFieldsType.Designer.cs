@@ -1557,7 +1557,7 @@ namespace BacLink
 
 		private void hscParseFixedLine_Change(int newScrollValue)
 		{
-			var f = CreateGraphics();
+			using var f = CreateGraphics();
 			var p = picParseFixedLine;
 			p.Left = Utils.ConvertTwipsToXPixels(f, (int)Math.Round(Utils.ConvertPixelsToXTwips(f, hscParseFixedLine.Left) + (-Utils.ConvertPixelsToXTwips(f, p.Width) + Utils.ConvertPixelsToXTwips(f, hscParseFixedLine.Width)) * (double)newScrollValue / (hscParseFixedLine.Maximum - hscParseFixedLine.LargeChange + 1)));
 		} // hscParseFixedLine_Change
@@ -1565,9 +1565,10 @@ namespace BacLink
 		private void picParseFixedLine_MouseDown(object eventSender, MouseEventArgs eventArgs)
 		{
 			// Align mouse clicks to character boundaries.
-			float x = Utils.ConvertPixelsToXTwips(CreateGraphics(), eventArgs.X);
+			using var g = CreateGraphics();
+			float x = Utils.ConvertPixelsToXTwips(g, eventArgs.X);
 			int mouseClickChar;
-			int characterWidth = (int)Math.Round(Utils.ConvertPixelsToXTwips(CreateGraphics(), TextRenderer.MeasureText("X", picParseFixedLine.Font, Size.Empty, TextFormatFlags.NoPadding).Width));
+			int characterWidth = (int)Math.Round(Utils.ConvertPixelsToXTwips(g, TextRenderer.MeasureText("X", picParseFixedLine.Font, Size.Empty, TextFormatFlags.NoPadding).Width));
 			string[] tempSampleField = new string[0];
 
 			mouseClickChar = (int)((long)Math.Round((double)(x + characterWidth / 2)) / characterWidth);
