@@ -481,7 +481,7 @@ namespace BacLink
 												{
 													// "*ABC*" matches when ABC appears anywhere in the
 													// field value.
-													textValueStringToMatch = Strings.Mid(textValueArray[i], 2, Strings.Len(textValueArray[i]) - 2);
+													textValueStringToMatch = Strings.Mid(textValueArray[i], 2, Math.Max(Strings.Len(textValueArray[i]) - 2, 0));
 													if (Strings.InStr(Strings.UCase(fieldValue), Strings.UCase(textValueStringToMatch)) != 0)
 													{
 														// YES, this one is true
