@@ -461,8 +461,9 @@ namespace BacLink
 										// there is really a string of at least "X" length. (could be "X " or " " but not "")
 										if (Strings.InStr(textValueArray[i], "*") != 1 && Strings.InStr(textValueArray[i], "*") != Strings.Len(textValueArray[i]))
 										{
-											// No leading or trailing asterisk means do normal compare
-											if (Strings.InStr(Strings.UCase(textValueArray[i]), Strings.UCase(fieldValue)) != 0)
+											// No leading or trailing asterisk: the whole value must match the item, where
+											// only * is a wildcard ("ST*TION" matches "STATION").
+											if (LikeOperator.LikeString(Strings.UCase(fieldValue), Strings.UCase(textValueArray[i]).Replace("[", "[[]").Replace("?", "[?]").Replace("#", "[#]"), CompareMethod.Binary))
 											{
 												// YES, this one is true
 												ifJustChecking = true;
