@@ -500,7 +500,7 @@ namespace BacLink
 							// based on its new UBound, give all four arrays the same length. A
 							// code array of length 3 becomes length 4.
 							Array.Resize(ref tempStringArray, Information.UBound(tempStringArray, 1) + 1 + 1);
-							Array.Resize(ref tempIntArray, Information.UBound(tempStringArray, 1) + 1 + 1);
+							Array.Resize(ref tempIntArray, Information.UBound(tempStringArray, 1) + 1);
 							Array.Resize(ref tempStringArray2, Information.UBound(tempStringArray, 1) + 1);
 							Array.Resize(ref tempStringArray3, Information.UBound(tempStringArray, 1) + 1);
 
