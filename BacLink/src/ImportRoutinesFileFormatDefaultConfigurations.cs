@@ -112,15 +112,13 @@ namespace BacLink
 
         Globals.BacLinkFields[FieldNumber.DateAdmission].ImportField.LocalFieldName = "Date d'admission";
 
-        // SpecimenNumber reads "Isolate number" and IsolateNumber reads "Numéro de prélèvement".
-        // These are the mappings as set, so check both before changing either one.
-        Globals.BacLinkFields[FieldNumber.SpecimenNumber].ImportField.LocalFieldName = "Isolate number";
+        Globals.BacLinkFields[FieldNumber.SpecimenNumber].ImportField.LocalFieldName = "Numéro de prélèvement";
 
         // IsolateNumber gets the same 20-character limit on import and export as the patient
         // number.
         Globals.BacLinkFields[FieldNumber.IsolateNumber].ImportField.LocalFieldLength = 20;
         Globals.BacLinkFields[FieldNumber.IsolateNumber].ExportField.dbLength = 20;
-        Globals.BacLinkFields[FieldNumber.IsolateNumber].ImportField.LocalFieldName = "Numéro de prélèvement";
+        Globals.BacLinkFields[FieldNumber.IsolateNumber].ImportField.LocalFieldName = "Isolate number";
 
         Globals.BacLinkFields[FieldNumber.SpecimenDate].ImportField.LocalFieldName = "Date de prélèvement";
         Globals.BacLinkFields[FieldNumber.SpecimenType].ImportField.LocalFieldName = "Type de prélèvement";
