@@ -227,8 +227,7 @@ namespace BacLink
                                     break;
 
                                 case "NHSN LABORATORY":
-                                    Strings.UCase(s_configString);
-                                    Globals.BaclinkConfig.NhsnLaboratory = false;
+                                    Globals.BaclinkConfig.NhsnLaboratory = Strings.UCase(s_configString) == "YES";
                                     break;
 
                                 case "SPECIMEN DATE FORMAT":
