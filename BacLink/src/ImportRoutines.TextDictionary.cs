@@ -359,7 +359,7 @@ namespace BacLink
         private static string GuessDictionaryDelimiter(string dictionaryFile)
         {
             using var sr = new StreamReader(dictionaryFile, System.Text.Encoding.GetEncoding(Globals.BaclinkConfig.DictionaryFileCodePage));
-            string firstLine = sr.ReadLine();
+            string firstLine = sr.ReadLine() ?? string.Empty;
             int commaCount = firstLine.Count(c => c == ',');
             int tabCount = firstLine.Count(c => c == "\t".First());
             // The delimiter is guessed from the first line only. A tie, including a line with

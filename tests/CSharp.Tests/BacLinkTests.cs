@@ -288,5 +288,24 @@ namespace CSharp.Tests
             Assert.Equal(7, date.DayPosition);
             Assert.True(date.HasCentury);
         }
+
+        // An empty text dictionary is read as a dictionary without codes; it does not throw.
+        [Fact]
+        public void EmptyTextDictionaryIsReadWithoutCodes()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "baclink" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(dir);
+            ImportRoutines.InitializeConfiguration();
+            Globals.BaclinkConfig.DictionaryFileCodePage = 65001;
+            File.WriteAllText(dir + "CodeDict_Organism_LAB.txt", string.Empty);
+            var dictionary = new DictionaryInfo { DictFilePath = dir, DictFileName = "CodeDict_Organism_LAB.txt", DictFieldName = CommonFields.Microbiology.Organism };
+            string[] headers = new string[1];
+            DictionaryInfoEntry[] codes = null;
+            int maxCodes = 0;
+            bool validCheck = false, update = false;
+
+            Assert.True(ImportRoutines.ImportCodesFromFile(CodeListDictionaryConfiguration.FormModes.CodeDictionary, ref dictionary, ref headers, ref codes, ref maxCodes, ref validCheck, ref update));
+            Assert.Single(codes);
+        }
     }
 }
