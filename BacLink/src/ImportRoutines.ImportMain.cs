@@ -60,6 +60,12 @@ namespace BacLink
 
                 Globals.SystemCancelConversion = false;
                 Globals.UserCancelConversion = false;
+                // The previous run's unmatched and master-dictionary codes are forgotten first, so a
+                // run that stops early does not log or save them again in the finally block.
+                s_unmatchedCodesAllFields = Array.Empty<string[]>();
+                s_newSpecimensFromMasterDictionary = new DictionaryInfoEntry[1];
+                s_newOrganismsFromMasterDictionary = new DictionaryInfoEntry[1];
+                s_newAntibioticsFromMasterDictionary = new DictionaryInfoEntry[1];
                 bool AutosaveMasterAntibioticDictionary = false;
                 bool AutosaveAntibioticDictionary = false;
                 string saveOption = "IMPORT"; // Import = do not save, save to AntibioticDictionary
@@ -100,9 +106,7 @@ namespace BacLink
                 s_importCriteria = new Criteria[Information.UBound(Globals.Criteria, 1) + 1];
                 Globals.Criteria.CopyTo(s_importCriteria, 0);
 
-                // This line reads the bounds of the unmatched-code array from the previous run, or
-                // throws if it was never made. The arrays are sized again below, once the field
-                // count is known.
+                // The arrays are sized again below, once the field count is known.
                 s_unmatchedCodesAllFieldsNumberOfIsolates = new int[Information.UBound(s_unmatchedCodesAllFields, 1) + 1][];
 
                 //Get absolute age criteria, if specified

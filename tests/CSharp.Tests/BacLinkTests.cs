@@ -289,6 +289,55 @@ namespace CSharp.Tests
             Assert.True(date.HasCentury);
         }
 
+        // A conversion that stops because its format file is gone lists none of the previous
+        // conversion's unrecognised codes as its own.
+        [Fact]
+        public void StoppedConversionListsNoCodesOfThePreviousOne()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "baclink" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(dir);
+            Globals.ApplicationPath = Globals.ApplicationDataPath = Globals.ApplicationCodePath = Globals.TemporaryFilesPath = dir;
+            Globals.BatchMode = true;
+            UseNoCountryTable();
+            Globals.ApplicationMachinePath = Path.Combine(Path.GetDirectoryName(typeof(CodeLookup).Assembly.Location), "Codes") + Path.DirectorySeparatorChar;
+            File.Copy(Globals.ApplicationMachinePath + "LEGACY_GENERAL_BREAKPOINTS.txt", dir + "LEGACY_GENERAL_BREAKPOINTS.txt");
+            Assert.True(CodeLookup.LoadAntibiotics(dir, ref Globals.AntibioticsTable));
+
+            ImportRoutines.InitializeConfiguration();
+            ref Type_BacLinkConfiguration config = ref Globals.BaclinkConfig;
+            config.ConfigurationFilePath = dir;
+            config.ConfigurationFileName = "lab.cfg";
+            config.LaboratoryName = "Hospital";
+            config.LaboratoryCode = "LAB";
+            config.CountryCode = "FRA";
+            config.ImportFile.FileFormat = BacLinkInputFileFormats.TextDelimited;
+            config.ImportFile.FieldDelimiter = "\t";
+            config.ImportFile.Header = true;
+            config.ImportFile.MethodTested[0] = true;
+            config.ImportFile.CodePage = config.DictionaryFileCodePage = 65001;
+            ImportRoutines.DefineStandardImportFields();
+            ImportRoutines.FindStandardExportFields();
+            Globals.BacLinkFields[Globals.FieldNumber.PatientNumber].ImportField.LocalFieldName = "PATIENT";
+            Globals.BacLinkFields[Globals.FieldNumber.Organism].ImportField.LocalFieldName = "ORG";
+            Globals.ImportFileDrugs = new Type_ImportAntibioticFields[2];
+            Globals.ImportFileDrugs[1] = new Type_ImportAntibioticFields { DrugResultField = "AMP", DrugCalnevioCode = "AMP", DrugCalnevioPotency = "10", DrugTestMethod = 0 };
+            config.OrganismDictionary.DictFilePath = dir;
+            config.OrganismDictionary.DictFileName = "CodeDict_Organism_LAB.txt";
+            File.WriteAllText(dir + "CodeDict_Organism_LAB.txt", "LOCAL ORGANISM CODE\tCALNEVIO ORGANISM CODE\tORGANISM NAME\r\nE.COLI\teco\tEscherichia coli\r\n");
+            Assert.True(BacLinkConfigurationLibrary.SaveConfigurationFile(config, Globals.BacLinkFields, Globals.Criteria, Globals.ImportFileDrugs, dir + Globals.ValidEntriesTempFile), "saved");
+            File.WriteAllText(dir + "lab.txt", "PATIENT\tORG\tAMP\r\nP1\tE.COLI\t25\r\nP2\tKLEB\t12\r\n");
+
+            var args = new System.ComponentModel.DoWorkEventArgs(new AnalysisLaunchOptions(dir + "lab.txt", string.Empty, dir + "out.sqlite", null));
+            ImportRoutines.BeginImport(null, args);
+            Assert.Contains("KLEB", File.ReadAllText(dir + "out_" + Globals.BaclinkNewCodeFile));
+
+            File.Delete(dir + "lab.cfg");
+            args = new System.ComponentModel.DoWorkEventArgs(new AnalysisLaunchOptions(dir + "lab.txt", string.Empty, dir + "again.sqlite", null));
+            ImportRoutines.BeginImport(null, args);
+            string listed = dir + "again_" + Globals.BaclinkNewCodeFile;
+            Assert.DoesNotContain("KLEB", File.Exists(listed) ? File.ReadAllText(listed) : string.Empty);
+        }
+
         // An empty text dictionary is read as a dictionary without codes; it does not throw.
         [Fact]
         public void EmptyTextDictionaryIsReadWithoutCodes()
