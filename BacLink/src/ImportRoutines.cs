@@ -580,6 +580,10 @@ namespace BacLink
                             FindCodeFields(TheDictionaryHeaders, ref TheDictionary, theCodeListOrDictionary: TheCodeListOrDictionary,
                                            dictionaryFieldCount: TheDictionaryHeaders.Length - 1, ref badDictionary, ref IfUpdateDictionary);
 
+                            // Rows are read by the configured column names, which a bad dictionary lacks.
+                            if (badDictionary)
+                                break;
+
                             // Entries start at index 1 after a blank entry at index 0, the same
                             // 1-based layout the text import uses.
                             List<DictionaryInfoEntry> aDictionary = new List<DictionaryInfoEntry>() { new DictionaryInfoEntry() };  // Start collection with a dummy blank entry
