@@ -157,13 +157,12 @@ namespace BacLink
             // 1. A name that contains it further along is kept.
             sqlFrom += "And Instr(lcase(MBakterije.IME), 'positivan') <> 1 ";
 
-            // Sorting on the isolate number keeps all result rows of one isolate together.
-            sqlFrom += "ORDER BY izolat.rbr";
-
             // Both texts share one FROM/WHERE tail, so the count always matches the rows selectCmdText
             // returns. Any new filter must go into sqlFrom, not into strSQL.
             rowCountSql = sqlCountRows + sqlFrom;
-            selectCmdText = strSQL + sqlFrom;
+            // Sorting on the isolate number keeps all result rows of one isolate together; the
+            // count query takes no ORDER BY, which Access refuses beside COUNT.
+            selectCmdText = strSQL + sqlFrom + "ORDER BY izolat.rbr";
         }
     }
 }
