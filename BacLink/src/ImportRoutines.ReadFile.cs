@@ -213,6 +213,7 @@ namespace BacLink
                                 // record keys, so the rows of one isolate arrive together.
                                 TheInputTableName = "_CalnevioExport";
                                 queryString = $"SELECT * FROM [{TheInputTableName}] ORDER BY System, Study, Year, Lab_section, Sample_number, Isolate_number";
+                                rowCountSql = $"SELECT COUNT(1) FROM [{TheInputTableName}]";
                                 for (int j = 1; j < Globals.BacLinkFields.Length; j++)
                                 {
                                     switch (Strings.UCase(Globals.BacLinkFields[j].ImportField.LocalFieldName))
