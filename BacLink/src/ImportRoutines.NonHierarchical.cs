@@ -48,7 +48,7 @@ namespace BacLink
                     if (i == fn.TestMethod)
                         continue;
                     int locField = Globals.BacLinkFields[i].ImportField.LocalFieldNumber;
-                    if (locField == 0)
+                    if (locField <= 0)
                         continue;
                     if (Globals.BaclinkConfig.ImportFile.FileFormat == BacLinkInputFileFormats.MEDITECH)
                     {
@@ -88,7 +88,7 @@ namespace BacLink
                         for (int drug = 1; drug <= LOCALDRUGCOUNT; drug++)
                         {
                             int nameField = Globals.ImportFileDrugs[i].DrugNameFieldNumber;
-                            if (nameField != 0 && CurrentRecord.Length > nameField && s_importAntibioticResults[drug].ResultDrugCode == CurrentRecord[nameField])
+                            if (nameField != 0 && CurrentRecord.Length > nameField && s_importAntibioticResults[drug].ResultDrugCode == (Globals.BaclinkConfig.ImportFile.FileFormat == BacLinkInputFileFormats.MEDITECH ? CurrentRecord[nameField]?.Replace("*", string.Empty) : CurrentRecord[nameField]))
                             {
                                 if (s_numTestMethods == 1)
                                 {
