@@ -12,6 +12,11 @@ namespace BacLink
 {
     internal static partial class ImportRoutines
     {
+        // The last specimen of the Sensititre order lines and the last isolate of the MicroScan
+        // result lines, kept from one line of a file to the next.
+        private static string s_previousSpecimen = string.Empty;
+        private static string s_previousIsolate = string.Empty;
+
         private static void ProcessGeneric(ref bool cancelConversion, string dddd, bool checkquotes, ref bool newPatient, ref bool newSpecimen, ref bool firstIsolate, ref int previousLevelInHierarchy, ref int localdrugcount, ref string[] localvalue, ref string[] localvalue0, ref int locRecordTestMethod, ref string locRecordTestGuideline, OleDbDataReader accessReader, List<object> recordValues, bool recordhierarchy, int narmsExcludeFieldNumber, int narmsGenusFieldNumber, int narmsSpeciesFieldNumber, string parse, SQLiteCommand sqliteInsertCmd, long rowNumber = -1)
         {
             // An empty text line with no parsed fields, no database reader and no row values
@@ -21,11 +26,13 @@ namespace BacLink
                 return;
             }
 
-            // These start empty on every call, so they do not remember a specimen or isolate from
-            // an earlier record; a comparison against them differs whenever the current value is
-            // not empty.
-            string previousSpecimen = string.Empty;
-            string previousIsolate = string.Empty;
+            // The last specimen and isolate are forgotten while the file's first isolate is still
+            // open, so a new file does not match the last specimen or isolate of the previous one.
+            if (firstIsolate)
+            {
+                s_previousSpecimen = string.Empty;
+                s_previousIsolate = string.Empty;
+            }
             switch (parse ?? "")
             {
                 case "DELIMITED":
@@ -267,7 +274,7 @@ namespace BacLink
                                     // Diameter and RIS rows write to the current slot and add no
                                     // new one, so they have to come after their antibiotic row;
                                     // before any antibiotic row they write to slot 0.
-                                    if (localdrugcount < Information.UBound(s_importAntibioticResults, 1))
+                                    if (localdrugcount <= Information.UBound(s_importAntibioticResults, 1))
                                     {
                                         s_importAntibioticResults[localdrugcount].ResultTestResult = localvalue[2];
                                         // Both the diameter and the raw RIS row mark the result as
@@ -281,7 +288,7 @@ namespace BacLink
                             case "Antibiotic Result.Raw RIS":
                             case "Résultats des mesures.RIS brut":
                                 {
-                                    if (localdrugcount < Information.UBound(s_importAntibioticResults, 1))
+                                    if (localdrugcount <= Information.UBound(s_importAntibioticResults, 1))
                                     {
                                         s_importAntibioticResults[localdrugcount].ResultTestQualResult = localvalue[2];
                                         s_importAntibioticResults[localdrugcount].ResultTestMethod = ((int)MethodTypes.Disk).ToString();
@@ -365,16 +372,15 @@ namespace BacLink
                             case "L":
                             case "O":
                                 {
-                                    // Because previousSpecimen is reset on each call, this block
-                                    // runs for every H/L/O record that has a non-empty third
-                                    // field.
-                                    if ((previousSpecimen ?? "") != (localvalue[3] ?? ""))
+                                    // A record whose third field repeats the last one adds to
+                                    // the open isolate.
+                                    if ((s_previousSpecimen ?? "") != (localvalue[3] ?? ""))
                                     {
                                         CheckProcessIsolate(recordhierarchy, firstIsolate, ref newPatient, ref newSpecimen, ref localdrugcount, ref locRecordTestMethod, ref locRecordTestGuideline, ref cancelConversion, sqliteInsertCmd);
                                         firstIsolate = false;
-                                        previousSpecimen = localvalue[3];
+                                        s_previousSpecimen = localvalue[3];
                                         partCount = 0;
-                                        ParseDelimitedLine(previousSpecimen, "^", checkquotes, ref partCount, ref parts, 0, true);
+                                        ParseDelimitedLine(s_previousSpecimen, "^", checkquotes, ref partCount, ref parts, 0, true);
                                         Globals.BacLinkFields[Globals.FieldNumber.SpecimenNumber].ImportField.CurrentLocalValue = parts[1];
                                         string tmpValue0;
                                         if ((Globals.BaclinkConfig.ImportFile.FileFormat ?? "") == (BacLinkInputFileFormats.SensititreInterface ?? ""))
@@ -539,12 +545,13 @@ namespace BacLink
 
                             case "R":
                                 {
-                                    // previousIsolate is always empty here, so any R record with a
-                                    // non-empty third field closes the isolate gathered before it.
-                                    if ((localvalue[3] ?? "") != (previousIsolate ?? ""))
+                                    // An R record for another isolate closes the isolate gathered
+                                    // before it; one for the same isolate adds to it.
+                                    if ((localvalue[3] ?? "") != (s_previousIsolate ?? ""))
                                     {
                                         CheckProcessIsolate(recordhierarchy, firstIsolate, ref newPatient, ref newSpecimen, ref localdrugcount, ref locRecordTestMethod, ref locRecordTestGuideline, ref cancelConversion, sqliteInsertCmd);
                                         firstIsolate = false;
+                                        s_previousIsolate = localvalue[3];
                                     }
 
                                     Globals.BacLinkFields[Globals.FieldNumber.Organism].ImportField.CurrentLocalValue = localvalue[13];
