@@ -219,9 +219,11 @@ namespace CALNEVIO.DalmeRix.Library
                 }
             }
 
-            long specimenType = -1;
+            // Without a specimen type column the sample's source stays unset (0).
+            long specimenType = 0;
             if (coreFieldPositions.SpecimenTypeNumber > 0)
             {
+                specimenType = -1;
                 int numericSpecimenCode;
                 if (int.TryParse(reader[CommonRoutines.FieldNames.SpecimenCode].NullSafeString(), out numericSpecimenCode))
                 {
