@@ -161,6 +161,37 @@ namespace CSharp.Tests
             Assert.Contains("   152 0000020S", lines[0]);
         }
 
+        // DALMERIX with a laboratory that has no numeric specimen type field: two isolates of the
+        // same patient, specimen date and specimen number join into one sample record (the
+        // second row must find the first one's sample, not be added again under the same key).
+        [Fact]
+        public void DalmeRixJoinsTwoIsolatesOfOneSampleWithoutSpecimenTypeCode()
+        {
+            string lab = _dir + "LABGBR.TST";
+            File.WriteAllLines(lab, new[]
+            {
+                "[CALNEVIO Configuration File]", "Laboratory Name = Test lab", "Laboratory Types = Human", "", "[Data Fields]",
+                "Laboratory,LABORATORY,10,Text,Hidden", "Country,COUNTRY_A,3,Text,Hidden", "Identification number,PATIENT_ID,12,Text,Origin",
+                "Specimen number,SPEC_NUM,12,Text,Specimen", "Specimen date,SPEC_DATE,8,Date,Specimen", "Specimen type,SPEC_TYPE,15,Text,Specimen",
+                "Organism,ORGANISM,3,Text,Microbiology", "", "[Antibiotics]", "AMP_ND10,Ampicillin_CLSI_Disk_10,13,14-16,17",
+            });
+            using (var connection = new SQLiteConnection($"Data Source={_data}"))
+            {
+                connection.Open();
+                new SQLiteCommand("CREATE TABLE Isolates (LABORATORY TEXT, COUNTRY_A TEXT, PATIENT_ID TEXT, SPEC_NUM TEXT, SPEC_DATE DATE, SPEC_TYPE TEXT, ORGANISM TEXT, AMP_ND10 TEXT);" +
+                    "INSERT INTO Isolates VALUES ('TST', 'GBR', 'P1', 'S1', '2025-02-05', 'bl', 'eco', '20');" +
+                    "INSERT INTO Isolates VALUES ('TST', 'GBR', 'P1', 'S1', '2025-02-05', 'bl', 'kpn', '20');", connection).ExecuteNonQuery();
+            }
+            SQLiteConnection.ClearAllPools();
+
+            var (exitCode, error) = Run("DALMERIX", lab, "false", "false", _data, _dir + "out.txt");
+
+            Assert.True(exitCode == 0, error);
+            string[] lines = File.ReadAllLines(_dir + "out.txt");
+            Assert.Single(lines);
+            Assert.Contains("P1", lines[0]);
+        }
+
         // A laboratory with one MIC antibiotic and a data file holding one E. coli isolate
         // (ampicillin MIC 16) for the exports that run the shipped macro templates; for a
         // programme's export, an isolate of the programme's organism (P1) and an E. coli (P2).
