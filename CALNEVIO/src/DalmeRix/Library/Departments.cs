@@ -40,7 +40,18 @@ namespace CALNEVIO.DalmeRix.Library
 
         private static Dictionary<string, long> GenerateDepartmentDictionary()
         {
-            return DalmeRixDictionary.Load(DepartmentTableName);
+            // Keys are stored lowercased, as MapDepartment lowercases the code it looks up; for
+            // codes that differ only in case the first row wins.
+            Dictionary<string, long> departments = new Dictionary<string, long>();
+            foreach (KeyValuePair<string, long> entry in DalmeRixDictionary.Load(DepartmentTableName))
+            {
+                string key = entry.Key.ToLowerInvariant();
+                if (!departments.ContainsKey(key))
+                {
+                    departments.Add(key, entry.Value);
+                }
+            }
+            return departments;
         }
     }
 }
