@@ -548,12 +548,12 @@ namespace CALNEVIO
                 }
             }
 
-            // A new worker is made for each run. The current UI culture is passed so the worker
-            // thread formats values the same way as the form.
+            // A new worker is made for each run. The culture and UI culture are passed so the
+            // worker thread formats values and reads resource strings the same way as the form.
             WorkerThread = new BackgroundWorker();
             WorkerThread.DoWork += RunProcess;
             WorkerThread.RunWorkerCompleted += WorkerThreadCompleted;
-            WorkerThread.RunWorkerAsync(System.Windows.Forms.Application.CurrentCulture);
+            WorkerThread.RunWorkerAsync(new[] { System.Windows.Forms.Application.CurrentCulture, System.Globalization.CultureInfo.CurrentUICulture });
         }
     }
 }

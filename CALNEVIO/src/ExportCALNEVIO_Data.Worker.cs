@@ -31,9 +31,10 @@ namespace CALNEVIO
     internal partial class ExportCALNEVIO_Data : FormTemplate
     {
         /// <summary>
-        /// Worker-thread body of the export. e.Argument must be a CultureInfo; any other value
-        /// makes the cast throw, and the catch swallows it, so nothing is exported. Because every
-        /// exception is handled here with rethrow false, the worker always ends without an error
+        /// Worker-thread body of the export. e.Argument must be the culture and UI culture as a
+        /// CultureInfo array, or one CultureInfo for both; any other value makes the cast throw,
+        /// and the catch swallows it, so nothing is exported. Because every exception is handled
+        /// here with rethrow false, the worker always ends without an error
         /// and e.Result stays null if an exporter threw. The completion handler then shows a
         /// generic conversion error for formats that expect a return code, or a success message for
         /// those that don't.
@@ -42,11 +43,12 @@ namespace CALNEVIO
         {
             try
             {
-                // A worker thread does not take the UI thread's culture, so the culture passed in
-                // is applied to both formatting and resource lookup before any exporter formats
+                // A worker thread does not take the UI thread's cultures, so the cultures passed in
+                // are applied to formatting and resource lookup before any exporter formats
                 // numbers or dates or reads localized strings.
-                System.Threading.Thread.CurrentThread.CurrentCulture = (System.Globalization.CultureInfo)e.Argument;
-                System.Threading.Thread.CurrentThread.CurrentUICulture = (System.Globalization.CultureInfo)e.Argument;
+                System.Globalization.CultureInfo[] cultures = e.Argument as System.Globalization.CultureInfo[] ?? new[] { (System.Globalization.CultureInfo)e.Argument, (System.Globalization.CultureInfo)e.Argument };
+                System.Threading.Thread.CurrentThread.CurrentCulture = cultures[0];
+                System.Threading.Thread.CurrentThread.CurrentUICulture = cultures[1];
 
                 // The format is null-coalesced to empty, and each constant is null-coalesced the
                 // same way, so the string comparisons never see null. A null format behaves like
