@@ -1025,7 +1025,8 @@ namespace CALNEVIO
 					case MsgBoxResult.Yes:
 						{
 							SaveReportFile(false);
-							Close();
+							// Closes only when the save went through; a cancelled save keeps the changes open.
+							if (!_reportFileChanges) Close();
 							break;
 						}
 
