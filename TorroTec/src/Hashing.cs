@@ -66,7 +66,8 @@ namespace TorroTec
             // outputLength characters trims it back.
             hashString = hashString.Substring(hashString.Length - outputLength);
 
-            if (includeUnderscores)
+            // Length 1 leaves no room for the two underscores, so it is returned without them.
+            if (includeUnderscores && outputLength >= 2)
                 return $"_{hashString.Remove(startIndex: outputLength - 2)}_";
             else
                 return hashString;
