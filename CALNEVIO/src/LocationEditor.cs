@@ -809,7 +809,7 @@ namespace CALNEVIO
             sb.AppendLine();
             sb.AppendLine();
 
-            sb.Append(Resources.Code + "\t" + Resources.LocationName + "\t" + Resources.Institution + "\t" + Resources.Department + "\t" + Resources.LocationType + "\t" + Resources.AgeCategory);
+            sb.Append(Resources.LocationName + "\t" + Resources.Code + "\t" + Resources.Institution + "\t" + Resources.Department + "\t" + Resources.LocationType);
             sb.AppendLine();
             sb.Append(new string('-', 200));
             sb.AppendLine();
