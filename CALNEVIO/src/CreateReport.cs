@@ -630,9 +630,9 @@ namespace CALNEVIO
 			// With no report name typed, the file name minus its four-character extension is used:
 			// "Weekly.rpt" gives "Weekly". Names of four characters or fewer give no fallback.
 			if (string.IsNullOrEmpty(_reportName)
-				&& (Strings.Len(ReportFileName) > 4))
+				&& (Strings.Len(_quickAnalysisReportFile.FileName) > 4))
 			{
-				_reportName = Strings.Left(ReportFileName, Strings.Len(ReportFileName) - 4);
+				_reportName = Strings.Left(_quickAnalysisReportFile.FileName, Strings.Len(_quickAnalysisReportFile.FileName) - 4);
 			}
 
 			// Nothing is written without both a report name and a file name.
