@@ -346,6 +346,44 @@ namespace CSharp.Tests
             }
         }
 
+        // Edit report (CreateReport): a macro added, the report name box cleared, and Exit
+        // answered Yes to saving: the report is written, named after its file.
+        [Fact]
+        public void ReportEditorSavesOnExitWithTheNameBoxCleared()
+        {
+            StartProgram();
+            Globals.s_applicationConfigPath = Folder;
+            Globals.Laboratory.ConfigurationFile = "labTST.T1";
+            Assert.True(modConfigurationRoutines.ReadConfigurationFile());
+            File.WriteAllLines(Folder + "daily.mcr", new[] { "Macro name = Daily listing", "Study = Isolate listing" });
+            File.WriteAllLines(Folder + "daily.rpt", new[] { "Report name=Daily" });
+            using (var editor = new CreateReport())
+            {
+                editor.LoadForm("EDIT", Folder, "daily.rpt");
+                editor.Show();
+                editor.lstReportComponents.SetSelected(editor.lstReportComponents.Items.Cast<object>().ToList().FindIndex(i => i.ToString() == "Daily listing"), true);
+                editor.MoveRightArrowButton.PerformClick();
+                editor.ReportNameTextBox.Text = "";
+                // the message box asking to save the changes, answered Yes
+                var timer = new System.Windows.Forms.Timer { Interval = 100 };
+                timer.Tick += (s, e) =>
+                {
+                    var box = System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>()
+                        .FirstOrDefault(f => f.Visible && f.GetType().Name == "MessageBoxForm");
+                    var yes = box?.Controls.OfType<System.Windows.Forms.Button>().FirstOrDefault(b => b.Text.Replace("&", "") == "Yes");
+                    if (yes == null) return;
+                    timer.Stop();
+                    yes.PerformClick();
+                };
+                timer.Start();
+                editor.ExitButton.PerformClick();
+                timer.Stop();
+            }
+            var lines = File.ReadAllLines(Folder + "daily.rpt");
+            Assert.Equal("Report name=daily", lines[0]);
+            Assert.EndsWith("daily.mcr", lines.Last());
+        }
+
         // The quick analysis window's standard report (as shipped beside the program) over the data file chosen on
         // the screen, for the laboratory opened, to the output files given
         static void RunStandardReport(string report, AnalysisExportFiles outputFiles)

@@ -95,5 +95,14 @@ namespace CSharp.Tests
                 File.Delete(file);
             }
         }
+
+        // A protected value one character long (a field of length 1, underscores on, as by
+        // default) is hashed to one character instead of failing.
+        [Fact]
+        public void HashOfLengthOneWithUnderscores()
+        {
+            using (var hasher = new Hashing("secret"))
+                Assert.Equal(1, hasher.HashString("M", 1, '0').Length);
+        }
     }
 }
