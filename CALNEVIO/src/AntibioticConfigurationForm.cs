@@ -2058,8 +2058,8 @@ namespace CALNEVIO
 			int BottomSelectedRow = withEventsField_LocalAbxList.Items.Count - 1;
 			
 			// TopRow ends at the lowest unselected row. Selected rows below it are already packed
-			// at the bottom and cannot move, so they are skipped.
-			int TopRow = withEventsField_LocalAbxList.Items.Count - 1;
+			// at the bottom and cannot move, so they are skipped. If every row is selected, nothing moves.
+			int TopRow = -1;
 			for (int i = withEventsField_LocalAbxList.Items.Count - 1; i >= 0; i--)
 			{
 				if (!withEventsField_LocalAbxList.GetSelected(i))
