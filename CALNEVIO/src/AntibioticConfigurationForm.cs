@@ -2480,7 +2480,7 @@ namespace CALNEVIO
 										System.Drawing.StringFormat stringFormat1 = System.Drawing.StringFormat.GenericTypographic;
 										stringFormat1.FormatFlags |= System.Drawing.StringFormatFlags.MeasureTrailingSpaces;
 										var printData = new PrintDataContainer(measurementGraphics, (RectangleF)doc1.DefaultPageSettings.Bounds, font1, stringFormat1,
-											doc1.DefaultPageSettings.Margins.Top, doc1.DefaultPageSettings.Margins.Bottom, doc1.DefaultPageSettings.Margins.Left, doc1.DefaultPageSettings.Margins.Left, Globals.s_clinicalReportFormat.LogoFile);
+											doc1.DefaultPageSettings.Margins.Top, doc1.DefaultPageSettings.Margins.Bottom, doc1.DefaultPageSettings.Margins.Left, doc1.DefaultPageSettings.Margins.Right, Globals.s_clinicalReportFormat.LogoFile);
 										bool defDrugs = default;
 										bool whoDrugs = default;
 										bool exitEarly = false;
@@ -2498,9 +2498,9 @@ namespace CALNEVIO
 										printData.NewLine();
 
 										// Column Placement settings
-										float maxLength = doc1.DefaultPageSettings.Bounds.Width - doc1.DefaultPageSettings.Margins.Left - doc1.DefaultPageSettings.Margins.Left;
+										float maxLength = doc1.DefaultPageSettings.Bounds.Width - doc1.DefaultPageSettings.Margins.Left - doc1.DefaultPageSettings.Margins.Right;
 										// Column widths are fractions of the printable width,
-										// taken as page width minus the left margin twice. For a
+										// taken as page width minus the left and right margins. For a
 										// width of 850 with margins of 50, maxLength 750 gives
 										// 125, 187.5 and 250, and the name column gets 250 + 187.5
 										// - 125 = 312.5.
