@@ -2661,6 +2661,7 @@ namespace CALNEVIO
 										if (!Globals.s_batchMode)
 											doc1.EndPrint += TorroTec.PrintLibrary.PrintCompleted_EventHandler;
 										doc1.Print();
+										measurementGraphics.Dispose();
 									}
 								}
 							}
