@@ -139,6 +139,26 @@ namespace CSharp.Tests
             Assert.Equal("CLSI", Globals.Laboratory.BreakpointReference);
         }
 
+        // Move down with every antibiotic of the local list selected: nothing can move, so the order stays
+        [Fact]
+        public void MovingDownWithEveryAntibioticSelectedKeepsTheOrder()
+        {
+            NewLaboratory();
+            AddAntibiotics("Ciprofloxacin (5)", "Ampicillin (10)", "Oxacillin (1)");
+            using (var form = new AntibioticConfigurationForm())
+            {
+                form.Show();
+                var list = Find<System.Windows.Forms.ListBox>(form, "lstLocalAbxList");
+                for (int i = 0; i < list.Items.Count; i++)
+                    list.SetSelected(i, true);
+                Handler(form, "MoveDownButton_Click");
+                Handler(form, "OkButton_Click");
+            }
+            modConfigurationRoutines.DefineAntibioticFields();
+            SaveAndReopen();
+            Assert.Equal(new[] { "CIP_ND5", "AMP_ND10", "OXA_ND1" }, Globals.s_labDrugs.Skip(1).Select(d => d.DrugCodeComplete));
+        }
+
         [Fact]
         public void Panels()
         {
