@@ -981,8 +981,8 @@ namespace CALNEVIO
                         lblStartDate.Text = Resources.StartDate;
                         lblEndDate.Text = Resources.EndDate;
                     }
-                    // Baseline days apply only to the prospective modes. The box is blanked for
-                    // Retrospective, and the OK handler then falls back to 365.
+                    // Baseline days apply only to the prospective modes. The box is blanked and
+                    // disabled for Retrospective, and the OK handler then keeps the stored value.
                     txtNumberOfBaselineDays.Enabled = analysisType != ClusterAnalysisType.Retrospective;
                     txtNumberOfBaselineDays.Text = Conversions.ToString(Interaction.IIf(analysisType == ClusterAnalysisType.Retrospective, "", _clusterDetectionSettings.NumberOfBaselineDays));
                     lblNumberOfBaselineDays.Enabled = analysisType != ClusterAnalysisType.Retrospective;
@@ -1230,13 +1230,17 @@ namespace CALNEVIO
             }
             if (Information.IsDate(txtEndDate.Text)) settings.EndDate = Conversions.ToDate(txtEndDate.Text);
 
+            // The box is disabled and blank for Retrospective, which keeps the stored value.
             // Conversion.Val reads only the leading number, so "30 days" gives 30 and "" or "abc"
             // gives 0, which becomes 365. Math.Round rounds halves to even, so "6.5" gives 6 and
             // "7.5" gives 8.
-            settings.NumberOfBaselineDays = (int)Math.Round(Conversion.Val(txtNumberOfBaselineDays.Text));
-            if (settings.NumberOfBaselineDays <= 0)
+            if (txtNumberOfBaselineDays.Enabled)
             {
-                settings.NumberOfBaselineDays = 365;
+                settings.NumberOfBaselineDays = (int)Math.Round(Conversion.Val(txtNumberOfBaselineDays.Text));
+                if (settings.NumberOfBaselineDays <= 0)
+                {
+                    settings.NumberOfBaselineDays = 365;
+                }
             }
             settings.MaxClusterLength = (int)Math.Round(Conversion.Val(txtMaximumClusterLength.Text));
             if (settings.MaxClusterLength <= 0)

@@ -82,6 +82,33 @@ namespace CSharp.Tests
             Assert.Equal(new[] { 0, 5, 10, 3 }, Globals.s_analysisAlerts.BacTrackUncommonPerct);
         }
 
+        // Cluster detection options: switching a prospective analysis to retrospective (which
+        // uses no baseline) and pressing OK keeps the stored number of baseline days.
+        [Fact]
+        public void ClusterOptionsSwitchedToRetrospectiveKeepTheBaselineDays()
+        {
+            Globals.s_clusterDetectionAlgorithms = Enumerable.Range(0, 12).Select(n => "m" + n).ToArray();
+            var initial = new ClusterAlertOptions
+            {
+                AnalysisMethod = ClusterAnalysisMethod.SpaceTimePermutation,
+                AnalysisType = ClusterAnalysisType.Prospective,
+                NumberOfBaselineDays = 100,
+                MaxClusterLength = 7,
+                NumMonteCarloSimulations = 999
+            };
+            using (var form = new ClusterDetectionOptions(AnalysisStudyTypes.ClusterAlerts, -1, 0, 0, initial))
+            {
+                Click(form, "LoadInitialSettings");
+                Assert.Equal("100", Control<TextBox>(form, "txtNumberOfBaselineDays").Text);
+                form.RetrospectiveRadioButton.Checked = true;
+                Click(form, "Ok_Button_Click");
+
+                var result = form.RetrieveFormOptions();
+                Assert.Equal(ClusterAnalysisType.Retrospective, result.AnalysisType);
+                Assert.Equal(100, result.NumberOfBaselineDays);
+            }
+        }
+
         // Graph options of a graph whose Y axis goes below zero open with that range and keep it on OK.
         [Fact]
         public void GraphOptionsKeepANegativeYAxisRange()
