@@ -207,7 +207,7 @@ namespace TorroTec
                 switch (MessageBox.Show("Do you want to save the changes?", Text, MessageBoxButtons.YesNoCancel))
                 {
                     case DialogResult.Yes:
-                        SaveFileFromGrid();
+                        if (!SaveFileFromGrid()) e.Cancel = true;
                         break;
                     case DialogResult.Cancel:
                         e.Cancel = true;

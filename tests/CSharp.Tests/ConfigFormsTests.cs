@@ -50,6 +50,68 @@ namespace CSharp.Tests
             }
         }
 
+        // Closing the dictionary editor with unsaved edits and answering Yes to saving: when the
+        // save fails, the editor stays open with the edits instead of closing and losing them.
+        [Fact]
+        public void CodeDictionaryEditorStaysOpenWhenTheSaveOnClosingFails()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "cde_" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(folder);
+            try
+            {
+                File.WriteAllText(folder + "org.txt", "LOCAL_CODE\tCALNEVIO_CODE\tDESCRIPTION\r\nEC1\teco\tEscherichia coli\r\n", Encoding.UTF8);
+                var dict = new DictionaryInfo
+                {
+                    DictFileInfo = new FileName("", "", folder, "org.txt"),
+                    DictFileFormat = "TEXT-TAB",
+                    DictFieldNumLocalCode = 1
+                };
+                var fieldNames = new[] { "LOCAL_CODE", "CALNEVIO_CODE", "DESCRIPTION" };
+                using (var editor = new CodeDictionaryEditor(dict, new Dictionary<string, bool>(), folder, folder, fieldNames, Encoding.UTF8))
+                {
+                    editor.Show();
+                    var grid = (System.Windows.Forms.DataGridView)editor.Controls.Find("DataGridView1", true)[0];
+                    grid.Rows[0].Cells[0].Value = "EC9";
+                    // the dictionary file can no longer be written: its name is now a folder's
+                    File.Delete(folder + "org.txt");
+                    Directory.CreateDirectory(folder + "org.txt");
+
+                    var answers = new Queue<string>(new[] { "Yes", "OK" });
+                    var timer = new System.Windows.Forms.Timer { Interval = 100 };
+                    timer.Tick += (s, e) =>
+                    {
+                        var box = System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>()
+                            .LastOrDefault(f => f.Visible && f.GetType().Name == "MessageBoxForm");
+                        var button = box?.Controls.OfType<System.Windows.Forms.Button>().FirstOrDefault(b => answers.Count > 0 && b.Text.Replace("&", "") == answers.Peek());
+                        if (button == null) return;
+                        answers.Dequeue();
+                        button.PerformClick();
+                        if (answers.Count == 0) timer.Stop();
+                    };
+                    timer.Start();
+                    editor.Close();
+                    timer.Stop();
+
+                    Assert.Empty(answers);
+                    Assert.False(editor.IsDisposed);
+                    Assert.True(editor.Visible);
+                    Assert.Equal("EC9", grid.Rows[0].Cells[0].Value);
+
+                    // the user may still close without saving
+                    answers.Enqueue("No");
+                    timer.Start();
+                    editor.Close();
+                    timer.Stop();
+                    timer.Dispose();
+                    Assert.False(editor.Visible);
+                }
+            }
+            finally
+            {
+                Directory.Delete(folder, true);
+            }
+        }
+
         [Fact]
         public void CaliperReadingLosesOnlyTheIgnoredCharacters()
         {
