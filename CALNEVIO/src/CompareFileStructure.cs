@@ -601,7 +601,7 @@ namespace CALNEVIO
                 }
 
                 // Initialize report font:
-                using (var lcf = new Font("Arial", 8))
+                using (var lcf = new Font("Courier New", 8))
                 using (var lcpd = new PrintDocument())
                 {
                     // Each part of the report separated by a form feed is passed to PrintHelper as
