@@ -578,7 +578,7 @@ internal class IsolateCriteriaList : FormTemplate
             searchPhrase = searchPhrase + Globals.CalnevioSpecimens[Enumerable.First(Globals.SpecimenTypeNumberListPositions[74])]
                 .SpecimenCode + "' , '";
             searchPhrase = searchPhrase + Globals.CalnevioSpecimens[Enumerable.First(Globals.SpecimenTypeNumberListPositions[75])]
-                .SpecimenCode + "' , '";
+                .SpecimenCode + "' ; ";
             searchPhrase = searchPhrase + Resources.Department + " = 'lab'";
             // Restores the all/any choice stored by the OK button.
             if (!Globals.BaclinkConfig.ExportFile.FilterOrCriteria)

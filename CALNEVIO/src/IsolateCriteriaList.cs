@@ -845,7 +845,7 @@ namespace CALNEVIO
 			// so the list positions in both places must stay in step.
 			strText = strText + " = '" + Globals.s_specimens[Globals.s_specimenTypeNumberListPositions[99]].SpecimenCode + "' , '";
 			strText = strText + Globals.s_specimens[Globals.s_specimenTypeNumberListPositions[74]].SpecimenCode + "' , '";
-			strText = strText + Globals.s_specimens[Globals.s_specimenTypeNumberListPositions[75]].SpecimenCode + "' , '";
+			strText = strText + Globals.s_specimens[Globals.s_specimenTypeNumberListPositions[75]].SpecimenCode + "' ; ";
 			strText = strText + TorroTec_Resources.Resources.Department + " = 'lab'";
 			// The exclusion checkboxes are hidden in the laboratory configuration section.
 			chkExcludeQC.Visible = Globals.s_calnevioSection != "LABORATORY CONFIGURATION";
