@@ -151,7 +151,7 @@ namespace CALNEVIO
             if (modMiscellaneous.DeleteTheCurrentLaboratoryConfiguration(entry.FileName))
             {
                 LoadConfigFileList(Globals.s_applicationConfigPath);
-                ConfigFilesListBox.SelectedIndex = currentItem < ConfigFilesListBox.Items.Count - 1 ? currentItem : currentItem - 1;
+                ConfigFilesListBox.SelectedIndex = currentItem < ConfigFilesListBox.Items.Count ? currentItem : currentItem - 1;
 
                 if (!string.IsNullOrEmpty(Globals.Laboratory.ConfigurationFile) && string.Equals(entry.FileName, Globals.Laboratory.ConfigurationFile, StringComparison.OrdinalIgnoreCase))
                 {
