@@ -374,8 +374,8 @@ namespace CALNEVIO
                         //If other breakpoints exist add then as well
                         for (int i = 1; i <= Information.UBound(DataEntryAdditionalBreakpoints, 1); i++)
                         {
-                            // Taken by reference, so each additional entry's own TestResultString
-                            // and breakpoints are passed, not those of the main drug.
+                            // Taken by reference, so each additional entry's own breakpoints are
+                            // passed with the entered result string of the main drug.
                             ref CurrentDrug additionalBreakpoint = ref DataEntryAdditionalBreakpoints[i];
                             if (additionalBreakpoint.DrugNumber == locDrugIndex)
                             {
@@ -389,7 +389,7 @@ namespace CALNEVIO
                                     // no leading comma.
                                     locInterpretationRaw += ",";
                                 }
-                                locInterpretationRaw += modAnalysisRoutines.GetRawInterpretation(ref result, ref additionalBreakpoint.TestResultString, DataEntryDrugs[locDrugIndex].TestMethod, ref additionalBreakpoint.LowBreakPoint, ref additionalBreakpoint.HighBreakPoint, additionalBreakpoint.BreakpointType, !string.IsNullOrEmpty(additionalBreakpoint.SDD_Range));
+                                locInterpretationRaw += modAnalysisRoutines.GetRawInterpretation(ref result, ref thisDrug.TestResultString, DataEntryDrugs[locDrugIndex].TestMethod, ref additionalBreakpoint.LowBreakPoint, ref additionalBreakpoint.HighBreakPoint, additionalBreakpoint.BreakpointType, !string.IsNullOrEmpty(additionalBreakpoint.SDD_Range));
                             }
                         }
 
@@ -408,7 +408,7 @@ namespace CALNEVIO
                                 {
                                     locInterpretationRaw += ",";
                                 }
-                                locInterpretationRaw += modAnalysisRoutines.GetRawInterpretation(ref result, ref additionalBreakpoint.TestResultString, DataEntryDrugs[locDrugIndex].TestMethod, ref additionalBreakpoint.LowBreakPoint, ref additionalBreakpoint.HighBreakPoint, additionalBreakpoint.BreakpointType, !string.IsNullOrEmpty(additionalBreakpoint.SDD_Range));
+                                locInterpretationRaw += modAnalysisRoutines.GetRawInterpretation(ref result, ref thisDrug.TestResultString, DataEntryDrugs[locDrugIndex].TestMethod, ref additionalBreakpoint.LowBreakPoint, ref additionalBreakpoint.HighBreakPoint, additionalBreakpoint.BreakpointType, !string.IsNullOrEmpty(additionalBreakpoint.SDD_Range));
                             }
                         }
                     }

@@ -384,6 +384,29 @@ namespace CSharp.Tests
             }
         }
 
+        // A ciprofloxacin MIC entered with a "<" or ">" for E. coli (CLSI S <= 0.25, R >= 1, among the
+        // engine's breakpoints added after the primary one): each breakpoint reads the result as typed,
+        // so ">0.03" is not called susceptible nor "<4" resistant.
+        [Fact]
+        public void QualifiedAntibioticResultIsInterpretedWithItsQualifier()
+        {
+            string dir = OpenLaboratory();
+            using (var form = NewDataFile(dir + "W2026USA.sqlite"))
+            {
+                Enter(form, "ORGANISM", "eco");
+                var boxes = Get<System.Collections.Generic.List<TextBox>>(form, "_antibioticTextBoxes");
+                var labels = Get<System.Collections.Generic.List<Label>>(form, "_antibioticInterpretationLabels");
+                boxes[1].Text = ">0.03";
+                Call(form, "AntibioticsTextBox_Leave", boxes[1], EventArgs.Empty);
+                Assert.Contains("R?", labels[1].Text.Split(','));
+                Assert.DoesNotContain("S", labels[1].Text.Split(','));
+                boxes[1].Text = "<4";
+                Call(form, "AntibioticsTextBox_Leave", boxes[1], EventArgs.Empty);
+                Assert.Contains("S?", labels[1].Text.Split(','));
+                Assert.DoesNotContain("R", labels[1].Text.Split(','));
+            }
+        }
+
         static string DataFileWithOneIsolate(string file, string patient, string organism)
         {
             using (var form = NewDataFile(file))
