@@ -99,9 +99,9 @@ namespace CALNEVIO
 									}
 								}
 							}
-							// Here the OR operator stops the set at its first drug that is not in
-							// the file, which is the opposite of the field logic above.
-							if (Rule.UseOrOperator && !foundDrug)
+							// An OR set stops at its first drug found in the file, an AND set at
+							// its first drug missing from it.
+							if (Rule.UseOrOperator ? foundDrug : !foundDrug)
 							{
 								break;
 							}

@@ -407,6 +407,40 @@ namespace CSharp.Tests
             }
         }
 
+        // The rules used in data entry are those the data file can apply: a rule asking for ampicillin
+        // AND ciprofloxacin is left out for a file holding only ciprofloxacin, whatever the order of
+        // its two drugs; a rule on ciprofloxacin alone is kept.
+        [Fact]
+        public void RuleNeedingADrugTheFileLacksIsLeftOutOfDataEntry()
+        {
+            string dir = OpenLaboratory();
+            using (var form = NewDataFile(dir + "W2026USA.sqlite"))
+            {
+                int amp = Array.FindIndex(Globals.s_labDrugs, d => d.DrugCodeComplete == "AMP_ND10");
+                int cip = Array.FindIndex(Globals.s_labDrugs, d => d.DrugCodeComplete == "CIP_NM");
+                Assert.True(amp > 0 && cip > 0);
+                ExpertRule Rule(params int[] drugs)
+                {
+                    var rule = new ExpertRule();
+                    rule.Initialize();
+                    rule.DrugCriteriaSets[1].DrugCriteria = new Criteria[drugs.Length + 1];
+                    for (int i = 0; i < drugs.Length; i++)
+                    {
+                        rule.DrugCriteriaSets[1].DrugCriteria[i + 1].AntibioticNumber = drugs[i];
+                        rule.DrugCriteriaSets[1].DrugCriteria[i + 1].AntibioticNumbers = new int[1];
+                    }
+                    return rule;
+                }
+                var args = new object[] { new[] { new ExpertRule(), Rule(amp, cip), Rule(cip), Rule(cip, amp) }, null,
+                    new DataField[1], new[] { new TorroTec.Drug(), Globals.s_labDrugs[cip] } };
+                Call(form, "AdjustExpertRulesForDataFile", args);
+                var kept = (ExpertRule[])args[1];
+                Assert.Equal(2, kept.Length);
+                Assert.Equal(1, kept[1].DrugCriteriaSets[1].DrugCriteria[1].AntibioticNumber);
+                Assert.Equal(1, kept[1].DrugCriteriaSets[1].DrugCriteria.Length - 1);
+            }
+        }
+
         static string DataFileWithOneIsolate(string file, string patient, string organism)
         {
             using (var form = NewDataFile(file))
