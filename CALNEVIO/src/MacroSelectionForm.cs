@@ -436,7 +436,7 @@ namespace CALNEVIO
 				return;
 
 			// Prompt for the files to be deleted and ask for a confirmation
-			var r = Interaction.MsgBox(MacroListBox.Text + "\r\r" + Resources.DoYouWantToDeleteThisMacro, MsgBoxStyle.OkCancel | MsgBoxStyle.Critical | MsgBoxStyle.Question);
+			var r = Interaction.MsgBox(MacroListBox.Text + "\r\r" + Resources.DoYouWantToDeleteThisMacro, MsgBoxStyle.OkCancel | MsgBoxStyle.Question);
 			// Only OK goes on; the Cancel button or closing the box keeps the file.
 			if (r != MsgBoxResult.Ok)
 				return;
