@@ -338,6 +338,7 @@ namespace CALNEVIO
             thread.SetApartmentState(System.Threading.ApartmentState.STA);
             thread.Start();
             thread.Join();
+            bitMap?.Dispose();
         }
 
         private void FormatAndEnableControls()
