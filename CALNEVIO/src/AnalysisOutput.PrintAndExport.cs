@@ -208,14 +208,13 @@ namespace CALNEVIO
                         }
                     }
 
-                    // The cursor is only reset on success. If an exception is thrown, the catch
-                    // below runs and the wait cursor stays.
                     this.Cursor = Cursors.Arrow;
                 }
 
             }
             catch (Exception Ex)
             {
+                this.Cursor = Cursors.Arrow;
                 bool abortFunction = false;
                 // Errors are reported through the shared handler and are not rethrown. In batch
                 // mode s_batchMode is passed along to it.
