@@ -347,12 +347,10 @@ namespace CALNEVIO
                             _risStats[L].DrugName = rdrRisAntibiotics["DRUG_NAME"].NullSafeString();
                             _risStats[L].Code1 = rdrRisAntibiotics["CODE1"].NullSafeString();
                             _risStats[L].Code2 = rdrRisAntibiotics["CODE2"].NullSafeString();
-                            // CODE3 and DESCRIPT3 are read into Code2 and Description2, so those
-                            // members end up holding the third code and description.
-                            _risStats[L].Code2 = rdrRisAntibiotics["CODE3"].NullSafeString();
+                            string code3 = rdrRisAntibiotics["CODE3"].NullSafeString();
                             _risStats[L].Description1 = rdrRisAntibiotics["DESCRIPT1"].NullSafeString();
                             _risStats[L].Description2 = rdrRisAntibiotics["DESCRIPT2"].NullSafeString();
-                            _risStats[L].Description2 = rdrRisAntibiotics["DESCRIPT3"].NullSafeString();
+                            string description3 = rdrRisAntibiotics["DESCRIPT3"].NullSafeString();
                             _risStats[L].NumTested = Convert.ToInt32(rdrRisAntibiotics[CommonFields.RIS.NumberTested].NullSafeLong());
                             _risStats[L].NumQuantTested = Convert.ToInt32(rdrRisAntibiotics["NUM_QUANT"].NullSafeLong());
 
@@ -370,9 +368,9 @@ namespace CALNEVIO
 
                             // Empty parts are skipped. For example, a drug code with Code1 of "A"
                             // and an empty Code2 gives "<code><HyphenSpacer>A".
-                            _risStats[L].CodesCombined = tmpStr + Interaction.IIf(!string.IsNullOrEmpty(_risStats[L].Code1), TextConstants.HyphenSpacer + _risStats[L].Code1, string.Empty).ToString().NullSafeString() + Interaction.IIf(!string.IsNullOrEmpty(_risStats[L].Code2), TextConstants.HyphenSpacer + _risStats[L].Code2, string.Empty).ToString().NullSafeString();
+                            _risStats[L].CodesCombined = tmpStr + Interaction.IIf(!string.IsNullOrEmpty(_risStats[L].Code1), TextConstants.HyphenSpacer + _risStats[L].Code1, string.Empty).ToString().NullSafeString() + Interaction.IIf(!string.IsNullOrEmpty(_risStats[L].Code2), TextConstants.HyphenSpacer + _risStats[L].Code2, string.Empty).ToString().NullSafeString() + (string.IsNullOrEmpty(code3) ? string.Empty : TextConstants.HyphenSpacer + code3);
 
-                            _risStats[L].DescriptionsCombined = _risStats[L].DrugName + Interaction.IIf(!string.IsNullOrEmpty(_risStats[L].Description1), TextConstants.HyphenSpacer + _risStats[L].Description1, string.Empty).ToString().NullSafeString() + Interaction.IIf(!string.IsNullOrEmpty(_risStats[L].Description2), TextConstants.HyphenSpacer + _risStats[L].Description2, string.Empty).ToString().NullSafeString();
+                            _risStats[L].DescriptionsCombined = _risStats[L].DrugName + Interaction.IIf(!string.IsNullOrEmpty(_risStats[L].Description1), TextConstants.HyphenSpacer + _risStats[L].Description1, string.Empty).ToString().NullSafeString() + Interaction.IIf(!string.IsNullOrEmpty(_risStats[L].Description2), TextConstants.HyphenSpacer + _risStats[L].Description2, string.Empty).ToString().NullSafeString() + (string.IsNullOrEmpty(description3) ? string.Empty : TextConstants.HyphenSpacer + description3);
 
                             if (!Globals.s_analysisOptions.RISCounts)
                             {
