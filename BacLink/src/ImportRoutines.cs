@@ -140,9 +140,8 @@ namespace BacLink
 
                 using (System.IO.StreamReader sr = new System.IO.StreamReader(fileName, System.Text.Encoding.GetEncoding(Globals.BaclinkConfig.DictionaryFileCodePage)))
                 {
-                    // Only the header line is read; ReadLine returns null on an empty file, so
-                    // Split would throw here.
-                    string buf = sr.ReadLine(); // dictionary headers
+                    // Only the header line is read; an empty file gives an empty header line.
+                    string buf = sr.ReadLine() ?? string.Empty; // dictionary headers
                     // An empty string is prepended so the file's first column lands at index 1,
                     // matching FindCodeFields, which treats field number 0 as "not found".
                     string[] dictionaryHeader = new string[] { "" }.Concat(buf.Split(delimiter.First())).ToArray();
