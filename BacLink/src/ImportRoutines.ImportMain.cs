@@ -63,6 +63,7 @@ namespace BacLink
                 // The previous run's unmatched and master-dictionary codes are forgotten first, so a
                 // run that stops early does not log or save them again in the finally block.
                 s_unmatchedCodesAllFields = Array.Empty<string[]>();
+                //The following arrays are dynamically sized as data is loaded
                 s_newSpecimensFromMasterDictionary = new DictionaryInfoEntry[1];
                 s_newOrganismsFromMasterDictionary = new DictionaryInfoEntry[1];
                 s_newAntibioticsFromMasterDictionary = new DictionaryInfoEntry[1];
@@ -121,11 +122,6 @@ namespace BacLink
                 s_unmatchedCodesAllFieldsNumberOfIsolates = new int[Information.UBound(s_unmatchedCodesAllFields, 1) + 1][];
                 s_unmatchedCodesAllFieldsPatientNumbers = new string[Information.UBound(s_unmatchedCodesAllFields, 1) + 1][];
                 s_unmatchedCodesAllFieldsSpecimenNumbers = new string[Information.UBound(s_unmatchedCodesAllFields, 1) + 1][];
-
-                //The following arrays are dynamically sized as data is loaded
-                s_newSpecimensFromMasterDictionary = new DictionaryInfoEntry[1];
-                s_newOrganismsFromMasterDictionary = new DictionaryInfoEntry[1];
-                s_newAntibioticsFromMasterDictionary = new DictionaryInfoEntry[1];
 
                 #region Validate Input File
 
