@@ -2419,8 +2419,10 @@ namespace BacLink
 			string[] tempSampleField = new string[0];
 			try
 			{
-				// Read the next record from a delimted text or fixed length text file
-				if (BacLinkInputFileFormats.DelimitedFormats.Contains(Globals.BaclinkConfig.ImportFile.FileFormat))
+				// Read the next record from a delimted text or fixed length text file; a Vitek Observa
+				// sample is read as delimited text too
+				if (BacLinkInputFileFormats.DelimitedFormats.Contains(Globals.BaclinkConfig.ImportFile.FileFormat)
+					|| (Globals.BaclinkConfig.ImportFile.FileFormat ?? "") == (BacLinkInputFileFormats.Vitek_Observa ?? ""))
 				{
 					input_string = SampleTextFileReader.ReadLine();
 					if (Globals.BaclinkConfig.ImportFile.FieldDelimiter == ",")
@@ -2458,15 +2460,6 @@ namespace BacLink
 
 								// And display the text field delimitations
 								ImportRoutines.ParseFixedRecordAllFields(input_string, ref _configSampleFileFields, ref tempSampleField);
-								break;
-							}
-
-						case object _ when (Globals.BaclinkConfig.ImportFile.FileFormat ?? "") == (BacLinkInputFileFormats.Vitek_Observa ?? ""):
-							{
-								input_string = SampleTextFileReader.ReadLine();
-								checkQuotes = Globals.BaclinkConfig.ImportFile.FieldDelimiter == ",";
-								int ic = 0;
-								Misc.ParseDelimitedLine(input_string, Globals.BaclinkConfig.ImportFile.FieldDelimiter, checkQuotes, ref ic, ref tempSampleField, 0, true);
 								break;
 							}
 
