@@ -1798,10 +1798,10 @@ ProcError:
         Dim formGraphics As Graphics = CreateGraphics()
         Dim X As Single = ConvertPixelsToXTwips(formGraphics, eventArgs.X)
         Dim Y As Single = ConvertPixelsToYTwips(formGraphics, eventArgs.Y)
+        Dim lngBlockWidth As Integer = CInt(ConvertPixelsToXTwips(formGraphics, TextRenderer.MeasureText("X", picParseFixedLine.Font, System.Drawing.Size.Empty, TextFormatFlags.NoPadding).Width))
         formGraphics.Dispose()
 
         Dim iPosition As Integer
-        Dim lngBlockWidth As Integer
         Dim ParseFixedLineCopy() As String = New String() {}
 
         With picParseFixedLine
