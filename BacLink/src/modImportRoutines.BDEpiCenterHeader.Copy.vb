@@ -75,8 +75,8 @@ Partial Module modImportRoutines
 		' This single-word key is replaced wherever it appears in the heading line, not only when
 		' it forms a whole column name.
 		TheHeading = TheHeading.Replace("Correspondant", "Specimen Client ID")
-		TheHeading = TheHeading.Replace("Service hospitalier", "Specimen Hospital Service")
 		TheHeading = TheHeading.Replace("Groupe du Service hospitalier", "Specimen Hospital Service Group")
+		TheHeading = TheHeading.Replace("Service hospitalier", "Specimen Hospital Service")
 		TheHeading = TheHeading.Replace("N° de chambre de l'échantillon", "Specimen Room #")
 		TheHeading = TheHeading.Replace("D/H d'admission", "Admission Date / Time")
 		TheHeading = TheHeading.Replace("Nom du médecin prescripteur", "Ordering Physician Name")
