@@ -106,21 +106,21 @@ Partial Module modImportRoutines
 
 		'Deutsch
 		TheHeading = TheHeading.Replace("Patienten-ID", "Patient ID")
-		' German headings. Where one key is the start of a longer key, the shorter one is applied
-		' first. For example, "Probenmaterial" at this point also matches the front of
-		' "Probenmaterial-Gruppe".
+		' German headings. Where one key is the start of a longer key, the longer one is applied
+		' first. For example, "Probenmaterial-Gruppe" is rewritten before "Probenmaterial" could
+		' match its front.
 		TheHeading = TheHeading.Replace("Patientenname", "Patient Name")
 		TheHeading = TheHeading.Replace("Patient Geburtsdatum", "Patient Birth Date")
 		TheHeading = TheHeading.Replace("Patient Geschlecht", "Patient Sex")
 		TheHeading = TheHeading.Replace("Probe Kunden-ID", "Specimen Client ID")
-		TheHeading = TheHeading.Replace("Probe Krankenhausabteilung", "Specimen Hospital Service")
 		TheHeading = TheHeading.Replace("Probe Krankenhausabteilung Gruppe", "Specimen Hospital Service Group")
+		TheHeading = TheHeading.Replace("Probe Krankenhausabteilung", "Specimen Hospital Service")
 		TheHeading = TheHeading.Replace("Probe Zimmer-Nr", "Specimen Room #")
 		TheHeading = TheHeading.Replace("Einweisung Datum/Zeit", "Admission Date / Time")
 		TheHeading = TheHeading.Replace("Anfordernder Arzt Name", "Ordering Physician Name")
 		TheHeading = TheHeading.Replace("Probenentnahme Datum/Zeit", "Specimen Collection Date/Time")
-		TheHeading = TheHeading.Replace("Probenmaterial", "Specimen Type")
 		TheHeading = TheHeading.Replace("Probenmaterial-Gruppe", "Specimen Type Group")
+		TheHeading = TheHeading.Replace("Probenmaterial", "Specimen Type")
 		TheHeading = TheHeading.Replace("Probe Entnahmestelle", "Specimen Body Site")
 		TheHeading = TheHeading.Replace("Probe Endgültig Datum/Zeit", "Specimen Finalized Date/Time")
 		TheHeading = TheHeading.Replace("Probennummer", "Accession #")
@@ -227,14 +227,14 @@ Partial Module modImportRoutines
 		TheHeading = TheHeading.Replace("Data de Nascimento do Paciente", "Patient Birth Date")
 		TheHeading = TheHeading.Replace("Sexo do Paciente", "Patient Sex")
 		TheHeading = TheHeading.Replace("ID do Cliente da Amostra", "Specimen Client ID")
-		TheHeading = TheHeading.Replace("Serviço Hospitalar da Amostra", "Specimen Hospital Service")
 		TheHeading = TheHeading.Replace("Grupo do Serviço Hospitalar da Amostra", "Specimen Hospital Service Group")
+		TheHeading = TheHeading.Replace("Serviço Hospitalar da Amostra", "Specimen Hospital Service")
 		TheHeading = TheHeading.Replace("N° do Quarto da Amostra", "Specimen Room #")
 		TheHeading = TheHeading.Replace("Data/Hora de Admissão", "Admission Date / Time")
 		TheHeading = TheHeading.Replace("Nome do Médico que Fez o Pedido", "Ordering Physician Name")
 		TheHeading = TheHeading.Replace("Data/Hora de Colheita da Amostra", "Specimen Collection Date/Time")
-		TheHeading = TheHeading.Replace("Tipo de Amostra", "Specimen Type")
 		TheHeading = TheHeading.Replace("Grupo do Tipo de Amostra", "Specimen Type Group")
+		TheHeading = TheHeading.Replace("Tipo de Amostra", "Specimen Type")
 		TheHeading = TheHeading.Replace("Zona do Corpo da Amostra", "Specimen Body Site")
 		TheHeading = TheHeading.Replace("Data/Hora de Finalização da Amostra", "Specimen Finalized Date/Time")
 		TheHeading = TheHeading.Replace("N° de Acesso", "Accession #")
