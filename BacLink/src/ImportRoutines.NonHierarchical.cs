@@ -182,6 +182,11 @@ namespace BacLink
                 string specimenNumber = Globals.BacLinkFields[Globals.FieldNumber.SpecimenNumber].ImportField.CurrentLocalValue ?? string.Empty;
                 Globals.BacLinkFields[Globals.FieldNumber.SpecimenType].ImportField.CurrentLocalValue =
                     specimenNumber.Contains("/") ? specimenNumber.Substring(specimenNumber.LastIndexOf('/') + 1) : string.Empty;
+                // The age loses its spaces and its year words, and its month and day words become
+                // "m" and "d": "12 ans" gives "12", "3 mois" "3m", "15 jours" "15d".
+                ref Type_ImportNormalFields age = ref Globals.BacLinkFields[Globals.FieldNumber.Age].ImportField;
+                age.CurrentLocalValue = Strings.LCase((age.CurrentLocalValue ?? string.Empty).Replace(" ", "")).Replace("ans", "").Replace("an", "").Replace("nas", "")
+                    .Replace("mois", "m").Replace("moi", "m").Replace("jours", "d").Replace("jour", "d").Replace("/", "").Replace("?", "");
             }
 
             // The record's test method, when the test method field is mapped and present in the

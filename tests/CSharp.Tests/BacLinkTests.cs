@@ -186,6 +186,51 @@ namespace CSharp.Tests
             Assert.Equal(new[] { "P1" }, ReadIsolates(dir + "out.sqlite").Rows.Cast<System.Data.DataRow>().Select(r => (string)r["PATIENT_ID"]));
         }
 
+        // Senegal (laboratory FAN), text delimited: ages written with year, month or day words
+        // reach the output as years, months ("m") and days ("d").
+        [Fact]
+        public void SenegalAgeWordsBecomeYearsMonthsAndDays()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "baclink" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(dir);
+            Globals.ApplicationPath = Globals.ApplicationDataPath = Globals.ApplicationCodePath = Globals.TemporaryFilesPath = dir;
+            Globals.BatchMode = true;
+            UseNoCountryTable();
+            Globals.ApplicationMachinePath = Path.Combine(Path.GetDirectoryName(typeof(CodeLookup).Assembly.Location), "Codes") + Path.DirectorySeparatorChar;
+            File.Copy(Globals.ApplicationMachinePath + "LEGACY_GENERAL_BREAKPOINTS.txt", dir + "LEGACY_GENERAL_BREAKPOINTS.txt");
+            Assert.True(CodeLookup.LoadAntibiotics(dir, ref Globals.AntibioticsTable));
+
+            ImportRoutines.InitializeConfiguration();
+            ref Type_BacLinkConfiguration config = ref Globals.BaclinkConfig;
+            config.ConfigurationFilePath = dir;
+            config.ConfigurationFileName = "lab.cfg";
+            config.LaboratoryName = "Hospital";
+            config.LaboratoryCode = "FAN";
+            config.CountryCode = "SEN";
+            config.ImportFile.FileFormat = BacLinkInputFileFormats.TextDelimited;
+            config.ImportFile.FieldDelimiter = "\t";
+            config.ImportFile.Header = true;
+            config.ImportFile.MethodTested[0] = true;
+            config.ImportFile.CodePage = config.DictionaryFileCodePage = 65001;
+            ImportRoutines.DefineStandardImportFields();
+            ImportRoutines.FindStandardExportFields();
+            Globals.BacLinkFields[Globals.FieldNumber.PatientNumber].ImportField.LocalFieldName = "PATIENT";
+            Globals.BacLinkFields[Globals.FieldNumber.Age].ImportField.LocalFieldName = "AGE";
+            Globals.BacLinkFields[Globals.FieldNumber.Organism].ImportField.LocalFieldName = "ORG";
+            Globals.ImportFileDrugs = new Type_ImportAntibioticFields[2];
+            Globals.ImportFileDrugs[1] = new Type_ImportAntibioticFields { DrugResultField = "AMP", DrugCalnevioCode = "AMP", DrugCalnevioPotency = "10", DrugTestMethod = 0 };
+            config.OrganismDictionary.DictFilePath = dir;
+            config.OrganismDictionary.DictFileName = "CodeDict_Organism_FAN.txt";
+            File.WriteAllText(dir + "CodeDict_Organism_FAN.txt", "LOCAL ORGANISM CODE\tCALNEVIO ORGANISM CODE\tORGANISM NAME\r\nE.COLI\teco\tEscherichia coli\r\n");
+            Assert.True(BacLinkConfigurationLibrary.SaveConfigurationFile(config, Globals.BacLinkFields, Globals.Criteria, Globals.ImportFileDrugs, dir + Globals.ValidEntriesTempFile), "saved");
+            File.WriteAllText(dir + "lab.txt", "PATIENT\tAGE\tORG\tAMP\r\nP1\t12 ans\tE.COLI\t25\r\nP2\t3 mois\tE.COLI\t25\r\nP3\t15 jours\tE.COLI\t25\r\n");
+
+            var args = new System.ComponentModel.DoWorkEventArgs(new AnalysisLaunchOptions(dir + "lab.txt", string.Empty, dir + "out.sqlite", null));
+            ImportRoutines.BeginImport(null, args);
+
+            Assert.Equal(new[] { "12", "3m", "15d" }, ReadIsolates(dir + "out.sqlite").Rows.Cast<System.Data.DataRow>().Select(r => (string)r["AGE"]));
+        }
+
         // A data filter on the organism whose item holds asterisks: a lone "*" keeps every
         // isolate, and "e*o", with the asterisk in the middle, keeps the isolates whose whole
         // organism code matches it.
