@@ -262,6 +262,27 @@ namespace CSharp.Tests
             Assert.StartsWith("S1;eco;1;AMP;", File.ReadAllLines(_dir + "garrarix" + Path.DirectorySeparatorChar + "Resistance-2025-03-31.dat")[1]);
         }
 
+        // GARRARIX: an isolate with an ESBL result names ESBL as its mechanism in the resistance
+        // file, and the mechanism lookup file lists it.
+        [Fact]
+        public void GarrarixListsTheIsolatesMechanism()
+        {
+            WriteIsolate("h", "Human");
+            File.WriteAllText(_lab, File.ReadAllText(_lab).Replace("[Data Fields]", "[Data Fields]" + Environment.NewLine + "ESBL,ESBL,1,Text,Microbiology"));
+            using (var connection = new SQLiteConnection($"Data Source={_data}"))
+            {
+                connection.Open();
+                new SQLiteCommand("ALTER TABLE Isolates ADD COLUMN ESBL TEXT; UPDATE Isolates SET ESBL = '+'", connection).ExecuteNonQuery();
+            }
+            SQLiteConnection.ClearAllPools();
+            Directory.CreateDirectory(_dir + "garrarix");
+
+            var (exitCode, error) = Run("GARRARIX", _lab, "2025/03/31", "LAB1", "X", "true", "false", "1", "2025/01/01", "2025/12/31", _dir + "garrarix", _data);
+
+            Assert.True(exitCode == 0, error);
+            Assert.Equal(new[] { "MECH-id;MECH-name", "ESBL;ESBL" }, File.ReadAllLines(_dir + "garrarix" + Path.DirectorySeparatorChar + "ResMech-2025-03-31.dat"));
+        }
+
         // AMRIS (human records) fills the templates' origin marker and writes the isolate's
         // antibiotic result; its field maps read Codes/AMRIS.sqlite: the sex "u" is "Unknown".
         [Fact]

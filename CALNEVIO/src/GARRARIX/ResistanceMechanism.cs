@@ -61,6 +61,12 @@ namespace CALNEVIO.GARRARIX
                     }
                 }).ThenBy(fieldName => fieldName);
 
+            // The mechanisms returned are listed in the lookup file, the field name as id and name
+            foreach (var fieldName in eligibleResults.Take(2))
+            {
+                if (!s_mechanismLookup.ContainsKey(fieldName)) { s_mechanismLookup.Add(fieldName, fieldName); }
+            }
+
             // Return eligible mechanisms ordered by priority
             if (!eligibleResults.Any()) { return new Tuple<string, string>(string.Empty, string.Empty); }
             else if (eligibleResults.Count() == 1) { return new Tuple<string, string>(eligibleResults.First(), string.Empty); }
@@ -69,8 +75,8 @@ namespace CALNEVIO.GARRARIX
 
         public static void GenerateOutputFile(string outputFilePath, DateTime plannedDeliveryDate)
         {
-            // Unlike the other lookups this file is always written, even with only a header, and
-            // nothing in this class adds entries to the lookup.
+            // Unlike the other lookups this file is always written, with only its header when no
+            // record held mechanism data.
             using (StreamWriter sw = Library.OutputFileStreamGenerator(outputFilePath, FileNamePattern, plannedDeliveryDate))
             {
                 string headerLine = new List<string> { DataFields.resistance_mechanism_id.Export_Name,
