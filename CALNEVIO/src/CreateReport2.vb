@@ -489,9 +489,29 @@ cmdAction_Click_Error:
 	End Sub
 	
 	Private Sub cmdMoveDown_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdMoveDown.Click
+		Dim RowSelected() As Boolean
+		Dim ComponentCount As Integer
+		Dim Crtemp As ReportComponent
 		Try
 			Me.Cursor = Cursors.WaitCursor
-            Call resetList(1, lstReportComponentsSelected)
+            ' Row i is slot i + 1 of m_ReportComponentsSelected, so the slots move as resetList moves
+            ' the rows: bottom-up, each selected row past an unselected one below it.
+            ReDim RowSelected(lstReportComponentsSelected.Items.Count)
+            For ComponentCount = 0 To lstReportComponentsSelected.Items.Count - 1
+                RowSelected(ComponentCount) = lstReportComponentsSelected.GetSelected(ComponentCount)
+            Next ComponentCount
+            If resetList(1, lstReportComponentsSelected) Then
+                For ComponentCount = lstReportComponentsSelected.Items.Count - 2 To 0 Step -1
+                    If RowSelected(ComponentCount) AndAlso Not RowSelected(ComponentCount + 1) Then
+                        Crtemp = m_ReportComponentsSelected(ComponentCount + 1)
+                        m_ReportComponentsSelected(ComponentCount + 1) = m_ReportComponentsSelected(ComponentCount + 2)
+                        m_ReportComponentsSelected(ComponentCount + 2) = Crtemp
+                        RowSelected(ComponentCount) = False
+                        RowSelected(ComponentCount + 1) = True
+                    End If
+                Next ComponentCount
+                m_ReportFileChanges = True
+            End If
 			Me.Cursor = Cursors.Arrow
 		Catch e As Exception 
 			Me.Cursor = Cursors.Arrow
@@ -579,9 +599,29 @@ cmdMoveRight_Click_Error:
 	End Sub
 	
 	Private Sub cmdMoveUp_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdMoveUp.Click
+		Dim RowSelected() As Boolean
+		Dim ComponentCount As Integer
+		Dim Crtemp As ReportComponent
 		Try
 			Me.Cursor = Cursors.WaitCursor
-            Call resetList(-1, lstReportComponentsSelected)
+            ' Row i is slot i + 1 of m_ReportComponentsSelected, so the slots move as resetList moves
+            ' the rows: top-down, each selected row past an unselected one above it.
+            ReDim RowSelected(lstReportComponentsSelected.Items.Count)
+            For ComponentCount = 0 To lstReportComponentsSelected.Items.Count - 1
+                RowSelected(ComponentCount) = lstReportComponentsSelected.GetSelected(ComponentCount)
+            Next ComponentCount
+            If resetList(-1, lstReportComponentsSelected) Then
+                For ComponentCount = 1 To lstReportComponentsSelected.Items.Count - 1
+                    If RowSelected(ComponentCount) AndAlso Not RowSelected(ComponentCount - 1) Then
+                        Crtemp = m_ReportComponentsSelected(ComponentCount + 1)
+                        m_ReportComponentsSelected(ComponentCount + 1) = m_ReportComponentsSelected(ComponentCount)
+                        m_ReportComponentsSelected(ComponentCount) = Crtemp
+                        RowSelected(ComponentCount) = False
+                        RowSelected(ComponentCount - 1) = True
+                    End If
+                Next ComponentCount
+                m_ReportFileChanges = True
+            End If
 			Me.Cursor = Cursors.Arrow
 		Catch e As Exception 
 			Me.Cursor = Cursors.Arrow
