@@ -94,6 +94,16 @@ namespace CSharp.Tests
             Assert.False(sample.BacterialTestData.IsolateSpaceAvailable);
         }
 
+        // DalmeRix isolate: a bacterial amount between 100 and 1000 is written as the lowest
+        // amount code, not as the code of no amount.
+        [Fact]
+        public void DalmeRixAmountBelow1000IsTheLowestCode()
+        {
+            var isolate = new Sample.BacterialTestDataSection.Isolate();
+            isolate.SetAmountOfBacterium(500);
+            Assert.Equal("1", isolate.AmountOfBacterium);
+        }
+
         // QUARIVAN: a laboratory of diseased aquatic animals only is offered the aquatic panel
         // alone, and all offered panels start ticked.
         [Fact]

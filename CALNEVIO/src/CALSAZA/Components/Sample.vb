@@ -440,14 +440,12 @@ Public Class Sample
 
             ''' <summary>
             ''' Exact powers of ten are tested before the ranges. So 1000 gives 2, 5000 falls to 7,
-            ''' and 200000 falls to 8; 100 or less gives 1, and 10^7 or more gives 6. Values above
-            ''' 100 and below 1000, such as 500, match no branch. They leave the previous code (0 if
-            ''' never set) and still mark the isolate as used.
+            ''' and 200000 falls to 8; below 1000 (500 too) gives 1, and 10^7 or more gives 6.
             ''' </summary>
             Public Sub SetAmountOfBacterium(ByVal value As Decimal)
                 m_HasData = True
 
-                If CType(value, Double) <= 10 ^ 2 Then
+                If CType(value, Double) < 10 ^ 3 Then
                     m_AmountOfBacterium = 1
                 ElseIf CType(value, Double) = 10 ^ 3 Then
                     m_AmountOfBacterium = 2
