@@ -390,7 +390,7 @@ Cmd_Error:
     End Sub
 
     Private Sub DataGridView1_CellLeave(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView1.CellLeave
-        Dim LoBreak As Integer, HiBreak As Integer 'integer values in grid
+        Dim LoBreak As Single, HiBreak As Single 'breakpoint values in grid
         Dim lo As String, hi As String, T As String 'falsely entered original grid values
         Dim subT As String
         Dim BP As String
@@ -450,10 +450,10 @@ Cmd_Error:
 
                                 ' check values in grid being changed
                                 If Not IsDBNull(.Cells(ColumnWidth).Value) Then
-                                    LoBreak = Val(.Cells(ColumnWidth).Value)
+                                    LoBreak = Val(Replace($"{.Cells(ColumnWidth).Value}", ",", "."))
                                 End If
                                 If Not IsDBNull(.Cells(ColumnWidth + 1).Value) Then
-                                    HiBreak = Val(.Cells(ColumnWidth + 1).Value)
+                                    HiBreak = Val(Replace($"{.Cells(ColumnWidth + 1).Value}", ",", "."))
                                 End If
 
                                 Select Case e.ColumnIndex - ColumnWidth

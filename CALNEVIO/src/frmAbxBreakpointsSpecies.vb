@@ -684,8 +684,8 @@ cmdAction_Click_Error:
         ' test method.
         Const OFFSET As Integer = 4
 
-        Dim n_newLowSpecial As Integer
-        Dim n_newHighSpecial As Integer
+        Dim n_newLowSpecial As Single
+        Dim n_newHighSpecial As Single
 
         Try
             If DisplayGrid.Rows.Count < 1 Then
@@ -745,10 +745,10 @@ cmdAction_Click_Error:
                         Else
                             ' Other methods: column 4 is S and column 5 is R, taken as typed.
                             If Not IsDBNull(.Cells(OFFSET).Value) Then
-                                n_newLowSpecial = Val(.Cells(OFFSET).Value)
+                                n_newLowSpecial = Val(Replace(String.Format("{0}", .Cells(OFFSET).Value), ",", "."))
                             End If
                             If Not IsDBNull(.Cells(OFFSET + 1).Value) Then
-                                n_newHighSpecial = Val(.Cells(OFFSET + 1).Value)
+                                n_newHighSpecial = Val(Replace(String.Format("{0}", .Cells(OFFSET + 1).Value), ",", "."))
                             End If
 
                             Select Case e.ColumnIndex - OFFSET

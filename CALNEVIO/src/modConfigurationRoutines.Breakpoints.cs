@@ -29,12 +29,13 @@ namespace CALNEVIO
         /// <summary>
         /// Takes the value typed into the column named by TheColumn into the low/high pair, the reverse of
         /// DisplayBreakpoints. Disk: R r gives low r + 1, S s gives high s - 1, I "a-b" (or "a") gives low a
-        /// and high b (or a); an empty or zero R or S gives 0. MIC: S gives low, R gives high, as typed.
+        /// and high b (or a); an empty or zero R or S gives 0. MIC: S gives low, R gives high, as typed. A comma
+        /// is read as the decimal point, so "0,5" gives 0.5.
         /// </summary>
         public static void CheckBreakpoints(Drug.TestCodes ZoneMicFlag, ref string TheColumn, ref string TheValue,
             ref float LowBreakPoint, ref float HighBreakPoint)
         {
-            string text = (TheValue ?? string.Empty).Trim();
+            string text = (TheValue ?? string.Empty).Trim().Replace(',', '.');
             float value = (float)Conversion.Val(text);
             if (ZoneMicFlag == Drug.TestCodes.DiskDiffusion)
             {

@@ -33,4 +33,22 @@ Public Class AbxBreakpointsGeneralTests
         Assert.Equal(19.0!, Globals.s_labDrugs(2).HighBreakpointDefault)
         Assert.Equal(8.0!, Globals.s_labDrugs(1).LowBreakpointDefault)
     End Sub
+
+    <Fact>
+    Public Sub Ok_StoresAHalfTypedWithACommaAsTheMicSusceptibleBreakpoint()
+        Globals.s_mic = {0, 1, 1}
+        Globals.s_labDrugs = {New Drug(), Drug("Ampicillin", TorroTec.Drug.TestCodes.MIC, 8, 16)}
+        Using form As New frmAbxBreakpointsGeneral()
+            form.LoadGeneralBreakpointsForm(1)
+            form.Show()
+            Dim grid As DataGridView = form.DataGridView1
+            grid.CurrentCell = grid.Rows(0).Cells(1)
+            grid.BeginEdit(True)
+            grid.EditingControl.Text = "0,5"
+            grid.CurrentCell = grid.Rows(0).Cells(2)
+            form.cmdAction(0).PerformClick()
+        End Using
+        Assert.Equal(0.5!, Globals.s_labDrugs(1).LowBreakpointDefault)
+        Assert.Equal(16.0!, Globals.s_labDrugs(1).HighBreakpointDefault)
+    End Sub
 End Class
