@@ -355,7 +355,7 @@ ErrorHandler:
                 strOriginalString = LineInput(lngTranslationFile)
 
                 lngFieldCount = 0
-                ParseDelimitedLine(strOriginalString, " ", False, lngFieldCount, arrString, 0, True)
+                ParseDelimitedLine(strOriginalString, vbTab, False, lngFieldCount, arrString, 0, True)
 
                 'Prepare record.
                 .AddNew()

@@ -9,7 +9,7 @@ Public Class TranslationEditorTests
         Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "vbtranslate_" & Guid.NewGuid().ToString("N")) & IO.Path.DirectorySeparatorChar
         IO.Directory.CreateDirectory(folder)
         Try
-            IO.File.WriteAllLines(folder & "langabx.txt", {"ENGLISH FRENCH", "Amikacin Amikacine", "Ampicillin Ampicilline"})
+            IO.File.WriteAllLines(folder & "langabx.txt", {"ENGLISH" & vbTab & "FRENCH", "Amikacin" & vbTab & "Amikacine", "Ampicillin" & vbTab & "Ampicilline"})
             Globals.s_applicationLanguagePath = folder
             Using form As New TranslationEditor()
                 form.LoadFormLanguageTranslate(2, 1)
