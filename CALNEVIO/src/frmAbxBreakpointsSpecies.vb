@@ -259,7 +259,7 @@ LoadGeneralBreakpointsForm_Error:
                                                 If Not m_drg_code_lookup.ContainsKey(theDataGridViewRow.Cells(FirstCount).Value.ToString()) Then
                                                     m_drg_code_lookup.Add(theDataGridViewRow.Cells(FirstCount).Value.ToString(), ivDictTranslate(g_LabDrugs(theDataGridViewRow.Cells(FirstCount).Value).DrugNameComplete).ToString())
                                                 End If
-                                                theDataGridViewRow.Cells(FirstCount).Value = g_LabDrugs(theDataGridViewRow.Cells(FirstCount).Value).DrugNameComplete
+                                                theDataGridViewRow.Cells(FirstCount).Value = ivDictTranslate(g_LabDrugs(theDataGridViewRow.Cells(FirstCount).Value).DrugNameComplete)
                                             End If
                                     End Select
                                 End If
@@ -334,7 +334,7 @@ LoadGeneralBreakpointsForm_Error:
                                                 If Not m_drg_code_lookup.ContainsKey(theDataGridViewRow.Cells(FirstCount).Value.ToString()) Then
                                                     m_drg_code_lookup.Add(theDataGridViewRow.Cells(FirstCount).Value.ToString(), ivDictTranslate(g_LabDrugs(theDataGridViewRow.Cells(FirstCount).Value).DrugNameComplete).ToString())
                                                 End If
-                                                theDataGridViewRow.Cells(FirstCount).Value = g_LabDrugs(theDataGridViewRow.Cells(FirstCount).Value).DrugNameComplete
+                                                theDataGridViewRow.Cells(FirstCount).Value = ivDictTranslate(g_LabDrugs(theDataGridViewRow.Cells(FirstCount).Value).DrugNameComplete)
                                             End If
                                     End Select
                                 End If
