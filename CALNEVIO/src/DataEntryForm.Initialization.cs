@@ -74,6 +74,28 @@ namespace CALNEVIO
             }
 
 
+            // The local library for the leftover columns: one entry per row of the antibiotics
+            // table, so kk below is the drug's position in that list. The display code comes from
+            // the column of the laboratory's antibiotic code setting.
+            numLocalDrugs = Globals.s_antibioticsTable.Rows.Count;
+            localDrugNames = new int[numLocalDrugs + 1];
+            localAntibioticcodes = new string[numLocalDrugs + 1];
+            localCalnevioCodes = new string[numLocalDrugs + 1];
+            localCalnevioCodesDisplay = new string[numLocalDrugs + 1];
+            localAntibioticNames = new string[numLocalDrugs + 1];
+            localBreakpointsDiskpotency = new string[numLocalDrugs + 1];
+            string displayCodeColumn = Globals.s_antibioticCodes switch { "CALNEVIO" => "CALNEVIO_ABX_CODE", "WHO" => "WHO_CODE", "DIN" => "DIN_CODE", "JSC" => "JAC_CODE", "USER" => "USER_CODE", _ => null };
+            for (int kk = 1; kk <= numLocalDrugs; kk++)
+            {
+                DataRow row = Globals.s_antibioticsTable.Rows[kk - 1];
+                localDrugNames[kk] = Convert.ToInt32(Conversion.Val(DatabaseHelper.NullSafeString(row["ABX_NUMBER"])));
+                localAntibioticcodes[kk] = DatabaseHelper.NullSafeString(row["CALNEVIO_ABX_CODE"]);
+                localCalnevioCodes[kk] = localAntibioticcodes[kk];
+                localCalnevioCodesDisplay[kk] = displayCodeColumn == null ? string.Empty : DatabaseHelper.NullSafeString(row[displayCodeColumn]);
+                localAntibioticNames[kk] = DatabaseHelper.NullSafeString(row["ANTIBIOTIC"]);
+                localBreakpointsDiskpotency[kk] = DatabaseHelper.NullSafeString(row["POTENCY"]);
+            }
+
             // Now handle rogue AntibioticFields
             int testMethodNumber = 0;
             int loopTo3 = DataEntryFields.GetUpperBound(0);

@@ -69,6 +69,22 @@ Partial Friend Class frmDataEntry
                 End If
             Next
         Next
+        ' The antibiotics list for the fields left over: one entry per record of the antibiotics
+        ' table, so intAntibioticNumber below is the drug's position in that list.
+        With g_rstAntibioticsTable
+            intNumAbx = .RecordCount
+            ReDim retrDrugList(intNumAbx), retrWHON5List(intNumAbx), retrWHON4List(intNumAbx), retrWHOList(intNumAbx), retrDrugInitEnglish(intNumAbx), retrPotencyList(intNumAbx)
+            If intNumAbx > 0 Then .MoveFirst()
+            For intAntibioticNumber = 1 To intNumAbx
+                retrDrugList(intAntibioticNumber) = Val(String.Format("{0}", .Fields("ABX_NUMBER").Value))
+                retrWHON5List(intAntibioticNumber) = String.Format("{0}", .Fields("WHON5_CODE").Value)
+                retrWHON4List(intAntibioticNumber) = String.Format("{0}", .Fields("WHON4_CODE").Value)
+                retrWHOList(intAntibioticNumber) = String.Format("{0}", .Fields("WHO_CODE").Value)
+                retrDrugInitEnglish(intAntibioticNumber) = String.Format("{0}", .Fields("ANTIBIOTIC").Value)
+                retrPotencyList(intAntibioticNumber) = String.Format("{0}", .Fields("POTENCY").Value)
+                .MoveNext()
+            Next intAntibioticNumber
+        End With
         ' For each data entry field of type antibiotic but not yet detected:
         For intField = 1 To UBound(DataEntryFields)
             If DataEntryFields(intField).dbType = FieldTypes.Antibiotic And Not booFound(intField) Then

@@ -595,6 +595,30 @@ namespace CSharp.Tests
             }
             Assert.Empty(ReadDbase(file));
         }
+
+        // A data file whose ciprofloxacin column the laboratory no longer lists: the drug is found in
+        // the antibiotics list by its code (name, list position), with no "code definitions not found".
+        [Fact]
+        public void AntibioticColumnNotInTheLaboratoryIsFoundInTheAntibioticsList()
+        {
+            string dir = OpenLaboratory();
+            string file = dir + "W2026USA.sqlite";
+            NewDataFile(file).Dispose();
+            string config = dir + Globals.Laboratory.ConfigurationFile;
+            File.WriteAllText(config, File.ReadAllText(config).Replace("\r\nCIP_NM,Ciprofloxacin_CLSI_MIC,,", ""));
+            Assert.True(modConfigurationRoutines.ReadConfigurationFile());
+            var answered = AnswerMessageBoxes(DialogResult.OK);
+            Globals.s_dataEntryFileInfo = new FileNameInfo(file);
+            using (var form = new DataEntryForm(false, false, true))
+            {
+                form.Show();
+                Application.DoEvents();
+                Assert.Equal(0, answered());
+                var drug = Get<TorroTec.Drug[]>(form, "DataEntryDrugs").Single(d => d.DrugCode == "CIP");
+                Assert.Equal("Ciprofloxacin", drug.DrugNameEnglish);
+                Assert.True(drug.WhoListPosition > 0);
+            }
+        }
     }
 
     // The code tables, read as the program reads them on start (CALNEVIO_Main.ReadCodeFiles), once a
