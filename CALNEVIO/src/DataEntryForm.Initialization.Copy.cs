@@ -99,6 +99,28 @@ internal partial class DataEntryForm : FormTemplate
 			}
 		}
 
+		// The list for the fields left over: one entry per row of the antibiotics table, so a
+		// position below is the drug's place in that list. The display code comes from the column
+		// of the laboratory's antibiotic code setting.
+		foundDrugCount = Globals.s_antibioticsTable.Rows.Count;
+		foundDrugOldRefNumbers = new int[foundDrugCount + 1];
+		foundDrugPreferredNames = new string[foundDrugCount + 1];
+		foundDrugPreferredNamesABR = new string[foundDrugCount + 1];
+		foundCalnevio4DrugIDs = new string[foundDrugCount + 1];
+		foundDrugSortOrder = new string[foundDrugCount + 1];
+		foundDrugPaperDiskPotenciesABR = new string[foundDrugCount + 1];
+		string displayCodeColumn = Globals.s_antibioticCodes switch { "CALNEVIO" => "CALNEVIO_ABX_CODE", "WHO" => "WHO_CODE", "DIN" => "DIN_CODE", "JSC" => "JAC_CODE", "USER" => "USER_CODE", _ => null };
+		for (int position = 1; position <= foundDrugCount; position++)
+		{
+			var row = Globals.s_antibioticsTable.Rows[position - 1];
+			foundDrugOldRefNumbers[position] = Convert.ToInt32(Conversion.Val(DatabaseHelper.NullSafeString(row["ABX_NUMBER"])));
+			foundDrugPreferredNamesABR[position] = DatabaseHelper.NullSafeString(row["CALNEVIO_ABX_CODE"]);
+			foundCalnevio4DrugIDs[position] = foundDrugPreferredNamesABR[position];
+			foundDrugPaperDiskPotenciesABR[position] = displayCodeColumn == null ? string.Empty : DatabaseHelper.NullSafeString(row[displayCodeColumn]);
+			foundDrugPreferredNames[position] = DatabaseHelper.NullSafeString(row["ANTIBIOTIC"]);
+			foundDrugSortOrder[position] = DatabaseHelper.NullSafeString(row["POTENCY"]);
+		}
+
 		int OriginalRefNumber = 0;
 		fieldMax = DataEntryFields.GetUpperBound(0);
 		// Second pass: each antibiotic field that no lab drug claimed still gets an entry, so
