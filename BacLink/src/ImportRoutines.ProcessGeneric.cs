@@ -349,7 +349,8 @@ namespace BacLink
                         var parts = new string[51];
                         int partCount;
                         // The last character of the first field is the record type: P patient,
-                        // H/L/O specimen or order, C comment, R result.
+                        // O specimen or order, C comment, R result. H (header) and L (terminator)
+                        // records carry nothing that is mapped.
                         var recordAISR = Strings.Right(localvalue[1], 1);
                         switch (recordAISR ?? "")
                         {
@@ -370,6 +371,10 @@ namespace BacLink
 
                             case "H":
                             case "L":
+                                {
+                                    break;
+                                }
+
                             case "O":
                                 {
                                     // A record whose third field repeats the last one adds to

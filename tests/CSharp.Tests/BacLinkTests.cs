@@ -231,6 +231,58 @@ namespace CSharp.Tests
             Assert.Equal(new[] { "12", "3m", "15d" }, ReadIsolates(dir + "out.sqlite").Rows.Cast<System.Data.DataRow>().Select(r => (string)r["AGE"]));
         }
 
+        // A Sensititre interface file closed by its terminator line "L|1|N": the terminator
+        // carries nothing, so the isolate of the file comes out with its MIC result.
+        [Fact]
+        public void SensititreTerminatorLineKeepsTheIsolate()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "baclink" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(dir);
+            Globals.ApplicationPath = Globals.ApplicationDataPath = Globals.ApplicationCodePath = Globals.TemporaryFilesPath = dir;
+            Globals.BatchMode = true;
+            UseNoCountryTable();
+            Globals.ApplicationMachinePath = Path.Combine(Path.GetDirectoryName(typeof(CodeLookup).Assembly.Location), "Codes") + Path.DirectorySeparatorChar;
+            File.Copy(Globals.ApplicationMachinePath + "LEGACY_GENERAL_BREAKPOINTS.txt", dir + "LEGACY_GENERAL_BREAKPOINTS.txt");
+            Assert.True(CodeLookup.LoadAntibiotics(dir, ref Globals.AntibioticsTable));
+
+            ImportRoutines.InitializeConfiguration();
+            ref Type_BacLinkConfiguration config = ref Globals.BaclinkConfig;
+            config.ConfigurationFilePath = dir;
+            config.ConfigurationFileName = "lab.cfg";
+            config.LaboratoryName = "Hospital";
+            config.LaboratoryCode = "LAB";
+            config.CountryCode = "FRA";
+            config.ImportFile.FileFormat = BacLinkInputFileFormats.SensititreInterface;
+            config.ImportFile.FieldDelimiter = "|";
+            config.ImportFile.MethodTested[1] = true;
+            config.ImportFile.CodePage = config.DictionaryFileCodePage = 65001;
+            config.SpecimenDate.DateFormat = "YYYYMMDD";
+            ImportRoutines.DefineStandardImportFields();
+            ImportRoutines.FindStandardExportFields();
+            config.OrganismDictionary.DictFilePath = dir;
+            config.OrganismDictionary.DictFileName = "CodeDict_Organism_LAB.txt";
+            File.WriteAllText(dir + "CodeDict_Organism_LAB.txt", "LOCAL ORGANISM CODE\tCALNEVIO ORGANISM CODE\tORGANISM NAME\r\nE.COLI\teco\tEscherichia coli\r\n");
+            // Each result line names its drug, which the antibiotic dictionary translates.
+            config.ImportFile.VariableSequence = true;
+            config.AntibioticDictionary.DictFilePath = dir;
+            config.AntibioticDictionary.DictFileName = "CodeDict_Antibiotic_LAB.txt";
+            File.WriteAllText(dir + "CodeDict_Antibiotic_LAB.txt", "LOCAL ANTIBIOTIC CODE\tCALNEVIO ANTIBIOTIC CODE\tANTIBIOTIC NAME\r\nAMP\tAMP\tAmpicillin\r\n");
+            Assert.True(BacLinkConfigurationLibrary.SaveConfigurationFile(config, Globals.BacLinkFields, Globals.Criteria, Globals.ImportFileDrugs, dir + Globals.ValidEntriesTempFile), "saved");
+            // The order line holds the date in part 7 of field 5, the specimen type, location
+            // and department in fields 16, 28 and 30.
+            File.WriteAllText(dir + "lab.txt", "H|\\^&|||SENSITITRE\r\nP|1|P1|||DOE^JOHN|||M\r\n"
+                + "O|1|S1||^^^^^^20240305|||||||||||URINE||||||||||||W1||MED\r\n"
+                + "C|1|I|PRELIMID^^E.COLI|G\r\nR|1|^^^^AMP^^MIC|8|ug/ml\r\nL|1|N\r\n");
+
+            var args = new System.ComponentModel.DoWorkEventArgs(new AnalysisLaunchOptions(dir + "lab.txt", string.Empty, dir + "out.sqlite", null));
+            ImportRoutines.BeginImport(null, args);
+
+            var isolate = ReadIsolates(dir + "out.sqlite").Rows.Cast<System.Data.DataRow>().Single();
+            Assert.Equal("P1", isolate["PATIENT_ID"]);
+            Assert.Equal("eco", isolate["ORGANISM"]);
+            Assert.Equal("8", isolate["AMP_NM"]);
+        }
+
         // A data filter on the organism whose item holds asterisks: a lone "*" keeps every
         // isolate, and "e*o", with the asterisk in the middle, keeps the isolates whose whole
         // organism code matches it.
