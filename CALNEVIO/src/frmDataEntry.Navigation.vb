@@ -66,13 +66,11 @@ Partial Friend Class frmDataEntry
                                                         End Sub)
                           End Sub)
 
-        ' Under ClearAll, the antibiotic result boxes keep their contents here.
-        If InitMode <> DataEntryInitMode.ClearAll Then
-            For Each input As TextBox In txtAntibiotics
-                input.Clear()
-                txtAntibiotics_Leave(input, Nothing)
-            Next
-        End If
+        ' The antibiotic result boxes are cleared in every mode.
+        For Each input As TextBox In txtAntibiotics
+            input.Clear()
+            txtAntibiotics_Leave(input, Nothing)
+        Next
         GetOriginType()
         ' The specimen number survives only when continuing the same specimen.
         If InitMode <> DataEntryInitMode.ContinueSpecimen Then
