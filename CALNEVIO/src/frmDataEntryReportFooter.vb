@@ -14,7 +14,7 @@ Friend Class frmDataEntryReportFooter
 	
 	''' <summary>
 	''' Tries the requested font first, then s_printerReportFont, then Times 10 in the language
-	''' character set. Errors end the routine silently.
+	''' character set, and gives the control the screen font found. Errors end the routine silently.
 	''' </summary>
 	Private Sub SetControlFont(ByRef TheControl As System.Windows.Forms.Control, ByRef TheFont As FontInfo)
 		
@@ -32,6 +32,14 @@ Friend Class frmDataEntryReportFooter
 			DefineFont(PrinterFont, "TIMES", 10, s_languageCharacterSet, False, False, False)
 			
 			If LookForPrinterOrScreenFont(DataFileFormats.Screen, PrinterFont, ScreenFont, False) = True Then FoundPrinterFont = True
+		End If
+		
+		If FoundPrinterFont Then
+			TheControl.Font = VB6.FontChangeName(TheControl.Font, ScreenFont.TheFontName)
+			TheControl.Font = VB6.FontChangeSize(TheControl.Font, ScreenFont.TheFontSize)
+			TheControl.Font = VB6.FontChangeBold(TheControl.Font, ScreenFont.TheFontBold)
+			TheControl.Font = VB6.FontChangeItalic(TheControl.Font, ScreenFont.TheFontItalic)
+			TheControl.Font = VB6.FontChangeUnderline(TheControl.Font, ScreenFont.TheFontUnderline)
 		End If
 		
 		Exit Sub
