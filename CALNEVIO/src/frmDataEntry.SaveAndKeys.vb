@@ -409,7 +409,7 @@ ErrorHandler:
                     Call TextBoxMoveDownOrRight("RIGHT", True, False)
                     'F8 - Toggle the antibiotic in the selective drug panel
                 Case System.Windows.Forms.Keys.F8
-                    If Me.ActiveControl.Name = "txtAntibiotics" Then
+                    If Me.ActiveControl.Name.Contains("txtAntibiotics") Then
                         iDrug = txtAntibiotics.GetIndex(Me.ActiveControl) + 1
                         Select Case m_DataEntryDrugPanelsSelectiveCurrent(m_CurrentPanelNumber, iDrug)
                             ' F8 cycles the drug's selective state: 0 becomes 2, and 1 or 2
