@@ -9,6 +9,11 @@ Friend Class frmQuickAnalysisStandardOptions
     Const MODULE_NAME As String = "frmQuickAnalysisStandardOptions"
 
     Private Sub cmdAction_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdAction.Click
+        ' A date that cannot be read keeps the window open and every setting as it was.
+        If Not IsDate(txtStartDate.Text) Or Not IsDate(txtEndDate.Text) Then
+            MessageBox.Show(TorroTec_Resources.Resources.InvalidDate)
+            Exit Sub
+        End If
         With s_quickAnalysisStandardOptions
             ' Only Checked counts as included, so an Indeterminate box is stored as False. Box 1
             ' feeds SectionC, so indexes and letters shift after 0; keep both handlers in the same
