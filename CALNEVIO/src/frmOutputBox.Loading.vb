@@ -82,6 +82,7 @@ Partial Friend Class frmOutputBox
             Next RecNum1
 
             '   Store data as global variables to be used with other routines
+            m1_dbAnalysisTempFile = dbAnalysisTempFile
             m1_rstAnalysisTempFile = rstAnalysisTempFile
             m_CurrentRecordsetIndex = 0
             m_CurrentResultsTable = CurrentResultsTable

@@ -205,8 +205,9 @@ ErrHandler:
     End Sub
 
     Private Sub PrintOutputRoutine()
-        Dim TheCurrentDB As DAO.Database = Nothing
-        Dim TheCurrentRecordset As DAO.Recordset = Nothing
+        ' The callers set the display fields from the full recordset before printing.
+        Dim TheCurrentDB As DAO.Database = m1_dbAnalysisTempFile
+        Dim TheCurrentRecordset As DAO.Recordset = m1_rstAnalysisTempFile
 
         Dim rptFont As FontInfo = New FontInfo
 

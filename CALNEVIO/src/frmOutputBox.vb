@@ -45,6 +45,7 @@ Partial Friend Class frmOutputBox
     Private m_CurrentResultsTable As String 'name of tmp table being displayed
 
     Private m1_DisplayMessageBoxes As Boolean
+    Private m1_dbAnalysisTempFile As DAO.Database
     Private m1_rstAnalysisTempFile As DAO.Recordset
     Private m1_rstAnalysisTempFileShort As DAO.Recordset
 
