@@ -212,11 +212,6 @@ ErrHandler:
         ExtractFileNamePath(SelectedFile, Path, FileName, CALNEVIO_Main.UsePath(s_applicationDataPathCurrent))
         txtFileNameAndPath(0).Text = Path & FileName
 
-		If UCase$(Path & FileName) = UCase$(NewPath & NewFileName) Then
-            MsgBox(Path & FileName & vbCr & vbCr & ivDictTranslate("You cannot give the same name to both files."))
-			GoTo ProcessConversion
-		End If
-
         If Not FileExists(Path, FileName, True, False) Then
             MsgBox(Path & FileName & vbCrLf & ivDictTranslate("The file was Not found.") & "  " & ivDictTranslate("Please re-enter."))
             Cancel = True
@@ -258,6 +253,11 @@ ErrHandler:
 
         ExtractFileNamePath(NewSelectedFile, NewPath, NewFileName, CALNEVIO_Main.UsePath(s_applicationDataPathCurrent))
         txtFileNameAndPath(1).Text = NewPath & NewFileName
+
+		If UCase$(Path & FileName) = UCase$(NewPath & NewFileName) Then
+            MsgBox(Path & FileName & vbCr & vbCr & ivDictTranslate("You cannot give the same name to both files."))
+			GoTo ProcessConversion
+		End If
 
         If FileExists(NewPath, NewFileName, True, WasFileFound) Then
             ResultCode = True

@@ -65,6 +65,43 @@ Public Class DataFilesConvertTests
         End Try
     End Sub
 
+    ' The same file given as the data file and the new file: the conversion is refused before the new file is
+    ' replaced, so the data file stays as it was (each question is answered Yes, each message closed).
+    <Fact>
+    Public Sub Convert_ToTheSameFile_IsRefusedAndKeepsTheDataFile()
+        Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "vbconvert_" & Guid.NewGuid().ToString("N")) & IO.Path.DirectorySeparatorChar
+        IO.Directory.CreateDirectory(folder)
+        Try
+            Globals.Laboratory = New LaboratoryInfo()
+            WriteDbf(folder & "lab.dbf", {New String() {"P1234", "SMITH", "eco"}})
+            Dim original() As Byte = IO.File.ReadAllBytes(folder & "lab.dbf")
+            Using form As New frmDataFilesConvert()
+                form.LoadConvertDataFile(0)
+                form.Show()
+                form.txtFileNameAndPath(0).Text = folder & "lab.dbf"
+                form.txtFileNameAndPath(1).Text = folder & "lab.dbf"
+                Dim before As New HashSet(Of Form)(Application.OpenForms.Cast(Of Form)())
+                Using timer As New Timer()
+                    timer.Interval = 50
+                    AddHandler timer.Tick, Sub()
+                                               For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                                   If Not before.Contains(f) AndAlso f.Visible Then
+                                                       Dim yes As Button = f.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Yes")
+                                                       If yes IsNot Nothing Then yes.PerformClick() Else f.Close()
+                                                   End If
+                                               Next
+                                           End Sub
+                    timer.Start()
+                    form.cmdConvertDataFile.PerformClick()
+                End Using
+            End Using
+            Assert.True(IO.File.Exists(folder & "lab.dbf"))
+            Assert.Equal(original, IO.File.ReadAllBytes(folder & "lab.dbf"))
+        Finally
+            IO.Directory.Delete(folder, True)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub LeavingTheDosFileName_NamesTheNewFileWithAWInPlaceOfItsFirstLetter()
         Dim folder As String = IO.Path.GetTempPath()
