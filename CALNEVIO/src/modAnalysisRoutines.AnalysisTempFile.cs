@@ -478,13 +478,9 @@ namespace CALNEVIO
                             patientNumber = modDatabaseTools.GeneratePatientIDFromName(firstName, lastName, fullName, m1_AnalysisLabDataFields[s_labFieldsFieldNumber.PatientNumber].dbLength);
                         }
 
-                        // With protection on, the generated number is not written to the
-                        // parameter; the PatientID parameter keeps the DBNull stored for the empty
-                        // value.
-                        if (!Globals.s_analysisOptions.EncryptPatientInfo)
-                        {
-                            ((dynamic)insertCommand.Parameters[recordFieldIndex[CommonFields.Origin.PatientID]]).Value = patientNumber;
-                        }
+                        // The generated number is written to the parameter, so with protection on
+                        // the step below hashes it.
+                        ((dynamic)insertCommand.Parameters[recordFieldIndex[CommonFields.Origin.PatientID]]).Value = patientNumber;
                     }
                 }
             }

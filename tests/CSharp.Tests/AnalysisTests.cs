@@ -605,6 +605,27 @@ namespace CSharp.Tests
             Assert.Equal("2000-02-01", TextRow("dob.txt", "Organism", "eco")["Date of birth"]);
         }
 
+        // An isolate listing of a dBASE file with patient information protected, run as `CALNEVIO.exe <file>.mcr`:
+        // a record with no identification number gets one made from its last name, and that number is listed
+        // (protected), not left empty.
+        [Fact]
+        public void ProtectedListingOfADbaseFileKeepsTheNumberMadeFromTheName()
+        {
+            StartProgram();
+            File.WriteAllLines(Folder + "labNAM.T1", File.ReadAllLines(Folder + "labTST.T1").Select(line => line.StartsWith("Age,") ? line + "\nLast name,LAST_NAME,20,TEXT,ORIGIN" : line));
+            File.Delete(Folder + "name.dbf");
+            var fields = new[] { "COUNTRY_A", "LABORATORY", "PATIENT_ID", "LAST_NAME", "SPEC_NUM", "ORGANISM", "AMP_ND10" }
+                .Select(name => new KeyValuePair<string, TorroTec.DataManipulation.dBASE_Field>(name, new TorroTec.DataManipulation.dBASE_Field(typeof(string), 20, 0, 0))).ToList();
+            using (var writer = new dBASE_Library.Writer(Folder + "name.dbf", fields, System.Text.Encoding.GetEncoding(28591)))
+                writer.UpdateOrAppendRecord(true, new Dictionary<string, object> { { "COUNTRY_A", "TST" }, { "LABORATORY", "T1" }, { "PATIENT_ID", "" },
+                    { "LAST_NAME", "SMITH" }, { "SPEC_NUM", "S1" }, { "ORGANISM", "eco" }, { "AMP_ND10", "6" } });
+            File.WriteAllLines(Folder + "name.mcr", new[] { "Macro name = Name", "Laboratory = " + Folder + "labNAM.T1", "Data file = " + Folder + "name.dbf",
+                "Study = Isolate listing", "Organisms = eco", "Options, Isolate listing: Encrypt patient information = True", "Output = Text File (" + Folder + "name.txt)" });
+            File.Delete(Folder + "name.txt");
+            RunFromCommandLine("name.mcr");
+            Assert.NotEqual("", TextRow("name.txt", "Organism", "eco")["Identification number"]);
+        }
+
         // A %RIS macro with study antibiotics run as `CALNEVIO.exe <file>.mcr`: the file holds the rows of the
         // chosen antibiotic only (ciprofloxacin; not ampicillin, which the E. coli were tested with too)
         [Fact]
