@@ -365,12 +365,9 @@ namespace CALNEVIO
                     m_PatientID = modDatabaseTools.GeneratePatientIDFromName(m_FirstName, m_LastName, m_FullName, m1_AnalysisLabDataFields[s_labFieldsFieldNumber.PatientNumber].dbLength);
                 }
 
-                // When protection is on, the generated ID is not written. The hashing loop below
-                // reads values from the parameters, so the parameter value is what gets hashed.
-                if (!Globals.s_analysisOptions.EncryptPatientInfo)
-                {
-                    insertCommand.Parameters[databaseFieldPositions[CommonFields.Origin.PatientID]].Value = m_PatientID;
-                }
+                // The hashing loop below reads values from the parameters, so the generated ID
+                // written here is what gets hashed.
+                insertCommand.Parameters[databaseFieldPositions[CommonFields.Origin.PatientID]].Value = m_PatientID;
             }
 
             if (Globals.s_analysisOptions.EncryptPatientInfo)
