@@ -268,7 +268,7 @@ ErrHandler:
 
     Private Function SaveLaboratory() As Boolean
         ' Errors are not handled here. They reach the caller: cmdSave_Click reports them, and
-        ' FormClosing ignores them under Resume Next.
+        ' FormClosing reports them and keeps the form open.
         On Error GoTo 0
         Me.Cursor = Cursors.WaitCursor
 
@@ -360,6 +360,12 @@ ErrHandler:
                         MDICalnevio.SetMenuVisibility(True)
                     Else
                         ' Save may have failed.  Give option still to bail out...
+                        SaveCancelled = True
+                    End If
+                    ' An error in the save resumes inside the If above; it is reported and the
+                    ' form stays open, so the edits are not lost.
+                    If Err.Number <> 0 Then
+                        Call errMsg(Err, "Form_QueryUnload", MODULE_NAME, False, False)
                         SaveCancelled = True
                     End If
                 Case MsgBoxResult.No
