@@ -157,10 +157,10 @@ Form_Load_Error:
             sFileExtension = IO.Path.GetFileNameWithoutExtension(templateFileName)
 
             Select Case OutputFormats(cmbOutputFileFormat.SelectedIndex + 1).TextInternal
-                Case BacLinkOutputFileFormats.CALNEVIO_5
+                Case BacLinkOutputFileFormats.CALNEVIO_5, BacLinkOutputFileFormats.dBASE
                     newExtension = FileExtensions.dBASE
                     sFileExtension += newExtension
-                Case BacLinkOutputFileFormats.Access
+                Case BacLinkOutputFileFormats.Access, BacLinkOutputFileFormats.NARMS
                     newExtension = FileExtensions.Access
                     sFileExtension += newExtension
                 Case BacLinkOutputFileFormats.SQLite
