@@ -433,6 +433,13 @@ namespace BacLink
                     return false;
                 }
 
+                // A value ending in "(Exclude)", e.g. "ur, bl  (Exclude)", leaves out the isolates
+                // it matches; the qualifier is taken off the value.
+                int open = value.LastIndexOf('(');
+                bool exclude = open > 0 && value.LastIndexOf(')') > open && Strings.UCase(value.Substring(open + 1, value.LastIndexOf(')') - open - 1).Trim()) == "EXCLUDE";
+                if (exclude)
+                    value = value.Substring(0, open).Trim();
+
                 for (int i = 1; i < Globals.BacLinkFields.Length; i++)
                 {
                     // The name is compared case-sensitively with dbName; only the first matching
@@ -445,7 +452,7 @@ namespace BacLink
                     ref Criteria criteria = ref Globals.Criteria[Globals.Criteria.Length - 1];
                     int hyphen = Strings.InStr(value, "-");
                     criteria.VariableFieldNumber = i;
-                    criteria.ExcludeIsolate = false;
+                    criteria.ExcludeIsolate = exclude;
                     string[] values = new string[1];
                     int count = 0;
                     switch (Globals.BacLinkFields[i].ExportField.dbType)

@@ -320,7 +320,12 @@ Partial Module modImportRoutines
 
             End Select
             '--- Complete criteria specimen only
+            ' A value ending in "(Exclude)", e.g. "ur, bl  (Exclude)", leaves out the isolates it
+            ' matches; the qualifier is taken off the value.
+            k = InStrRev(NewForeignValue, "(")
+            If k > 1 AndAlso InStrRev(NewForeignValue, ")") > k Then VariableSufix = Trim(Mid(NewForeignValue, k + 1, InStrRev(NewForeignValue, ")") - k - 1))
             ExcludeCriteria = UCase(VariableSufix) = "EXCLUDE"
+            If ExcludeCriteria Then NewForeignValue = Trim(Left(NewForeignValue, k - 1))
             For i = 1 To UBound(g_BacLinkFields)
                 ' The name is compared case-sensitively with dbName, unlike the special line
                 ' above, which is uppercased. Only the first matching field gets a criterion.

@@ -333,6 +333,52 @@ namespace CSharp.Tests
             Assert.Equal(kept, ReadIsolates(dir + "out.sqlite").Rows.Cast<System.Data.DataRow>().Select(r => (string)r["PATIENT_ID"]));
         }
 
+        // A saved data filter line ending in "(Exclude)" leaves out the isolates it matches.
+        [Fact]
+        public void ExcludeCriterionLineLeavesOutTheMatchingIsolates()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "baclink" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(dir);
+            Globals.ApplicationPath = Globals.ApplicationDataPath = Globals.ApplicationCodePath = Globals.TemporaryFilesPath = dir;
+            Globals.BatchMode = true;
+            UseNoCountryTable();
+            Globals.ApplicationMachinePath = Path.Combine(Path.GetDirectoryName(typeof(CodeLookup).Assembly.Location), "Codes") + Path.DirectorySeparatorChar;
+            File.Copy(Globals.ApplicationMachinePath + "LEGACY_GENERAL_BREAKPOINTS.txt", dir + "LEGACY_GENERAL_BREAKPOINTS.txt");
+            Assert.True(CodeLookup.LoadAntibiotics(dir, ref Globals.AntibioticsTable));
+
+            ImportRoutines.InitializeConfiguration();
+            ref Type_BacLinkConfiguration config = ref Globals.BaclinkConfig;
+            config.ConfigurationFilePath = dir;
+            config.ConfigurationFileName = "lab.cfg";
+            config.LaboratoryName = "Hospital";
+            config.LaboratoryCode = "LAB";
+            config.CountryCode = "FRA";
+            config.ImportFile.FileFormat = BacLinkInputFileFormats.TextDelimited;
+            config.ImportFile.FieldDelimiter = "\t";
+            config.ImportFile.Header = true;
+            config.ImportFile.MethodTested[0] = true;
+            config.ImportFile.CodePage = config.DictionaryFileCodePage = 65001;
+            ImportRoutines.DefineStandardImportFields();
+            ImportRoutines.FindStandardExportFields();
+            Globals.BacLinkFields[Globals.FieldNumber.PatientNumber].ImportField.LocalFieldName = "PATIENT";
+            Globals.BacLinkFields[Globals.FieldNumber.Organism].ImportField.LocalFieldName = "ORG";
+            Globals.ImportFileDrugs = new Type_ImportAntibioticFields[2];
+            Globals.ImportFileDrugs[1] = new Type_ImportAntibioticFields { DrugResultField = "AMP", DrugCalnevioCode = "AMP", DrugCalnevioPotency = "10", DrugTestMethod = 0 };
+            Globals.Criteria = new Criteria[1];
+            config.OrganismDictionary.DictFilePath = dir;
+            config.OrganismDictionary.DictFileName = "CodeDict_Organism_LAB.txt";
+            File.WriteAllText(dir + "CodeDict_Organism_LAB.txt", "LOCAL ORGANISM CODE\tCALNEVIO ORGANISM CODE\tORGANISM NAME\r\nE.COLI\teco\tEscherichia coli\r\nKLEB\tkpn\tKlebsiella pneumoniae\r\n");
+            Assert.True(BacLinkConfigurationLibrary.SaveConfigurationFile(config, Globals.BacLinkFields, Globals.Criteria, Globals.ImportFileDrugs, dir + Globals.ValidEntriesTempFile), "saved");
+            File.AppendAllText(dir + "lab.cfg", Globals.BacLinkFields[Globals.FieldNumber.Organism].ExportField.dbName + " = eco  (Exclude)\r\n");
+            File.WriteAllText(dir + "lab.txt", "PATIENT\tORG\tAMP\r\nP1\tE.COLI\t25\r\nP2\tKLEB\t25\r\nP3\tE.COLI\t25\r\n");
+
+            var args = new System.ComponentModel.DoWorkEventArgs(new AnalysisLaunchOptions(dir + "lab.txt", string.Empty, dir + "out.sqlite", null));
+            ImportRoutines.BeginImport(null, args);
+            Globals.Criteria = new Criteria[1];
+
+            Assert.Equal(new[] { "P2" }, ReadIsolates(dir + "out.sqlite").Rows.Cast<System.Data.DataRow>().Select(r => (string)r["PATIENT_ID"]));
+        }
+
         // A file read one antibiotic per row, where one configured drug's result column is
         // missing: the other drug keeps its own name and result columns together.
         [Fact]
