@@ -333,7 +333,8 @@ namespace CSharp.Tests
             Assert.Equal(kept, ReadIsolates(dir + "out.sqlite").Rows.Cast<System.Data.DataRow>().Select(r => (string)r["PATIENT_ID"]));
         }
 
-        // A saved data filter line ending in "(Exclude)" leaves out the isolates it matches.
+        // A data filter criterion marked Exclude is saved with "(Exclude)" and, read back, leaves
+        // out the isolates it matches.
         [Fact]
         public void ExcludeCriterionLineLeavesOutTheMatchingIsolates()
         {
@@ -364,12 +365,12 @@ namespace CSharp.Tests
             Globals.BacLinkFields[Globals.FieldNumber.Organism].ImportField.LocalFieldName = "ORG";
             Globals.ImportFileDrugs = new Type_ImportAntibioticFields[2];
             Globals.ImportFileDrugs[1] = new Type_ImportAntibioticFields { DrugResultField = "AMP", DrugCalnevioCode = "AMP", DrugCalnevioPotency = "10", DrugTestMethod = 0 };
-            Globals.Criteria = new Criteria[1];
+            Globals.Criteria = new[] { new Criteria(), new Criteria { VariableFieldNumber = Globals.FieldNumber.Organism, ExcludeIsolate = true, TextValues = "\teco\t" } };
             config.OrganismDictionary.DictFilePath = dir;
             config.OrganismDictionary.DictFileName = "CodeDict_Organism_LAB.txt";
             File.WriteAllText(dir + "CodeDict_Organism_LAB.txt", "LOCAL ORGANISM CODE\tCALNEVIO ORGANISM CODE\tORGANISM NAME\r\nE.COLI\teco\tEscherichia coli\r\nKLEB\tkpn\tKlebsiella pneumoniae\r\n");
             Assert.True(BacLinkConfigurationLibrary.SaveConfigurationFile(config, Globals.BacLinkFields, Globals.Criteria, Globals.ImportFileDrugs, dir + Globals.ValidEntriesTempFile), "saved");
-            File.AppendAllText(dir + "lab.cfg", Globals.BacLinkFields[Globals.FieldNumber.Organism].ExportField.dbName + " = eco  (Exclude)\r\n");
+            Globals.Criteria = new Criteria[1];
             File.WriteAllText(dir + "lab.txt", "PATIENT\tORG\tAMP\r\nP1\tE.COLI\t25\r\nP2\tKLEB\t25\r\nP3\tE.COLI\t25\r\n");
 
             var args = new System.ComponentModel.DoWorkEventArgs(new AnalysisLaunchOptions(dir + "lab.txt", string.Empty, dir + "out.sqlite", null));

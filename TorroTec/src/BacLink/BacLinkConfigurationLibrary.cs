@@ -164,7 +164,7 @@ namespace TorroTec
                         int fieldNumber = criteria[c].VariableFieldNumber;
                         if (fieldNumber <= 0 || fieldNumber >= fields.Length)
                             continue;
-                        sw.WriteLine(fields[fieldNumber].ExportField.dbName + " = " + CriteriaValue(criteria[c], fields[fieldNumber].ExportField));
+                        sw.WriteLine(fields[fieldNumber].ExportField.dbName + " = " + CriteriaValue(criteria[c], fields[fieldNumber].ExportField) + (criteria[c].ExcludeIsolate ? "  (Exclude)" : string.Empty));
                     }
                 }
                 return true;
@@ -194,7 +194,8 @@ namespace TorroTec
 
         /// <summary>
         /// The value of a criterion line: "start-end" for an age range, "start - end" (dd MMM yyyy)
-        /// for a date range, else the codes separated by commas (English specimen codes).
+        /// for a date range, else the codes separated by commas (English specimen codes). The
+        /// caller adds "  (Exclude)" for a criterion that leaves out the isolates it matches.
         /// </summary>
         private static string CriteriaValue(Criteria criteria, DataField field)
         {
