@@ -521,10 +521,11 @@ namespace TorroTec
                 return;
             }
 
-            // This repeats part of the LoadForm test without the count of enabled methods. In that
-            // layout a method must be picked before OK is accepted.
+            // This repeats the LoadForm test: where the method buttons are offered (more than one
+            // method enabled), a method must be picked before OK is accepted.
             if (!BacLinkConfig.ImportFile.VariableSequence &&
                 BacLinkConfig.ImportFile.MultipleMethodsPerLine &&
+                BacLinkConfig.ImportFile.MethodTested.Count(tested => tested) > 1 &&
                 !DiskRadioButton.Checked &&
                 !MicRadioButton.Checked &&
                 !ETestRadioButton.Checked)

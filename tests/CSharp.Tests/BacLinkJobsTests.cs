@@ -552,6 +552,33 @@ namespace CSharp.Tests
             Assert.Equal("YYYY-MM-DD", Globals.BaclinkConfig.SpecimenDate.DateFormat);
         }
 
+        // Define antibiotic for a fixed-sequence file with several methods per line and only MIC
+        // tested: the method buttons stay off, and OK takes the antibiotic chosen.
+        [Fact]
+        public void AntibioticIsDefinedWithOneMethodTested()
+        {
+            string dir = NewFolder();
+            File.Copy(Path.Combine(Path.GetDirectoryName(typeof(CodeLookup).Assembly.Location), "Codes", "LEGACY_GENERAL_BREAKPOINTS.txt"), dir + "LEGACY_GENERAL_BREAKPOINTS.txt");
+            Assert.True(CodeLookup.LoadAntibiotics(dir, ref Globals.AntibioticsTable));
+            var config = new Type_BacLinkConfiguration();
+            config.ImportFile.Initialize();
+            config.ImportFile.MultipleMethodsPerLine = true;
+            config.ImportFile.MethodTested[1] = true;
+            using (var define = new BacLinkDefineAntibiotic(config, null, Globals.AntibioticsTable, new List<string> { "AMP" }))
+            using (var timer = new Timer { Interval = 100 })
+            {
+                define.Show();
+                define.AntibioticsDataGrid.Rows.Cast<DataGridViewRow>().Single(r => r.Visible && (string)r.Cells[BacLinkDefineAntibiotic.ColumnNames.AbxCodeColumnHeader].Value == "AMP10").Selected = true;
+                // a message box that opens (no method picked) is counted and closed
+                int messages = 0;
+                timer.Tick += (s, e) => Application.OpenForms.Cast<Form>().Where(f => f.Modal).ToList().ForEach(f => { messages++; f.Close(); });
+                timer.Start();
+                define.OkButton.PerformClick();
+                Assert.Equal(0, messages);
+                Assert.Equal(DialogResult.OK, define.DialogResult);
+            }
+        }
+
         private static void Match(MatchDataFieldsType fields, int localField, int bacLinkField, string dateFormat = null)
         {
             fields.lstLocalFields.SelectedIndex = localField;
