@@ -584,9 +584,12 @@ namespace TorroTec
 
                                 while (nextRecord != null)
                                 {
-                                    // Each source record is passed to the writer, whose field list
-                                    // fc carries the new names, order and lengths.
-                                    writeData.UpdateOrAppendRecord(true, nextRecord);
+                                    // The writer takes values by field name, so each kept source
+                                    // value is passed under its new name; fc carries the new
+                                    // names, order and lengths.
+                                    var outputRecord = new Dictionary<string, object>();
+                                    foreach (var f in outputFields) outputRecord[f.Item2] = nextRecord[f.Item1];
+                                    writeData.UpdateOrAppendRecord(true, outputRecord);
                                     nextRecord = readData.GetNextRecord();
                                 }
                             }

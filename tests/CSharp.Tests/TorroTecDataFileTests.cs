@@ -145,5 +145,57 @@ namespace CSharp.Tests
             SQLite_Database.CreateSQLiteTableDef(file, DatabaseHelper.IsolatesTableName, new[] { default(DataField), new DataField { dbName = "SPEC_DATE", dbType = FieldTypes.Date_ } });
             Assert.Equal(DBNull.Value, TypeIntoLastField(file, "FieldLength", "5"));
         }
+
+        // a dBASE field renamed on the screen keeps its values in the copy that Save as writes
+        [Fact]
+        public void RenamedDbaseFieldKeepsItsValues()
+        {
+            string file = Path.Combine(_folder, "data.dbf"), output = Path.Combine(_folder, "out.dbf");
+            var text = new dBASE_Field(typeof(string), 10, 0, 0);
+            using (var writer = new dBASE_Library.Writer(file, new List<KeyValuePair<string, dBASE_Field>> { new KeyValuePair<string, dBASE_Field>("PATIENT", text), new KeyValuePair<string, dBASE_Field>("WARD", text) }, Encoding.UTF8))
+                writer.UpdateOrAppendRecord(true, new Dictionary<string, object> { ["PATIENT"] = "P1", ["WARD"] = "ICU" });
+            var fieldList = new System.Data.DataTable();
+            fieldList.Columns.Add("FIELD_NAME");
+            fieldList.Columns.Add("FIELD_DESC");
+            using (var form = new ModifyFileStructure(new FileNameInfo(file), fieldList, "Lab", "LAB", Encoding.UTF8))
+            using (var timer = new Timer { Interval = 100 })
+            {
+                form.Show();
+                typeof(ModifyFileStructure).GetMethod("LoadFileDataFields", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, null);
+                var fields = (System.Data.DataTable)typeof(ModifyFileStructure).GetField("_fieldDataTable", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form);
+                fields.Rows[0]["FieldName"] = "PAT_ID";
+                // Mono's save dialog gets the output name; the message box that follows is closed
+                timer.Tick += (s, e) =>
+                {
+                    var dialog = Application.OpenForms.Cast<Form>().LastOrDefault(f => f.Modal);
+                    var name = dialog == null ? null : AllControls(dialog).OfType<ComboBox>().LastOrDefault(c => c.GetType() == typeof(ComboBox));
+                    if (name != null)
+                    {
+                        name.Text = output;
+                        AllControls(dialog).OfType<Button>().Single(b => b.Text == "Save").PerformClick();
+                    }
+                    else
+                        dialog?.Close();
+                };
+                timer.Start();
+                typeof(ModifyFileStructure).GetMethod("SaveAsButton_Click", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, new object[] { form, EventArgs.Empty });
+            }
+            using (var reader = new dBASE_Library.Reader(output, Encoding.UTF8))
+            {
+                var record = reader.GetNextRecord();
+                Assert.Equal("P1", record["PAT_ID"]);
+                Assert.Equal("ICU", record["WARD"]);
+            }
+        }
+
+        private static IEnumerable<Control> AllControls(Control c)
+        {
+            foreach (Control child in c.Controls)
+            {
+                yield return child;
+                foreach (Control grandChild in AllControls(child))
+                    yield return grandChild;
+            }
+        }
     }
 }
