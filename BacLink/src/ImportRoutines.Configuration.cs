@@ -435,8 +435,8 @@ namespace BacLink
 
                 // A value ending in "(Exclude)", e.g. "ur, bl  (Exclude)", leaves out the isolates
                 // it matches; the qualifier is taken off the value.
-                int open = value.LastIndexOf('(');
-                bool exclude = open > 0 && value.LastIndexOf(')') > open && Strings.UCase(value.Substring(open + 1, value.LastIndexOf(')') - open - 1).Trim()) == "EXCLUDE";
+                int open = value.LastIndexOf('('), close = value.LastIndexOf(')');
+                bool exclude = open > 0 && close > open && Strings.UCase(value.Substring(open + 1, close - open - 1).Trim()) == "EXCLUDE";
                 if (exclude)
                     value = value.Substring(0, open).Trim();
 
