@@ -589,6 +589,42 @@ namespace CSharp.Tests
             }
         }
 
+        // GLASS line-listing drug result of a drug with Etest and MIC columns, of an isolate tested
+        // by MIC only (Etest column empty): the MIC interpretation is the result's, and it is
+        // exported.
+        [Fact]
+        public void GlassDrugResultOfAnIsolateWithoutEtestKeepsItsMicInterpretation()
+        {
+            var measurements = new System.Data.DataTable();
+            measurements.Columns.Add("CIP_NE");
+            measurements.Columns.Add("CIP_NM");
+            measurements.Rows.Add("", "2");
+            var interpretations = measurements.Clone();
+            interpretations.Rows.Add("", "R");
+            var lookup = new Dictionary<string, Dictionary<string, Dictionary<TorroTec.Drug.TestCodes, List<string>>>>
+            {
+                ["CLSI"] = new Dictionary<string, Dictionary<TorroTec.Drug.TestCodes, List<string>>>
+                {
+                    ["CIP"] = new Dictionary<TorroTec.Drug.TestCodes, List<string>>
+                    {
+                        [TorroTec.Drug.TestCodes.ETest] = new List<string> { "CIP_NE" },
+                        [TorroTec.Drug.TestCodes.MIC] = new List<string> { "CIP_NM" },
+                    },
+                },
+            };
+            var measurementReader = measurements.CreateDataReader();
+            var interpretationReader = interpretations.CreateDataReader();
+            measurementReader.Read();
+            interpretationReader.Read();
+
+            var resultType = typeof(CALNEVIO.WelveTecExports.IndividualExportType).BaseType.GetNestedType("LineListingDrugResult", BindingFlags.NonPublic);
+            object result = System.Activator.CreateInstance(resultType, measurementReader, interpretationReader, "CIP", "CLSI", false, "eco", lookup);
+
+            Assert.Null(resultType.GetProperty("RESULTETESTSIR").GetValue(result));
+            Assert.Equal("R", resultType.GetProperty("SIR").GetValue(result));
+            Assert.True((bool)resultType.GetMethod("IsExportable").Invoke(result, null));
+        }
+
         // GARRARIX quantities: a comma decimal separator; a ">" value is raised by one unit past
         // its last decimal, a "<=" value written as its number, a bare "<" or a zero dropped.
         [Fact]

@@ -450,7 +450,9 @@ namespace CALNEVIO.WelveTecExports
                     if (!applyFungalRestrictions || (FungalExportType.DrugBugInterpretationRestrictions.ContainsKey(calnevioOrganismCode) && FungalExportType.DrugBugInterpretationRestrictions[calnevioOrganismCode].Contains(antibioticCode)))
                     {
                         var result = interpretationsReader[etKey].NullSafeString();
-                        RESULTETESTSIR = FormatInterpretation(result);
+                        // An isolate with neither a result nor an interpretation in this column
+                        // was not tested this way, so it gives no interpretation at all.
+                        RESULTETESTSIR = string.IsNullOrWhiteSpace(etResult) && string.IsNullOrWhiteSpace(result) ? null : FormatInterpretation(result);
                     }
                 }
 
@@ -472,7 +474,7 @@ namespace CALNEVIO.WelveTecExports
                     if (!applyFungalRestrictions || (FungalExportType.DrugBugInterpretationRestrictions.ContainsKey(calnevioOrganismCode) && FungalExportType.DrugBugInterpretationRestrictions[calnevioOrganismCode].Contains(antibioticCode)))
                     {
                         var result = interpretationsReader[micKey].NullSafeString();
-                        RESULTMICSIR = FormatInterpretation(result);
+                        RESULTMICSIR = string.IsNullOrWhiteSpace(micResult) && string.IsNullOrWhiteSpace(result) ? null : FormatInterpretation(result);
                     }
                 }
 
@@ -496,12 +498,11 @@ namespace CALNEVIO.WelveTecExports
                         if (!applyFungalRestrictions || (FungalExportType.DrugBugInterpretationRestrictions.ContainsKey(calnevioOrganismCode) && FungalExportType.DrugBugInterpretationRestrictions[calnevioOrganismCode].Contains(antibioticCode)))
                         {
                             var result = interpretationsReader[potency].NullSafeString();
-                            RESULTZONESIR = FormatInterpretation(result);
+                            RESULTZONESIR = string.IsNullOrWhiteSpace(zoneResult) && string.IsNullOrWhiteSpace(result) ? null : FormatInterpretation(result);
                         }
 
-                        // A potency with nothing recorded is skipped. RESULTZONESIR may still hold
-                        // an earlier potency's "uninterpretable" code, which stops the loop at
-                        // that potency.
+                        // A potency with nothing recorded is skipped, and the first one with a
+                        // value or an interpretation stops the loop.
                         if(!string.IsNullOrWhiteSpace(RESULTZONEVALUE) || !string.IsNullOrWhiteSpace(RESULTZONESIR))
                         {
                             // Skip(1) matches the lookup build, which also skips element 0. First
