@@ -400,12 +400,12 @@ namespace TorroTec {
         /// </summary>
         public static string FormatOrganismName(string organismName) {
             // When the species after the genus is repeated after " ss. ", the redundant subspecies
-            // is dropped. For example, "Genus alpha ss. alpha" becomes "Genus alpha". This relies
-            // on the first space coming before " ss. ".
+            // is dropped. For example, "Genus alpha ss. alpha" becomes "Genus alpha". A name with
+            // no species before " ss. ", such as "Genus ss. alpha", is kept as it is.
             if(organismName.Contains(" ss. ")) {
                 int first_space = organismName.IndexOf(' ');
                 int ssIndex = organismName.IndexOf(" ss. ");
-                string genus = organismName.Substring(first_space + 1, ssIndex - first_space - 1);
+                string genus = ssIndex > first_space ? organismName.Substring(first_space + 1, ssIndex - first_space - 1) : null;
                 string secondGenus = organismName.Substring(ssIndex + " ss. ".Length);
                 if(genus == secondGenus) {
                     return organismName.Substring(0, ssIndex);

@@ -104,5 +104,14 @@ namespace CSharp.Tests
             using (var hasher = new Hashing("secret"))
                 Assert.Equal(1, hasher.HashString("M", 1, '0').Length);
         }
+
+        // A name with the subspecies marker straight after the genus keeps its text instead of
+        // failing; a repeated species is still dropped.
+        [Fact]
+        public void OrganismNameWithNoSpeciesBeforeSubspecies()
+        {
+            Assert.Equal("Salmonella ss. enterica", Misc.FormatOrganismName("Salmonella ss. enterica"));
+            Assert.Equal("Staphylococcus aureus", Misc.FormatOrganismName("Staphylococcus aureus ss. aureus"));
+        }
     }
 }
