@@ -139,10 +139,10 @@ namespace TorroTec
                                 //from these determine the antibitoics to that should be included, For now we are just using the primary drug, because
                                 //that will most likely be what we want to choose from a given drug class
                                 List<Drug> prioritizedByDrugType = new List<Drug>();
-                                // Grouping is by the full code, so each group holds the single
-                                // drug with that code, and GetPreferedDrug chooses within that
-                                // group.
-                                allPossiblyIncludedDrugs.GroupBy(d => new { d.DrugCodeComplete }).ToList().ForEach(g =>
+                                // Grouping is by the three-letter drug code, as in the count
+                                // above, so GetPreferedDrug chooses one of the tested variants
+                                // (for example AMP_ND10 and AMP_NM) of each drug.
+                                allPossiblyIncludedDrugs.GroupBy(d => new { ParentDrug = d.DrugCodeComplete.Substring(0, 3) }).ToList().ForEach(g =>
                                 {
                                     var drug = Drug.GetPreferedDrug(g.ToList());
                                     prioritizedByDrugType.Add(drug);

@@ -113,5 +113,31 @@ namespace CSharp.Tests
             Assert.Equal("Salmonella ss. enterica", Misc.FormatOrganismName("Salmonella ss. enterica"));
             Assert.Equal("Staphylococcus aureus", Misc.FormatOrganismName("Staphylococcus aureus ss. aureus"));
         }
+
+        // A lab that tests one drug by several methods (AMP by disk and by MIC) gets one of them
+        // in its suggested profile, the MIC, as GetPreferedDrug prefers, not every variant.
+        [Fact]
+        public void PriorityProfileIncludesOneVariantPerDrug()
+        {
+            var data = new System.Data.DataTable();
+            data.Columns.Add(ProfileGenerator.ProfileSchema.DrugCode, typeof(string));
+            data.Columns.Add(ProfileGenerator.ProfileSchema.PercentTested, typeof(double));
+            var drugs = new System.Collections.Generic.Dictionary<string, Drug>();
+            foreach (var (code, name, method) in new[] { ("AMP_ND10", "Ampicillin", Drug.TestCodes.Zone), ("AMP_NM", "Ampicillin", Drug.TestCodes.MIC), ("CIP_ND5", "Ciprofloxacin", Drug.TestCodes.Zone) })
+            {
+                data.Rows.Add(code, 100.0);
+                var drug = new Drug();
+                drug.Initialize();
+                drug.DrugCodeComplete = code;
+                drug.DrugNameEnglish = name;
+                drug.TestMethod = method;
+                drugs.Add(code, drug);
+            }
+            string included = "", excluded = "", priority = "";
+
+            PriorityAlgorithm.GenerateGroupedPriorities(data.Select().ToList(), "Gram negative", ref included, ref excluded, ref priority, drugs);
+
+            Assert.Equal("AMP_NM,CIP_ND5", included);
+        }
     }
 }
