@@ -436,11 +436,16 @@ namespace TorroTec
                                 {
                                     var val2 = c.InnerText;
 
-                                    // Untyped values with a decimal point are read as OLE
-                                    // Automation dates, e.g. 44197.5 gives 2021-01-01. Whole
-                                    // numbers such as 44197 do not match and stay as plain text,
-                                    // as does any true fractional number being turned into a date.
-                                    if (decimalRegex.IsMatch(val2))
+                                    // Untyped values with a decimal point whose cell has a date
+                                    // number format (built-in 14-17 and 22, or a custom format
+                                    // with a day or year part) are read as OLE Automation dates,
+                                    // e.g. 44197.5 gives 2021-01-01. Other fractional numbers,
+                                    // such as prices, and whole numbers such as 44197 stay as
+                                    // plain text.
+                                    var fmtId = c.StyleIndex == null ? 0U : wbPart.WorkbookStylesPart?.Stylesheet?.CellFormats?.Elements<CellFormat>().ElementAtOrDefault((int)c.StyleIndex.Value)?.NumberFormatId?.Value ?? 0U;
+                                    var fmtCode = wbPart.WorkbookStylesPart?.Stylesheet?.NumberingFormats?.Elements<NumberingFormat>().FirstOrDefault(f => f.NumberFormatId?.Value == fmtId)?.FormatCode?.Value ?? string.Empty;
+                                    var isDateFormat = (fmtId >= 14 && fmtId <= 17) || fmtId == 22 || Regex.IsMatch(Regex.Replace(fmtCode, "\"[^\"]*\"|\\[[^\\]]*\\]", string.Empty), "[dy]", RegexOptions.IgnoreCase);
+                                    if (isDateFormat && decimalRegex.IsMatch(val2))
                                     {
                                         if (val2.TryToInvariantDecimal(ref val))
                                         {

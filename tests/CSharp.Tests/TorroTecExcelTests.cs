@@ -1,6 +1,9 @@
 using System;
 using System.IO;
 using System.Linq;
+using DocumentFormat.OpenXml;
+using DocumentFormat.OpenXml.Packaging;
+using DocumentFormat.OpenXml.Spreadsheet;
 using TorroTec;
 using Xunit;
 
@@ -30,6 +33,38 @@ namespace CSharp.Tests
             finally
             {
                 Directory.Delete(folder, true);
+            }
+        }
+
+        [Fact]
+        public void UntypedFractionalNumberIsReadAsDateOnlyWhenItsCellHasADateFormat()
+        {
+            string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".xlsx");
+            try
+            {
+                using (var doc = SpreadsheetDocument.Create(file, SpreadsheetDocumentType.Workbook))
+                {
+                    var wb = doc.AddWorkbookPart();
+                    wb.Workbook = new Workbook();
+                    // Style 0 is the default (General), style 1 the built-in short date format 14.
+                    wb.AddNewPart<WorkbookStylesPart>().Stylesheet = new Stylesheet(
+                        new Fonts(new Font()) { Count = 1U }, new Fills(new Fill()) { Count = 1U }, new Borders(new Border()) { Count = 1U },
+                        new CellFormats(new CellFormat(), new CellFormat { NumberFormatId = 14U, ApplyNumberFormat = true }) { Count = 2U });
+                    var ws = wb.AddNewPart<WorksheetPart>();
+                    ws.Worksheet = new Worksheet(new SheetData(
+                        new Row(NewExcelLibrary.CreateTextCell("PRICE"), NewExcelLibrary.CreateTextCell("SPEC_DATE")),
+                        new Row(new Cell { CellValue = new CellValue("12.5") }, new Cell { CellValue = new CellValue("44197.5"), StyleIndex = 1U })));
+                    wb.Workbook.AppendChild(new Sheets(new Sheet { Id = wb.GetIdOfPart(ws), SheetId = 1U, Name = "Data" }));
+                    wb.Workbook.Save();
+                }
+
+                var table = NewExcelLibrary.ReadExcelSheetIntoDataTable(file, "Data");
+
+                Assert.Equal(new object[] { "12.5", "2021-01-01" }, table.Rows[0].ItemArray);
+            }
+            finally
+            {
+                File.Delete(file);
             }
         }
     }
