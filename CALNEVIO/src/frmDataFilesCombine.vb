@@ -1126,6 +1126,7 @@ ErrorHandler:
         FileOpen(FN, OriginalFilePath & OriginalFileName, OpenMode.Input)
 
         myFile = FreeFile()
+        If IO.File.Exists(NewFilePath & NewFileName) Then IO.File.Delete(NewFilePath & NewFileName)
         FileOpen(myFile, NewFilePath & NewFileName, OpenMode.Binary)
         Do While Not EOF(FN)
             Dim txtLine As String = LineInput(FN)
