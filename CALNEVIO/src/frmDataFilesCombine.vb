@@ -1130,7 +1130,7 @@ ErrorHandler:
         FileOpen(myFile, NewFilePath & NewFileName, OpenMode.Binary)
         Do While Not EOF(FN)
             Dim txtLine As String = LineInput(FN)
-            txtLine = Replace(txtLine, vbLf, vbCrLf)
+            txtLine = Replace(txtLine, vbLf, vbCrLf) & vbCrLf
             FilePut(myFile, txtLine)
         Loop
         FileClose(myFile)
