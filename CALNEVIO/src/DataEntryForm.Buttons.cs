@@ -20,7 +20,7 @@ namespace CALNEVIO
 {
 	internal partial class DataEntryForm
 	{
-		private void GetPreviousAntibioticNumber(string AntibioticUpLeft, ref int theAntibioticNumber, ref int theNextTextBoxNumber, ref bool ifSetFocusToAntibioticBox)
+		private void GetPreviousAntibioticNumber(string AntibioticUpLeft, ref int theAntibioticNumber, ref int theNextTextBoxNumber, ref bool ifFoundTextBox, ref bool ifSetFocusToAntibioticBox)
 		// written for the antibiotic array (DataEntryDrugs())
 		// this method returns the index of the antibiotic to the left of the current
 		// antibiotic under the cursor
@@ -61,6 +61,8 @@ namespace CALNEVIO
 				// box.
 				theNextTextBoxNumber = FirstAntibioticTextBoxNumber - 1;
 			}
+
+			ifFoundTextBox = true;
 		}
 
 		// count number of characters in AgeTextBox and adjusts for 

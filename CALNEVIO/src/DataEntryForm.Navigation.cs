@@ -469,9 +469,9 @@ namespace CALNEVIO
                     // Panel is an antibiotic
                     if (AntibioticUpLeft == "LEFT")
                     {
-                        // ifFoundTextBox is not passed to GetPreviousAntibioticNumber, so the loop
-                        // ends here only when currentTextBoxNumber equals the starting number.
-                        GetPreviousAntibioticNumber(AntibioticUpLeft, ref antibioticNumber, ref currentTextBoxNumber, ref ifSetFocusToAntibioticBox);
+                        // GetPreviousAntibioticNumber always sets ifFoundTextBox, which ends the
+                        // loop on the antibiotic before, or on the field before the antibiotics.
+                        GetPreviousAntibioticNumber(AntibioticUpLeft, ref antibioticNumber, ref currentTextBoxNumber, ref ifFoundTextBox, ref ifSetFocusToAntibioticBox);
                     }
                     else // Moving up
                     {
@@ -489,10 +489,9 @@ namespace CALNEVIO
                                     // through FieldTextBoxNumber for the field in the Tag, before
                                     // GetPreviousAntibioticNumber uses it.
                                     antibioticNumber = FieldTextBoxNumber[(int)Math.Round(Conversion.Val(DataEntryFieldList[currentTextBoxNumber].Tag))] - FirstAntibioticTextBoxNumber + 1;
-                                    GetPreviousAntibioticNumber(AntibioticUpLeft, ref antibioticNumber, ref currentTextBoxNumber, ref ifSetFocusToAntibioticBox);
-                                    // In a do-while, continue jumps to the loop condition, and the
-                                    // loop ends only if currentTextBoxNumber now equals the
-                                    // starting number.
+                                    GetPreviousAntibioticNumber(AntibioticUpLeft, ref antibioticNumber, ref currentTextBoxNumber, ref ifFoundTextBox, ref ifSetFocusToAntibioticBox);
+                                    // In a do-while, continue jumps to the loop condition, which
+                                    // ends the loop, as ifFoundTextBox is now set.
                                     continue;
                                 }
                             }

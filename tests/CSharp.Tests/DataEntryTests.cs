@@ -190,6 +190,28 @@ namespace CSharp.Tests
             }
         }
 
+        // Left (and Up) in the first antibiotic box, which has no antibiotic before it, goes to the field
+        // just before the antibiotic boxes, not to the one above that.
+        [Fact]
+        public void LeftFromTheFirstAntibioticGoesToTheFieldJustBeforeTheAntibiotics()
+        {
+            string dir = OpenLaboratory();
+            using (var form = NewDataFile(dir + "W2026USA.TST"))
+            {
+                var fields = Get<DataField[]>(form, "DataEntryFields");
+                var list = Get<System.Collections.Generic.List<TextBox>>(form, "DataEntryFieldList");
+                var first = Get<System.Collections.Generic.List<TextBox>>(form, "_antibioticTextBoxes")[0];
+                string before = fields[Convert.ToInt32(list[list.IndexOf(first) - 1].Tag)].dbName;
+                foreach (var key in new[] { Keys.Left, Keys.Up })
+                {
+                    first.Select();
+                    Application.DoEvents();
+                    Call(form, "DataEntryTextBox_KeyDown", form, new KeyEventArgs(key));
+                    Assert.Equal(before, fields[Convert.ToInt32(form.ActiveControl.Tag)].dbName);
+                }
+            }
+        }
+
         // Answers the message boxes that open, in turn, with the given buttons; returns how many were answered.
         static Func<int> AnswerMessageBoxes(params DialogResult[] answers)
         {
