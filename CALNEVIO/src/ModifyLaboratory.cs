@@ -48,6 +48,7 @@ namespace CALNEVIO
 
 		private bool _dataIsModified;
 		private string _originalConfigurationFile;
+		private string _loadedConfigurationFile;
 
 		// --- Dispose ---
 
@@ -720,6 +721,9 @@ namespace CALNEVIO
 			// Captured before the controls are filled, because filling them raises
 			// SelectedValueChanged and GetConfigFileName, which compare against this name.
 			_originalConfigurationFile = Globals.Laboratory.ConfigurationFile;
+			// Kept apart from the name above, which a new file name accepted in GetConfigFileName
+			// replaces, so that No on closing rereads the file the dialog opened with.
+			_loadedConfigurationFile = Globals.Laboratory.ConfigurationFile;
 			// Filling the text boxes raises TextChanged and sets the modified flag; it is cleared
 			// just below so opening and closing unchanged does not prompt.
 			DisplayConfiguration();
@@ -833,7 +837,7 @@ namespace CALNEVIO
 
 					case MsgBoxResult.No:
 						// Do not save the data, reset config to original config, and exit if a config is present
-						Globals.Laboratory.ConfigurationFile = _originalConfigurationFile;
+						Globals.Laboratory.ConfigurationFile = _loadedConfigurationFile;
 						// With no original file there is nothing to reread, and edits stay in the
 						// globals.
 						if (!string.IsNullOrEmpty(Globals.Laboratory.ConfigurationFile))

@@ -14,6 +14,7 @@ Friend Class frmLaboratoryConfiguration
 
 	Dim DataIsModified As Boolean
 	Dim m_OriginalConfigurationFile As String
+	Dim m_LoadedConfigurationFile As String
 	Dim m_IgnoreLaboratoryTypeClick As Boolean
 
     Private Sub DisplayConfiguration()
@@ -233,9 +234,11 @@ ErrHandler:
 
         Me.WindowState = FormWindowState.Normal
 
-        ' Kept so a No on close can restore it, and so GetConfigFileName can detect a change of
-        ' file.
+        ' Kept so GetConfigFileName can detect a change of file.
         m_OriginalConfigurationFile = Laboratory.ConfigurationFile
+        ' Kept apart from the name above, which a new file name accepted in GetConfigFileName
+        ' replaces, so that No on close rereads the file the form opened with.
+        m_LoadedConfigurationFile = Laboratory.ConfigurationFile
 
         'create temp database to hold laboratory data
         If Not CreateAccessFile(g_TemporaryFilesPath, g_TempFileCalnevioSession, False) Then
@@ -371,7 +374,7 @@ ErrHandler:
                 Case MsgBoxResult.No
                     ' Leave handlers write name, code and country into Laboratory before any save.
                     ' Re-reading the original file discards those in-memory edits.
-                    Laboratory.ConfigurationFile = m_OriginalConfigurationFile
+                    Laboratory.ConfigurationFile = m_LoadedConfigurationFile
                     If Laboratory.ConfigurationFile <> String.Empty Then
                         ReadConfigurationFile()
                     End If

@@ -579,6 +579,30 @@ namespace CSharp.Tests
             Assert.Equal(new[] { "h1", "cs", "oth" }, Globals.s_institutions.Skip(1).Select(i => i.Code));
         }
 
+        // ModifyLaboratory: a new laboratory code taken as a new configuration file, then the window closed
+        // without saving, leaves the laboratory as its own file has it
+        [Fact]
+        public void ClosingWithoutSavingAfterANewCodeKeepsTheOriginalLaboratory()
+        {
+            NewLaboratory();
+            modConfigurationRoutines.SaveConfigurationFile();
+            Reopen();
+            using (var form = new ModifyLaboratory())
+            {
+                form.Show();
+                form.LaboratoryCodeTextbox.Text = "H2";
+                AnswerMessageBoxes(System.Windows.Forms.DialogResult.OK); // create a new configuration file?
+                Handler(form, "txtLaboratoryCode_Leave");
+                AnswerMessageBoxes(System.Windows.Forms.DialogResult.No); // save the changes?
+                form.Close();
+                Assert.True(form.IsDisposed);
+            }
+            Assert.False(File.Exists(_dir + "LABESP.H2"));
+            Assert.Equal("LABESP.H1", Globals.Laboratory.ConfigurationFile);
+            Assert.Equal("H1", Globals.Laboratory.LaboratoryCode);
+            Assert.Equal("Hospital Uno", Globals.Laboratory.LaboratoryName);
+        }
+
         [Fact]
         public void InstitutionsAndDepartments()
         {
