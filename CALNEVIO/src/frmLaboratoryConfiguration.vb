@@ -709,8 +709,9 @@ ErrHandler:
         ' Name and code go into Laboratory at once, before any save.
         Laboratory.LaboratoryName = txtLaboratoryName.Text
         Laboratory.LaboratoryCode = txtLaboratoryCode.Text
-        ' Leaving the code box replaces the whole Institutions list with two entries: the
-        ' laboratory itself and "oth". Any other institutions are dropped.
+        ' Only an empty Institutions list gets two entries: the laboratory itself and "oth". A
+        ' list already configured in the locations editor is kept.
+        If Institutions IsNot Nothing AndAlso UBound(Institutions) > 0 Then Exit Sub
         ReDim Institutions(2)
         Institutions(1).Code = Trim(txtLaboratoryCode.Text)
         Institutions(1).Text = Trim(txtLaboratoryName.Text)
@@ -732,6 +733,7 @@ ErrHandler:
     Private Sub txtLaboratoryName_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtLaboratoryName.Leave
         Laboratory.LaboratoryName = txtLaboratoryName.Text
         Laboratory.LaboratoryCode = txtLaboratoryCode.Text
+        If Institutions IsNot Nothing AndAlso UBound(Institutions) > 0 Then Exit Sub
         ReDim Institutions(2)
         Institutions(1).Code = Trim(txtLaboratoryCode.Text)
         Institutions(1).Text = Trim(txtLaboratoryName.Text)
