@@ -59,6 +59,10 @@ namespace CALNEVIO
 					{
 						break;
 					}
+					if (Rule.UseOrOperator && CriteriaFoundInFile)
+					{
+						break;
+					}
 				}
 				// If an OR rule has any field present, it is kept without looking at its drug
 				// criteria.
