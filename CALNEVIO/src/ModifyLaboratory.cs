@@ -923,10 +923,10 @@ namespace CALNEVIO
 				if ((TorroTec.String_Ext.NullSafeUpperInvariant(_originalConfigurationFile) ?? "") != (TorroTec.String_Ext.NullSafeUpperInvariant(theConfigurationFileTempName) ?? ""))
 				{
 					// config file name has changed
-					if (modDatabaseTools.FileExists(Globals.ApplicationPath, theConfigurationFileTempName, true, ref found))
+					if (modDatabaseTools.FileExists(Globals.s_applicationConfigPath, theConfigurationFileTempName, true, ref found))
 					{
 						// config file with new name already exists overwrite
-						if (!TorroTec.FileHelper.ReplaceFile(Globals.ApplicationPath, theConfigurationFileTempName, true))
+						if (!TorroTec.FileHelper.ReplaceFile(Globals.s_applicationConfigPath, theConfigurationFileTempName, true))
 						{
 							ResetConfig(ref theConfigurationFileTempName);
 						}

@@ -635,8 +635,8 @@ ErrHandler:
 			If UCase(m_OriginalConfigurationFile) <> UCase(ConfigurationFileTempName) Then
 				' If the target file exists, the user must agree to replace it. Otherwise the
 				' country and code revert to the values held in Laboratory.
-				If FileExists(g_ApplicationPath, ConfigurationFileTempName, True, CheckCancelled) Then
-					If Not ReplaceFile(g_ApplicationPath, ConfigurationFileTempName, True) Then
+				If FileExists(g_ApplicationConfigPath, ConfigurationFileTempName, True, CheckCancelled) Then
+					If Not ReplaceFile(g_ApplicationConfigPath, ConfigurationFileTempName, True) Then
 						ResetConfig(ConfigurationFileTempName)
 					End If
                 ElseIf CheckCancelled Then

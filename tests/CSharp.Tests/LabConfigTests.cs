@@ -603,6 +603,49 @@ namespace CSharp.Tests
             Assert.Equal("Hospital Uno", Globals.Laboratory.LaboratoryName);
         }
 
+        // ModifyLaboratory: a laboratory code changed to that of another laboratory, whose configuration file is in
+        // the configuration folder (here not the program's own folder), asks whether to replace that file, and No
+        // puts the code back and keeps the file
+        [Fact]
+        public void CodeOfAnotherLaboratoryAsksToReplaceItsFileInTheConfigurationFolder()
+        {
+            NewLaboratory();
+            Globals.Laboratory.LaboratoryCode = "H2";
+            Globals.Laboratory.LaboratoryName = "Hospital Dos";
+            modConfigurationRoutines.SaveConfigurationFile();
+            NewLaboratory();
+            modConfigurationRoutines.SaveConfigurationFile();
+            Reopen();
+            // the first question is answered No where it asks yes or no (replace the file?), else Cancel
+            string answer = null;
+            var timer = new System.Windows.Forms.Timer { Interval = 100 };
+            timer.Tick += (s, e) =>
+            {
+                var box = System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>()
+                    .FirstOrDefault(f => f.Visible && f.GetType().Name == "MessageBoxForm");
+                var buttons = box?.Controls.OfType<System.Windows.Forms.Button>().ToList();
+                var button = buttons?.FirstOrDefault(b => b.Text.Replace("&", "") == "No") ?? buttons?.FirstOrDefault(b => b.Text.Replace("&", "") == "Cancel");
+                if (button == null) return;
+                timer.Stop();
+                answer = button.Text.Replace("&", "");
+                button.PerformClick();
+            };
+            using (var form = new ModifyLaboratory())
+            {
+                form.Show();
+                form.LaboratoryCodeTextbox.Text = "H2";
+                timer.Start();
+                Handler(form, "txtLaboratoryCode_Leave");
+                Assert.Equal("No", answer);
+                Assert.Equal("H1", form.LaboratoryCodeTextbox.Text);
+                AnswerMessageBoxes(System.Windows.Forms.DialogResult.No); // save the changes?
+                form.Close();
+            }
+            Globals.Laboratory.ConfigurationFile = "LABESP.H2";
+            Assert.True(modConfigurationRoutines.ReadConfigurationFile());
+            Assert.Equal("Hospital Dos", Globals.Laboratory.LaboratoryName);
+        }
+
         [Fact]
         public void InstitutionsAndDepartments()
         {
