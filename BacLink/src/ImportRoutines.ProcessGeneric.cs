@@ -16,6 +16,11 @@ namespace BacLink
         // result lines, kept from one line of a file to the next.
         private static string s_previousSpecimen = string.Empty;
         private static string s_previousIsolate = string.Empty;
+        // The levels of the records of the hierarchical formats, from the patient down to the
+        // isolate and its results.
+        private const int PatientLevel = 1;
+        private const int SpecimenLevel = 2;
+        private const int IsolateLevel = 3;
 
         private static void ProcessGeneric(ref bool cancelConversion, string dddd, bool checkquotes, ref bool newPatient, ref bool newSpecimen, ref bool firstIsolate, ref int previousLevelInHierarchy, ref int localdrugcount, ref string[] localvalue, ref string[] localvalue0, ref int locRecordTestMethod, ref string locRecordTestGuideline, OleDbDataReader accessReader, List<object> recordValues, bool recordhierarchy, int narmsExcludeFieldNumber, int narmsGenusFieldNumber, int narmsSpeciesFieldNumber, string parse, SQLiteCommand sqliteInsertCmd, long rowNumber = -1)
         {
@@ -203,7 +208,8 @@ namespace BacLink
                                     // gathered so far is closed before the name is overwritten;
                                     // the order matters because the save reads the current field
                                     // values.
-                                    CheckProcessIsolate(recordhierarchy, firstIsolate, ref newPatient, ref newSpecimen, ref localdrugcount, ref locRecordTestMethod, ref locRecordTestGuideline, ref cancelConversion, sqliteInsertCmd);
+                                    CheckProcessIsolate(recordhierarchy, firstIsolate, ref newPatient, ref newSpecimen, ref localdrugcount, ref locRecordTestMethod, ref locRecordTestGuideline, ref cancelConversion, sqliteInsertCmd, PatientLevel, previousLevelInHierarchy);
+                                    previousLevelInHierarchy = PatientLevel;
                                     Globals.BacLinkFields[Globals.FieldNumber.LastName].ImportField.CurrentLocalValue = localvalue[2];
                                     break;
                                 }
@@ -247,7 +253,8 @@ namespace BacLink
                                 {
                                     // A new organism closes the previous isolate first, and
                                     // clearing firstIsolate lets later boundaries save it.
-                                    CheckProcessIsolate(recordhierarchy, firstIsolate, ref newPatient, ref newSpecimen, ref localdrugcount, ref locRecordTestMethod, ref locRecordTestGuideline, ref cancelConversion, sqliteInsertCmd);
+                                    CheckProcessIsolate(recordhierarchy, firstIsolate, ref newPatient, ref newSpecimen, ref localdrugcount, ref locRecordTestMethod, ref locRecordTestGuideline, ref cancelConversion, sqliteInsertCmd, IsolateLevel, previousLevelInHierarchy);
+                                    previousLevelInHierarchy = IsolateLevel;
                                     firstIsolate = false;
                                     Globals.BacLinkFields[Globals.FieldNumber.Organism].ImportField.CurrentLocalValue = localvalue[2];
                                     break;
@@ -300,7 +307,8 @@ namespace BacLink
                             case "Exam.Code":
                             case "Analyse.Code":
                                 {
-                                    CheckProcessIsolate(recordhierarchy, firstIsolate, ref newPatient, ref newSpecimen, ref localdrugcount, ref locRecordTestMethod, ref locRecordTestGuideline, ref cancelConversion, sqliteInsertCmd);
+                                    CheckProcessIsolate(recordhierarchy, firstIsolate, ref newPatient, ref newSpecimen, ref localdrugcount, ref locRecordTestMethod, ref locRecordTestGuideline, ref cancelConversion, sqliteInsertCmd, SpecimenLevel, previousLevelInHierarchy);
+                                    previousLevelInHierarchy = SpecimenLevel;
                                     firstIsolate = false;
                                     Globals.BacLinkFields[Globals.FieldNumber.SpecimenNumber].ImportField.CurrentLocalValue = localvalue[2];
                                     break;
@@ -356,7 +364,8 @@ namespace BacLink
                         {
                             case "P":
                                 {
-                                    CheckProcessIsolate(recordhierarchy, firstIsolate, ref newPatient, ref newSpecimen, ref localdrugcount, ref locRecordTestMethod, ref locRecordTestGuideline, ref cancelConversion, sqliteInsertCmd);
+                                    CheckProcessIsolate(recordhierarchy, firstIsolate, ref newPatient, ref newSpecimen, ref localdrugcount, ref locRecordTestMethod, ref locRecordTestGuideline, ref cancelConversion, sqliteInsertCmd, PatientLevel, previousLevelInHierarchy);
+                                    previousLevelInHierarchy = PatientLevel;
                                     Globals.BacLinkFields[Globals.FieldNumber.PatientNumber].ImportField.CurrentLocalValue = localvalue[3];
                                     partCount = 0;
                                     // The sixth field is a "^"-separated name whose first and
@@ -381,7 +390,8 @@ namespace BacLink
                                     // the open isolate.
                                     if ((s_previousSpecimen ?? "") != (localvalue[3] ?? ""))
                                     {
-                                        CheckProcessIsolate(recordhierarchy, firstIsolate, ref newPatient, ref newSpecimen, ref localdrugcount, ref locRecordTestMethod, ref locRecordTestGuideline, ref cancelConversion, sqliteInsertCmd);
+                                        CheckProcessIsolate(recordhierarchy, firstIsolate, ref newPatient, ref newSpecimen, ref localdrugcount, ref locRecordTestMethod, ref locRecordTestGuideline, ref cancelConversion, sqliteInsertCmd, SpecimenLevel, previousLevelInHierarchy);
+                                        previousLevelInHierarchy = SpecimenLevel;
                                         firstIsolate = false;
                                         s_previousSpecimen = localvalue[3];
                                         partCount = 0;
@@ -502,7 +512,8 @@ namespace BacLink
                         {
                             case "P":
                                 {
-                                    CheckProcessIsolate(recordhierarchy, firstIsolate, ref newPatient, ref newSpecimen, ref localdrugcount, ref locRecordTestMethod, ref locRecordTestGuideline, ref cancelConversion, sqliteInsertCmd);
+                                    CheckProcessIsolate(recordhierarchy, firstIsolate, ref newPatient, ref newSpecimen, ref localdrugcount, ref locRecordTestMethod, ref locRecordTestGuideline, ref cancelConversion, sqliteInsertCmd, PatientLevel, previousLevelInHierarchy);
+                                    previousLevelInHierarchy = PatientLevel;
                                     Globals.BacLinkFields[Globals.FieldNumber.PatientNumber].ImportField.CurrentLocalValue = localvalue[3];
                                     Globals.BacLinkFields[Globals.FieldNumber.LastName].ImportField.CurrentLocalValue = localvalue[4];
                                     Globals.BacLinkFields[Globals.FieldNumber.FirstName].ImportField.CurrentLocalValue = localvalue[5];
@@ -516,7 +527,8 @@ namespace BacLink
 
                             case "B":
                                 {
-                                    CheckProcessIsolate(recordhierarchy, firstIsolate, ref newPatient, ref newSpecimen, ref localdrugcount, ref locRecordTestMethod, ref locRecordTestGuideline, ref cancelConversion, sqliteInsertCmd);
+                                    CheckProcessIsolate(recordhierarchy, firstIsolate, ref newPatient, ref newSpecimen, ref localdrugcount, ref locRecordTestMethod, ref locRecordTestGuideline, ref cancelConversion, sqliteInsertCmd, SpecimenLevel, previousLevelInHierarchy);
+                                    previousLevelInHierarchy = SpecimenLevel;
                                     Globals.BacLinkFields[Globals.FieldNumber.SpecimenNumber].ImportField.CurrentLocalValue = localvalue[3];
                                     Globals.BacLinkFields[Globals.FieldNumber.SpecimenType].ImportField.CurrentLocalValue = localvalue[8];
                                     Globals.BacLinkFields[Globals.FieldNumber.SpecimenTypeOriginal].ImportField.CurrentLocalValue = localvalue[8];
@@ -554,7 +566,8 @@ namespace BacLink
                                     // before it; one for the same isolate adds to it.
                                     if ((localvalue[3] ?? "") != (s_previousIsolate ?? ""))
                                     {
-                                        CheckProcessIsolate(recordhierarchy, firstIsolate, ref newPatient, ref newSpecimen, ref localdrugcount, ref locRecordTestMethod, ref locRecordTestGuideline, ref cancelConversion, sqliteInsertCmd);
+                                        CheckProcessIsolate(recordhierarchy, firstIsolate, ref newPatient, ref newSpecimen, ref localdrugcount, ref locRecordTestMethod, ref locRecordTestGuideline, ref cancelConversion, sqliteInsertCmd, IsolateLevel, previousLevelInHierarchy);
+                                        previousLevelInHierarchy = IsolateLevel;
                                         firstIsolate = false;
                                         s_previousIsolate = localvalue[3];
                                     }
@@ -602,8 +615,8 @@ namespace BacLink
 
                             case "M":
                                 {
-                                    // Setting the level to the isolate level has effect only
-                                    // through the caller's ref variable.
+                                    // A result belongs to the isolate level, so the next
+                                    // patient, specimen or isolate record closes the isolate.
                                     const int isolateLevel = 3;
 
                                     if (localdrugcount < Information.UBound(s_importAntibioticResults, 1))
@@ -717,18 +730,16 @@ namespace BacLink
             }
         }
 
-        private static void CheckProcessIsolate(bool recordhierarchy, bool firstIsolate, ref bool newPatient, ref bool newSpecimen, ref int localdrugcount, ref int locRecordTestMethod, ref string locRecordTestGuideline, ref bool cancelConversion, SQLiteCommand sqliteInsertCmd)
+        private static void CheckProcessIsolate(bool recordhierarchy, bool firstIsolate, ref bool newPatient, ref bool newSpecimen, ref int localdrugcount, ref int locRecordTestMethod, ref string locRecordTestGuideline, ref bool cancelConversion, SQLiteCommand sqliteInsertCmd, int localvalueLevelInHierarchy = 0, int previousLevelInHierarchy = 0)
         {
             // handles BacLink flow through arbitary levels and determines when current isolate can be exported (i.e. closed off)
             var isCulture = false;
-            int localvalueLevelInHierarchy = 0;
             var isolateNewPatient = false;
             var isolateNewSpecimen = false;
-            // This is a fresh local set to 0, and so is the level above, so "level <= previous
-            // level" is always true and the hierarchical branch closes the isolate whenever this
-            // is not the first isolate; the value that ProcessGeneric stores in
-            // previousLevelInHierarchy is never read here.
-            int previousLevelInHierarchy = 0;
+            // The isolate gathered so far is closed only by a record at its level or above (a
+            // patient, specimen or isolate record after isolate data, a patient record after a
+            // specimen record), not by the specimen and isolate records that follow their patient.
+            // Callers that give no levels (0 and 0) close it whenever it is not the first isolate.
             if (recordhierarchy)
             {
                 // The && binds tighter than the ||, so this reads "(same or higher level and not

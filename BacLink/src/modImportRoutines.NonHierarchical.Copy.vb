@@ -383,7 +383,8 @@ Partial Module modImportRoutines
     ''' </summary>
     Private Sub CheckProcessIsolate(RECORDHIERARCHY As Boolean, l_FirstIsolate As Boolean,
                             ByRef l_NewPatient As Boolean, ByRef l_NewSpecimen As Boolean,
-                            ByRef LOCALDRUGCOUNT As Integer, ByRef locRecordTestMethod As Integer, ByRef l_CancelConversion As Boolean, sqliteInsertCmd As SQLiteCommand)
+                            ByRef LOCALDRUGCOUNT As Integer, ByRef locRecordTestMethod As Integer, ByRef l_CancelConversion As Boolean, sqliteInsertCmd As SQLiteCommand,
+                            Optional l_LevelInHierarchy As Integer = 0, Optional l_PreviousLevelInHierarchy As Integer = 0)
 
         Dim LOCALFORCENEWSPEC = False
         Dim LOCALNEWORGANISM As Integer = 0
@@ -392,11 +393,13 @@ Partial Module modImportRoutines
         Dim LOCALORGCURRENT = 0
 
         ' With these locals as initialised, the isolate is flushed here only when l_FirstIsolate
-        ' is False.
+        ' is False and the record is at the level of the isolate gathered so far or above it, so
+        ' the specimen and isolate records that follow their patient do not close it. Callers
+        ' that give no levels (0 and 0) flush whenever l_FirstIsolate is False.
         If RECORDHIERARCHY Then
             'V5.0.0.6 if matching on onelinetables, either patient/organism changes then new isolate
 
-            If Not (LOCALNEWORGANISM > LOCALORGCURRENT OrElse l_FirstIsolate) OrElse LOCALFORCENEWSPEC Then
+            If l_LevelInHierarchy <= l_PreviousLevelInHierarchy AndAlso Not (LOCALNEWORGANISM > LOCALORGCURRENT OrElse l_FirstIsolate) OrElse LOCALFORCENEWSPEC Then
                 ImportProcessIsolate(LOCALNEWSPECSITE, LOCALSAMEORGSTOP, l_CancelConversion, sqliteInsertCmd)
                 LOCALDRUGCOUNT = 0
                 locRecordTestMethod = -1

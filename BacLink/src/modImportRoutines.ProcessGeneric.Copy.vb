@@ -6,6 +6,12 @@ Namespace BacLink
 Partial Module modImportRoutines
 #Region "Process Generic Method"
 
+    ' The levels of the records of the hierarchical formats, from the patient down to the isolate
+    ' and its results.
+    Private Const PatientLevel As Integer = 1
+    Private Const SpecimenLevel As Integer = 2
+    Private Const IsolateLevel As Integer = 3
+
     ''' <summary>
     ''' Maps one input record into the common layout. Standard formats go to
     ''' ProcessNonHierarchicalRecord whole. The Osiris, Sensititre and MicroScan formats send one
@@ -154,7 +160,8 @@ Partial Module modImportRoutines
                         ' name.
                         Case "Patient.Name", "Patient.Nom" 'PATIENT NAME
                             'this removes isolates to be linked with wrong patient
-                            CheckProcessIsolate(RECORDHIERARCHY, l_FirstIsolate, l_NewPatient, l_NewSpecimen, LOCALDRUGCOUNT, locRecordTestMethod, l_CancelConversion, sqliteInsertCmd)
+                            CheckProcessIsolate(RECORDHIERARCHY, l_FirstIsolate, l_NewPatient, l_NewSpecimen, LOCALDRUGCOUNT, locRecordTestMethod, l_CancelConversion, sqliteInsertCmd, PatientLevel, l_PreviousLevelInHierarchy)
+                            l_PreviousLevelInHierarchy = PatientLevel
                             g_BacLinkFields(g_FieldNumber.LastName).ImportField.CurrentLocalValue = LOCALVALUE(2)
                         Case "Patient.Code" 'PATIENT IDENTIFIER
                             g_BacLinkFields(g_FieldNumber.PatientNumber).ImportField.CurrentLocalValue = LOCALVALUE(2)
@@ -169,7 +176,8 @@ Partial Module modImportRoutines
                         Case "Isolated Microorganism.Microorganism", "Germe isolé.Germe" 'ORGANISM
                             ' A new organism line closes the pending isolate first. The same
                             ' applies to the Exam.Code line for a new specimen.
-                            CheckProcessIsolate(RECORDHIERARCHY, l_FirstIsolate, l_NewPatient, l_NewSpecimen, LOCALDRUGCOUNT, locRecordTestMethod, l_CancelConversion, sqliteInsertCmd)
+                            CheckProcessIsolate(RECORDHIERARCHY, l_FirstIsolate, l_NewPatient, l_NewSpecimen, LOCALDRUGCOUNT, locRecordTestMethod, l_CancelConversion, sqliteInsertCmd, IsolateLevel, l_PreviousLevelInHierarchy)
+                            l_PreviousLevelInHierarchy = IsolateLevel
                             l_FirstIsolate = False
                             g_BacLinkFields(g_FieldNumber.Organism).ImportField.CurrentLocalValue = LOCALVALUE(2)
                         Case "Plate Image.System ID" 'SYSTEM ID - never used
@@ -196,7 +204,8 @@ Partial Module modImportRoutines
                         Case "Antibiotic Result.Expert RIS", "Résultats des mesures.RIS expertisé" 'EXPERT RIS
                         Case "Antibiotic Result.Expert Comments", "Résultats des mesures.Commentaires du système expert" 'EXPERT COMMENTS
                         Case "Exam.Code", "Analyse.Code" 'PRELIMINARY ID
-                            CheckProcessIsolate(RECORDHIERARCHY, l_FirstIsolate, l_NewPatient, l_NewSpecimen, LOCALDRUGCOUNT, locRecordTestMethod, l_CancelConversion, sqliteInsertCmd)
+                            CheckProcessIsolate(RECORDHIERARCHY, l_FirstIsolate, l_NewPatient, l_NewSpecimen, LOCALDRUGCOUNT, locRecordTestMethod, l_CancelConversion, sqliteInsertCmd, SpecimenLevel, l_PreviousLevelInHierarchy)
+                            l_PreviousLevelInHierarchy = SpecimenLevel
                             l_FirstIsolate = False
                             g_BacLinkFields(g_FieldNumber.SpecimenNumber).ImportField.CurrentLocalValue = LOCALVALUE(2)
                         Case "Exam.Exam Date", "Analyse.Date d'analyse"":"
@@ -226,7 +235,8 @@ Partial Module modImportRoutines
                     Select Case Right(LOCALVALUE(1), 1)
                         Case "H", "L"
                         Case "P"
-                            CheckProcessIsolate(RECORDHIERARCHY, l_FirstIsolate, l_NewPatient, l_NewSpecimen, LOCALDRUGCOUNT, locRecordTestMethod, l_CancelConversion, sqliteInsertCmd)
+                            CheckProcessIsolate(RECORDHIERARCHY, l_FirstIsolate, l_NewPatient, l_NewSpecimen, LOCALDRUGCOUNT, locRecordTestMethod, l_CancelConversion, sqliteInsertCmd, PatientLevel, l_PreviousLevelInHierarchy)
+                            l_PreviousLevelInHierarchy = PatientLevel
                             g_BacLinkFields(g_FieldNumber.PatientNumber).ImportField.CurrentLocalValue = LOCALVALUE(3)
                             ' Field 6 is split on "^": component 1 is the last name and component
                             ' 2 the first name.
@@ -239,7 +249,8 @@ Partial Module modImportRoutines
                             With g_BaclinkConfig.ImportFile
                                 Dim l_TempDate As String
                                 If l_Specimen <> LOCALVALUE(3) Then
-                                    CheckProcessIsolate(RECORDHIERARCHY, l_FirstIsolate, l_NewPatient, l_NewSpecimen, LOCALDRUGCOUNT, locRecordTestMethod, l_CancelConversion, sqliteInsertCmd)
+                                    CheckProcessIsolate(RECORDHIERARCHY, l_FirstIsolate, l_NewPatient, l_NewSpecimen, LOCALDRUGCOUNT, locRecordTestMethod, l_CancelConversion, sqliteInsertCmd, SpecimenLevel, l_PreviousLevelInHierarchy)
+                                    l_PreviousLevelInHierarchy = SpecimenLevel
                                     l_FirstIsolate = False
                                     l_Specimen = LOCALVALUE(3)
                                     Misc.ParseDelimitedLine(l_Specimen, "^", CHECKQUOTES, 0, MYSTRING_ARRAY, 0, True)
@@ -325,7 +336,8 @@ Partial Module modImportRoutines
                         ' A P line starts a new patient, and a B line starts a new specimen. Each
                         ' one closes the pending isolate before its fields are replaced.
                         Case "P"
-                            CheckProcessIsolate(RECORDHIERARCHY, l_FirstIsolate, l_NewPatient, l_NewSpecimen, LOCALDRUGCOUNT, locRecordTestMethod, l_CancelConversion, sqliteInsertCmd)
+                            CheckProcessIsolate(RECORDHIERARCHY, l_FirstIsolate, l_NewPatient, l_NewSpecimen, LOCALDRUGCOUNT, locRecordTestMethod, l_CancelConversion, sqliteInsertCmd, PatientLevel, l_PreviousLevelInHierarchy)
+                            l_PreviousLevelInHierarchy = PatientLevel
                             g_BacLinkFields(g_FieldNumber.PatientNumber).ImportField.CurrentLocalValue = LOCALVALUE(3)
                             g_BacLinkFields(g_FieldNumber.LastName).ImportField.CurrentLocalValue = LOCALVALUE(4)
                             g_BacLinkFields(g_FieldNumber.FirstName).ImportField.CurrentLocalValue = LOCALVALUE(5)
@@ -335,7 +347,8 @@ Partial Module modImportRoutines
                             g_BacLinkFields(g_FieldNumber.Location).ImportField.CurrentLocalValue = LOCALVALUE(15)
                             g_BacLinkFields(g_FieldNumber.Department).ImportField.CurrentLocalValue = LOCALVALUE(17)
                         Case "B"
-                            CheckProcessIsolate(RECORDHIERARCHY, l_FirstIsolate, l_NewPatient, l_NewSpecimen, LOCALDRUGCOUNT, locRecordTestMethod, l_CancelConversion, sqliteInsertCmd)
+                            CheckProcessIsolate(RECORDHIERARCHY, l_FirstIsolate, l_NewPatient, l_NewSpecimen, LOCALDRUGCOUNT, locRecordTestMethod, l_CancelConversion, sqliteInsertCmd, SpecimenLevel, l_PreviousLevelInHierarchy)
+                            l_PreviousLevelInHierarchy = SpecimenLevel
                             g_BacLinkFields(g_FieldNumber.SpecimenNumber).ImportField.CurrentLocalValue = LOCALVALUE(3)
                             g_BacLinkFields(g_FieldNumber.SpecimenType).ImportField.CurrentLocalValue = LOCALVALUE(8)
                             ' The specimen location comes from field 21 only when that field is
@@ -358,7 +371,8 @@ Partial Module modImportRoutines
                         Case "F"
                         Case "R"
                             If LOCALVALUE(3) <> l_Isolate Then
-                                CheckProcessIsolate(RECORDHIERARCHY, l_FirstIsolate, l_NewPatient, l_NewSpecimen, LOCALDRUGCOUNT, locRecordTestMethod, l_CancelConversion, sqliteInsertCmd)
+                                CheckProcessIsolate(RECORDHIERARCHY, l_FirstIsolate, l_NewPatient, l_NewSpecimen, LOCALDRUGCOUNT, locRecordTestMethod, l_CancelConversion, sqliteInsertCmd, IsolateLevel, l_PreviousLevelInHierarchy)
+                                l_PreviousLevelInHierarchy = IsolateLevel
                                 l_FirstIsolate = False
                                 l_Isolate = LOCALVALUE(3)
                             End If

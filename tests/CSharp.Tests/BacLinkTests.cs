@@ -231,10 +231,9 @@ namespace CSharp.Tests
             Assert.Equal(new[] { "12", "3m", "15d" }, ReadIsolates(dir + "out.sqlite").Rows.Cast<System.Data.DataRow>().Select(r => (string)r["AGE"]));
         }
 
-        // A Sensititre interface file closed by its terminator line "L|1|N": the terminator
-        // carries nothing, so the isolate of the file comes out with its MIC result.
-        [Fact]
-        public void SensititreTerminatorLineKeepsTheIsolate()
+        // A Sensititre interface format whose organism and antibiotic dictionaries name E.COLI
+        // and AMP.
+        private static string SensititreFormat()
         {
             string dir = Path.Combine(Path.GetTempPath(), "baclink" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
             Directory.CreateDirectory(dir);
@@ -268,6 +267,15 @@ namespace CSharp.Tests
             config.AntibioticDictionary.DictFileName = "CodeDict_Antibiotic_LAB.txt";
             File.WriteAllText(dir + "CodeDict_Antibiotic_LAB.txt", "LOCAL ANTIBIOTIC CODE\tCALNEVIO ANTIBIOTIC CODE\tANTIBIOTIC NAME\r\nAMP\tAMP\tAmpicillin\r\n");
             Assert.True(BacLinkConfigurationLibrary.SaveConfigurationFile(config, Globals.BacLinkFields, Globals.Criteria, Globals.ImportFileDrugs, dir + Globals.ValidEntriesTempFile), "saved");
+            return dir;
+        }
+
+        // A Sensititre interface file closed by its terminator line "L|1|N": the terminator
+        // carries nothing, so the isolate of the file comes out with its MIC result.
+        [Fact]
+        public void SensititreTerminatorLineKeepsTheIsolate()
+        {
+            string dir = SensititreFormat();
             // The order line holds the date in part 7 of field 5, the specimen type, location
             // and department in fields 16, 28 and 30.
             File.WriteAllText(dir + "lab.txt", "H|\\^&|||SENSITITRE\r\nP|1|P1|||DOE^JOHN|||M\r\n"
@@ -281,6 +289,29 @@ namespace CSharp.Tests
             Assert.Equal("P1", isolate["PATIENT_ID"]);
             Assert.Equal("eco", isolate["ORGANISM"]);
             Assert.Equal("8", isolate["AMP_NM"]);
+        }
+
+        // A Sensititre interface file of two patients, each with one order, its organism and one
+        // MIC result: the records of the second patient belong to one isolate, so the file gives
+        // two isolates and no third one without organism or result.
+        [Fact]
+        public void SensititreSecondPatientGivesOneIsolate()
+        {
+            string dir = SensititreFormat();
+            File.WriteAllText(dir + "lab.txt", "H|\\^&|||SENSITITRE\r\nP|1|P1|||DOE^JOHN|||M\r\n"
+                + "O|1|S1||^^^^^^20240305|||||||||||URINE||||||||||||W1||MED\r\n"
+                + "C|1|I|PRELIMID^^E.COLI|G\r\nR|1|^^^^AMP^^MIC|8|ug/ml\r\n"
+                + "P|2|P2|||ROE^JANE|||F\r\n"
+                + "O|1|S2||^^^^^^20240306|||||||||||BLOOD||||||||||||W2||MED\r\n"
+                + "C|1|I|PRELIMID^^E.COLI|G\r\nR|1|^^^^AMP^^MIC|16|ug/ml\r\nL|1|N\r\n");
+
+            var args = new System.ComponentModel.DoWorkEventArgs(new AnalysisLaunchOptions(dir + "lab.txt", string.Empty, dir + "out.sqlite", null));
+            ImportRoutines.BeginImport(null, args);
+
+            var isolates = ReadIsolates(dir + "out.sqlite").Rows.Cast<System.Data.DataRow>().ToList();
+            Assert.Equal(new[] { "P1", "P2" }, isolates.Select(r => r["PATIENT_ID"] as string));
+            Assert.Equal(new[] { "eco", "eco" }, isolates.Select(r => r["ORGANISM"] as string));
+            Assert.Equal(new[] { "8", "16" }, isolates.Select(r => r["AMP_NM"] as string));
         }
 
         // A data filter on the organism whose item holds asterisks: a lone "*" keeps every
