@@ -462,7 +462,7 @@ namespace BacLink
             Frame2.PerformLayout();
             Frame1.ResumeLayout(false);
             Load += new System.EventHandler(ConfigurationMainScreen_Load);
-            FormClosed += new FormClosedEventHandler(ConfigurationMainScreen_FormClosed);
+            FormClosing += new FormClosingEventHandler(ConfigurationMainScreen_FormClosing);
             ResumeLayout(false);
         }
 
@@ -680,7 +680,7 @@ namespace BacLink
             }
         }
 
-        private void ConfigurationMainScreen_FormClosed(object eventSender, FormClosedEventArgs eventArgs)
+        private void ConfigurationMainScreen_FormClosing(object eventSender, FormClosingEventArgs eventArgs)
         {
             {
                 // sets bits that are displayed on the screen.
@@ -702,6 +702,8 @@ namespace BacLink
                 {
                     case MsgBoxResult.Cancel: // Cancel
                         {
+                            // The screen stays open with the changes on it.
+                            eventArgs.Cancel = true;
                             return;
                         }
 
@@ -897,7 +899,7 @@ namespace BacLink
                 }
             }
 
-            // Close raises FormClosed, which copies the same values again and asks about unsaved
+            // Close raises FormClosing, which copies the same values again and asks about unsaved
             // changes.
             Close();
         }

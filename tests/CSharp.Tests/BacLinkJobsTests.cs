@@ -237,6 +237,43 @@ namespace CSharp.Tests
             }
         }
 
+        // Closing the format screen with an unsaved change asks whether to save it: Cancel keeps
+        // the screen open with the change on it; No then closes it without saving.
+        [Fact]
+        public void CancelAtTheSavePromptKeepsTheFormatScreenOpen()
+        {
+            string dir = NewFolder();
+            SaveFormat(dir, "a.cfg", "Alpha");
+            Globals.BaclinkConfig.ConfigurationFileName = "a.cfg";
+            using (var main = new BacLinkMainForm())
+            {
+                Assert.NotEqual(IntPtr.Zero, main.ConfigurationsListView.Handle);
+                Call(main, "UpdateConfigList");
+                Call(main, "OnChange");
+                AnswerDialogs(() => Call(main, "EditFormatButton_Click"), new Dictionary<string, Action<Form>>
+                {
+                    ["ConfigurationMainScreen"] = f =>
+                    {
+                        var screen = (ConfigurationMainScreen)f;
+                        screen.LaboratoryNameTextBox.Text = "Gamma";
+                        var asked = AnswerDialogs(() => screen.Close(), new Dictionary<string, Action<Form>>
+                        {
+                            ["MessageBoxForm"] = box => AllControls(box).OfType<Button>().Single(b => b.Text.Replace("&", "") == "Cancel").PerformClick()
+                        });
+                        Assert.Single(asked);
+                        Assert.True(screen.Visible, "still open after Cancel");
+                        Assert.Equal("Gamma", screen.LaboratoryNameTextBox.Text);
+                        AnswerDialogs(() => screen.Close(), new Dictionary<string, Action<Form>>
+                        {
+                            ["MessageBoxForm"] = box => AllControls(box).OfType<Button>().Single(b => b.Text.Replace("&", "") == "No").PerformClick()
+                        });
+                        Assert.False(screen.Visible, "closed after No");
+                    }
+                });
+            }
+            Assert.Contains("Alpha", File.ReadAllText(dir + "a.cfg"));
+        }
+
         // A format of tab-delimited files (patient, date, organism, ampicillin disk zone) whose
         // organism E.COLI the laboratory's dictionary names.
         private static string SaveConversionFormat()
