@@ -314,6 +314,9 @@ ErrorHandler:
                         fldLanguage = .CreateField("English", DAO.DataTypeEnum.dbText, 255)
                         fldLanguage.AllowZeroLength = True
                         .Fields.Append(fldLanguage)
+                        fldLanguage = .CreateField("Translation", DAO.DataTypeEnum.dbText, 255)
+                        fldLanguage.AllowZeroLength = True
+                        .Fields.Append(fldLanguage)
                     Case 1
                         fldLanguage = .CreateField("Code 1", DAO.DataTypeEnum.dbText, 2)
                         fldLanguage.AllowZeroLength = True
@@ -374,6 +377,7 @@ ErrorHandler:
                             Language_Long = strTranslatedString
                         End If
                         .Fields(0).Value = strTranslatedString
+                        .Fields(1).Value = Language_Long
                     Case 1
                         ' Fields 2 and 3 hold the English code and name, and language n has its
                         ' code in field 2n and its name in field 2n + 1. With AlternateLanguage =

@@ -1,11 +1,11 @@
 Imports CALNEVIO
 
 ' TranslationEditor, the antibiotics list (2): the English phrases of the list file are shown read-only, in the
-' file's order, under its header line.
+' file's order, under its header line, each beside its translation.
 Public Class TranslationEditorTests
 
     <Fact>
-    Public Sub Load_ListsTheEnglishPhrasesOfTheListFileInItsOrder()
+    Public Sub Load_ListsTheEnglishPhrasesOfTheListFileInItsOrder_EachBesideItsTranslation()
         Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "vbtranslate_" & Guid.NewGuid().ToString("N")) & IO.Path.DirectorySeparatorChar
         IO.Directory.CreateDirectory(folder)
         Try
@@ -19,6 +19,9 @@ Public Class TranslationEditorTests
                 Assert.Equal("Amikacin", grid.Rows(0).Cells(0).Value)
                 Assert.Equal("Ampicillin", grid.Rows(1).Cells(0).Value)
                 Assert.True(grid.Columns(0).ReadOnly)
+                Assert.Equal(2, grid.Columns.Count)
+                Assert.Equal("Amikacine", grid.Rows(0).Cells(1).Value)
+                Assert.Equal("Ampicilline", grid.Rows(1).Cells(1).Value)
             End Using
         Finally
             IO.Directory.Delete(folder, True)
