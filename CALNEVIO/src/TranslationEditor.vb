@@ -111,7 +111,7 @@ ErrorHandler:
             ' List 1 lays columns out in pairs, with a centred code column then a text column.
             ' With a form 1200 wide, codes get 300 and texts 400.
             If locTranslationList = 1 Then
-                For i = 0 To .Columns.Count - 1
+                For i = 0 To .Columns.Count \ 2 - 1
                     .Columns(i * 2).Width = Me.Width / 4
                     .Columns(i * 2).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
                     .Columns(i * 2 + 1).Width = Me.Width / 3
@@ -325,6 +325,9 @@ ErrorHandler:
                         fldLanguage.AllowZeroLength = True
                         .Fields.Append(fldLanguage)
                         fldLanguage = .CreateField("Code 2", DAO.DataTypeEnum.dbText, 2)
+                        fldLanguage.AllowZeroLength = True
+                        .Fields.Append(fldLanguage)
+                        fldLanguage = .CreateField("Translation", DAO.DataTypeEnum.dbText, 40)
                         fldLanguage.AllowZeroLength = True
                         .Fields.Append(fldLanguage)
                 End Select
