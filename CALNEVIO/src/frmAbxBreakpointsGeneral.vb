@@ -305,8 +305,10 @@ HandleError:
                                         ' and goes to Cmd_Error.
                                         s_labDrugs(i).LowBreakpointDefault = CShort(Val($"{.Fields("R").Value}")) + 1
                                         If s_labDrugs(i).LowBreakpointDefault = 1 Then s_labDrugs(i).LowBreakpointDefault = 0
-                                        ' Stored high is S-1, e.g. S>=18 gives 17.
+                                        ' Stored high is S-1, e.g. S>=18 gives 17. An empty S gives
+                                        ' -1, which is held at 0, as CellLeave does.
                                         s_labDrugs(i).HighBreakpointDefault = CShort(Val($"{.Fields("S").Value}")) - 1
+                                        If s_labDrugs(i).HighBreakpointDefault = -1 Then s_labDrugs(i).HighBreakpointDefault = 0
                                     Case 1
                                         ' Val stops at a comma, so commas are turned into periods
                                         ' to read "0,5" as 0.5 and not 0.

@@ -1,7 +1,7 @@
 Imports CALNEVIO
 
 ' frmAbxBreakpointsGeneral, disk diffusion: the grid shows R <= low - 1 and S >= high + 1 of the zone
-' antibiotics only, and OK stores the edited R and S back as low = R + 1 and high = S - 1.
+' antibiotics only, and OK stores the edited R and S back as low = R + 1 and high = S - 1 (an empty cell as 0).
 Public Class AbxBreakpointsGeneralTests
 
     Private Shared Function Drug(ByVal name As String, ByVal method As Drug.TestCodes, ByVal low As Single, ByVal high As Single) As Drug
@@ -32,6 +32,21 @@ Public Class AbxBreakpointsGeneralTests
         Assert.Equal(13.0!, Globals.s_labDrugs(2).LowBreakpointDefault)
         Assert.Equal(19.0!, Globals.s_labDrugs(2).HighBreakpointDefault)
         Assert.Equal(8.0!, Globals.s_labDrugs(1).LowBreakpointDefault)
+    End Sub
+
+    <Fact>
+    Public Sub Ok_StoresAnEmptyZoneSusceptibleCellAsNoHighBreakpoint()
+        Globals.s_labDrugs = {New Drug(), Drug("Cefoxitin", TorroTec.Drug.TestCodes.Zone, 15, 17)}
+        Globals.s_mic = {0, 1, 1}
+        Using form As New frmAbxBreakpointsGeneral()
+            form.LoadGeneralBreakpointsForm(0)
+            form.Show()
+            Assert.Equal("18", form.DataGridView1.Rows(0).Cells(3).Value)
+            form.DataGridView1.Rows(0).Cells(3).Value = String.Empty
+            form.cmdAction(0).PerformClick()
+        End Using
+        Assert.Equal(15.0!, Globals.s_labDrugs(1).LowBreakpointDefault)
+        Assert.Equal(0.0!, Globals.s_labDrugs(1).HighBreakpointDefault)
     End Sub
 
     <Fact>
