@@ -318,7 +318,21 @@ ErrHandler:
 
   Private Sub ReadPanelsFromGrid(ByRef TheCurrentPanelNumber As Integer, ByRef TheDrugPanels(,) As Integer, ByRef TheDrugPanelsSelective(,) As Integer)
 
+    Dim aRow As DataRow
+    Dim i As Integer
+
     ConvertDataTableToDAORS(m_Table, m_rstGridList)
+
+    ' A ticked column of a row (3, 4 or 5) gives the drug's code 0, 1 or 2, as LoadDrugPanel reads
+    ' it, and one ticked beside the box of the stored code wins; column 1 holds the lab drug number.
+    For Each aRow In m_Table.Rows
+      For i = 3 To 5
+        If Not IsDBNull(aRow(i)) AndAlso CBool(aRow(i)) AndAlso TheDrugPanelsSelective(TheCurrentPanelNumber, aRow(1)) <> i - 3 Then
+          TheDrugPanelsSelective(TheCurrentPanelNumber, aRow(1)) = i - 3
+          Exit For
+        End If
+      Next i
+    Next aRow
 
   End Sub
 
@@ -338,6 +352,8 @@ ErrHandler:
 
   Private Sub cmbAntibioticPanel_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmbAntibioticPanel.SelectedIndexChanged
 
+    ' The grid of the panel shown so far is stored before it is cleared for the next one.
+    ReadPanelsFromGrid(m_CurrentPanelNumber, m_DrugPanels, m_DrugPanelsSelective)
     ' Each combo position maps to the panel number recorded when its name was added in LoadForm.
     m_CurrentPanelNumber = m_ComboPanelNumbers(cmbAntibioticPanel.SelectedIndex)
     LoadDrugPanel(m_CurrentPanelNumber, m_DrugPanels, m_DrugPanelsSelective)
