@@ -73,6 +73,10 @@ Friend Class frmBrowseAlertRules
 			Next 
 		Next i
 		
+		' The dialog is used here; its Cancel button sets m_Cancel, which goes back to the caller.
+		Me.ShowDialog()
+		IfCancel = m_Cancel
+		
 ErrorHandlerExit: 
 		
         cd = False
