@@ -401,6 +401,10 @@ namespace TorroTec
 
                 // Reused output for TryToInvariantDecimal across all cells.
                 decimal val = new decimal();
+                // The workbook's cell formats and custom number formats, read once, tell the
+                // cells with a date format apart.
+                var cellFormats = wbPart.WorkbookStylesPart?.Stylesheet?.CellFormats?.Elements<CellFormat>().ToList() ?? new List<CellFormat>();
+                var numberingFormats = wbPart.WorkbookStylesPart?.Stylesheet?.NumberingFormats?.Elements<NumberingFormat>().ToList() ?? new List<NumberingFormat>();
 
                 // Unlike GetColumnNames this loads the whole worksheet DOM, so large sheets are
                 // held fully in memory.
@@ -442,12 +446,12 @@ namespace TorroTec
                                     // e.g. 44197.5 gives 2021-01-01. Other fractional numbers,
                                     // such as prices, and whole numbers such as 44197 stay as
                                     // plain text.
-                                    var fmtId = c.StyleIndex == null ? 0U : wbPart.WorkbookStylesPart?.Stylesheet?.CellFormats?.Elements<CellFormat>().ElementAtOrDefault((int)c.StyleIndex.Value)?.NumberFormatId?.Value ?? 0U;
-                                    var fmtCode = wbPart.WorkbookStylesPart?.Stylesheet?.NumberingFormats?.Elements<NumberingFormat>().FirstOrDefault(f => f.NumberFormatId?.Value == fmtId)?.FormatCode?.Value ?? string.Empty;
-                                    var isDateFormat = (fmtId >= 14 && fmtId <= 17) || fmtId == 22 || Regex.IsMatch(Regex.Replace(fmtCode, "\"[^\"]*\"|\\[[^\\]]*\\]", string.Empty), "[dy]", RegexOptions.IgnoreCase);
-                                    if (isDateFormat && decimalRegex.IsMatch(val2))
+                                    if (decimalRegex.IsMatch(val2))
                                     {
-                                        if (val2.TryToInvariantDecimal(ref val))
+                                        var fmtId = c.StyleIndex == null ? 0U : cellFormats.ElementAtOrDefault((int)c.StyleIndex.Value)?.NumberFormatId?.Value ?? 0U;
+                                        var fmtCode = numberingFormats.FirstOrDefault(f => f.NumberFormatId?.Value == fmtId)?.FormatCode?.Value ?? string.Empty;
+                                        var isDateFormat = (fmtId >= 14 && fmtId <= 17) || fmtId == 22 || Regex.IsMatch(Regex.Replace(fmtCode, "\"[^\"]*\"|\\[[^\\]]*\\]", string.Empty), "[dy]", RegexOptions.IgnoreCase);
+                                        if (isDateFormat && val2.TryToInvariantDecimal(ref val))
                                         {
                                             var dt = DateTime.FromOADate((double)val);
                                             rw[match[cr]] = dt.ToInvarientString("yyyy-MM-dd");
