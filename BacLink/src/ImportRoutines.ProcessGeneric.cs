@@ -615,10 +615,6 @@ namespace BacLink
 
                             case "M":
                                 {
-                                    // A result belongs to the isolate level, so the next
-                                    // patient, specimen or isolate record closes the isolate.
-                                    const int isolateLevel = 3;
-
                                     if (localdrugcount < Information.UBound(s_importAntibioticResults, 1))
                                     {
                                         localdrugcount = localdrugcount + 1;
@@ -644,7 +640,9 @@ namespace BacLink
                                         s_importAntibioticResults[localdrugcount].ResultTestMethod = ((int)MethodTypes.MIC).ToString();
                                     }
 
-                                    previousLevelInHierarchy = isolateLevel;
+                                    // A result belongs to the isolate level, so the next
+                                    // patient, specimen or isolate record closes the isolate.
+                                    previousLevelInHierarchy = IsolateLevel;
                                     break;
                                 }
                         }

@@ -400,8 +400,6 @@ Partial Module modImportRoutines
                                     End If
                             End Select
                         Case "M"
-                            Dim locFinalComCount As Integer
-                            locFinalComCount = 3
                             If LOCALDRUGCOUNT < UBound(m_ImportAntibioticResults) Then
                                 LOCALDRUGCOUNT += 1
                                 ' Drug codes from M records are upper-cased before they are
@@ -422,9 +420,9 @@ Partial Module modImportRoutines
                                 m_ImportAntibioticResults(LOCALDRUGCOUNT).ResultTestMethod = 1
 
                             End If
-                            ' The hierarchy level is set to 3 after every M record, even when the
-                            ' drug table was already full.
-                            l_PreviousLevelInHierarchy = locFinalComCount
+                            ' The hierarchy level is set to the isolate level after every M record,
+                            ' even when the drug table was already full.
+                            l_PreviousLevelInHierarchy = IsolateLevel
                     End Select
 
             End Select
