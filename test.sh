@@ -4,7 +4,8 @@ set -euo pipefail
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
 # libgdiplus now and then ends a run with a double free when fonts are freed; without gdb
-# backtraces Mono's crash report does not hang, and such a run is tried once more below
+# backtraces Mono's crash report does not hang; a run that wrote its whole report before such a
+# crash keeps the report's result, and any other run ended by a signal is tried once more below
 export MONO_DEBUG=no-gdb-backtrace
 dotnet build CALNEVIO.sln -nologo -v:q -clp:NoSummary
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
@@ -18,7 +19,13 @@ for dll in tests/*/bin/*/Debug/*.Tests.dll; do
   [ -z "${DISPLAY:-}" ] && command -v xvfb-run >/dev/null && xvfb=(xvfb-run -a)
   for try in 1 2; do
     rc=0
-    "${xvfb[@]}" timeout -s KILL 1800 mono "$runner" "$dll" -noappdomain -parallel none | tee "$log.try" || rc=${PIPESTATUS[0]}
+    rm -f "$log.xml"
+    "${xvfb[@]}" timeout -s KILL 1800 mono "$runner" "$dll" -noappdomain -parallel none -xml "$log.xml" | tee "$log.try" || rc=${PIPESTATUS[0]}
+    if [ "$rc" -ge 128 ] && grep -q '</assemblies>' "$log.xml" 2>/dev/null; then
+      echo "test run ended by a signal (exit $rc) after its report was written"
+      rc=0
+      grep -qE '(failed|errors)="[1-9]' "$log.xml" && rc=1
+    fi
     [ "$rc" -lt 128 ] && break
     echo "test run ended by a signal (exit $rc), trying once more"
   done
