@@ -719,6 +719,9 @@ namespace BacLink
                                 SaveConfig(false);
                             }
 
+                            // A save that was cancelled in the file dialog, or failed, keeps the
+                            // screen open with the changes on it.
+                            eventArgs.Cancel = _configChanges;
                             break;
                         }
                 }

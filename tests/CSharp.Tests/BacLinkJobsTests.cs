@@ -237,8 +237,9 @@ namespace CSharp.Tests
             }
         }
 
-        // Closing the format screen with an unsaved change asks whether to save it: Cancel keeps
-        // the screen open with the change on it; No then closes it without saving.
+        // Closing the format screen with an unsaved change asks whether to save it: Cancel, or Yes
+        // and then Cancel in the file dialog, keeps the screen open with the change on it; No then
+        // closes it without saving.
         [Fact]
         public void CancelAtTheSavePromptKeepsTheFormatScreenOpen()
         {
@@ -263,6 +264,15 @@ namespace CSharp.Tests
                         Assert.Single(asked);
                         Assert.True(screen.Visible, "still open after Cancel");
                         Assert.Equal("Gamma", screen.LaboratoryNameTextBox.Text);
+                        // Yes without a file name yet opens the file dialog; cancelling it saves nothing
+                        Globals.BaclinkConfig.ConfigurationFileName = "";
+                        asked = AnswerDialogs(() => screen.Close(), new Dictionary<string, Action<Form>>
+                        {
+                            ["MessageBoxForm"] = box => AllControls(box).OfType<Button>().Single(b => b.Text.Replace("&", "") == "Yes").PerformClick(),
+                            ["DialogForm"] = dialog => AllControls(dialog).OfType<Button>().Single(b => b.Text.Replace("&", "") == "Cancel").PerformClick()
+                        });
+                        Assert.Equal(2, asked.Count);
+                        Assert.True(screen.Visible, "still open after a cancelled Save As");
                         AnswerDialogs(() => screen.Close(), new Dictionary<string, Action<Form>>
                         {
                             ["MessageBoxForm"] = box => AllControls(box).OfType<Button>().Single(b => b.Text.Replace("&", "") == "No").PerformClick()
