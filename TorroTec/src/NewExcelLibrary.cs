@@ -401,10 +401,15 @@ namespace TorroTec
 
                 // Reused output for TryToInvariantDecimal across all cells.
                 decimal val = new decimal();
-                // The workbook's cell formats and custom number formats, read once, tell the
-                // cells with a date format apart.
-                var cellFormats = wbPart.WorkbookStylesPart?.Stylesheet?.CellFormats?.Elements<CellFormat>().ToList() ?? new List<CellFormat>();
+                // Which of the workbook's cell formats have a date number format (built-in 14-17
+                // and 22, or a custom format with a day or year part), worked out once per sheet.
                 var numberingFormats = wbPart.WorkbookStylesPart?.Stylesheet?.NumberingFormats?.Elements<NumberingFormat>().ToList() ?? new List<NumberingFormat>();
+                var dateCellFormats = (wbPart.WorkbookStylesPart?.Stylesheet?.CellFormats?.Elements<CellFormat>() ?? Enumerable.Empty<CellFormat>()).Select(f =>
+                {
+                    var fmtId = f.NumberFormatId?.Value ?? 0U;
+                    var fmtCode = numberingFormats.FirstOrDefault(n => n.NumberFormatId?.Value == fmtId)?.FormatCode?.Value ?? string.Empty;
+                    return (fmtId >= 14 && fmtId <= 17) || fmtId == 22 || Regex.IsMatch(Regex.Replace(fmtCode, "\"[^\"]*\"|\\[[^\\]]*\\]", string.Empty), "[dy]", RegexOptions.IgnoreCase);
+                }).ToList();
 
                 // Unlike GetColumnNames this loads the whole worksheet DOM, so large sheets are
                 // held fully in memory.
@@ -441,16 +446,12 @@ namespace TorroTec
                                     var val2 = c.InnerText;
 
                                     // Untyped values with a decimal point whose cell has a date
-                                    // number format (built-in 14-17 and 22, or a custom format
-                                    // with a day or year part) are read as OLE Automation dates,
-                                    // e.g. 44197.5 gives 2021-01-01. Other fractional numbers,
-                                    // such as prices, and whole numbers such as 44197 stay as
-                                    // plain text.
+                                    // number format are read as OLE Automation dates, e.g. 44197.5
+                                    // gives 2021-01-01. Other fractional numbers, such as prices,
+                                    // and whole numbers such as 44197 stay as plain text.
                                     if (decimalRegex.IsMatch(val2))
                                     {
-                                        var fmtId = c.StyleIndex == null ? 0U : cellFormats.ElementAtOrDefault((int)c.StyleIndex.Value)?.NumberFormatId?.Value ?? 0U;
-                                        var fmtCode = numberingFormats.FirstOrDefault(f => f.NumberFormatId?.Value == fmtId)?.FormatCode?.Value ?? string.Empty;
-                                        var isDateFormat = (fmtId >= 14 && fmtId <= 17) || fmtId == 22 || Regex.IsMatch(Regex.Replace(fmtCode, "\"[^\"]*\"|\\[[^\\]]*\\]", string.Empty), "[dy]", RegexOptions.IgnoreCase);
+                                        var isDateFormat = c.StyleIndex != null && dateCellFormats.ElementAtOrDefault((int)c.StyleIndex.Value);
                                         if (isDateFormat && val2.TryToInvariantDecimal(ref val))
                                         {
                                             var dt = DateTime.FromOADate((double)val);
