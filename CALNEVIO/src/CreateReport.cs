@@ -952,6 +952,11 @@ namespace CALNEVIO
 
 				case 1:
 					{
+						if (theSelectedReportIndex < 0)
+						{
+							return;
+						}
+
 						if (Interaction.MsgBox(lstReportComponents.Text + "\r\r" + Resources.DoYouWantToDeleteThisMacro, MsgBoxStyle.OkCancel | MsgBoxStyle.Critical | MsgBoxStyle.Question | MsgBoxStyle.DefaultButton2) != MsgBoxResult.Ok)
 						{
 							return;

@@ -328,7 +328,8 @@ namespace CSharp.Tests
 
         // Edit report (CreateReport): the report's components are listed with the names read from
         // them: its macro's name, its sub-report's name, and a macro that is not there; the macros
-        // of its folder it may add are listed by their names too.
+        // of its folder it may add are listed by their names too. Delete with none of them selected
+        // deletes no file.
         [Fact]
         public void ReportEditorListsTheComponentsByTheirNames()
         {
@@ -343,6 +344,16 @@ namespace CSharp.Tests
                 Assert.Equal(new[] { "Macro: Resistant E. coli", "Report: Monthly", "(missing.mcr) - " + TorroTec.TorroTec_Resources.Resources.ThisIsNotAValidMacroFile },
                     editor.lstReportComponentsSelected.Items.Cast<object>().Select(item => item.ToString()));
                 Assert.Contains("Resistant E. coli", editor.lstReportComponents.Items.Cast<object>().Select(item => item.ToString()));
+
+                editor.lstReportComponents.ClearSelected();
+                // a question asked is answered OK
+                var timer = new System.Windows.Forms.Timer { Interval = 100 };
+                timer.Tick += (s, e) => System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().FirstOrDefault(f => f.Visible && f.GetType().Name == "MessageBoxForm")?
+                    .Controls.OfType<System.Windows.Forms.Button>().FirstOrDefault(b => b.Text.Replace("&", "") == "OK")?.PerformClick();
+                timer.Start();
+                editor.DeleteButton.PerformClick();
+                timer.Stop();
+                Assert.True(File.Exists(Folder + "resistant.mcr"));
             }
         }
 
