@@ -486,7 +486,8 @@ namespace CSharp.Tests
         }
 
         // Two data files combine into one holding both isolates; protected, the patient number is
-        // replaced (it is one of the laboratory's encrypted fields) and the organism kept.
+        // replaced (it is one of the laboratory's encrypted fields) and the organism kept. In batch
+        // mode a file whose field has another type is left out without a message.
         [Fact]
         public void CombineAndProtectDataFiles()
         {
@@ -502,6 +503,21 @@ namespace CSharp.Tests
             Assert.NotEqual("P1", row[0]);
             Assert.NotEqual("", row[0]);
             Assert.Equal("eco", row[1]);
+
+            string numeric = dir + "C.sqlite";
+            using (var connection = new System.Data.SQLite.SQLiteConnection("Data Source=" + numeric))
+            {
+                connection.Open();
+                new System.Data.SQLite.SQLiteCommand("CREATE TABLE " + DatabaseHelper.IsolatesTableName + " (PATIENT_ID INTEGER)", connection).ExecuteNonQuery();
+            }
+            var shown = new System.Collections.Generic.List<string>();
+            var timer = new Timer { Interval = 100 };
+            timer.Tick += (s, e) => Application.OpenForms.Cast<Form>().Where(f => f.Visible && f.Modal).ToList().ForEach(f => { shown.Add(f.Text); f.Close(); });
+            Globals.s_batchMode = true;
+            timer.Start();
+            try { Assert.Equal(1, Combine(dir + "AC.sqlite", false, first, numeric)); }
+            finally { timer.Stop(); Globals.s_batchMode = false; }
+            Assert.Empty(shown);
         }
 
         [Fact]

@@ -398,7 +398,7 @@ namespace CALNEVIO.DataManipulationExtension
 
             // The list of rejected files and their conflicting fields is shown once, after all
             // merging has ended.
-            if (incompatibleFiles.Count > 0) MessageBox.Show(Resources.SomeFilesHaveIncompatibleFieldsAndWereNotMerged + Environment.NewLine + string.Join(Environment.NewLine + Environment.NewLine, incompatibleFiles.Select(k => $"{k.Key}{Environment.NewLine}({string.Join(", ", k.Value.Select(v => v))})")));
+            if (incompatibleFiles.Count > 0 && !Globals.s_batchMode) MessageBox.Show(Resources.SomeFilesHaveIncompatibleFieldsAndWereNotMerged + Environment.NewLine + string.Join(Environment.NewLine + Environment.NewLine, incompatibleFiles.Select(k => $"{k.Key}{Environment.NewLine}({string.Join(", ", k.Value.Select(v => v))})")));
             return isolateCount;
         }
 

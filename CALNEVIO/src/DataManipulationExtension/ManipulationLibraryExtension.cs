@@ -745,10 +745,11 @@ namespace CALNEVIO.DataManipulationExtension
                 }
             }
 
-            if (incompatibleFields.Count > 0)
+            if (incompatibleFields.Count > 0 && !Globals.s_batchMode)
             {
                 // All rejected files are reported together, each path followed by its conflicting
-                // field names in parentheses and separated by blank lines.
+                // field names in parentheses and separated by blank lines. Batch mode shows no
+                // message, as with the size and field-count warnings above.
                 string warning = TorroTec.TorroTec_Resources.Resources.SomeFilesHaveIncompatibleFieldsAndWereNotMerged + Environment.NewLine;
                 warning += string.Join(Environment.NewLine + Environment.NewLine,
                         incompatibleFields.Select(k => k.Key + Environment.NewLine +
