@@ -562,11 +562,11 @@ namespace CALNEVIO
                             if (selectedBirthDate != DateTime.MinValue && testDate != DateTime.MinValue && selectedBirthDate <= testDate)
                             {
                                 // The age is the number of whole years, using 365.25 days per year
-                                // and rounded by Convert.ToInt32. For example, 3652 days / 365.25
-                                // = 9.998, which rounds to "10". testDate comes from the specimen
+                                // and dropping the fraction. For example, 3652 days / 365.25 =
+                                // 9.998, which gives "9". testDate comes from the specimen
                                 // date read earlier on this row. If that column is missing,
                                 // testDate keeps its value from an earlier row.
-                                ageFromBirthDateStr = Convert.ToInt32(testDate.Subtract(selectedBirthDate).TotalDays / 365.25).ToString();
+                                ageFromBirthDateStr = ((int)(testDate.Subtract(selectedBirthDate).TotalDays / 365.25)).ToString();
 
                                 if (exportFormat == TorroTec.DataFileFormats.PAHO_ReLAVRA)
                                 {

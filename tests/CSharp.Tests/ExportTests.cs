@@ -254,7 +254,8 @@ namespace CSharp.Tests
         }
 
         // Runs a test over a laboratory (ampicillin disk with its CLSI breakpoints) and a data file of
-        // one blood E. coli isolate of Germany (zone 20 mm: S), opened (WithOpenLaboratory); given the folder.
+        // one blood E. coli isolate of Germany (zone 20 mm: S; aged 45, born 2015-07-01), opened
+        // (WithOpenLaboratory); given the folder.
         private static void WithLaboratoryAndIsolate(System.Action<string> test)
         {
             string dir = Path.Combine(Path.GetTempPath(), "exportform_" + System.Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
@@ -263,15 +264,15 @@ namespace CSharp.Tests
             {
                 "[CALNEVIO Configuration File]", "Laboratory Name = Test lab", "Laboratory Types = Human", "", "[Data Fields]",
                 "Laboratory,LABORATORY,10,Text,Hidden", "Country,COUNTRY_A,3,Text,Hidden", "Identification number,PATIENT_ID,12,Text,Origin",
-                "Sex,SEX,1,Text,Origin", "Age,AGE,3,Text,Origin", "Specimen number,SPEC_NUM,12,Text,Specimen", "Specimen date,SPEC_DATE,8,Date,Specimen",
+                "Sex,SEX,1,Text,Origin", "Age,AGE,3,Text,Origin", "Date of birth,DATE_BIRTH,8,Date,Origin", "Specimen number,SPEC_NUM,12,Text,Specimen", "Specimen date,SPEC_DATE,8,Date,Specimen",
                 "Specimen type,SPEC_TYPE,15,Text,Specimen", "Specimen type (numeric),SPEC_CODE,3,Text,Hidden", "Organism,ORGANISM,3,Text,Microbiology", "",
                 "[Antibiotics]", "AMP_ND10,Ampicillin_CLSI_Disk_10,13,14-16,17",
             });
             using (var connection = new SQLiteConnection($"Data Source={dir}data.sqlite"))
             {
                 connection.Open();
-                new SQLiteCommand("CREATE TABLE Isolates (LABORATORY TEXT, COUNTRY_A TEXT, PATIENT_ID TEXT, SEX TEXT, AGE TEXT, SPEC_NUM TEXT, SPEC_DATE DATE, SPEC_TYPE TEXT, SPEC_CODE TEXT, ORGANISM TEXT, AMP_ND10 TEXT);" +
-                    "INSERT INTO Isolates VALUES ('TST', 'DEU', 'P1', 'f', '45', 'S1', '2025-02-05', 'bl', '1', 'eco', '20');", connection).ExecuteNonQuery();
+                new SQLiteCommand("CREATE TABLE Isolates (LABORATORY TEXT, COUNTRY_A TEXT, PATIENT_ID TEXT, SEX TEXT, AGE TEXT, DATE_BIRTH DATE, SPEC_NUM TEXT, SPEC_DATE DATE, SPEC_TYPE TEXT, SPEC_CODE TEXT, ORGANISM TEXT, AMP_ND10 TEXT);" +
+                    "INSERT INTO Isolates VALUES ('TST', 'DEU', 'P1', 'f', '45', '2015-07-01', 'S1', '2025-02-05', 'bl', '1', 'eco', '20');", connection).ExecuteNonQuery();
             }
             SQLiteConnection.ClearAllPools();
             try
@@ -484,13 +485,20 @@ namespace CSharp.Tests
         }
 
         // EARS-Net from the form: the data year chosen (EUCAST 2025), the file is written with the
-        // blood isolate's ampicillin result, and the form then shows its scan of the file
-        // (the EARS-Net data file report).
+        // blood isolate's ampicillin result and, with no age typed, the whole years from the date of
+        // birth to the specimen date (9 years and 7 months: 9), and the form then shows its scan of
+        // the file (the EARS-Net data file report).
         [Fact]
         public void ExportFormWritesTheEarsNetFileAndShowsItsReport()
         {
             WithLaboratoryAndIsolate(dir =>
             {
+                using (var connection = new SQLiteConnection($"Data Source={dir}data.sqlite"))
+                {
+                    connection.Open();
+                    new SQLiteCommand("UPDATE Isolates SET AGE = ''", connection).ExecuteNonQuery();
+                }
+                SQLiteConnection.ClearAllPools();
                 var messages = RunExportFromForm(dir, TorroTec.DataFileFormats.EARSNetCAESAR, dir + "earsnet.csv",
                     form => form.EARSNetDataYearComboBox.SelectedValue = 2025);
 
@@ -499,6 +507,7 @@ namespace CSharp.Tests
                 string[] header = lines[0].Split(',');
                 Assert.Equal("AMP", lines[1].Split(',')[System.Array.IndexOf(header, "AntimicrobialAgent")]);
                 Assert.Equal("S", lines[1].Split(',')[System.Array.IndexOf(header, "SIR")]);
+                Assert.Equal("9", lines[1].Split(',')[System.Array.IndexOf(header, "Age")]);
                 Assert.Contains(messages, m => m.StartsWith(nameof(StandardReportOutput)));
             });
         }
@@ -549,7 +558,7 @@ namespace CSharp.Tests
                 using (var connection = new SQLiteConnection($"Data Source={dir}data.sqlite"))
                 {
                     connection.Open();
-                    new SQLiteCommand("INSERT INTO Isolates VALUES ('TST', 'DEU', 'P1', 'f', '45', 'S2', '2025-02-06', 'bl', '1', 'cal', '');", connection).ExecuteNonQuery();
+                    new SQLiteCommand("INSERT INTO Isolates VALUES ('TST', 'DEU', 'P1', 'f', '45', '2015-07-01', 'S2', '2025-02-06', 'bl', '1', 'cal', '');", connection).ExecuteNonQuery();
                 }
                 RunExportFromForm(dir, TorroTec.DataFileFormats.GLASS_Fungi, dir + "fungi.csv", form =>
                 {
