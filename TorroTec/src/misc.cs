@@ -85,7 +85,7 @@ namespace TorroTec {
         /// Returns the build date stored in the resources, or DateTime.MinValue if it can't be read.
         /// </summary>
         public static DateTime GetBuildDate() {
-            if(DateTime.TryParseExact(Properties.Resources.NonTranslatedResources.BuildDate, "yyyy/MM/dd", null,
+            if(DateTime.TryParseExact(Properties.Resources.NonTranslatedResources.BuildDate, "yyyy/MM/dd", System.Globalization.CultureInfo.InvariantCulture,
                 System.Globalization.DateTimeStyles.None, out DateTime buildDate)) {
                 return buildDate;
             }

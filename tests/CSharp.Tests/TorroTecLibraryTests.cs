@@ -114,6 +114,27 @@ namespace CSharp.Tests
             Assert.Equal("Staphylococcus aureus", Misc.FormatOrganismName("Staphylococcus aureus ss. aureus"));
         }
 
+        // The About window shows the build date of the resources, also under a culture of another
+        // calendar (Thai: the year 2026 read as a Buddhist year gave 1483) or date separator.
+        [Fact]
+        public void AboutWindowShowsTheBuildDateUnderAThaiCulture()
+        {
+            var saved = System.Threading.Thread.CurrentThread.CurrentCulture;
+            System.Threading.Thread.CurrentThread.CurrentCulture = new System.Globalization.CultureInfo("th-TH");
+            try
+            {
+                using (var about = new SoftwareInformation("CALNEVIO"))
+                {
+                    about.Show();
+                    Assert.EndsWith(" " + TorroTec.Properties.Resources.NonTranslatedResources.BuildDate.Replace('/', '-'), about.BuildDateLabel.Text);
+                }
+            }
+            finally
+            {
+                System.Threading.Thread.CurrentThread.CurrentCulture = saved;
+            }
+        }
+
         // A lab that tests one drug by several methods (AMP by disk and by MIC) gets one of them
         // in its suggested profile, the MIC, as GetPreferedDrug prefers, not every variant.
         [Fact]
