@@ -182,7 +182,7 @@ ErrorHandler:
                     ParseDelimitedLine(strOriginalString, vbTab, False, lngFieldCount, arrLine, 0, True)
 
                     Select Case locTranslationList
-                        Case 0, 2, 3, 4, 5
+                        Case 0, 2, 3, 4, 5, 6
                             For I = 1 To lngFieldCount
                                 Select Case I
                                     Case locAlternateLanguage + 1
@@ -308,7 +308,7 @@ ErrorHandler:
             'Create appropriate fields.
             With tblLanguage
                 Select Case locTranslationList
-                    Case 0, 2, 3, 4, 5
+                    Case 0, 2, 3, 4, 5, 6
                         ' Text is limited to 255 characters, the largest DAO text field, and Load
                         ' cuts values to the same length.
                         fldLanguage = .CreateField("English", DAO.DataTypeEnum.dbText, 255)
@@ -367,7 +367,7 @@ ErrorHandler:
                 .AddNew()
 
                 Select Case locTranslationList
-                    Case 0, 2, 3, 4, 5
+                    Case 0, 2, 3, 4, 5, 6
                         ' Field 1 is the English text and language n sits in field n + 1, so with
                         ' AlternateLanguage = 2 the translation comes from field 3.
                         strTranslatedString = Strings.Left(arrString(1), 255)

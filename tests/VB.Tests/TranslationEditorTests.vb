@@ -31,19 +31,23 @@ Public Class TranslationEditorTests
         IO.Directory.CreateDirectory(folder)
         Try
             IO.File.WriteAllLines(folder & "langabx.txt", {"ENGLISH" & vbTab & "FRENCH", "Amikacin" & vbTab & "Amikacine", "Ampicillin" & vbTab & "Ampicilline"})
+            IO.File.Copy(folder & "langabx.txt", folder & "langexp.txt")
             Globals.s_applicationLanguagePath = folder
-            Using form As New TranslationEditor()
-                form.LoadFormLanguageTranslate(2, 1)
-                form.Show()
-                Dim grid As DataGridView = form.DataGridView1
-                Assert.Equal(2, grid.Rows.Count)
-                Assert.Equal("Amikacin", grid.Rows(0).Cells(0).Value)
-                Assert.Equal("Ampicillin", grid.Rows(1).Cells(0).Value)
-                Assert.True(grid.Columns(0).ReadOnly)
-                Assert.Equal(2, grid.Columns.Count)
-                Assert.Equal("Amikacine", grid.Rows(0).Cells(1).Value)
-                Assert.Equal("Ampicilline", grid.Rows(1).Cells(1).Value)
-            End Using
+            ' the antibiotics (2), and the expert rules (6), whose file has the same layout
+            For Each list As Integer In {2, 6}
+                Using form As New TranslationEditor()
+                    form.LoadFormLanguageTranslate(list, 1)
+                    Assert.Empty(ShowClosingMessages(form))
+                    Dim grid As DataGridView = form.DataGridView1
+                    Assert.Equal(2, grid.Rows.Count)
+                    Assert.Equal("Amikacin", grid.Rows(0).Cells(0).Value)
+                    Assert.Equal("Ampicillin", grid.Rows(1).Cells(0).Value)
+                    Assert.True(grid.Columns(0).ReadOnly)
+                    Assert.Equal(2, grid.Columns.Count)
+                    Assert.Equal("Amikacine", grid.Rows(0).Cells(1).Value)
+                    Assert.Equal("Ampicilline", grid.Rows(1).Cells(1).Value)
+                End Using
+            Next
         Finally
             IO.Directory.Delete(folder, True)
         End Try
