@@ -63,11 +63,11 @@ ErrorHandler:
 
     Private Sub Cleanup(ByVal s As System.Object, ByVal e As System.EventArgs) Handles MyBase.Closing
 
-        'Close recordset and free memory.
-        rstLanguage.Close()
+        'Close recordset and free memory. Both stay Nothing when the temporary database could not be created.
+        If rstLanguage IsNot Nothing Then rstLanguage.Close()
 
         'Close database and free memory.
-        dbLanguage.Close()
+        If dbLanguage IsNot Nothing Then dbLanguage.Close()
 
         ' The temporary database is deleted only after the recordset and database are closed, so
         ' the file is no longer held open.
