@@ -450,9 +450,7 @@ namespace CALNEVIO.WelveTecExports
                     if (!applyFungalRestrictions || (FungalExportType.DrugBugInterpretationRestrictions.ContainsKey(calnevioOrganismCode) && FungalExportType.DrugBugInterpretationRestrictions[calnevioOrganismCode].Contains(antibioticCode)))
                     {
                         var result = interpretationsReader[etKey].NullSafeString();
-                        // An isolate with neither a result nor an interpretation in this column
-                        // was not tested this way, so it gives no interpretation at all.
-                        RESULTETESTSIR = string.IsNullOrWhiteSpace(etResult) && string.IsNullOrWhiteSpace(result) ? null : FormatInterpretation(result);
+                        RESULTETESTSIR = FormatInterpretation(etResult, result);
                     }
                 }
 
@@ -474,7 +472,7 @@ namespace CALNEVIO.WelveTecExports
                     if (!applyFungalRestrictions || (FungalExportType.DrugBugInterpretationRestrictions.ContainsKey(calnevioOrganismCode) && FungalExportType.DrugBugInterpretationRestrictions[calnevioOrganismCode].Contains(antibioticCode)))
                     {
                         var result = interpretationsReader[micKey].NullSafeString();
-                        RESULTMICSIR = string.IsNullOrWhiteSpace(micResult) && string.IsNullOrWhiteSpace(result) ? null : FormatInterpretation(result);
+                        RESULTMICSIR = FormatInterpretation(micResult, result);
                     }
                 }
 
@@ -498,7 +496,7 @@ namespace CALNEVIO.WelveTecExports
                         if (!applyFungalRestrictions || (FungalExportType.DrugBugInterpretationRestrictions.ContainsKey(calnevioOrganismCode) && FungalExportType.DrugBugInterpretationRestrictions[calnevioOrganismCode].Contains(antibioticCode)))
                         {
                             var result = interpretationsReader[potency].NullSafeString();
-                            RESULTZONESIR = string.IsNullOrWhiteSpace(zoneResult) && string.IsNullOrWhiteSpace(result) ? null : FormatInterpretation(result);
+                            RESULTZONESIR = FormatInterpretation(zoneResult, result);
                         }
 
                         // A potency with nothing recorded is skipped, and the first one with a
@@ -522,9 +520,16 @@ namespace CALNEVIO.WelveTecExports
             /// <summary>
             /// Exact S, I, R and SDD pass through unchanged. A trailing question mark is dropped,
             /// NS and NS? become R, and anything else, including empty, becomes Uninterpretable.
+            /// A method column with neither a measurement nor an interpretation was not tested
+            /// this way, so it gives no interpretation at all (null).
             /// </summary>
-            private static string FormatInterpretation(string interpretation)
+            private static string FormatInterpretation(string measurement, string interpretation)
             {
+                if (string.IsNullOrWhiteSpace(measurement) && string.IsNullOrWhiteSpace(interpretation))
+                {
+                    return null;
+                }
+
                 var unqualifiedInterpretation = interpretation ?? "";
                 if (unqualifiedInterpretation == (InterpretationCodes.Susceptible ?? "") ||
                     unqualifiedInterpretation == (InterpretationCodes.Intermediate ?? "") ||
